@@ -1,0 +1,224 @@
+using WmuxCommonCS;
+
+namespace WmuxDALIntefaces
+{
+    /// <summary>
+    /// Members take implicit values from 0 in declared order, so inserting one shifts every later
+    /// value.
+    /// </summary>
+    public enum AlignmentEventIds
+    {
+        Aiming,
+        InRange,
+        MoveToBest,
+        AntennaLocked,
+        MeasuringFinished,
+        UnstableAntenna,
+        AntennaStabilized,
+        Restart,
+        LastFinished,
+        MeasuringAborted,
+        NoBestDetected,
+    }
+
+    /// <summary>
+    /// Disabled is 1 and NotSupported is 4, so default(AtpcModes) is 0 and names no member.
+    /// </summary>
+    public enum AtpcModes
+    {
+        Disabled = 1,
+        Static,
+        Dynamic,
+        NotSupported
+    }
+
+    /// <summary>
+    /// Off is 0, so an unset AtpcStatuses reads as Off.
+    /// </summary>
+    public enum AtpcStatuses
+    {
+        Off = 0,
+        Max,
+        Min,
+        Dynamic
+    }
+
+    /// <summary>
+    /// Values start at 1, so 0 names no member.
+    /// </summary>
+    public enum AttachedAntennaTypes
+    {
+        undefined = 1,
+        integrated,
+        attached
+    }
+
+    public enum BtsEventID
+    {
+        ConnectionOff,
+        InactiveOn,
+        TransceivingOff,
+        TransceivingOn,
+        BitFailed
+    }
+
+    public enum Cpe2kEventID
+    {
+        ConnectionOff,
+        SpectrumOn,
+        BitFailed,
+        LinkOn,
+        LinkOff,
+        NoService,
+        InactiveOn
+    }
+
+    public enum CpeCardViews
+    {
+        SmallView,
+        LargeView
+    }
+
+    public enum CpeDirectEventID
+    {
+        ConnectionOff,
+        TransceivingOn,
+        ResetMonitor,
+        BitFailed,
+        LinkOn,
+        LinkOff,
+        NoService,
+        SeviceOn
+    }
+
+    public enum CpeRemoteEventID
+    {
+        LinkOn,
+        LinkOff,
+        RegisteredOn,
+        Initialized,
+        RegisteredOff,
+        NoService,
+        SessionIdChanged
+    }
+
+    /// <summary>
+    /// Values run from 1 (Unknown) to 10, so default(CpeWorkingModes) is an unnamed 0.
+    /// </summary>
+    public enum CpeWorkingModes
+    {
+        Unknown = 1,
+        Normal,
+        FullCompatibilityRemoteUpgradeAvailable,
+        FullCompatibilityLocalUpgradeAvailable,
+        RestrictedCompatibilityRemoteUpgradeRecomended,
+        RestrictedCompatibilityLocalUpgradeRecomended,
+        SoftwareUpgradeRemoteUpgradeRequired,
+        SoftwareUpgradeLocalUpgradeRequired,
+        VersionsIncompatibilityRemoteUpgradeRequired,
+        VersionsIncompatibilityLocalUpgradeRequired
+    }
+
+    public enum DeviceTypeState
+    {
+        Unknown,
+        Bts,
+        Cpe,
+        CpePointToPoint,
+        BtsPointToPoint,
+    }
+
+    /// <summary>
+    /// none is -1 and noConflict starts at 1, so 0 is not a named state.
+    /// </summary>
+    public enum EConflictStates
+    {
+        none = -1,
+        noConflict = 1,
+        conflictSingle,
+        conflictDual
+    }
+
+    /// <summary>
+    /// The value is the version digits run together, the same scheme as FeatureVersion5K.
+    /// </summary>
+    public enum FeatureVersion2K
+    {
+        eAgentVersion_2085 = 2085,
+    }
+
+    public enum FeatureVersion5K
+    {
+        eAgentVersion_3_0_1_0 = 3010,
+        eAgentVersion_3_0_2_0 = 3020,
+        eAgentVersion_3_0_2_5 = 3025,
+        eAgentVersion_3_0_3_0 = 3030,
+        eAgentVersion_3_0_3_5 = 3035,
+        eAgentVersion_3_0_4_0 = 3040,
+        eAgentVersion_3_0_4_5 = 3045,
+        eAgentVersion_3_0_5_0 = 3050,
+        eAgentVersion_3_0_5_5 = 3055,
+        eAgentVersion_3_0_6_0 = 3060,
+        eAgentVersion_3_0_6_5 = 3065,
+        eAgentVersion_3_0_7_0 = 3070,
+        eAgentVersion_3_0_7_5 = 3075,
+        eAgentVersion_3_0_8_0 = 3080,
+        eAgentVersion_3_0_8_5 = 3085,
+        eAgentVersion_3_0_9_0 = 3090,
+        eAgentVersion_3_0_9_5 = 3095,
+        eAgentVersion_3_1_0_5 = 3105,
+        eAgentVersion_3_1_1_0 = 3110,
+        eAgentVersion_3_1_1_5 = 3115,
+        eAgentVersion_3_1_2_0 = 3120,
+        eAgentVersion_3_1_2_5 = 3125,
+        eAgentVersion_3_1_3_0 = 3130,
+        eAgentVersion_3_1_3_5 = 3135,
+        eAgentVersion_3_1_4_0 = 3140,
+        eAgentVersion_3_1_4_5 = 3145,
+        eAgentVersion_3_1_5_0 = 3150,
+        eAgentVersion_3_1_5_1 = 3151,
+        eAgentVersion_3_1_5_2 = 3152,
+        eAgentVersion_3_1_5_3 = 3153,
+        eAgentVersion_3_1_5_5 = 3155,
+        eAgentVersion_3_1_6_0 = 3160,
+        eAgentVersion_3_1_7_0 = 3170,
+        eAgentVersion_3_1_7_5 = 3175,
+        eAgentVersion_3_1_8_0 = 3180,
+        eAgentVersion_3_1_8_1 = 3181,
+        eAgentVersion_3_1_8_2 = 3182,
+        eAgentVersion_3_1_8_5 = 3185,
+        eAgentVersion_3_1_9_0 = 3190,
+        eAgentVersion_3_2_1_0 = 3210,
+        eAgentVersion_3_2_2_0 = 3220,
+        eAgentVersion_3_2_2_5 = 3225,
+        eAgentVersion_3_2_3_0 = 3230,
+        eAgentVersion_3_3_0_5 = 3305,
+        eAgentVersion_3_3_1_0 = 3310,
+        eAgentVersion_3_3_1_5 = 3315,
+        eAgentVersion_3_3_2_0 = 3320
+    }
+
+    public enum FtaEventIds
+    {
+        UserLogedIn,
+        PasswordAccepted,
+        ApplicationStopped,
+        ProjectExistsNoDeviceConnected,
+        ProjectExistsDeviceConnected,
+        ProjectNotExistsNoDeviceConnected,
+        ProjectNotExistsDeviceConnected,
+        ManualModeSelected,
+        OrderSelected,
+        StartProcessing,
+        BackToTaskTable,
+        BackToProjectInput,
+        NewProjectEntered
+    }
+
+    public enum HbsOperationType
+    {
+        Unknown,
+        Carrier,
+        Residential,
+    }
+}

@@ -1,0 +1,13 @@
+using System.Collections.Generic;
+
+namespace WmuxDALIntefaces.Fta.Data
+{
+  /// <summary>
+  /// Downloaded orders, split into site walk and commissioning lists.
+  /// </summary>
+  public interface IWorkingOrdersCollection
+  {
+    List<IWorkingOrder> SiteWalkWorkingOrders { get; }
+    List<IWorkingOrder> CommissioningWorkingOrders { get; }
+  }
+}

@@ -1,0 +1,19 @@
+namespace WmuxDALIntefaces.Fta.Data
+{
+  /// <summary>
+  /// The outcome of fetching working orders from the server.
+  /// </summary>
+  public enum WorkingOrderDownloadStatus
+  {
+    Unknown,
+    Success,
+    NoConnectionToServer,
+    ProjectNotFound,
+    NoOrdersAvailable,
+    InternalError,
+    LocalCopy,
+    SameOrders,
+    UpgradeRequired,
+    ServerError
+  }
+}

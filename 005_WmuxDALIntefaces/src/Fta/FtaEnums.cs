@@ -1,0 +1,71 @@
+using System.ComponentModel;
+using System.Windows.Threading;
+using Caliburn.Micro;
+using LogoFX.Async;
+using LogoFX.Data;
+
+namespace WmuxDALIntefaces.Fta
+{
+	/// <summary>
+	/// The Description attributes give the display text; members without one show their enum name.
+	/// </summary>
+	public enum FtaModes
+	{
+		Unknown = 0,
+		[Description("Site Walk")]
+		SiteWalk = 1,
+		[Description("Commissioning")]
+		Commissioning = 2,
+		Viewer = 3
+	};
+
+	public enum ConnectionToDeviceErrors
+	{
+		Unknown = 0,
+		Success = 1,
+		[Description("No Responce from Host")]
+		NoResponce = 2,
+		NotSupported = 3,
+		NotRecongnized = 4,
+		ProxyServerBusy = 5,
+		ProxyServerUnreachable = 6,
+		OemNotSupported = 7,
+	}
+
+	/// <summary>
+	/// InProcess is shown as "Connecting", so the display text and the member name differ.
+	/// </summary>
+	public enum ConnectionStates
+	{
+		Unknown = 0,
+		[Description("Connected")]
+		Connected = 1,
+		[Description("Connecting")]
+		InProcess = 2,
+		[Description("Not Connected")]
+		Disconnected = 3,
+	}
+
+	/// <summary>
+	/// The application steps in order from Login to Close; Viewer and ManualMode lead off the main
+	/// path.
+	/// </summary>
+	public enum FtaApplicationStates
+	{
+		Unknown = 0,
+		[Description("Login")]
+		Login = 1,
+		[Description("Mode Selection")]
+		ModeSelection = 2,
+		[Description("Project Selection")]
+		ProjectSelection = 3,
+		[Description("Work")]
+		Work = 4,
+		[Description("Report Viewer")]
+		Viewer = 5,
+		[Description("Manual Mode")]
+		ManualMode = 6,
+		[Description("Close")]
+		Close = 7
+	}
+}

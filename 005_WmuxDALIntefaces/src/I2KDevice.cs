@@ -1,0 +1,34 @@
+using System;
+
+namespace WmuxDALIntefaces
+{
+    /// <summary>
+    /// Rate is text, while WorkingMode and Range are bare integers with no enum constraining them.
+    /// </summary>
+    public interface I2KDevice: IDeviceBase
+    {
+        ISupport2K Support { get; }
+
+        I2KProduct Product { get; }
+
+        IChannelManager ChannelManager { get; }
+
+        IQoS QoS { get; }
+
+        string Rate { get; }
+
+        IHssData HssData { get; }
+
+        IAsymmetric AsymmetricConfig { get; }
+
+        int WorkingMode { get; }
+
+        IRss RssData { get; }
+
+        IThroughput Throughput { get; }
+
+        int Range { get; }
+
+        IInfoRate InfoRate { get; }
+    }
+}

@@ -1,0 +1,13 @@
+using WmuxDALIntefaces;
+
+namespace WmuxDALIntefaces
+{
+    /// <summary>
+    /// Supplies the UI manager and the main form.
+    /// </summary>
+    public interface IPtp2KStandAloneProvider
+    {
+        IUIManager UIManager { get; }
+        IfrmMDI MainForm { get; }
+    }
+}

@@ -1,0 +1,21 @@
+namespace WmuxDALIntefaces
+{
+    /// <summary>
+    /// Factories are looked up by their interface type and must be classes.
+    /// </summary>
+    public interface IServiceLocator
+    {
+        T ServiceFactory<T>() where T : class, IServiceFactory;
+    }
+
+    public interface ISingletoneServiceFactory : IServiceFactory
+    {
+        /// <summary>
+        /// Instances live inside the factory until they are removed one at a time or all together.
+        /// </summary>
+        T Service<T>() where T : class, ISingletoneService;
+        void RemoveAllServices();
+        void RemoveService<T>() where T : ISingletoneService;
+
+    }
+}

@@ -1,0 +1,12 @@
+using WmuxCommonCS.GlobalConsts;
+
+namespace WmuxDALIntefaces
+{
+    public interface ISourceHelper
+    {
+        /// <summary>
+        /// Returns the default package location for the given project type.
+        /// </summary>
+        string GetDefaultPackagePath(eProjectType eBts);
+    }
+}

@@ -1,0 +1,20 @@
+namespace MultiServiceStarter
+{
+    /// <summary>
+    /// FTPS service control used through ServiceStarter.MbsHelper.
+    /// </summary>
+    public interface IMbsHelper
+    {
+        bool RunFtpService();
+        bool StopFtpService();
+    }
+
+    /// <summary>
+    /// Local link to the trap receiver, with the same defaults as WinSnmpHelper.
+    /// </summary>
+    public interface IWinSnmpHelper
+    {
+        bool UpdateTrapService(string user, string password, string authProtocol, string privProtocol, out string message, int newPort = -1); 
+        int GetTrapServiceVersion(out string errorMessage);
+    }
+}

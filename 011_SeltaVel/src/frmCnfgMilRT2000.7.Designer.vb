@@ -1,0 +1,50 @@
+Partial Class frmCnfgMilRT2000
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents pnlIpSite As WmuxCommonCS.PanelEx
+    Friend WithEvents lblSubnetMask As System.Windows.Forms.Label
+    Friend WithEvents lblIPAddress As System.Windows.Forms.Label
+    Friend WithEvents txtFirstIp As WmuxCommonCS.ctlIPAddress
+    Friend WithEvents txtFirstGateway As WmuxCommonCS.ctlIPAddress
+    Friend WithEvents txtFirstSubnetMask As WmuxCommonCS.ctlIPAddress
+    Friend WithEvents lblDefaultGateway As System.Windows.Forms.Label
+    Friend WithEvents pnlVlanSite As WmuxCommonCS.PanelEx
+    Friend WithEvents grpVLAN As System.Windows.Forms.GroupBox
+    Private WithEvents m_VLANEnabled As WmuxCommonCS.CCheckBox
+    Private WithEvents m_VLANPriority As WmuxCommonCS.NumericalTextBox
+    Friend WithEvents lblVLANPriority As System.Windows.Forms.Label
+    Private WithEvents m_VLANId As WmuxCommonCS.NumericalTextBox
+    Friend WithEvents lblVLANId As System.Windows.Forms.Label
+    Friend WithEvents tpProtocol As System.Windows.Forms.TabPage
+    Friend WithEvents pnlDateTimeSite As WmuxCommonCS.PanelEx
+    Friend WithEvents Line2 As WmuxCommonCS.Line
+    Friend WithEvents lblDateTime As WmuxSnmpMng.LabelSNMP
+    Friend WithEvents lblDT As System.Windows.Forms.Label
+    Friend WithEvents btnChangeDateTimeClock As System.Windows.Forms.Button
+    Friend WithEvents lblOffsetHM As System.Windows.Forms.Label
+    Friend WithEvents lblOffset As System.Windows.Forms.Label
+    Friend WithEvents Label11 As System.Windows.Forms.Label
+    Friend WithEvents lblNTPAddress As System.Windows.Forms.Label
+    Friend WithEvents btnClearNTP As System.Windows.Forms.Button
+    Friend WithEvents udDTOffset As WmuxCommonCS.CNumericUpDown
+    Friend WithEvents Line1 As WmuxCommonCS.Line
+    Friend WithEvents txtDTNTP As WmuxCommonCS.ctlIPAddress
+    Friend WithEvents pnlProtocolSite As WmuxCommonCS.PanelEx
+    Friend WithEvents chkTelnetProtocol As WmuxCommonCS.CCheckBox
+    Friend WithEvents chkSnmpProtocol As System.Windows.Forms.CheckBox
+    Friend WithEvents lblPortSfp As System.Windows.Forms.Label
+    Friend WithEvents cbxDesiredPortSFP As WmuxCommonCS.CComboBox
+    Friend WithEvents lblOperatingPortSFP As System.Windows.Forms.Label
+    Friend WithEvents cbxFMPortSFP As WmuxCommonCS.CComboBox
+    Friend WithEvents chkWiSupport As WmuxCommonCS.CCheckBox
+    Friend WithEvents grpVlanConfiguration As WmuxCommonCS.GroupBoxEx
+    Friend WithEvents btnIduVLANConfiguration As System.Windows.Forms.Button
+    Friend WithEvents btnOduVLANConfiguration As System.Windows.Forms.Button
+    Friend WithEvents btnPortConnections As System.Windows.Forms.Button
+    Friend WithEvents btnDisableVlan As System.Windows.Forms.Button
+    Friend WithEvents pnlVlanNotification As System.Windows.Forms.Panel
+    Friend WithEvents OduCrcPanel As System.Windows.Forms.Panel
+    Friend WithEvents sfpCrcPanel As System.Windows.Forms.Panel
+    Friend WithEvents lan2CrcPanel As System.Windows.Forms.Panel
+    Friend WithEvents lan1CrcPanel As System.Windows.Forms.Panel
+End Class

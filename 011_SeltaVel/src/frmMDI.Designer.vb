@@ -1,0 +1,59 @@
+Partial Class frmMDI
+    Inherits WmuxCommonCS.UserControlEx
+    Implements WmuxDALIntefaces.IfrmMDI
+
+    Friend WithEvents WebBrowser1 As System.Windows.Forms.WebBrowser
+    Friend WithEvents rtxtDefaultUpdates As System.Windows.Forms.RichTextBox
+    Friend WithEvents lblLLocalIp As System.Windows.Forms.Label
+    Friend WithEvents lblLLocalSub As System.Windows.Forms.Label
+    Friend WithEvents lblLLocalTrap As System.Windows.Forms.Label
+    Friend WithEvents lblLLocalIpVal As System.Windows.Forms.Label
+    Friend WithEvents lblLLocalSubVal As System.Windows.Forms.Label
+    Friend WithEvents lblLLocalTrapVal As System.Windows.Forms.Label
+    Friend WithEvents lblRLocalTrapVal As System.Windows.Forms.Label
+    Friend WithEvents lblRLocalSubVal As System.Windows.Forms.Label
+    Friend WithEvents lblRLocalIpVal As System.Windows.Forms.Label
+    Friend WithEvents lblRLocalTrap As System.Windows.Forms.Label
+    Friend WithEvents lblRLocalSub As System.Windows.Forms.Label
+    Friend WithEvents lblRLocalIp As System.Windows.Forms.Label
+    Friend WithEvents Backup As System.Windows.Forms.StatusBarPanel
+    Friend WithEvents lblDBand As System.Windows.Forms.Label
+    Friend WithEvents NotifyIcon1 As System.Windows.Forms.NotifyIcon
+    Friend WithEvents ContextMenuStrip1 As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents ExitToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents tbtnHelp As System.Windows.Forms.ToolBarButton
+    Friend WithEvents tbSepHelp As System.Windows.Forms.ToolBarButton
+    Friend WithEvents mainMenuStrip As System.Windows.Forms.MenuStrip
+    Friend WithEvents mnuFile As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuCfg As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuTools As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuTest As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuHelp As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents MnuLogOff As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuCfgLink As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator1 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents mnuCfgRtLocal As WmuxCommonCS.CMenuStripItem
+    Friend WithEvents mnuCfgRtLocalRemote As WmuxCommonCS.CMenuStripItem
+    Friend WithEvents ToolStripSeparator2 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents mnuInstall As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuToolsPM As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuActiveAlarms As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuLocalActiveAlarms As WmuxCommonCS.CMenuStripItem
+    Friend WithEvents mnuRemoteActiveAlarms As WmuxCommonCS.CMenuStripItem
+    Friend WithEvents mnuHistoryEvents As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuSoftwareUpgrade As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuComboConfiguration As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuSpectrumView As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator3 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents mnuPassword As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuEvtLog As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuLogClear As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuSave2File As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator4 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents mnuPreferences As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuClearCounters As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuLoopback As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuEstimateEthernet As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator5 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents mnuReset As System.Windows.Forms.ToolStripMenuItem
+End Class

@@ -1,0 +1,43 @@
+using System.Collections.Generic;
+using LanmeraCommonCS;
+using LanmeraDALCommon;
+using LanmeraDALCommon.Utilites;
+using LanmeraDALIntefaces;
+using LanmeraDALIntefaces.RW_Tools;
+
+namespace BrireNor.UpgradeTools
+{
+    internal class UpgradeProcessControllerGss : UpgradeSnmpBasedProcessController
+    {
+        public UpgradeProcessControllerGss(ISoftwareUpgradeProvider provider, PackageServiceProvider packageService)
+            : base(provider, packageService)
+        {
+        }
+
+        /// <summary>
+        /// Adds the web-interface files only when the base fill succeeded and the package supports
+        /// the web interface.
+        /// </summary>
+        protected override bool FillDeviceFilesToUpload(ISnmpBasedDeviceForSwu device)
+        {
+            var fill = base.FillDeviceFilesToUpload(device);
+
+            if (!fill)
+            {
+                return false;
+            }
+
+            if (m_packageSevice.IsWebIntSupported)
+            {
+                device.TextFiles.AddRange(new List<string>
+                {
+                    // web interface
+                    "/MNG/WIComp",
+                    "/MNG/WICompOEM"
+                });
+            }
+
+            return true;
+        }
+    }
+}

@@ -1,0 +1,25 @@
+using WmuxCommonCS;
+using WmuxDALIntefaces;
+
+namespace PelveTro.MainScreen.ViewModels
+{
+    /// <summary>
+    /// ViewModel for map single Nomadic item.
+    /// </summary>
+    public class AntennaNomadicViewModel : MapItemViewModelBase
+    {
+        #region Override Properties
+
+        public override DeviceViewModel<IDevice> CorrespondChild
+        {
+            get { return _correspondChild; }
+            set
+            {
+                _correspondChild = value;
+                // Nomadic units get a remote-unit command service but no lock/unlock rule.
+                _correspondChild.MapData.CommandsService = Caliburn.Micro.IoC.Get<IServiceLocator>().ServiceFactory<ICommandsServiceFactory>().CreateInstance<ICpeRemote>(_correspondChild.Model);
+            }
+        }
+        #endregion 
+    }
+}

@@ -1,0 +1,10 @@
+namespace WmuxCommonCS
+{
+    public struct ContinueLoginParams
+    {
+        /// <summary>
+        /// The only flag carried. It is false until set.
+        /// </summary>
+        public bool ReadOnly;
+    }
+}

@@ -1,0 +1,52 @@
+namespace WmuxCommonCS
+{
+    #region Operators
+
+    /// <summary>
+    /// QoS token queues numeration
+    /// </summary>
+    public enum QosQueuesNames
+    {
+        /// <summary>
+        /// Queue numbers start at 1, so 0 names no queue.
+        /// </summary>
+        RT = 1,
+        NRT = 2,
+        Controlled = 3,
+        BestEffort = 4,
+        VoIp = 5
+    }
+
+    /// <summary>
+    /// Wifi power modes
+    /// represents GUI options of WiFi power modes:
+    /// enable, disable, always on, enable auto, enable for 2:00 min only
+    /// </summary>
+    public enum WiFiPowerModes
+    {
+        /// <summary>
+        /// Undefined is 1, so 0 is not a defined power mode.
+        /// </summary>
+        Undefined = 1,
+        On = 2, //Enable
+        Off = 3, //Disable
+        AlwaysOn = 4, //Always on stands for operational without WiFi modulation
+        OnAuto = 5, // Enable on auto
+        OnFor2MinOnly = 6 //Enable tx for 2 min only
+    }
+
+    /// <summary>
+    /// Single HSU mode states
+    /// </summary>
+    public enum SingleHsuMode
+    {
+        /// <summary>
+        /// Here Undefined is 0, unlike WiFiPowerModes.
+        /// </summary>
+        Undefined = 0,
+        NotApplicable = 1,
+        SingleHsu = 2,
+        MultipleHsus = 3
+    }
+    #endregion
+}
