@@ -1,5 +1,7 @@
 using System;
 using System.Configuration;
+using Crypto = WmuxCommonCS.CAESCrypto;
+using InfoCrypto = WmuxCommonCS.DesCrypto;
 
 namespace aes
 {

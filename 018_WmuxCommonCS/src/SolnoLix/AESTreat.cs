@@ -4,7 +4,7 @@ using System.IO;
 using System.Text;
 using System.Windows.Forms;
 
-namespace SolnoLix
+namespace WmuxCommonCS
 {
 	/// <summary>
 	/// Decrypts the shipped info.dat and holds its non-empty lines.
@@ -35,7 +35,7 @@ namespace SolnoLix
 				}
 				else
 				{
-					SolnoLix.DesCrypto.DecryptFile(PathAESInput, PathAESOutput, GlobalMethods.GetAppSettingsKey("swufilepass"));
+					DesCrypto.DecryptFile(PathAESInput, PathAESOutput, GlobalMethods.GetAppSettingsKey("swufilepass"));
 					if (File.Exists(PathAESOutput))
 					{
 						ReadFile(ref p_failureOccurred, ref p_errNumber, PathAESOutput);
@@ -66,7 +66,7 @@ namespace SolnoLix
 			}
 		}
 
-		private bool ReadFile(ref bool p_failureOccurred, ref SolnoLix.GlobalConsts.eErrorsNumbers p_errNumber, string FilePath)
+		private bool ReadFile(ref bool p_failureOccurred, ref GlobalConsts.eErrorsNumbers p_errNumber, string FilePath)
 		{
 			bool fRes = false;
 			try

@@ -3,7 +3,7 @@ using System.Collections;
 using System.Collections.Generic;
 using System.Linq;
 
-namespace SolnoLix
+namespace WmuxCommonCS
 {
     /// <summary>
     /// Extension methods class for various things

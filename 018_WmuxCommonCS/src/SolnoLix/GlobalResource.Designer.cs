@@ -1,4 +1,4 @@
-namespace SolnoLix
+namespace WmuxCommonCS
 {
     public partial class GlobalResource
     {    

@@ -1,6 +1,6 @@
 using System;
 
-namespace SolnoLix
+namespace WmuxCommonCS
 {
 	/// <summary>
 	/// Joins the brand section with a product section into one lookup list per side, local and

@@ -1,7 +1,7 @@
 using System;
 using System.Globalization;
 
-namespace SolnoLix
+namespace WmuxCommonCS
 {
 	/// <summary>
 	/// Finds the brand's lines in the decrypted file and records the version and date.

@@ -1,6 +1,6 @@
 using System;
 
-namespace SolnoLix
+namespace WmuxCommonCS
 {
 	public class Product
 	{

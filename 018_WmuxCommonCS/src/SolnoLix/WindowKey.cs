@@ -1,6 +1,6 @@
 using System;
 
-namespace SolnoLix
+namespace WmuxCommonCS
 {
     /// <summary>
     /// Carries one scheduled device action; only the action is fixed at construction, and Data and
