@@ -1,4 +1,4 @@
-using System;
+﻿using System;
 using System.Linq;
 using System.Text;
 using System.Security;
@@ -840,14 +840,32 @@ namespace WmuxCommonCS
                 swuVxWorks2LinuxUpgradingStatus = 41,
                 RadiusAuthenticationAccess = 42,
                 ulcSwuDeletingFileCancelRestore = 43,
-                eMonitorStatic = 44
+                eMonitorStatic = 44,
+                // Names callers use: new values go on from the last; a name for a declared member takes its value.
+                BROADCAST_SETTING = 45, ChangeCount = 46, CheckForUpdates = 47, CheckUpdates = 48, CheckUpdatesNotFirst = 49, CheckWiFiPower = 50,
+                CONFIGURATION_MONITOR = 51, DeletingFile = 52, eMpActionAcsDfsOff = 53, eMpActionAimingFixationTimeOut = 54,
+                eMpActionAimingStabilizeTimeOut = 55, eMpActionAlignmentDataMonitoring = 56, eMpActionAlignmentMeasuringPollingDataMonitoring = 57,
+                eMpActionMPStatusMonitoring = 58, eMpActionSincTimeout = 59, eSwuUpdateRadiusCredentials = 60, GET_COUNTERS = 61,
+                HistEventCount = 62, HttpTransfer = 63, LicenseKeyDiagnosticMonitor = 64, MmUtilizationMonitorToFile = 65,
+                MmUtilizationTransportElement = 66, MONITOR = 67, Monitor = 68, MONITORING = 69, MONITORING_CONFIG = 70, mpAgentIdRediscovery = 71,
+                mpCPEConfigAcquisitionData = 72, mpFreqParamsMonitor = 73, mpMIRAcquisitionData = 74, mpMonitor = 75,
+                mpRequestForEnablebroadcast = 76, OnlineGetRespondError = 77, READ_PROJECT_TYPE = 78, ReadCpesChanges = 79, ReadLinksData = 80,
+                RefreshBtsCpes = 81, RefreshBtsStaticMonitor = 82, RestoreDeleteFileTimeout = 83, RestoreFileVadation = 84,
+                RestoreFileVadationPreTranferring = 85, RestoreTimeout = 86, RestoreTransfer = 87, RunMonitorQueryInterval = 88,
+                SaveUtilizationParamToFile = 89, SnmpConnectMonitorTimer = 90, SurveyorWriteToFile = 91, TransRecMode = 92,
+                ulcSwuCheckingFile = 93, ulcSwuDeviceStateSampling = 94, ulcSwuFTPTimeout = 95, ulcSwuStatusSampling = 96,
+                ulcSwuTransferCmdSent = 97, ulcSwuUploadingFile = 98, ulcSwuValidatingUpgrade = 99, WriteToFile = 100
             }
 
             public enum eComboSwitchOperations : int
             {
                 eNormalSwitch = 1,
                 eDfsSwitch = 2,
-                eHighResolutionSwitch = 3
+                eHighResolutionSwitch = 3,
+                // Names callers use: new values go on from the last; a name for a declared member takes its value.
+                Acs = 4, ALWAYS_DFS = 5, Automatic = 6, AutomaticWithIP = 7, CANCEL = 8, Combo_HOPPING = 9, Dfs = 10, FixedChannel = 11,
+                Full32 = 12, InactiveMode = 13, INSTALL = 14, MasterSlaveSwitching = 15, Reset = 16, SWITCH = 17, SwitchAllowed = 18,
+                SwitchNotAllowed = 19, UI = 20
             }
 
             public enum eIDUType : int
@@ -857,19 +875,27 @@ namespace WmuxCommonCS
                 eIduD = 1,
                 eIduC = 2,
                 eIduR = 3,
-                eIduMC = 4
+                eIduMC = 4,
+                // Names callers use: new values go on from the last; a name for a declared member takes its value.
+                AccessIDU = 5, E1T1 = 6, eIDUTypeMC = 7, IDU_C = eIduC, IDU_D = eIduD, IDU_E = eIduE, IDU_MC = eIduMC, IDU_R = eIduR,
+                IDU_UNKWN = 8, IDUFastE1 = 9, IDUPlusModemE1_1_0 = 10, IP100A = 11, IP100H = 12, IpTDMCombo = 13, MRMC2 = 14, NewSPMCNP = 15,
+                RAD_IDUPac = 16, Unknown = 17
             }
 
             public enum eLineInterface : int
             {
                 balanced    = 1,
-                unbalanced  = 2
+                unbalanced  = 2,
+                // Names callers use: new values go on from the last; a name for a declared member takes its value.
+                Balanced = balanced, Unbalanced = unbalanced
             }
 
             public enum eLineImpedance : int
             {
                 standart    = 1,
-                nonStandart = 2
+                nonStandart = 2,
+                // Names callers use: new values go on from the last; a name for a declared member takes its value.
+                NonStandart110 = nonStandart, Standart = standart
             }
 
             /// <summary>
@@ -887,7 +913,23 @@ namespace WmuxCommonCS
                 transceiving = 7,
                 standby = 8,
                 unreachable = 9,
-                failure = 13
+                failure = 13,
+                // Names callers use: new values go on from the last; a name for a declared member takes its value.
+                ACTIVE_AUTO = 14, ACTIVE_MANUAL = 15, Alarm = 16, AlignmentWithoutSync = 17, AlignmentWithSync = 18, BEACON_ON_MAX = 19,
+                BEACON_ON_MIN = 20, BEACON_ON_NORMAL = 21, Bringing_Up = 22, bsRevertToFDD = 23, BTS_SELF_TEST = 24, BTSOAM = 25,
+                BtsServiceUp = 26, BwitchInFlightState = 27, CommonActivation = 28, Connected = 29, CpeSearching = 30, CpeServing = 31,
+                Deactivate = 32, DISCONNECTED = 33, eBDown = 34, eBInactive = 35, enDSOper_DeviceConfigure = 36,
+                enDSOper_DeviceConnectionLost = 37, enDSOper_DeviceInitializing = 38, enDSOper_DeviceLoading = 39, enDSOper_DeviceMaintenance = 40,
+                enDSOper_DeviceOperational = 41, enDSOper_DeviceStarting = 42, enDSOper_DeviceSynchronizing = 43, enDSOper_Installation = 44,
+                FAILED = 45, Failed = FAILED, IN_REGISTRATION = 46, INACTIVE = inactive, Inactive = inactive, Initialization = 47, InService = 48,
+                InternalError = 49, LICENSE_VIOLATION_BTS_ON_AIR = 50, LinkUp = 51, LOCKED = 52, Maintenance = 53, MaintenanceActive = 54,
+                ManualAcceptPending = 55, NegotiationComplete = 56, NegotiationNotReady = 57, NegotiationPending = 58, NegotiationReady = 59,
+                NetworkEntry = 60, NOT_ACCESSIBLE = 61, NotActive = 62, Off = 63, On = 64, Operational = 65, OutOfService = 66, Pending = 67,
+                RadarFound = 68, RECOVERY = 69, SectorOobeSended = 70, ServiceActive = 71, StandAlone = 72, Standby = standby,
+                STATE_ALIGNMENT = 73, STATE_BOOT_MASTER = 74, STATE_BOOT_SLAVE = 75, STATE_BOOT_STANDALONE = 76, STATE_DISABLED = 77,
+                STATE_INSTALL = 78, STATE_NONCERTIFIED = 79, STATE_OPERATIONAL = 80, STATE_SERVICE = 81, STATE_SPECTRUM = 82, STATUS_NON = 83,
+                STATUS_UPDATE = 84, stLocalFlash = 85, stNoCommunication = 86, SwitchFrequencyInProgress = 87, Transmitting = 88, TX_ON = 89,
+                Unconfigured = 90, Unknown = 91, Up = 92, Upgrade = 93
             }
 
             public enum eMPBLInterrupts : int
@@ -992,14 +1034,112 @@ namespace WmuxCommonCS
                 RadiusAuthenticationAccess = 97,
                 UserAccessManagement = 98,
                 InitialSysDescription = 99,
-                LocalConnectionMode = 100
+                LocalConnectionMode = 100,
+                // Names callers use: new values go on from the last; a name for a declared member takes its value.
+                ActiveAlarmTable = 101, AirFail = 102, AirResyncSet = 103, AllConfig = 104, AllPPDIndication = 105, ANT_BAND = 106,
+                ANTENNA_ALIGNMENT_FINAL_DATA = 107, ANTENNA_ALIGNMENT_LAST_REPORT = 108, ANTENNA_TYPE = 109, AssociatedCPES = 110,
+                AssociatedHscs = 111, AUTO_DEVICE_RESET = 112, AutoRealignmentConfigurationTable = 113, BAND_MISMATCH = 114, BandChanged = 115,
+                BandDetails = 116, BandMismatchStateQuery = 117, BASIC_SET = 118, BCPE_NO_C_TSUP = 119, BinaryAttributesBuilder = 120,
+                BL_GET_REGISTERED_MOBILITY_DEVICES_BUNDLE = 121, BL_HSSd_INT = 122, BL_MANAGEMENTd_INT = 123, BL_MP_CPE_TTL = 124,
+                BL_MP_NUMBER_OF_RESOURCES = 125, BL_MP_UPDATE_PARAMETERS = 126, BL_SECURITYd_INT = 127, BL_UCSERVICEd_INT = 128,
+                BLInterruptDeviceOptionsChanged = 129, BTS = 130, BTS_ANTENNA = 131, BTS_SYSTEM = 132, BtsActiv = 133,
+                BtsCpeDesiredRateIndexSet = 134, BtsGetCurrStation = 135, BtsGetStationLevel = 136, ClCpeServices = 137, CommitConfigData = 138,
+                ConfigureDevice = 139, CONNECTION_GET = 140, ConnectionConf = 141, CookieRequest = 142, CPE = 143,
+                CPE_LOCATION_CHANGE_REQUEST = 144, CPE_OPERATION = 145, CpeGeographicalCoordinatesMessageInBts = 146, CpeGeoLocationInBts = 147,
+                DataReset = 148, Default = 149, DEVICE_CYCLE_CHANNELS = 150, DeviceAntennaTypeSet = 151, DeviceGetActiveAlarms = 152,
+                DeviceGetVlanConfig = 153, DoSetAttributesGroupRequest = 154, DRV_SRVC_ExecuteCommand = 155, DRV_SRVC_ResultCommand = 156,
+                eBtsPerfMonCurrentData = 157, eBtsPerfMonDayData = 158, eBtsPerfMonMinorData = 159, eComboBandData = 160,
+                eComboBandsValidationData = 161, eComboFreqIdConversionData = 162, eConfigChanged = 163, eCookieUpdate = 164, eCurrentPmData = 165,
+                eGetChangeCurrentBandsStatePrePostDsSpectrum = 166, eGetChangeSpecificBands = 167, eGetDeviceActivationKey = 168,
+                eHistoryEventsData = 169, eHistoryEventsDataCounter = 170, eKeepAlive = 171, ELM_NO_INTERRUPT_NEEDED = 172,
+                emmGetHscMonitorCount = 173, emmGetHscMonitorTable = 174, emmGetHssDiscoveryTable = 175, emmGetHssDiscoveryTableCounter = 176,
+                emmReSyncHssDiscover = 177, eModelUpdated = 178, eMP_AGENT_VERSION = 179, eMP_AGENT_VERSION_SIXTEEN = 180, eMP_EXTERNAL_RT = 181,
+                eMP_FILE_MANAGMENT_VER = 182, eMP_FILE_MANAGMENT_VER_MASTER = 183, eMP_ID_DEVICE_NAME = 184, eMP_IDU_DEVICE_IDENTITY = 185,
+                eMP_IDU_HW_INFO = 186, eMP_IDU_LICENSE_KEY = 187, eMP_IDU_PLM_VERSION = 188, eMP_IDU_PRODUCT_NAME = 189,
+                eMP_IDU_REQ_LICENSE_KEY = 190, eMP_IDU_SIFT_VERSION = 191, eMP_MANAGMENT_COM = 192, eMP_ODU_DEVICE_IDENTITY = 193,
+                eMP_ODU_DEVICE_INFO = 194, eMP_ODU_DEVICE_NAME = 195, eMP_ODU_HARDWARE_INFO = 196, eMP_PRODNAME_PRODUCT_TYPE = 197,
+                eMP_PROG_REPORT_INFO = 198, eMP_QUEUE_RESERVED = 199, eMP_RBL_BOARD_HW_BASE_LINE = 200, eMP_RBL_BOARD_TELECOM = 201,
+                eMP_RBL_SFP_MODULE = 202, eMP_RBL_SW_BASE_LINE = 203, eMP_SIFT_VERSION = 204, eMP_SW_PRODUCT_INFO = 205, eMP_UNIT_ID = 206,
+                eMpAfMasterConf = 207, eMPBLInterruptAck = 208, eMPBLInterruptCpeModemAlignment = 209, eMPBLInterruptCpeModemAlignmentFinal = 210,
+                eMPBLInterruptCpeModemAlignmentMeasuringPolling = 211, eMPBLInterruptEstThroughput = 212, eMPBLInterruptGetSpectrumData = 213,
+                eMPBLInterruptSetGeneralDataRequest = 214, eMPBLInterruptSRTtl = 215, eMPBLSendReq = 216, eMPToOI_BLGetFrequencies = 217,
+                eMPToOI_BLHsuCategories = 218, eMPToOI_BLHSUtable = 219, eMPToOI_BLRadiusConfigurationUpdate = 220, enMPBLActive_CustomApply = 221,
+                enMPBLActive_HsuCategoriesInfo = 222, enMpblUiInteractionRequired = 223, ePerfMonDayData = 224, ePerfMonVlanData = 225,
+                ePerformanceMonitorData = 226, eRadiusAuthenticationData = 227, eSetChangeBandInfo = 228, ETHERNET_MAC_ADDRESS = 229,
+                EthernetHsc = 230, EthernetHscs = 231, EventModelConnectionTable = 232, EventsCounter = 233, EventsHistory = 234,
+                EVT_SYS_MON_GET_AUTOREALIGNMENT = 235, EVT_SYS_MON_SET_AUTOREALIGNMENT = 236, FaGetBandMismatch = 237,
+                FaGetCpeGeoLocationInBts = 238, FaGetCpeQosConfiguration = 239, FaGetGeoInformation = 240, FaGetVLANConfiguration = 241,
+                FaSetsnmpCmDataCmd = 242, FaSetsnmpInterfaceResetSectorData = 243, FaSetsnmpInterfaceResetSystemData = 244,
+                FaUpdateSwDownloadStatus = 245, FLASH_UPCONVERTER = 246, ForceDownload = 247, FTA_CBW_First_Config_Request = 248,
+                GC_BGND_GENERAL = 249, GENERAL_SET = 250, GenInd = 251, GeographicalCoordinatesMessage = 252, GeoInformationData = 253,
+                GET_ANTENNA_ALIGNMENT_ELECTRICAL_ANGLE = 254, GET_ANTENNA_ALIGNMENT_FINAL_REPORT = 255, GET_ANTENNA_ALIGNMENT_INIT_DATA = 256,
+                GET_ANTENNA_ALIGNMENT_POLLING_DATA = 257, GET_BAND_MISSMATCH = 258, GET_BTS_BRIDGE_TABLE_CNT_REQ = 259,
+                GET_BTS_BRIDGE_TABLE_RECORD_REQ = BridgeTable, get_CaptureKeyFile = 260, GET_DEVICE_DATA = 261, GET_QOS_CONFIG_DATA = 262,
+                get_RxTraffic = 263, get_SwitchPortParams = 264, get_ToBts_Vlan = 265, get_TxPowerLinear = 266, GET_UP_TIME = 267,
+                GET_VLAN_CONFIG_DATA = 268, GETALL = 269, GetAutoReAlignmentData = 270, GetBandMismatch = 271, GetChangesCounterValue = 272,
+                GetConfigData = 273, GetDeviceVersion = 274, GetDiscoveryTableLength = 275, GetHssAcquisitionData = 276,
+                GetLinkDetectionHBSData = 277, GetNumberOfResources = 278, GETPERFMONDATA_DAILY_I = 279, GETPERFMONDATA_DAILY_III = 280,
+                GETPERFMONDATA_DAILY_IV = 281, GETPERFMONDATA_DAILY_LE = 282, GETPERFMONDATA_II_THRSHLD = 283, GETPERFMONDATA_II_THRSHLD_LE = 284,
+                GETPERFMONDATA_OVERALL_I = 285, GETPERFMONDATA_OVERALL_III = 286, GETPERFMONDATA_OVERALL_LE = 287, GETPERFMONDATA_OVERALL_V = 288,
+                GETPERFMONDATA_PC_I = 289, GETPERFMONDATA_PC_III = 290, GETPERFMONDATA_PC_LE = 291, GETPERFMONDATA_PC_V = 292,
+                GetQoSConfigData = 293, GetRadioParams = 294, GetRadiusAuthenticationData = 295, GetRegistrationTimeOut = 296, GetRemoteData = 297,
+                GetTableData = 298, GetUpdateFileData = 299, GetUpdatesSchedule = 300, GetVlanConfiguration = 301, GpsAntennaType_Set = 302,
+                HSS_ACT_NAME = 303, HssAssosiatedCU = 304, HssAssosiatedCUDescriptionIndex = 305, HSSChange = 306, HssDiscoverOdu = 307,
+                HssDiscoverOduDescriptionIndex = 308, HssDiscoveryData = 309, HssMonitor = 310, HssUpaIp = 311, HSU_CMD = 312,
+                HsuCategoriesSet = 313, HsuConnectionTable_Get = 314, HsuDiscoveryStatus = 315, HsuParams = 316, iActiveAlarms = 317,
+                iAlignmentFinalData = 318, iAlignmentMeasuringStatus = 319, iGetGeneral = 320, iGetGeoInformation = 321, iGetGlobal = 322,
+                iGetLicenes = 323, iGetNumberOfLicenses = 324, iGetPerfMonBack = 325, iGetPerfMonData = 326, iGetPerfMonRefresh = 327,
+                iGetPerfMonThreshold = 328, iGetRadiusAthenticationAccessResponse = 329, iGetSysUpTime = 330, IGMPSet = 331, iInitPerfMon = 332,
+                iMPBL_GetActiveAlarms = 333, INITIAL_HANDSHAKING = 334, InitWorkingQueue = 335, iNoInterrupt = 336,
+                INT_COMBO_BAND_VALIDATION = 337, INT_NONE = 338, INT_QOS_ETHERNET_TABLE_WRITE = 339, INT_RESET_DEVICE = 340,
+                INT_SERVICE_REQUEST = 341, INT_UPDATE_OT_PASSWORD = 342, intCMD_SPECTRUM_CMD_ACTION = 343, InterfaceTable = 344,
+                InterlacedSaveToRAM = 345, Interrupt7_SubmitMIB3Req = 346, Interrupt9_SubmitMIB1Req = 347, INTERRUPT_COMMUNITY_CONFIG_RD_IDX = 348,
+                INTERRUPT_COMMUNITY_CONFIG_TRAP_IDX = 349, INTERRUPT_COMMUNITY_CONFIG_WR_IDX = 350, InTouchRequestAlignmentDataForLink = 351,
+                InTouchRequestGetAirInterfaceData = 352, InTouchRequestGetFreqIdSubBand = 353, InTouchRequestPutAirInterfaceData = 354,
+                INTRP_Execute_Reset = 355, INTRP_Get_BTS_Information = 356, INTRP_Get_GEO_Information = 357, intSET_OPERATION = 358,
+                InvalidInterrupt = 359, iPerfMonPrioData = 360, iPerfMonTreshold = 361, iRadiusSessionKeepAlive = 362, iSpectrumViewData = 363,
+                LevelStructure = 364, licensesList = 365, LinkQualityDetection = 366, LOCAL_CONNECTION_MODE = 367, LOCATION_CHANGE_REQUEST = 368,
+                MP_ALL_IND_REG_vieModelDataInterrupt = 369, MP_GET_MOBILITY = 370, MP_NO_IND_REG_vieModelDataInterrupt = 371,
+                MP_RESET_REQUEST_interrupt = 372, MP_SET_ATTR = 373, MP_SINGLE_HSU_MODE_SET = 374, MP_WMUX_RECONFIGURATION_REQUEST_interrupt = 375,
+                MPBL_CALL_FLOW_NOTHING = 376, MPBL_CALL_FLOW_USER_AUTHENTICATION_CONFIG_INIT = 377,
+                MPBL_INTERRUPT_WMUX_CHANGE_BAND_GET_BACK_LINK_COUNTER = 378, MPBL_INTERRUPT_WMUX_COMBO_SWITCH_BAND = 379,
+                MPBL_INTERRUPT_WMUX_SET_COMBO_SWITCH_BAND = 380, MPBL_SET_MP_ALIGN = 381, mpblAnyWriteAttrRequest = 382,
+                MPBLIBandsValidation = 383, MsgConfigurationOperation = 384, NEW_CPES_IDS = 385, nmsiCMD_NMS_IM_HSU_UPDATE_CONFIGURATION = 386,
+                no_action = 387, NO_MB_INTERRUPT = 388, NONE = 389, None = 390, NullInterrup = 391, NUM_OF_LICENSES = 392,
+                NumberOfDiscoveredOdus = 393, NumOfAssocHscs = 394, NumOfDiscoveredOdu = 395, onDataBts = 396, OP_HBS_FALSE_RADAR = 397,
+                OperationCpe = 398, OtPassword = 399, PerfMonCurrent = 400, PerfMonCurrentIndex1 = 401, PerfMonCurrentIndex2 = 402,
+                PerfMonDay = 403, PerfMonDayIndex1 = 404, PerfMonDayIndex2 = 405, PerfMonInterval = 406, PerfMonIntervalIndex1 = 407,
+                PerfMonIntervalIndex2 = 408, PerfMonQueries = 409, PtP_Cnf = 410, QOS_CHANGE = 411, QOS_QUEUES_DATA = 412, qosCPEGetData = 413,
+                qosCPESetData = 414, QosGetCurrData = 415, QosMaxCirDlStatus = 416, QosStatusComplete = 417, RADIUS_CPE_OPERATION = 418,
+                readAllLicenseKeys = 419, RECENT_EVENTS_COUNTER = 420, RECENT_EVENTS_TABLE = 421, RecentEventCounter = 422,
+                RecentEventsTable = 423, RegionalSettingsRestore = 424, REQ_USER = 425, ResetPasswordToken = 426, ReSetupRequest = 427,
+                RestoreAllValuesToDefaults = 428, RESTRICTION_TABLE_INT = 429, Resync = 430, Save = 431, sBtsAutoBite = 432, SERVICE_CMD = 433,
+                SERVICE_CONTROL_CMD = 434, ServiceCommandExtended = 435, SET = 436, set_AirResync = 437, SET_ALL_NODE_CFG_DATA_REQ = 438,
+                SET_ANTENNA_PARAMS = 439, SET_ASYM_CONFIGURATION = 440, set_CaptureKeyFile = 441, SET_DEVICE_GEO_LOCATION = 442,
+                SET_MANAGEMENT_VLAN = 443, SET_REMOTE_DEVICE_GEO_LOCATION = 444, set_Reset = 445, set_ResetBts = 446, SET_SNMP_TRAP_PARAMS = 447,
+                SetBtsParms = 448, SetCommunity = 449, SetDataMultiStepFinished = 450, SetEthernetData = 451, SetHSUData2 = 452, SetIPParams = 453,
+                SETPERFMONDATA_THRSHLD = 454, SetRemoteDeviceRequest = 455, SetSiteSurveyMode = 456, SinglePacket = 457, SITE_CONFIG_PAGE = 458,
+                SNMP = 459, SNMP_RESTART = 460, SNMP_TRAP_DESTINATION_IPADDRESS = 461, SPECTRUM_GET = 462, START_CONFIGURATION_MONITOR = 463,
+                SWITCH_BAND_ODU600 = 464, SwuOperOtPwdGenericCallbackProcess = 465, SyncSmRegTimeout = 466, SyncThresholdsMo = 467, System = 468,
+                TaskChangeBand = 469, ThresholdsPerfMon = 470, ThresholdsPerfMon15Minutes = 471, ThresholdsPerfMon15MinutesIntervalIndex = 472,
+                ThresholdsPerfMon15MinutesIntervalIndex1 = 473, ThresholdsPerfMonCurrentIndex = 474, ThresholdsPerfMonCurrentIndex1 = 475,
+                ThresholdsPerfMonDay = 476, ThresholdsPerfMonDayIndex = 477, ThresholdsPerfMonDayIndex1 = 478, ThresholdsPerfMonRemote = 479,
+                UI_REFRSH = 480, UPDATE_V3_SNMP_USER_PROFILES = 481, UpdateConfigInterrupt = 482, UpdatesTable = 483, UpdateTables = 484,
+                upMembershipConnections = 485, upQoSCpe = 486, upServiceCategoriesAdvancedData = 487, upServiceCategoriesData = 488,
+                VALID_COMMUNITY = 489, VlanBridgeTableFullSize = 490, VlanBridgeTableItems = 491, VLANConf = 492, VlanTable = 493,
+                VtpPageTimer = 494, WifiConfigSet = 495, wm_OnMpPerformanceCurrentReadyLocal = 496, wm_OnMpPerformanceCurrentReadyLocalRf = 497,
+                wm_OnMpPerformanceCurrentReadyRemote = 498, wm_OnMpPerformanceDayReadyLocal = 499, wm_OnMpPerformanceDayReadyLocalRf = 500,
+                wm_OnMpPerformanceDayReadyRemote = 501, wm_OnMpPerformanceReadyLocal = 502, wm_OnMpPerformanceReadyLocalRf = 503,
+                wm_OnMpPerformanceReadyRemote = 504
             };
 
             public enum ResyncType
             {
                 Undefined = 0,
                 PartialResync = 1,
-                FullResync = 2
+                FullResync = 2,
+                // Names callers use: new values go on from the last; a name for a declared member takes its value.
+                Mobility = 3, Regular = 4
             }
 
             /// <summary>
@@ -1508,7 +1648,98 @@ namespace WmuxCommonCS
                 AntennaTemprature,
                 AlignmentLastReportElectroAnglesHsu,
                 eOduGbeSupported,
-                eInitSysUpTime
+                eInitSysUpTime,
+                // Used by callers, not declared before; values continue implicitly.
+                account_chat_currentIndex, account_chat_isTyping, ACS_STATE, ACTIVE_PROTECTION_MODE, agingTime, Air, AIR_FREQUENCY,
+                AIR_FREQUENCY_RESOLUTION, AIR_LINK_WORKING_MODE, AIR_MAX_FREQUENCY, AIR_MIN_FREQUENCY, AIR_SCANNING_OPER_STATE, airsin, androsin,
+                ANTENNA_CONNECTION_TYPE, ANTENNA_GAIN, ANTENNA_GAIN_SUPPORTED, ANTENNA_GAIN_TX_MODE, ANTENNA_TYPE, Ara, ARA_TDM_SERVICE_VALUE,
+                ARA_TDM_SRV_EVAL, ARLDRadio, associatedModemsTxPowerConfig, ATDD_UNIT_DESIRED_TYPE, ATTR_BAND_ID, ATTR_CPU_VER_MAJOR_VERSION,
+                ATTR_CPU_VER_MINOR_VERSION, ATTR_IDU_DETECTION_MODE, ATTR_NUM_OF_SFP_PORTS, ATTR_ODU_AIR_FREQ_RESOLUTION, ATTR_ODU_AIR_MIN_FREQ,
+                ATTR_ODU_CHANNELS_FREQ_OPER_STATE, ATTR_ODU_CHANNELS_NUMBER, ATTR_PRODUCT_ID, ATTR_SFP_PROPERTIES, ATTR_SNMP_COMMUNITY_READ,
+                ATTR_TDM_LINE_CODING, ATTR_TDM_TYPE, AVAILABLE_CHANNEL_BANDWIDTH, basic_ara_ethActive, basic_ara_ethIpConnection,
+                basic_ara_ethThoroughput, basic_ara_remoteTdmEvalQuality, basic_ara_remoteTdmQuality, basic_link_aairDuplexMode,
+                basic_link_active_trunks, basic_link_available_trunks, basic_link_bad_frames, basic_link_cbw, basic_link_configured_trunks,
+                basic_link_frequency, basic_link_idu_hw_revision, basic_link_idu_product_type, basic_link_idu_sw_revision, basic_link_link_status,
+                basic_link_mounted_trunks, basic_link_name, basic_link_port_in_bytes, basic_link_port_in_frames, basic_link_port_out_bytes,
+                basic_link_port_out_frames, basic_link_radio_modulation, basic_link_rfd, basic_link_rxPower, basic_link_serial_number,
+                basic_link_srvMode, basic_link_ssid, basic_link_total_frames, basic_opo_link_lock_name, BUZZER_ADMINISTRATIVE_STATE,
+                CHANNEL_BANDWIDTH_VALUE, CHANNELS_AVAILABE_STATE, CHANNELS_NUMBER, CHANNELS_OPER_STATE, CHAT_MESSAGE, conf_gen_system_frame_fill,
+                conf_sys_sfpProperties, CPUID, DB_LINK_NAME, DESIRED_NUMBER_OF_TDM_TRUNKS, DESIRED_RATE_INDEX, DESIRED_TX_RATE, DFS_STATE,
+                DISCOVERY_START_STOP, eAirChannelPlanInUse, eAirFrequencyPlanIndex, eAirLicensedCapacity, eApproveRelBWIntervals,
+                eClient24GHZChatting, eDesyncThreshold, eFARAPOSServicesIndex, eFARAPOSServicesMaxRateIndex, eFARAPOSServicesMinRateIndex,
+                eFARAPOSServicesReason, eFARAPOSServicesState, eFAvailableRate, eFCHANNELS_FreqAdminState, eFCHANNELS_FreqDefault,
+                eFCOMBO_BAND_ADMIN_STATE, eFCOMBO_BAND_DESCRIPTION, eFCOMBO_BAND_HSS_ETHERNET_VLAN, eFCOMBO_BAND_ID, eFCOMBO_BAND_INSTALL_ALLOWED,
+                eFCOMBO_BAND_INSTALL_FREQ, eFCOMBO_BANDS_NUMBER, eFCOMBO_FREQ_BAND_ID, eFCOMBO_SWITCH_BAND, eFCPU_ID, eFDfsType,
+                eFHISTORY_EVENTS_COUNTER, eFHISTORYTABLEIFINDEX, eFHISTORYTABLESEVERITY, eFHISTORYTABLETEXT, eFHISTORYTABLETIME,
+                eFHSS_DESIRED_SYNC_PROTO, eFHSS_SUPPORTED_SYNC_PROTO, eFHSSRFPTABLE, eFHUBMODE, eFIDU_Cable_Crc_Errors, eFIDU_DETECTION_MODE,
+                eFIDU_OPO_SUPPORT, eFIDU_TDMLINECONFIGURATION, eFIDUGbESupported, eFIDUGbESupported_Bookmark, eFIDUTdmLineImpedanceConfiguration,
+                eFIduVlanMemberPortsCode, eFIduVlanMemberTag, eFIduVlanMemberUntagHandeled, eFIduVlanMemberVIDs, eFIduVlanMode,
+                eFInstallFreqAndCBW, eFInterfaceError, eFInterfaceError_crcErrors, eFInterfaceVlanConf, eFMaxTxPower, eFNumOfSFPPorts,
+                eFOD_AggregatedCapacity, eFOD_HSS_ASSOSIATED_CU_DESCRIPTION, eFOD_HSS_ASSOSIATED_CU_NUM, eFOD_HSS_DISCOVER,
+                eFOD_HSS_DISCOVER_DESCRIPTION, eFOD_HSS_DISCOVERED_ODUS_NUM, eFODU_BridgeConfig, eFODU_QOS_DiffServ, eFODU_QOS_DiffServ_Set,
+                eFODU_QOS_Max_RT_Weight, eFODU_QOS_MIR, eFODU_QOS_Mode, eFODU_QOS_Vlan, eFODU_QOS_Vlan_Set, eFODU_QOS_Weight,
+                eFODU_VLAN_EGRESS_MODE_BOOKMARK, eFODUAntennaConnectionType, eFODUAntennaStatus, eFODUAntennaTXMode, eFODUATDDMax, eFODUATDDMin,
+                eFODUCBW_ATDDConflict, eFODUCBW_ATDDMax, eFODUCBW_ATDDMin, eFODUChatInputData, eFODUChatOutputData, eFOduDisableSrvOnVlanProtocol,
+                eFODUDistanceStr, eFODUGbESupported, eFODULicenseKey, eFODUMaxMIR, eFOduPreferedChannels, eFODURXPowerA, eFODURXPowerB,
+                eFODUSerialNumber, eFODUSNMP_Support, eFODUSpecAvgAnt_A, eFODUSpecAvgAnt_B, eFODUSpecFreq, eFODUSpecIsAvailable, eFODUSpecIsCaced,
+                eFODUSpecIsRadarDetected, eFODUSpecIsScanned, eFODUSpecLastAnt_A, eFODUSpecLastAnt_B, eFODUSpecLastCacTimestamp, eFODUSpecMaxAnt_A,
+                eFODUSpecMaxAnt_B, eFODUSpecNumOfChannels, eFODUSpecOperState, eFODUSpecRadarTimestamp, eFODUSpecTimestamp, eFOduSyncLossThreshold,
+                eFOduTelnetEnable, eFODUWISupported, eFPortAttachmentVlanSupported, eFProductName, eFRadar_Configuration,
+                eFRadar_LastDetectedFrequency, eFRadar_LastDetectedRadarType, eFRadar_LastDetectedTime, eFrameLength, eFRING_LINK_MODE,
+                eFRING_MAX_ALLOWED_TIME, eFRING_MIN_TIME_FOR_RECOVERY, eFRING_VLAN_IDS, eFRINGSUPPORT, eFSpectrumTable_Compress, eFSpectrumTimeout,
+                eFSysUpTime, eFTDMTypeEval, eFTRAP_HOST_MODEL, eFTRAP_HOST_PASSWORD, eFTRAP_HOST_USER, eFVLAN_TAGGING_EGRESS_MODE,
+                eFVLAN_TAGGING_EGRESS_MODE_BOOKMARK, eFVLAN_TAGGING_INGRESS_MODE, eFVLAN_TAGGING_INGRESS_MODE_BOOKMARK,
+                eFVLAN_TAGGING_LAN1_FILTERED_VIDS, eFVLAN_TAGGING_LAN1_UNTAGGED_VIDS, eFVLAN_TAGGING_LAN2_FILTERED_VIDS,
+                eFVLAN_TAGGING_LAN2_UNTAGGED_VIDS, eFVLAN_TAGGING_SFP_FILTERED_VIDS, eFVLAN_TAGGING_SFP_UNTAGGED_VIDS, eFVlanEgressModeOduPerPort,
+                eFVlanFilterOduPerPort, eFVlanIngressModeOduPerPort, eFVlanProivderTagModeOduPerPort, eFVLANTAGGING_SUPPORT,
+                eFVLANTAGGINGPORTDEFVID, eFVLANTAGGINGSUPPORT_BOOKMARK, eFVlanTagModeOduPerPort, eHSSCommunicationEnabled, eHSSDistance,
+                eHssEthernetVlanId, eHssEthernetVlanPriority, eHSSHubDelay, eHSSLock, eHSSNominalDistance, eHssOnTheEthernetMessageStatus,
+                eHssOnTheEthernetMessageType, eHSSProtocolVersionSupported, eHSSRead, eHSSRSWHWMismatch, eHSSSiteHWVersion, eHSSSiteMinInt,
+                eHSSSiteRSWVersion, eHSSSiteSWVersion, eHSSSyncAlgoType, eHSSSyncCoarseStatus, eHSSSyncLossRatio, eHSSSyncProtoDesired,
+                eHSSSyncProtoOTA, eHSSSyncProtoOTE, eHSSSyncState, eHSSSyncStatusEth, eInbandResults, eInbandSpecAnalysysControl, eLicenseKey,
+                eLowRelativeBW, eLowRelativeRelTimeframe, eLowTTLRelTimeFrame, eLowTTLThreshold, eMeasurementInterval, eNormalRelativeBW,
+                eNormalRelativeRelTimeFrame, eNormalTTLRelTimeFrame, eNormalTTLThreshold, eOduMaxAge, eRemoteTransmitDirectionFrequency,
+                eRemoteTransmitDirectionIF, eRssiPowerThreshold, ESN, eSnrIndex, eSpecAnalysisMaxAge, eSyncLossActivation, eTDMCurrentErrors,
+                eTDMEvaluationState, ETH_LINE_INTERFACE, ETH_PORT_ADMIN_STATUS, ETH_PORT_FAIL_ACTION, ETH_PORT_OPER_STATUS,
+                ETHERNET_PORT_ADMINISTRATIVE_STATE, ETHERNET_PORT_FAILURE_ACTION, eTransmitDirectionFrequency, eTransmitDirectionIF,
+                eTransmitDirectionTfi, eUnKnown, EXT_ALARM_ADMIN_STATE, EXT_ALARM_COUNT, EXT_ALARM_STATUS, EXT_ALARM_TEXT,
+                EXTERNAL_ALARM_ADMINISTRATIVE_STATE, EXTERNAL_ALARM_INPUT_TEXT, FACTORY_FALSE_RADAR_TYPES, FALSE_RADAR_REENABLE_DYNAMIC_CONTROL,
+                FEEDER_LOSS, FRAME_FILL_MODE, GENERAL_COOKIE, generalCookie, GSS_Active, GSS_Altitude, GSS_GPSTime, GSS_Lat, GSS_Long,
+                GSS_NumOfSatellites, GSS_TxPhase, HistoryEventsCounter, HistoryInterval, HistorySeverity, HistoryText, HSBSwitchIndication,
+                HSBSwitchReason, hss_cdma_sync_pulses_generator_current_operation_status, hss_cdma_sync_pulses_generator_current_pulse_type,
+                hss_cdma_sync_pulses_generator_desired_pulse_type, hss_delay_to_ehsm, hss_dwncnv_clock_sync_current_opr_state,
+                hss_dwncnv_clock_sync_current_sync_status, hss_dwncnv_clock_sync_desired_opr_state, hss_ehsm_eth_vlan_tag, hss_ehsm_ip_address,
+                HSS_ETHERNET_DESIRED_SYNC_PROTO, HSS_ETHERNET_DOMAIN_ID, HSS_ETHERNET_VLAN, hss_ieee1588_current_sync_status,
+                hss_ieee1588_desired_synchronization_protocol, hss_ieee1588_domain_id, hss_ieee1588_supported_synchronization_protocol,
+                HSS_sync_acquisition_seconds, HSSAqusitionSeconds, HSSDesiredExtPulseType, HSSDesiredOperatingState, HSSDesiredRFPValue,
+                hssExtPulsesStatus, HSSExtPulseStatus, HSSExtPulseType, hssExtPulseType, hssExtSync, HSSOperState, HUB_BRIDGE_MODE, IDU_AGING_TIME,
+                IDU_DETECTION_MODE, IDU_VLAN_MODE, iduMonitor_changesCounter, iduOpo_configuration_mode, iduOpo_configuration_operation_status,
+                IfIndex, INIT_BUZZER_ADMIN_STATE, INIT_MAJOR_AGENT_VERSION, INIT_MINOR_AGENT_VERSION, INIT_NUM_OF_ETH_PORTS, INIT_NUM_OF_LAN_PORTS,
+                INIT_READ_COMMUNITY, INSTALL_FREQUENCE_AND_BANDWIDTH, installation_aairRssBalance, installation_aairTpcCurPower,
+                installation_aairTpcDesPower, INTERNAL_DESIRED_TRUNKS_NUM, LATFreq, LICENSE_KEY, LINE_IMPEDANCE,
+                line_statistics_line_current_blocks, line_statistics_line_current_high_blocks, line_statistics_line_drops,
+                line_statistics_line_state, line_statistics_line_tdmType, line_statistics_lines_allocated, LINK_DISTANCE, LINK_ID, LINK_LOCK_STATE,
+                link_mode, LINK_RESYNCH, LINK_RESYNCHRONIZE, LinkStatus, LinkStatusAttr, LOCAL_SysDescr, LOCAL_SysName, LOCAL_SysObjectID,
+                LogicalLinkId, LogicalLinkIdRemoteConfiguration, ManagementVlanId, ManagementVlanPriority, MAX_ANTENNA_GAIN, MAX_ETH_INFO_RATE,
+                MAX_ETHERNET_RATE, MIN_ANTENNA_GAIN, MIN_TX_POWER, NTPServerIP, NTPServerOffset, ObjFieldChatRemoteIsTyping, ObjFieldIDU2000Data,
+                ODU_ATDDCurrent, ODU_ATDDDesired, ODU_ATDDMaximum, ODU_ATDDMinimum, ODU_CBWATDDMaximum, ODU_CBWATDDMinimum, ODU_VLAN_EGRESS_MODE,
+                ODU_VLAN_EGRESS_PROV_TAG, ODU_VLAN_EGRESS_TAG, ODU_VLAN_FILTER_SELECT, ODU_VLAN_INGRESS_MODE, ODUProductName, ODUReset, ODUSetMode,
+                OduSetMode, ODUVlanId, ODUVlanPriority, OPERATION_MODE, Planning, PORT_CONNECTIONS_CONFIGURATION, port_vlanSupportedStatus,
+                POS_SERVICES_REMAINING_RATE, POS_SERVICES_TRUNK_COST, PREFERRED_RF_CHANNEL_LIST, ProductID, ProductType, ProtectionSwitchingMode,
+                QOS_DSCP_PRIORTIES, QOS_MODE, QOS_PCP_PRIORTIES, QOS_Q_MIR, QOS_Q_WEIGHT, radio_aair_antenna_type, radio_aair_current_tx_power,
+                radio_aair_max_eirp, radio_opo_set_mode, radio_total_tx_power, rfpCfmLower, rfpFreqRange, rfpIsOnDemandSupporting, RfpTable,
+                RING_ID, RING_LINK_MODE, RING_MAX_ALLOWED_TIME_FROM_LAST_RPM, RING_MIN_REQUIRED_TIME_FOR_RECOVERY, RingIDs,
+                RingMaxAllowedTimeFromLastRPM, RingMinTimeRequiredForRecovery, RingRPLLinkMode, RingRPLMinLinkState, RingVLANID, rpl_status,
+                RxRfFreq, SerialNumber, SiteName, SNMP_MODE, SNMPsysContact, SNMPsysName, SPECTRUM_ANALYSIS_OPERATION, SPECTRUM_ANALYSIS_TIMEOUT,
+                SWITCH_SUB_BAND, SwitchTaggingModeLANPortA, SwitchTaggingModeLANPortB, SwitchTaggingModeSFPPort, SwitchTaggingNativeVLAN,
+                SwitchVlanTagging, SYNC_LOSS_THRESH, SYS_UP_TIME, SYSUP_TIME, TDM_CURRENT_TX_CLOCK, TDM_JB_DEFAULT_SIZE, TDM_JB_EVAL_SIZE,
+                TDM_JB_MAX_SIZE, TDM_JB_MIN_SIZE, TDM_JB_SIZE, TDM_JITTER_BUFFER_SIZE, TDM_JITTER_BUFFER_SIZE_EVAL, TDM_LINE_CODING, TDM_LOOPBACK,
+                TDM_TRUNK_TYPE, TDM_TRUNK_TYPE_EVAL, TDM_TX_CLOCK_AVAILABLE_STATE, TDMBackupLink, TDMBackupMode, TDMInterfaceLoopback,
+                TelnetEnable, telnetFlag, TimingSource, TX_CLOCK_STATE, TX_POWER_ENABLED, TX_POWER_VALUE, TxRfFreq, type_configuration,
+                type_initial_configuration, type_monitor, TYPING_IN_PROCESS, VLAN_EGRESS_MODES, VLAN_ID, VLAN_INGRESS_MODES,
+                VLAN_LAN1_FILTERED_VIDS, VLAN_LAN1_UNTAGGED_VIDS, VLAN_LAN2_FILTERED_VIDS, VLAN_LAN2_UNTAGGED_VIDS, VLAN_MEMBERSHIP_PORT_ATTRIBUTE,
+                VLAN_MEMBERSHIP_STATE, VLAN_MEMBERSHIP_TAG_PARAMS, VLAN_MEMBERSHIP_UNTAGGED_HANDLE, VLAN_MEMBERSHIP_VID, VLAN_PORT_DEF_VID,
+                VLAN_PRIORITY, VLAN_SFP_FILTERED_VIDS, VLAN_SFP_UNTAGGED_VIDS, VLANTagging, WI_SUPPORT_STATE
             };
 
             /// <summary>
@@ -1523,7 +1754,9 @@ namespace WmuxCommonCS
               /// <summary>
               /// Alternate Mark Inversion 
               /// </summary>
-                eTDMLineCodingAMI   = 5
+                eTDMLineCodingAMI   = 5,
+                // Names callers use: new values go on from the last; a name for a declared member takes its value.
+                AMI = eTDMLineCodingAMI, AMI_TDM = eTDMLineCodingAMI, B8ZS = eTDMLineCodingB8ZS, B8ZS_TDM = eTDMLineCodingB8ZS
             }
 
             /// <summary>
@@ -1543,7 +1776,9 @@ namespace WmuxCommonCS
                 /// <summary>
                 /// LAN2 - SFP  
                 /// </summary>
-                Lan2Sfp = 4
+                Lan2Sfp = 4,
+                // Names callers use: new values go on from the last; a name for a declared member takes its value.
+                LAN1_LAN2 = Lan1Lan2, LAN1_SFP = Lan1Sfp, LAN2_SFP = Lan2Sfp
             };
 
             #endregion
@@ -1570,14 +1805,19 @@ namespace WmuxCommonCS
 			/// <summary>
 			/// very high security mode
 			/// </summary>
-			VeryHigh = 3
+			VeryHigh = 3,
+			// Names callers use: new values go on from the last; a name for a declared member takes its value.
+			Authentication = 4, AuthenticationAndEncryption = 5, Disable = 6, PreSharedKey = 7, PublicKeyInfrastructure = 8, Secured = 9,
+			Very_High = VeryHigh
 		}
 
 		public enum Aes256Statuses : int
 		{
 			NotOperating = 1,
 			PartlyOperating = 2,
-			Operating=3
+			Operating=3,
+			// Names callers use: new values go on from the last; a name for a declared member takes its value.
+			Off = 4
 		}
 		#endregion
 
@@ -1603,7 +1843,13 @@ namespace WmuxCommonCS
 			InProgress,
 			UploadFailedConnectivityProblem,
 			UploadFailedGeneralError,
-			Done
+			Done,
+			// Names callers use: new values go on from the last; a name for a declared member takes its value.
+			AnotherTerminalAuthenticated = 16, DetectionFailed = 17, DEVICE_HAS_HIGHER_VERSION = 18, DONE_SUCCESSFULLY = 19,
+			DYNAMIC_BANDWIDTH_ALLOCATION_LIMIT = 20, ErrorDuringProcess = 21, FinishWithError = 22, FtpFailureOnDeviceGet = 23,
+			MOBILITY_DISABLED = 24, OK = 25, OldDeviceNotSupported = 26, PRODUCT_VERSION_MISMATCH = 27, ProductNotSupported = 28,
+			ProjectTypeKnown = 29, REACHED_MAX_REGISTERED_DEVICES = 30, Success = 31, UPLOAD_DID_NOT_SUCCEED = 32, UPLOAD_IN_PROGRESS = 33,
+			UPLOAD_WRONG_RESPONSE = 34, WrongOperationMode = 35
 		}
 		#endregion
 			#region synchsrv enums
@@ -1627,7 +1873,9 @@ namespace WmuxCommonCS
 			/// <summary>
 			/// syncsrv is configured and set to Enabled
 			/// </summary>
-			Enabled = 0x03
+			Enabled = 0x03,
+			// Names callers use: new values go on from the last; a name for a declared member takes its value.
+			NotSupported = 4, On = 5, Ready = 6, Unsupported = 7
 		}
 
 		/// <summary>
@@ -1666,7 +1914,9 @@ namespace WmuxCommonCS
 			/// <summary>
 			/// sync-e not supported
 			/// </summary>
-			NotSupported = 0x07					
+			NotSupported = 0x07,					
+			// Names callers use: new values go on from the last; a name for a declared member takes its value.
+			Init = 8, NeitherIsSupported = 9, SyncEPerfOverProposedToOverTheAirNotAvailable = 10, Unsupported = 11
 		}
 
 		/// <summary>
@@ -1693,7 +1943,9 @@ namespace WmuxCommonCS
 			/// <summary>
 			/// 1588 not supported
 			/// </summary>
-			NotSupported = 0x04
+			NotSupported = 0x04,
+			// Names callers use: new values go on from the last; a name for a declared member takes its value.
+			Error = 5, Init = 6, OverProposed1588PerfNotAvailable = 7, Unsupported = 8
 		}
 		
 		/// <summary>
@@ -1716,7 +1968,9 @@ namespace WmuxCommonCS
 			/// <summary>
 			/// has limited internet access
 			/// </summary>
-			Limited = 0x04
+			Limited = 0x04,
+			// Names callers use: new values go on from the last; a name for a declared member takes its value.
+			CONNECTED = Connected, Disabled1 = 5, Ok = 6, Passive = 7
 		}
 
 		/// <summary>
@@ -1749,7 +2003,9 @@ namespace WmuxCommonCS
             unknown = 0x00,
             MandatoryDisabled = 0x01,
             Disabled = 0x02,
-            Enabled = 0x03
+            Enabled = 0x03,
+            // Names callers use: new values go on from the last; a name for a declared member takes its value.
+            Basic = 4, EC = 5, Enable = 6, Enhanced = 7, eSnoopingDuplicationDrop = 8, Off = 9
         }
 
         public enum Authenticator8021X : int
@@ -1757,7 +2013,9 @@ namespace WmuxCommonCS
             Undefined = 0x00,
             MandatoryDisabled = 0x01,
             Disabled = 0x02,
-            Enabled = 0x03
+            Enabled = 0x03,
+            // Names callers use: new values go on from the last; a name for a declared member takes its value.
+            Authenticator_mode_8021x = 4, enabled = Enabled, External = 5, In_Band = 6, Off = 7, Out_Band = 8, WirelessAssistIP = 9
         }
 		#endregion
 
@@ -1770,7 +2028,9 @@ namespace WmuxCommonCS
         {
             RadiusUserAccessValidationNone = 0x00,
             RadiusUserAccessValidationSuccess = 0x01,
-            RadiusUserAccessValidationTimeout = 0x02
+            RadiusUserAccessValidationTimeout = 0x02,
+            // Names callers use: new values go on from the last; a name for a declared member takes its value.
+            Failed = 3, Passed = 4
         }
         #endregion
 
@@ -1785,7 +2045,10 @@ namespace WmuxCommonCS
 			PPPoE = 0x01,
 			Server = 0x02,
 			Client = 0x03,
-			ServerAndClient = 0x04
+			ServerAndClient = 0x04,
+			// Names callers use: new values go on from the last; a name for a declared member takes its value.
+			AllowAll = 5, AllowDhcp = 6, BlockPppoeOnly = 7, BlockPppoeReplyToDhcp = 8, DhcpOnly = 9, Disabled = 10, Enabled = 11, None = 12,
+			NotConfigured = 13, PppoeGrePreConfigOnly = 14, PppoeGreTauOnly = 15, PppoeOnly = 16, Relay = 17
         }
 
 		/// <summary>
@@ -1796,7 +2059,9 @@ namespace WmuxCommonCS
 			Undefined = 0x00,
 			HbsMacAddress = 0x01,
 			HbsName = 0x02,
-			HbsSerialNumber = 0x03
+			HbsSerialNumber = 0x03,
+			// Names callers use: new values go on from the last; a name for a declared member takes its value.
+			MacAddress = 4, Name = 5, SerialNumber = 6, unknown = 7
         }
 
 		/// <summary>
@@ -1807,7 +2072,9 @@ namespace WmuxCommonCS
 			Undefined = 0x00,
 			HsuMacAddress = 0x01,
 			HsuName = 0x02,
-			HsuSerialNumber = 0x03
+			HsuSerialNumber = 0x03,
+			// Names callers use: new values go on from the last; a name for a declared member takes its value.
+			MacAddress = 4, Name = 5, SerialNumber = 6, unknown = 7
         }
 
 		/// <summary>
@@ -1818,6 +2085,8 @@ namespace WmuxCommonCS
 			Undefined = 0x00,
 			DeviceName = 0x01,
 			DeviceLocation = 0x02,
+			// Names callers use: new values go on from the last; a name for a declared member takes its value.
+			Location = 3, Mac = 4, MacBased = 5, NasIdUndefined = 6, None = 7, Unknown = 8
         }
 		
 		/// <summary>
@@ -1828,6 +2097,8 @@ namespace WmuxCommonCS
 			None = 0x00,
 			Disable = 0x01,
 			Enable = 0x02,
+			// Names callers use: new values go on from the last; a name for a declared member takes its value.
+			AllowAll = 3, AllowDhcp = 4, BlockAll = 5, Disabled = 6, Pppoe = 7
 		}
 		#endregion
 
@@ -1840,7 +2111,9 @@ namespace WmuxCommonCS
             /// The Gen4 registration commands always send this value, which is 2, as the delay
             /// sensitivity.
             /// </summary>
-            Insensitive = 2
+            Insensitive = 2,
+            // Names callers use: new values go on from the last; a name for a declared member takes its value.
+            BestEffort = 3, DYNAMIC = 4, NotSensitive = 5
         }
 
         public enum HsuResourceTypes : int
@@ -1853,7 +2126,11 @@ namespace WmuxCommonCS
             /// </summary>
             AA = 1,
             BE = 2,
-            undefined = 3
+            undefined = 3,
+            // Names callers use: new values go on from the last; a name for a declared member takes its value.
+            ABR = 4, AlwaysAvailable = 5, Assured = 6, BestEffort = 7, CIR = 8, DataResource = 9, eRegularCpe = 10, Extended = 11, GEN_IV = 12,
+            None = none, ReqBestEffort = 13, ReqCIR = 14, ResidentialHsu = 15, ResourceBlocks = 16, Throughput = 17, Unassigned = 18,
+            Volume = 19
         }
 
         public enum MobilityLevels : int
@@ -1865,7 +2142,11 @@ namespace WmuxCommonCS
             A = 1,
             B = 2,
             C = 3,
-            D = 4
+            D = 4,
+            // Names callers use: new values go on from the last; a name for a declared member takes its value.
+            BTS = 5, Critical = 6, eBest = 7, eFixed = 8, eGood = 9, eHighMobility = 10, eMedium = 11, eMediumMobility = 12, ePoor = 13,
+            eSlowMobility = 14, High = 15, Level1 = 16, Level2 = 17, Level3 = 18, Level4 = 19, LevelA = 20, LevelB = 21, LevelC = 22,
+            LevelD = 23, Low = 24, Medium = eMedium, NotConnected = 25, Stop = 26, Ultra = 27
         }
 
         public enum MobilityTypes : int
@@ -1882,14 +2163,23 @@ namespace WmuxCommonCS
             ObsolteSegev = 5,
             Residential = 6,
             UlcEnterprice = 7,
-            UlcResidential = 8
+            UlcResidential = 8,
+            // Names callers use: new values go on from the last; a name for a declared member takes its value.
+            Bicycle = 9, Car = 10, CPEl1 = 11, CPEl2 = 12, eFixedHsu = 13, eMobile = Mobile, eNomadic = Nomadic, eRoamingHsu = 14, Fast = 15,
+            Fixed_ULC = 16, Highways = 17, Hub = 18, Hybrid39 = 19, Hybrid39_20Mhz = 20, InvalidMinorType = 21, InvalidType = 22, Master = 23,
+            MGM = 24, MobileCpeMode = 25, MOBILITY = 26, mobility = MOBILITY, MobilityType_Fixed = 27, MobilityType_Mobile = 28,
+            MobilityType_Nomadic = 29, MultiMode = 30, NOMADIC = Nomadic, Normal = 31, NotApplicable = 32, PIAA = 33, Portable = 34,
+            Professional = 35, Regular = 36, Remote = 37, Reserved = 38, ResidentialHsu = 39, RR = 40, S1SA = 41, S2SA = 42, Slave = 43,
+            Vehicular = 44, WirelessResidential = 45
         }
 
         public enum eCapacityDirection : int
         {
             eUndefined = 1,
             eLow = 2,
-            eHigh = 3
+            eHigh = 3,
+            // Names callers use: new values go on from the last; a name for a declared member takes its value.
+            CORRECT = 4, eASymmetrical = 5, EQUALIZATION = 6, REMOTE_SITE = 7, REVERSE = 8
         }
 
         public enum eConfigPages:int
@@ -1922,7 +2212,26 @@ namespace WmuxCommonCS
             ChannelPageAtpc = 25,
             RadiusPage = 26,
             IGMPPage = 27,
-            CpeAutomaticRealignmentConfig = 28
+            CpeAutomaticRealignmentConfig = 28,
+            // Names callers use: new values go on from the last; a name for a declared member takes its value.
+            AccountManagement = 29, ACS = 30, Administration = 31, ANTENNA = 32, Antenna = 33, AntennaTx = 34, Asymmetric = 35, ATPC = 36,
+            AtpcPage = 37, Authorization = 38, Automatic = 39, AutoRealigmentPage = 40, BLeConfigPageFactory = 41,
+            BLeConfigPageOperations = 42, BtsGlobalData = 43, CHANNEL_MNGR = 44, Channels = 45, ClockSync = 46, CONFIG_PAGE_ANTENNA = 47,
+            CONFIG_PAGE_DATE_TIME = 48, CONFIG_PAGE_ETHERNET = 49, CONFIG_PAGE_FALSE_RADAR = 50, CONFIG_PAGE_GHZ = 51, CONFIG_PAGE_GLOBAL = 52,
+            CONFIG_PAGE_IP = 53, CONFIG_PAGE_MANAGEMENT = 54, CONFIG_PAGE_PRODUCT = 55, CONFIG_PAGE_RSS = 56, CONFIG_PAGE_SECURITY = 57,
+            CONFIG_PAGE_SYSTEM = 58, CONFIG_PAGE_VLAN = 59, CONFIG_PAGE_WIFI_CONFIG = 60, ConnectionConfig = 61, cpHssConfig = 62,
+            cpSystemEnvConfig = 63, DATA_RATE = 64, DataTime = 65, DATE_TIME = 66, DateAndTime = 67, DateTime = 68, eSysPage = 69,
+            eSystem = 70, EthData = 71, Ethernet = 72, Ethernet_Link = 73, EthernetAsym = 74, EthernetConfig = 75, EthernetManagement = 76,
+            ethernetSettings = 77, FALSE_RADAR = 78, General = 79, GLOBAL = 80, GlobalConfiguration = 81, GlobalDataPage = 82, Hss = 83,
+            hss = 84, HssSetting = 85, HssSync = 86, ICS = 87, IGMP = 88, Igmp = 89, IGMPConfig = 90, IP_PARAMS = 91, IPAdress = 92,
+            IpParams = 93, IpSetting = 94, License = 95, LinkStatus = 96, MANAGEMENT = 97, Management = 98, Mobility = 99,
+            ModulesAntenna = 100, Monitoring = 101, MP = 102, NetworkConfig = 103, PAGE_INI_ATPC = 104, PAGE_INI_CHANNEL_MANAGER_HR = 105,
+            PAGE_INI_GLOBAL_DATA_BTS = 106, PAGE_INI_INIWIMAX_CPE_BTS = 107, pgAntenna = 108, PRODUCT = 109, Product = 110, ProductData = 111,
+            Protocols = 112, PwrCtrl = 113, QoS = 114, QoSBts = 115, QosBts = 116, QosPage = 117, RadarDetectionEvents = 118, Radius = 119,
+            RADIUS_SETUP = 120, RadiusDotx = 121, RSS = 122, SECURITY = 123, Security = 124, SupportAccess = 125, SyncService = 126,
+            SYSTEM = 127, System = 128, SystemConfig = 129, SystemInfo = 130, UI_BTS = 131, VLAN = 132, Vlan = 133, VlanConfig = 134,
+            VLANManagement = 135, VlanPage = 136, WIFI_CONFIGURATION = 137, WiFiCnfg = 138, WiFiConfig = 139, WiFiConfigPage = 140,
+            WiFiDetails = 141, WiMax = 142, WiMaxPage = 143
         }
 
         public enum eCpeStates : int
@@ -1934,7 +2243,123 @@ namespace WmuxCommonCS
             authenticationError = 5,
             swUpgradeRequired = 6,
             registeredPassive = 7,
-            registeredAlp = 8
+            registeredAlp = 8,
+            // Names callers use: new values go on from the last; a name for a declared member takes its value.
+            Aborted = 9, AcqEst = 10, ACQUIREDSTATS = 11, Active = 12, Alarm = 13, BEACON_ON_LOCKED = 14, BEACON_ON_MAX = 15, BeaconEst = 16,
+            BOOT = 17, CLOSED = 18, Cnaf = 19, CommNetworkEntryWithAuth = 20, ConfiguredDisabled = 21, ConfiguredEnabled = 22, Connected = 23,
+            ConnectedToMobility = 24, CPE_DEREGISTERED = 25, CPE_DISABLED = 26, CPE_LINK = 27, CPE_REGISTERED = 28, CPE_STATE_L3_up = 29,
+            CPE_STATE_modem_up = 30, CPE_WAIT_DPP = 31, CpeRegistered = CPE_REGISTERED, CpeRegistering = 32, CpeRegPassive = 33,
+            CPEStateFailedACM = 34, CPEStateFullMode = 35, CPEStateHWErrorMode = 36, CpeUnregistered = 37, Created = 38, DataLink = 39,
+            DataLinkRestricted = 40, DEEP_IDLE = 41, DEEP_OPERATIONAL = 42, Disassociated = 43, DISASSOCIATED_LOST_SYNC = 44,
+            Disconnected = 45, DISSASSOCIATED = 46, Down = 47, E_STATE_ACTIVE = 48, eCDiscon = 49, eCDown = 50,
+            enDSOper_WIMACI_LINK_STATUS_LINKED = 51, eRegistered = registered, eRegisteredPassive = registeredPassive, eRegPassive = 52,
+            eUp = 53, FailedRegistration = 54, FailedRf = 55, HBSstandby = 56, HsuModeChange = 57, IDLE = 58, Idle = IDLE, IDLE_LINK = 59,
+            IN_REGISTRATION = 60, InheritedFromBts = 61, Inhibited = 62, Init = 63, InReset = 64, Installation = 65, Link = 66,
+            LINK_ATTEMPTED = 67, LINK_OFF = linkOff, LINK_SENDING_DATA = 68, LINK_STARTING = 69, LINK_UP = 70, LINK_WAIT_RESPONSE = 71,
+            LinkDown = 72, LINKOK = 73, LinkRestricted = 74, LinkSync = 75, LinkUp = LINK_UP, LOCKED = 76, LogoutPending = 77, Low_Power = 78,
+            Low_Security = 79, LS_DOWN = 80, NoConnectivity = 81, NOT_REGISTERED = 82, NotOperational = 83, NotResponding = 84, NotSynced = 85,
+            Off = 86, Offline = 87, Online = 88, OPERATIONAL = 89, Operational = OPERATIONAL, operational = OPERATIONAL, OperationalArq = 90,
+            OperationalLimited = 91, OperationalNoArq = 92, pendingNetworkID = 93, POWER_UP = 94, PreRegistered = 95,
+            Previously_Registered = 96, Provisioned = 97, REGISTERED = registered, Registered = registered, RegisteredActive = 98,
+            RegisteredAndPassive = 99, RegisteredPassive = registeredPassive, RegisteredRecovery = 100, RegisteredReset = 101,
+            RegisteredResuming = 102, RegisteredSuspending = 103, REGISTRATION = 104, RegistrationInProcess = 105, RegistrationPassive = 106,
+            RegNotPermitted = 107, Relinking = 108, REREGISTERED = 109, RestaringRf = 110, RF_SWEEP = 111, RfOff = 112, SCAN = 113,
+            ScanOrLinkUp = 114, Service = 115, ServiceDown = 116, ServiceOff = 117, ServiceUp = 118, Shutdown = 119, STATE_ACTIVATED = 120,
+            StgRegistered = 121, stHBS_IN_SERVICE = 122, stINITIALIZING = 123, stProvisioning = 124, stProvisioningFault = 125,
+            Suspended = 126, SYNCH_START = 127, TDM_NO_REGIS = 128, TDM_RESET = 129, TestingRegistered = 130, TX_ON = 131, UnderReset = 132,
+            UNREGISTERED = unregistered, Unregistered = unregistered, Up = eUp, WAIT_BTS_DATA = 133, WAIT_CPE_DATA = 134
+        }
+        /// <summary>
+        /// Event ids of the device state machines that mean the unit stopped answering. Compared
+        /// with TransitionCompletedEventArgs.EventID: ConnectionOff is 0 in BtsEventID,
+        /// CpeDirectEventID and SyncEventID; a remote unit has no connection of its own, so its
+        /// timeout is CpeRemoteEventID.LinkOff (1).
+        /// </summary>
+        public enum MPBLEvents : ushort
+        {
+            BLEvent_Bts_CommTimeout = 0,
+            BLEvent_Direct_CommTimeout = 0,
+            BLEvent_SyncAndDevice_CommTimeout = 0,
+            BLEvent_Remote_CommTimeout = 1
+        }
+
+        /// <summary>
+        /// Index passed to SetAttributeData when the attribute is a scalar: it becomes the ".0"
+        /// suffix of the OID.
+        /// </summary>
+        public enum eMPInterruptAtts : int
+        {
+            noAttribute = 0
+        }
+
+        /// <summary>
+        /// Which copy of a value a set writes; the new value of a scalar goes to index 0.
+        /// </summary>
+        public enum DataClass : ushort
+        {
+            New = 0
+        }
+
+        /// <summary>
+        /// Resource type of a registered subscriber in the unit's config string (0 = none).
+        /// </summary>
+        public enum eResourceType : int
+        {
+            WLL_CPE_UNIT = 1,
+            TDM_CPE_UNIT = 2
+        }
+
+        /// <summary>
+        /// Values of the SiteSurveyMode attribute; the sector writes 2 to start site survey on
+        /// its units, and the point-to-point link starts antenna alignment the same way.
+        /// </summary>
+        public enum LinkConfigSiteSurvey : int
+        {
+            AntAlignment = 2
+        }
+
+        /// <summary>
+        /// Values of the BtsOpMode attribute: 1 deactivates the base station (BtsCommandsService),
+        /// 2 puts it back into service (ConfigurationUploadProvider).
+        /// </summary>
+        public enum eBTSOperationModeValues : int
+        {
+            Deactivated = 1,
+            Activated = 2
+        }
+
+        /// <summary>
+        /// Error statuses a response carries (IUIResponse.ErrorStatus is an ErrorStatusSNMP), by
+        /// the names callers use: a unit that does not answer is a timeout.
+        /// </summary>
+        public static class eErrorStatus
+        {
+            public const GlobalConsts.ErrorStatusSNMP Offline = GlobalConsts.ErrorStatusSNMP.Timeout;
+        }
+
+        /// <summary>
+        /// A request to a subscriber that the base station has no route to comes back as no such
+        /// name.
+        /// </summary>
+        public static class eErrStatus
+        {
+            public const GlobalConsts.ErrorStatusSNMP WRONG_CPE_NO_ROUTE = GlobalConsts.ErrorStatusSNMP.NoSuchNameError;
+        }
+
+        /// <summary>
+        /// Why data did not arrive: no connection to the base station means the request timed out.
+        /// </summary>
+        public static class DataReceiveError
+        {
+            public const GlobalConsts.ErrorStatusSNMP NoConnectToBS = GlobalConsts.ErrorStatusSNMP.Timeout;
+        }
+
+        /// <summary>
+        /// Response codes compared as integers with a response's ErrorStatus.
+        /// </summary>
+        public enum eRespondCodes : int
+        {
+            snmpReqTimedOut = (int)GlobalConsts.ErrorStatusSNMP.Timeout
         }
 	}
 }
