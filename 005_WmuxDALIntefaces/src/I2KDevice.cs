@@ -2,6 +2,18 @@ using System;
 
 namespace WmuxDALIntefaces
 {
+    public interface ISupport2K : ISupport
+    {
+    }
+
+    public interface I2KProduct : IProduct, IClonable<I2KProduct>
+    {
+    }
+
+    public interface IQoS
+    {
+    }
+
     /// <summary>
     /// Rate is text, while WorkingMode and Range are bare integers with no enum constraining them.
     /// </summary>

@@ -8,6 +8,13 @@ using WmuxDALIntefaces.Interfaces;
 namespace WmuxDALIntefaces
 {
     /// <summary>
+    /// The data layer of a point-to-point link session (IDataAccess.Link).
+    /// </summary>
+    public interface ILink
+    {
+    }
+
+    /// <summary>
     /// Entry point to the data layer: login, session data layers and communication; it notifies
     /// about property changes.
     /// </summary>

@@ -1,9 +1,7 @@
 using System.ComponentModel;
 using LogoFX.Data;
 using WmuxCommonCS;
-using WmuxCommonCS.Resources;
 using WmuxDALIntefaces.Interfaces;
-using WmuxCommonCS.Extensions;
 
 namespace WmuxDALIntefaces
 {

@@ -3,7 +3,6 @@ using System.Collections.ObjectModel;
 using System.ComponentModel;
 using LogoFX.Data;
 using WmuxCommonCS;
-using WmuxCommonCS.Resources;
 using WmuxDALIntefaces.Interfaces;
 
 namespace WmuxDALIntefaces

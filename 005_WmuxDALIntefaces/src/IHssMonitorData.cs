@@ -1,7 +1,6 @@
 using System.ComponentModel;
 using LogoFX.Data;
 using WmuxCommonCS;
-using WmuxCommonCS.Resources;
 using WmuxDALIntefaces.Interfaces;
 
 namespace WmuxDALIntefaces

@@ -2,7 +2,6 @@ using System.Collections.Generic;
 using System.ComponentModel;
 using LogoFX.Data;
 using WmuxCommonCS;
-using WmuxCommonCS.Resources;
 using WmuxDALIntefaces.Interfaces;
 
 namespace WmuxDALIntefaces

@@ -1,7 +1,6 @@
 using System.ComponentModel;
 using System.Collections.Generic;
 using LogoFX.Data;
-using WmuxCommonCS.Resources;
 
 namespace WmuxDALIntefaces
 {

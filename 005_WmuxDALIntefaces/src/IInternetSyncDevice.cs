@@ -1,5 +1,4 @@
 using WmuxCommonCS;
-using WmuxCommonCS.Resources;
 
 namespace WmuxDALIntefaces
 {

@@ -1,7 +1,6 @@
 using System.Collections.Generic;
 using System.ComponentModel;
 using LogoFX.Data;
-using WmuxCommonCS.Resources;
 
 namespace WmuxDALIntefaces
 {

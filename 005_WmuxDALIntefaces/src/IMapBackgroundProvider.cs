@@ -1,5 +1,4 @@
 using WmuxCommonCS;
-using WmuxCommonCS.Resources;
 using WmuxDALIntefaces.Interfaces;
 using System.ComponentModel;
 using LogoFX.Data;

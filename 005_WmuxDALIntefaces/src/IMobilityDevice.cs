@@ -1,5 +1,4 @@
 using WmuxCommonCS;
-using WmuxCommonCS.Resources;
 using WmuxDALIntefaces.Interfaces;
 
 namespace WmuxDALIntefaces

@@ -1,6 +1,5 @@
 using System.Collections.Generic;
 using WmuxCommonCS;
-using WmuxCommonCS.Resources;
 
 namespace WmuxDALIntefaces
 {

@@ -1,6 +1,5 @@
 using System.Collections.ObjectModel;
 using WmuxCommonCS;
-using WmuxCommonCS.Resources;
 using WmuxDALIntefaces.Interfaces;
 
 namespace WmuxDALIntefaces

@@ -6,7 +6,7 @@ namespace WmuxDALIntefaces
     /// <summary>
     /// OnAlertUpdated is raised after data requested through RequestAllMibsData is refreshed.
     /// </summary>
-    public interface IMultipleAlertsManager : IModel
+    public partial interface IMultipleAlertsManager : IModel
     {
         event Action OnAlertUpdated;        
         void RequestAllMibsData();

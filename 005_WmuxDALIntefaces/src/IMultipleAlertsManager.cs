@@ -6,7 +6,7 @@ namespace WmuxDALIntefaces
     /// <summary>
     /// Collects alerts; GetAlerts returns a summary message together with the list.
     /// </summary>
-    public interface IMultipleAlertsManager
+    public partial interface IMultipleAlertsManager
     {
         void AddAlert(GlobalConsts.eAlertIds alertId, GlobalConsts.eNodeNames nodeName, GlobalConsts.eSeverities severity, string alertMessage = "");
         void AddAlerts(List<IAlert> alerts);

@@ -42,5 +42,19 @@ namespace WmuxDALIntefaces
         ISectorDialog GetOldSwuWindow(List<string> ips);
         IServiceFactory GetServiceFactory<T>();
     }
+
+    /// <summary>
+    /// The dialog that asks for a new read-write community (GetCommunityWindow).
+    /// </summary>
+    public interface ICommunityViewModel
+    {
+    }
+
+    /// <summary>
+    /// The dialog that edits the SNMPv3 user (GetEditSnmpUserWindow).
+    /// </summary>
+    public interface IEditSnmpUserViewModel
+    {
+    }
         
 }

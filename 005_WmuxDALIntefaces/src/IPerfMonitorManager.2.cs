@@ -7,7 +7,7 @@ namespace WmuxDALIntefaces
     /// Start must be called before Request; PauseMonitoring(true) pauses and PauseMonitoring(false)
     /// resumes.
     /// </summary>
-    public interface IPerfMonitorManager : IModel, IHaveId<int>
+    public partial interface IPerfMonitorManager : IModel, IHaveId<int>
     {
         /// <summary>
         /// Raised with the manager itself, so one handler can serve several managers.

@@ -1,6 +1,5 @@
 using System.Collections.Generic;
 using WmuxCommonCS;
-using WmuxCommonCS.Resources;
 using System.ComponentModel;
 using System.Text;
 using LogoFX.Async;
@@ -12,7 +11,7 @@ namespace WmuxDALIntefaces
     /// Performance monitoring for one device; call Init first, and data is fetched asynchronously
     /// through callbacks.
     /// </summary>
-    public interface IPerfMonitorManager : IModel, INotifyPropertyChanged, IHaveId<int>
+    public partial interface IPerfMonitorManager : IModel, INotifyPropertyChanged, IHaveId<int>
     {
         void Init();
         IDevice Device { get; }

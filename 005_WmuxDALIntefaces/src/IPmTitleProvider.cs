@@ -1,4 +1,3 @@
-using WmuxCommonCS.Resources;
 
 namespace WmuxDALIntefaces
 {

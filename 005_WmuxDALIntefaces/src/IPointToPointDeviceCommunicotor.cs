@@ -1,5 +1,4 @@
 using System;
-using WmuxCommonCS.Resources;
 
 namespace WmuxDALIntefaces
 {

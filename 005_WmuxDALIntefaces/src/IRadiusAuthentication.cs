@@ -34,4 +34,18 @@ namespace WmuxDALIntefaces
         void UpdateData(string ip, string subnet);
         void Clear();
     }
+
+    /// <summary>
+    /// A row of the access-control list.
+    /// </summary>
+    public interface IAclTableItem : IRadiusAuthenticationTableItem, IClonable<IAclTableItem>
+    {
+    }
+
+    /// <summary>
+    /// A row of the white list (addresses that bypass user authentication).
+    /// </summary>
+    public interface IWhiteListTableItem : IRadiusAuthenticationTableItem, IClonable<IWhiteListTableItem>
+    {
+    }
 }

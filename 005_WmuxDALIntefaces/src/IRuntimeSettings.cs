@@ -11,7 +11,7 @@ namespace WmuxDALIntefaces
     /// Edits follow the IEditableObject pattern (BeginEdit, CancelEdit, EndEdit), and ICanBeDirty
     /// reports whether there are unsaved changes.
     /// </summary>
-    public interface IRuntimeSettings : IModel, IClonable<IRuntimeSettings>, IEditableObject, ICanBeDirty
+    public interface IRuntimeSettings : IModel, IClonable<IRuntimeSettings>, IEditableObject, ICanBeDirty, ISwuSettings
     {
         bool RateUnitsIsMbps { get; set; }
         /// <summary>

@@ -1,6 +1,20 @@
 namespace WmuxDALIntefaces
 {
     /// <summary>
+    /// Marks a factory that IServiceLocator hands out.
+    /// </summary>
+    public interface IServiceFactory
+    {
+    }
+
+    /// <summary>
+    /// A service that ISingletoneServiceFactory keeps one instance of; it is disposed when removed.
+    /// </summary>
+    public interface ISingletoneService : System.IDisposable
+    {
+    }
+
+    /// <summary>
     /// Factories are looked up by their interface type and must be classes.
     /// </summary>
     public interface IServiceLocator

@@ -3,10 +3,11 @@ using System.Collections.ObjectModel;
 using System.ComponentModel;
 using System.Collections.Generic;
 using WmuxCommonCS;
-using WmuxCommonCS.BLConsts;
-using WmuxCommonCS.GlobalConsts;
+using static WmuxCommonCS.BLConsts;
+using static WmuxCommonCS.GlobalConsts;
 using LogoFX.Data;
 using WmuxDALIntefaces.Interfaces.RW_Tools;
+using WmuxDALIntefaces.Interfaces.BraneRex;
 namespace WmuxDALIntefaces
 {
     /// <summary>

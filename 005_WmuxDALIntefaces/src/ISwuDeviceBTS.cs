@@ -1,9 +1,9 @@
 using System;
 using System.Collections.Generic;
-using WmuxCommonCS.BLConsts;
+using static WmuxCommonCS.BLConsts;
 using LogoFX.Data;
 using WmuxDALIntefaces.Interfaces;
-using WmuxCommonCS.GlobalConsts;
+using static WmuxCommonCS.GlobalConsts;
 
 namespace WmuxDALIntefaces
 {

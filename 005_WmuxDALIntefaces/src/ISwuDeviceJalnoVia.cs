@@ -1,4 +1,4 @@
-using WmuxCommonCS.GlobalConsts;
+using static WmuxCommonCS.GlobalConsts;
 using LogoFX.Data;
 using WmuxDALIntefaces.Interfaces;
 

@@ -1,6 +1,6 @@
 using WmuxDALIntefaces.Interfaces;
 using WmuxDALIntefaces.Interfaces.RW_Tools;
-using WmuxCommonCS.GlobalConsts;
+using static WmuxCommonCS.GlobalConsts;
 
 namespace WmuxDALIntefaces
 {

@@ -1,5 +1,5 @@
 using System;
-using WmuxCommonCS.GlobalConsts;
+using static WmuxCommonCS.GlobalConsts;
 
 namespace WmuxDALIntefaces
 {

@@ -1,4 +1,4 @@
-using WmuxCommonCS.BLConsts;
+using static WmuxCommonCS.BLConsts;
 using LogoFX.Data;
 using WmuxDALIntefaces.Interfaces;
 

@@ -1,4 +1,4 @@
-using WmuxCommonCS.GlobalConsts;
+using static WmuxCommonCS.GlobalConsts;
 
 namespace WmuxDALIntefaces
 {

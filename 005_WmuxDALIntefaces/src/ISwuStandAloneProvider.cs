@@ -1,5 +1,5 @@
 using WmuxCommonCS;
-using WmuxCommonCS.GlobalConsts;
+using static WmuxCommonCS.GlobalConsts;
 using WmuxDALIntefaces.Interfaces;
 using WmuxDALIntefaces.Interfaces.RW_Tools;
 using WmuxDALIntefaces.SwuAPI;

@@ -1,5 +1,5 @@
 using WmuxDALIntefaces.Interfaces;
-using WmuxCommonCS.BLConsts;
+using static WmuxCommonCS.BLConsts;
 
 namespace WmuxDALIntefaces
 {

@@ -1,7 +1,7 @@
 using System;
 using System.ComponentModel;
 using LogoFX.Data;
-using WmuxCommonCS.BLConsts;
+using static WmuxCommonCS.BLConsts;
 
 namespace WmuxDALIntefaces
 {

@@ -1,4 +1,4 @@
-using WmuxCommonCS.GlobalConsts;
+using static WmuxCommonCS.GlobalConsts;
 using WmuxDALIntefaces.Interfaces.SwuAPI;
 using WmuxDALIntefaces.RW_Tools;
 

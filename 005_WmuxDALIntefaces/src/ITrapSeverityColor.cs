@@ -2,7 +2,7 @@ using System;
 using System.ComponentModel;
 using LogoFX.Data;
 using System.Windows.Media;
-using WmuxCommonCS.GlobalConsts;
+using static WmuxCommonCS.GlobalConsts;
 
 namespace WmuxDALIntefaces
 {

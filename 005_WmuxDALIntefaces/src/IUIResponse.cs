@@ -1,6 +1,6 @@
 using System;
-using WmuxCommonCS.BLConsts;
-using WmuxCommonCS.GlobalConsts;
+using static WmuxCommonCS.BLConsts;
+using static WmuxCommonCS.GlobalConsts;
 
 namespace WmuxDALIntefaces
 {

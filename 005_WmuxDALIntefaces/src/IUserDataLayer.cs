@@ -1,7 +1,6 @@
 using System;
 using System.Collections.Generic;
 using System.Windows.Controls;
-using WmuxDALIntefaces.Voice;
 using WmuxCommonCS;
 using WmuxDALIntefaces.SiteSurveyor;
 using LogoFX.Async;

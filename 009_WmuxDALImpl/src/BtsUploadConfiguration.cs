@@ -11,8 +11,8 @@ namespace WmuxDALImpl
     using System.Windows;
 
     using WmuxCommonCS;
-    using WmuxCommonCS.BLConsts;
-    using WmuxCommonCS.GlobalConsts;
+    using static WmuxCommonCS.BLConsts;
+    using static WmuxCommonCS.GlobalConsts;
 
     using WmuxDALCommon;
     using WmuxDALCommon.Holders;

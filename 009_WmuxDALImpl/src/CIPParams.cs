@@ -4,7 +4,7 @@ namespace WmuxDALImpl
 	using System.Runtime.Serialization;
 	using LogoFX.Data;
 	using WmuxCommonCS;
-	using WmuxCommonCS.GlobalConsts;
+	using static WmuxCommonCS.GlobalConsts;
 	using WmuxDALIntefaces;
 
 	/// <summary>

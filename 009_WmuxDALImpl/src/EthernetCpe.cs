@@ -4,8 +4,8 @@ namespace WmuxDALImpl
 {
     using System.Runtime.Serialization;
     using WmuxCommonCS;
-    using WmuxCommonCS.GlobalConsts;
-    using WmuxCommonCS.BLConsts;
+    using static WmuxCommonCS.GlobalConsts;
+    using static WmuxCommonCS.BLConsts;
     using WmuxDALIntefaces;
 
     /// <summary>

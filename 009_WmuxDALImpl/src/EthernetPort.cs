@@ -5,7 +5,7 @@ namespace WmuxDALImpl
     using System.Collections.Generic;
     using System.Runtime.Serialization;
     using WmuxCommonCS;
-    using WmuxCommonCS.GlobalConsts;
+    using static WmuxCommonCS.GlobalConsts;
     using WmuxDALIntefaces;
     using LogoFX.Data;
 

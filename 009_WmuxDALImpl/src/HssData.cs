@@ -5,7 +5,7 @@ using System.Collections.Generic;
 using System.Linq.Expressions;
 using WmuxDALIntefaces;
 using WmuxCommonCS;
-using WmuxCommonCS.GlobalConsts;
+using static WmuxCommonCS.GlobalConsts;
 using WmuxDALCommon;
 using System.Collections.ObjectModel;
 

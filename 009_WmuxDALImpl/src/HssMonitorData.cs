@@ -2,7 +2,7 @@ using System;
 using LogoFX.Data;
 using WmuxDALIntefaces;
 using WmuxCommonCS;
-using WmuxCommonCS.GlobalConsts;
+using static WmuxCommonCS.GlobalConsts;
 
 namespace WmuxDALImpl
 {

@@ -1,7 +1,7 @@
 using System.Runtime.Serialization;
 
-using WmuxCommonCS.BLConsts;
-using WmuxCommonCS.GlobalConsts;
+using static WmuxCommonCS.BLConsts;
+using static WmuxCommonCS.GlobalConsts;
 
 using WmuxDALIntefaces;
 

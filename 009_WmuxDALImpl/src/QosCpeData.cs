@@ -1,6 +1,6 @@
 using System.Collections.Generic;
 using LogoFX.Data;
-using WmuxCommonCS.GlobalConsts;
+using static WmuxCommonCS.GlobalConsts;
 using WmuxCommonCS;
 using WmuxDALIntefaces;
 using System.Runtime.Serialization;

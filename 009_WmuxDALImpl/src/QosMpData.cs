@@ -1,6 +1,6 @@
 using System;
 using LogoFX.Data;
-using WmuxCommonCS.GlobalConsts;
+using static WmuxCommonCS.GlobalConsts;
 using WmuxCommonCS;
 using System.Runtime.Serialization;
 using System.Linq.Expressions;

@@ -1,5 +1,5 @@
 using System.Runtime.Serialization;
-using WmuxCommonCS.BLConsts;
+using static WmuxCommonCS.BLConsts;
 using WmuxDALIntefaces.Interfaces;
 
 namespace WmuxDALImpl

@@ -1,6 +1,6 @@
 using System.Diagnostics.CodeAnalysis;
 using System.Runtime.Serialization;
-using WmuxCommonCS.BLConsts;
+using static WmuxCommonCS.BLConsts;
 using WmuxDALIntefaces.Interfaces;
 
 namespace WmuxDALImpl

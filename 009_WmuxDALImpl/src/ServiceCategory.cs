@@ -3,7 +3,7 @@ using WmuxDALIntefaces;
 using System.Collections.Generic;
 using WmuxCommonCS;
 using System.Runtime.Serialization;
-using WmuxCommonCS.BLConsts;
+using static WmuxCommonCS.BLConsts;
 
 namespace WmuxDALImpl
 {

@@ -9,7 +9,7 @@ using WmuxCommonCS.BLInterrupts;
 using WmuxResources = WmuxCommonCS.GlobalResource;
 using WmuxDALImpl.Classes.GetDiagnostic;
 using LogoFX.Data;
-using WmuxCommonCS.BLConsts;
+using static WmuxCommonCS.BLConsts;
 
 namespace WmuxDALImpl
 {

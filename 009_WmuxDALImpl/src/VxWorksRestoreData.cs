@@ -1,5 +1,5 @@
 using LogoFX.Async;
-using WmuxCommonCS.GlobalConsts;
+using static WmuxCommonCS.GlobalConsts;
 using WmuxDALCommon;
 using WmuxDALIntefaces;
 using WmuxDALIntefaces.Interfaces;

@@ -3,7 +3,7 @@ using WmuxCommonCS.Settings;
 using WmuxDALIntefaces;
 using Consts = WmuxCommonCS.GlobalConsts;
 using WmuxCommonCS;
-using WmuxCommonCS.BLConsts;
+using static WmuxCommonCS.BLConsts;
 
 namespace WmuxDALImpl
 {

@@ -2,7 +2,7 @@ using System;
 using System.Collections.Generic;
 using System.Security.Cryptography.X509Certificates;
 using WmuxCommonCS;
-using WmuxCommonCS.BLConsts;
+using static WmuxCommonCS.BLConsts;
 using WmuxDALIntefaces;
 
 namespace WmuxDALImpl

@@ -1,7 +1,7 @@
 using System;
 using Caliburn.Micro;
 using WmuxCommonCS;
-using WmuxCommonCS.BLConsts;
+using static WmuxCommonCS.BLConsts;
 using WmuxDALCommon;
 using WmuxDALIntefaces;
 using WmuxDALIntefaces.Interfaces.RW_Tools;

@@ -2,7 +2,7 @@ using System;
 using System.Collections.Generic;
 using Caliburn.Micro;
 using WmuxCommonCS;
-using WmuxCommonCS.BLConsts;
+using static WmuxCommonCS.BLConsts;
 using WmuxCommonCS.DbConreoller;
 using WmuxCommonCS.Modules.Classes;
 using WmuxDALCommon;

@@ -1,6 +1,6 @@
 using Caliburn.Micro;
 using WmuxCommonCS;
-using WmuxCommonCS.BLConsts;
+using static WmuxCommonCS.BLConsts;
 using WmuxCommonCS.Modules.Classes;
 using WmuxDALCommon;
 using WmuxDALCommon.SoftwareUpgrade;

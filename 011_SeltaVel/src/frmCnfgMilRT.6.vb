@@ -10,7 +10,7 @@ Imports LanmeraCommonCS.GlobalDelegates
 Imports LanmeraCommonCS.GlobalMethods
 Imports LanmeraCommonCS.LogFiles
 Imports LanmeraSnmpMng.IpAddress
-Imports LanmeraDALIntefaces
+Imports WmuxDALIntefaces
 
 
 Partial Public Class frmCnfgMilRT

@@ -5,7 +5,7 @@ Imports LanmeraCommonCS
 Imports LanmeraBusinessLogic
 Imports BraveRo
 Imports LanmeraWizard
-Imports LanmeraDALIntefaces
+Imports WmuxDALIntefaces
 Imports Caliburn.Micro
 
 Partial Public Class frmCnfgMilRT

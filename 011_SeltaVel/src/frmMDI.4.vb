@@ -9,12 +9,12 @@ Imports System.Runtime.InteropServices
 Imports LanmeraBusinessLogic
 Imports LanmeraSnmpMng.Win32
 Imports LanmeraWizard
-Imports LanmeraDALIntefaces
+Imports WmuxDALIntefaces
 Imports LanmeraCommonCS
 
 Partial Public Class frmMDI
     Inherits LanmeraCommonCS.UserControlEx
-    Implements LanmeraDALIntefaces.IfrmMDI
+    Implements WmuxDALIntefaces.IfrmMDI
 
     Private Delegate Sub DFSDelegate()
     Private Delegate Sub DelegateTableResponse(ByVal p_table As Dictionary(Of Integer, SNMPVariables), ByVal p_communityType As eCommunityType, ByVal p_queryStage As eQueryStages)
@@ -481,7 +481,7 @@ Partial Public Class frmMDI
     End Property
 #End Region
 
-    Public Event WinFormMesage As Action(Of LanmeraDALIntefaces.IWinFormMainEventArgs) Implements LanmeraDALIntefaces.IfrmMDI.WinFormMesage
+    Public Event WinFormMesage As Action(Of WmuxDALIntefaces.IWinFormMainEventArgs) Implements WmuxDALIntefaces.IfrmMDI.WinFormMesage
 
     Private Sub SendCloseRequest()
         ' When closing is blocked, the request is dropped without raising the event.
@@ -521,7 +521,7 @@ Partial Public Class frmMDI
     ''' Closing is blocked only while software upgrade is active. If that check throws, closing is
     ''' allowed.
     ''' </summary>
-    Public Function CanClose() As Boolean Implements LanmeraDALIntefaces.IfrmMDI.CanClose
+    Public Function CanClose() As Boolean Implements WmuxDALIntefaces.IfrmMDI.CanClose
         Try
             If IsSwuActive Then
                 Return False
@@ -534,21 +534,21 @@ Partial Public Class frmMDI
         Return True
     End Function
 
-    Public ReadOnly Property MainTitle() As String Implements LanmeraDALIntefaces.IfrmMDI.MainTitle
+    Public ReadOnly Property MainTitle() As String Implements WmuxDALIntefaces.IfrmMDI.MainTitle
         Get
             Return _mainTitleAdditionStr
         End Get
     End Property
 
-    Public ReadOnly Property MainIcon() As String Implements LanmeraDALIntefaces.IfrmMDI.MainIcon
+    Public ReadOnly Property MainIcon() As String Implements WmuxDALIntefaces.IfrmMDI.MainIcon
         Get
             Return _mainIconStr
         End Get
     End Property
 
-    Public Property FirstTime() As Boolean Implements LanmeraDALIntefaces.IfrmMDI.FirstTime
+    Public Property FirstTime() As Boolean Implements WmuxDALIntefaces.IfrmMDI.FirstTime
 
-    Public Sub OpenChangeCommunityDialog(ByVal community As String) Implements LanmeraDALIntefaces.IfrmMDI.OpenChangeCommunityDialog
+    Public Sub OpenChangeCommunityDialog(ByVal community As String) Implements WmuxDALIntefaces.IfrmMDI.OpenChangeCommunityDialog
         Try
             ' Nothing is shown in read-only mode. The object name stays empty when the local
             ' reflector or its name is Nothing.
@@ -565,7 +565,7 @@ Partial Public Class frmMDI
         End Try
     End Sub
 
-    Public Sub CloseTrapCatcher() Implements LanmeraDALIntefaces.IfrmMDI.CloseTrapCatcher
+    Public Sub CloseTrapCatcher() Implements WmuxDALIntefaces.IfrmMDI.CloseTrapCatcher
         Try
 
             ' Safe to call more than once; the second call finds Nothing and does nothing.

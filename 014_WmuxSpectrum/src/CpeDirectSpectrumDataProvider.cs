@@ -3,7 +3,7 @@ using LogoFX.Async;
 using System.ComponentModel;
 using System.Windows.Threading;
 using WmuxCommonCS;
-using WmuxCommonCS.BLConsts;
+using static WmuxCommonCS.BLConsts;
 using WmuxDALIntefaces;
 using WmuxSpectrum.ViewModels;
 

@@ -1,7 +1,7 @@
 using Caliburn.Micro;
 using LogoFX.Async;
 using WmuxCommonCS;
-using WmuxCommonCS.BLConsts;
+using static WmuxCommonCS.BLConsts;
 using WmuxDALIntefaces;
 using WmuxSpectrum.ViewModels;
 

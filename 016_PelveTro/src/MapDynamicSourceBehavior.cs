@@ -4,7 +4,7 @@ using Telerik.Windows.Controls.Map;
 
 using System.Collections.Generic;
 using LogoFX.ViewModels;
-using WmuxCommonCS.BLConsts;
+using static WmuxCommonCS.BLConsts;
 using WmuxDALIntefaces;
 using System.Windows.Interactivity;
 using Caliburn.Micro;

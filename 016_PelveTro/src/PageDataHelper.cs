@@ -4,7 +4,7 @@ using System.Linq;
 using WmuxDALIntefaces;
 using WmuxCommonCS;
 using Caliburn.Micro;
-using WmuxCommonCS.BLConsts;
+using static WmuxCommonCS.BLConsts;
 
 namespace PelveTro
 {

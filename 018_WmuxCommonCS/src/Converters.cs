@@ -3,8 +3,6 @@ using System.Globalization;
 using System.Windows;
 using System.Windows.Data;
 using Caliburn.Micro;
-using Wmux.ManagementContracts;
-using WirelessMaxCommon;
 
 namespace WmuxCommonCS
 {

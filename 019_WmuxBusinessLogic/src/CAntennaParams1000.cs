@@ -3,7 +3,7 @@ namespace WmuxBusinessLogic
     using System;
 
     using WmuxCommonCS;
-    using WmuxCommonCS.GlobalConsts;
+    using static WmuxCommonCS.GlobalConsts;
 
     /// <summary>
     /// WL1000 variant. Type, Tx mode and config status are not supported, and every override

@@ -1,7 +1,7 @@
 namespace WmuxBusinessLogic
 {
     using WmuxCommonCS;
-    using WmuxCommonCS.GlobalConsts;
+    using static WmuxCommonCS.GlobalConsts;
 
     public class CAntennaParams2000 : CAntennaParamsObj
     {

@@ -1,7 +1,7 @@
 namespace WmuxBusinessLogic
 {
     using WmuxCommonCS;    
-    using WmuxCommonCS.GlobalConsts;
+    using static WmuxCommonCS.GlobalConsts;
 
     /// <summary>
     /// Shared antenna gain and feeder-loss data. Subclasses that do not override the virtual

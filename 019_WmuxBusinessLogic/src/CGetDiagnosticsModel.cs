@@ -5,7 +5,7 @@ using System.Text;
 using WmuxMVCInterfaces;
 using WmuxCommonCS;
 using System.ComponentModel;
-using WmuxDALInterfaces;
+using WmuxDALIntefaces;
 using WmuxDALCommon;
 using System.Reflection;
 

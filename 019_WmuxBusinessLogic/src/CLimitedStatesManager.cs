@@ -1,5 +1,5 @@
 using System;
-using WmuxDALInterfaces;
+using WmuxDALIntefaces;
 using System.Collections;
 using WmuxCommonCS;
 using System.Security.Cryptography.X509Certificates;

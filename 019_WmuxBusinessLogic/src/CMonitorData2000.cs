@@ -1,6 +1,6 @@
 using System;
 using System.Timers;
-using WmuxDALInterfaces;
+using WmuxDALIntefaces;
 using WmuxCommonCS;
 
 namespace WmuxBusinessLogic

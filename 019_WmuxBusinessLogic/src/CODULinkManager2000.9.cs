@@ -9,7 +9,7 @@ using LogoFX.Client.Core;
 using LogoFX.Client.Mvvm.Command;
 using LogoFX.Client.Mvvm.ViewModel;
 using WmuxCommonCS;
-using WmuxCommonCS.BLConsts;
+using static WmuxCommonCS.BLConsts;
 using WmuxCommonCS.Extentions;
 using WmuxCommonCS.ItemCollections;
 using WmuxCommonCS.QueriesIds;

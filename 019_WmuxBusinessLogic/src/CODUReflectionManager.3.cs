@@ -8,7 +8,7 @@ using WmuxMVCInterfaces.ViewInterfaces;
 using WmuxDALCommon;
 using WmuxDALCommon.MIBTablesAPI;
 using WmuxDALCommon.MIBTablesUtil;
-using WmuxDALInterfaces;
+using WmuxDALIntefaces;
 
 using WmuxBusinessLogic.Events;
 using WmuxBusinessLogic.Data;

@@ -6,7 +6,7 @@ using WmuxCommonCS;
 using WmuxDALCommon;
 using WmuxDALIntefaces;
 using WmuxMVCInterfaces;
-using WmuxCommonCS.BLConsts;
+using static WmuxCommonCS.BLConsts;
 
 namespace WmuxBusinessLogic
 {

@@ -1,7 +1,7 @@
 using System;
 using WmuxMVCInterfaces;
 using WmuxCommonCS;
-using WmuxDALInterfaces;
+using WmuxDALIntefaces;
 
 namespace WmuxBusinessLogic
 {

@@ -3,7 +3,7 @@ using WmuxCommonCS;
 using WmuxDALCommon;
 using WmuxDALIntefaces;
 using System.Collections;
-using WmuxCommonCS.BLConsts;
+using static WmuxCommonCS.BLConsts;
 
 namespace WmuxBusinessLogic
 {

@@ -4,7 +4,7 @@ namespace WmuxBusinessLogic
     using System.Collections.Generic;
     using System.Net;
     using WmuxCommonCS;
-    using WmuxCommonCS.BLConsts;
+    using static WmuxCommonCS.BLConsts;
     using WmuxDALCommon;
     using WmuxDALIntefaces;
     using WmuxDALImpl;

@@ -2,7 +2,7 @@ using System;
 using System.Windows.Forms;
 using System.Text;
 using Microsoft.Win32;
-using LanmeraDALIntefaces;
+using WmuxDALIntefaces;
 using LanmeraCommonCS;
 
 namespace BraveRo

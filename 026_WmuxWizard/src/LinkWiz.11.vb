@@ -6,8 +6,8 @@ Imports WmuxCommonCS.GlobalMethods
 Imports WmuxCommonCS.GlobalResource
 Imports WmuxCommonCS.GlobalControls
 Imports WmuxCommonCS.ErrorLogger
-Imports WmuxDALInterfaces
-Imports WmuxDALInterfaces.FW
+Imports WmuxDALIntefaces
+Imports WmuxDALIntefaces.FW
 Imports WmuxDALCommon.Snmp
 Imports WmuxMVCInterfaces
 Imports WmuxBusinessLogic

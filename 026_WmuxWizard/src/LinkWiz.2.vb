@@ -3,8 +3,8 @@ Imports System.ComponentModel
 Imports System.Threading
 Imports Wmux.Wizard.WhatToConfigureEditors
 
-Imports WmuxDALInterfaces.wmuxPOSDAL
-Imports WmuxDALInterfaces.wmuxAuditDAL
+Imports WmuxDALIntefaces.wmuxPOSDAL
+Imports WmuxDALIntefaces.wmuxAuditDAL
 
 Imports WmuxMVCInterfaces.WmuxPOSMVC
 Imports WmuxMVCInterfaces.wmuxFieldChangeMVC

@@ -5,7 +5,7 @@ Imports WmuxCommonCS.ErrorLogger
 Imports WmuxCommonCS.GlobalConsts
 Imports WmuxCommonCS.GlobalMethods
 Imports WmuxDALCommon.EnumUtils
-Imports WmuxDALInterfaces
+Imports WmuxDALIntefaces
 Imports BraveRo
 Imports XPanderControl
 Imports System.ComponentModel

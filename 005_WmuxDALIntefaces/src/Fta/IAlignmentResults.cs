@@ -24,6 +24,13 @@ namespace WmuxDALIntefaces.Fta
     }
 
     /// <summary>
+    /// The post-alignment record that the ODU reports; nothing reads its fields.
+    /// </summary>
+    public struct pag_odu_alignment_data_struct
+    {
+    }
+
+    /// <summary>
     /// PostAlignmentData should only be used once IsParsingDone is true.
     /// </summary>
     public class PostAlignmentParseData

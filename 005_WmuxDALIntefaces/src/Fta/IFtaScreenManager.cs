@@ -5,16 +5,6 @@ using LogoFX.Async;
 namespace WmuxDALIntefaces.Fta
 {
     /// <summary>
-    /// The steps of the alignment flow, in order.
-    /// </summary>
-    public enum NavigationItems
-    {
-        DataHandler,
-        Alignment,
-        PostAlignment 
-    }
-
-    /// <summary>
     /// Screen commands come in here; the owner interface below receives matching On... calls.
     /// </summary>
     public interface IFtaScreenManager

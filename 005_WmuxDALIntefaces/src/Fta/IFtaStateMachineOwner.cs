@@ -33,5 +33,18 @@ namespace WmuxDALIntefaces.Fta
     Commission = 8,
     Results = 9,
     Configuration = 10,
+    /// <summary>
+    /// The steps of the alignment flow, in order.
+    /// </summary>
+    DataHandler = 11,
+    Alignment = 12,
+    PostAlignment = 13,
+    Preferences = 14,
+    Surveyor = 15,
+    Survey = 16,
+    Installer = 17,
+    AntennaConfigurationAndAlignment = 18,
+    ListOfWorkingOrders = 19,
+    ListOfWorkingOrdersInMap = 20,
   }
 }

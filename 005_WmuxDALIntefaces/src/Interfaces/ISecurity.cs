@@ -1,5 +1,5 @@
 using LogoFX.Data;
-using WmuxCommonCS.BLConsts;
+using static WmuxCommonCS.BLConsts;
 
 namespace WmuxDALIntefaces.Interfaces
 {

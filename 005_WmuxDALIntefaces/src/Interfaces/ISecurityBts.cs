@@ -1,5 +1,5 @@
 using System.Security.Cryptography.X509Certificates;
-using WmuxCommonCS.BLConsts;
+using static WmuxCommonCS.BLConsts;
 
 namespace WmuxDALIntefaces.Interfaces
 {

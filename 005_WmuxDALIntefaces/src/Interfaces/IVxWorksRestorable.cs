@@ -1,10 +1,18 @@
 using LogoFX.Async;
 using WmuxCommonCS;
-using WmuxCommonCS.BLConsts;
+using static WmuxCommonCS.BLConsts;
 using WmuxDALIntefaces.Interfaces.SwuAPI;
 
 namespace WmuxDALIntefaces.Interfaces
 {
+    /// <summary>
+    /// A device (or its saved data) that a configuration restore can target. Callers only pass
+    /// it on or cast it; IVxWorksRestorable carries the data.
+    /// </summary>
+    public interface IRestorable
+    {
+    }
+
     /// <summary>
     /// The device data that a restore needs: identity, addressing, versions and licenses.
     /// </summary>

@@ -1,6 +1,7 @@
 using System.Collections.Generic;
 using WmuxCommonCS;
 using WmuxDALIntefaces.Interfaces.RW_Tools;
+using WmuxDALIntefaces.Interfaces.BraneRex;
 
 namespace WmuxDALIntefaces.RW_Tools
 {

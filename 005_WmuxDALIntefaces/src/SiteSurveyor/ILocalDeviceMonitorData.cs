@@ -1,5 +1,5 @@
 using WmuxCommonCS;
-using WmuxCommonCS.BLConsts;
+using static WmuxCommonCS.BLConsts;
 using WmuxDALIntefaces.Fta.Data;
 
 namespace WmuxDALIntefaces.SiteSurveyor

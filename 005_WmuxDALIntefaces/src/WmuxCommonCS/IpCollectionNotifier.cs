@@ -36,3 +36,13 @@ namespace WmuxCommonCS
         }
     }
 }
+
+namespace WmuxDALIntefaces
+{
+    /// <summary>
+    /// A list of IP addresses that tells bound views when an address is added or removed.
+    /// </summary>
+    public interface IIpCollectionNotifier
+    {
+    }
+}

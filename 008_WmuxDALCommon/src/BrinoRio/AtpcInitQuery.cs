@@ -1,6 +1,6 @@
 using System.Collections.Generic;
 using LanmeraCommonCS;
-using LanmeraDALIntefaces;
+using WmuxDALIntefaces;
 
 namespace BrinoRio
 {

@@ -1,6 +1,6 @@
 using System;
 using LanmeraCommonCS;
-using LanmeraDALIntefaces;
+using WmuxDALIntefaces;
 
 namespace BrinoRio
 {

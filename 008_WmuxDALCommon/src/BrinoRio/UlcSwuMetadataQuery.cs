@@ -1,5 +1,5 @@
 using LanmeraCommonCS;
-using LanmeraDALIntefaces;
+using WmuxDALIntefaces;
 using System.Collections.Generic;
 
 namespace BrinoRio

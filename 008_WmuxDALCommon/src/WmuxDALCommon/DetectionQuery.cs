@@ -1,5 +1,5 @@
 using System.Collections.Generic;
-using WmuxCommonCS.GlobalConsts;
+using static WmuxCommonCS.GlobalConsts;
 using WmuxDALIntefaces;
 using WmuxCommonCS;
 

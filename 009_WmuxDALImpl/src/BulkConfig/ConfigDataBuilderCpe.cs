@@ -6,9 +6,9 @@ using System.Reflection;
 using System.Xml;
 using System.Xml.Serialization;
 using WmuxDALIntefaces;
-using WmuxCommonCS.BLConsts;
+using static WmuxCommonCS.BLConsts;
 using WmuxDALIntefaces.Interfaces;
-using WmuxCommonCS.GlobalConsts;
+using static WmuxCommonCS.GlobalConsts;
 
 namespace WmuxDALImpl.BulkConfig
 {

@@ -2,7 +2,7 @@ namespace BrireNor.UpgradeTools
 {
     using System.Collections.Generic;
 
-    using WmuxCommonCS.BLConsts;
+    using static WmuxCommonCS.BLConsts;
 
     /// <summary>
     /// Supplies a fixed set of address and community pairs that stand in for real devices. Because

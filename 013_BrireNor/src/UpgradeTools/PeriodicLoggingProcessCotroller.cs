@@ -6,8 +6,8 @@ using Caliburn.Micro;
 using LanmeraCommonCS;
 using LanmeraCommonCS.Modules.Classes;
 using LanmeraDALCommon;
-using LanmeraDALIntefaces;
-using LanmeraDALIntefaces.RW_Tools;
+using WmuxDALIntefaces;
+using WmuxDALIntefaces.RW_Tools;
 using BrireNor.Helpers;
 
 namespace BrireNor.UpgradeTools

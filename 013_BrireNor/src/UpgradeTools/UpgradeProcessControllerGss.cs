@@ -2,8 +2,8 @@ using System.Collections.Generic;
 using LanmeraCommonCS;
 using LanmeraDALCommon;
 using LanmeraDALCommon.Utilites;
-using LanmeraDALIntefaces;
-using LanmeraDALIntefaces.RW_Tools;
+using WmuxDALIntefaces;
+using WmuxDALIntefaces.RW_Tools;
 
 namespace BrireNor.UpgradeTools
 {

@@ -8,7 +8,7 @@ using Caliburn.Micro;
 using LogoFX.Infra;
 using Microsoft.Win32;
 using WmuxCommonCS;
-using WmuxCommonCS.BLConsts;
+using static WmuxCommonCS.BLConsts;
 using WmuxDALIntefaces;
 using WmuxSpectrum.Properties;
 

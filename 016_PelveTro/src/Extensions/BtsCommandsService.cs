@@ -7,7 +7,7 @@ using LogoFX.Async;
 using LogoFX.Infra;
 using LanmeraBusinessLogic.Falcon;
 using LanmeraCommonCS;
-using LanmeraDALIntefaces;
+using WmuxDALIntefaces;
 using PelveTro.Dialogs.ViewModels;
 using PelveTro.Dialogs.ViewModels.ServiceCategory;
 using PelveTro.MainScreen.ViewModels;

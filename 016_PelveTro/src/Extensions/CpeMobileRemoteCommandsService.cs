@@ -1,7 +1,7 @@
 using Caliburn.Micro;
 using LogoFX.Infra;
 using LanmeraBusinessLogic.Falcon;
-using LanmeraDALIntefaces;
+using WmuxDALIntefaces;
 using PelveTro.CCPE;
 using PelveTro.DEF.Common;
 using PelveTro.Dialogs.ViewModels;

@@ -4,7 +4,7 @@ using System.Windows.Data;
 using System.Windows.Interactivity;
 using System.Windows.Threading;
 using Caliburn.Micro;
-using LanmeraDALIntefaces;
+using WmuxDALIntefaces;
 using BraveRo.Controls;
 
 namespace PelveTro.Extensions
@@ -65,7 +65,7 @@ namespace PelveTro.Extensions
             {
                 return;
             }
-            IoC.Get<IServiceLocator>().ServiceFactory<LanmeraDALIntefaces.ISingletoneServiceFactory>().Service<IProgressReporterService>().Register(Key, ProgressReporter, (value) => Dispatch.OnUiThread(() =>
+            IoC.Get<IServiceLocator>().ServiceFactory<WmuxDALIntefaces.ISingletoneServiceFactory>().Service<IProgressReporterService>().Register(Key, ProgressReporter, (value) => Dispatch.OnUiThread(() =>
              {
                  if (Converter != null)
                  {
@@ -98,7 +98,7 @@ namespace PelveTro.Extensions
                 return;
             }
             _isClean = true;
-            IoC.Get<IServiceLocator>().ServiceFactory<LanmeraDALIntefaces.ISingletoneServiceFactory>().Service<IProgressReporterService>().Deregister(Key);
+            IoC.Get<IServiceLocator>().ServiceFactory<WmuxDALIntefaces.ISingletoneServiceFactory>().Service<IProgressReporterService>().Deregister(Key);
         }
     }
 }

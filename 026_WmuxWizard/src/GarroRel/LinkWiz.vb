@@ -4,7 +4,7 @@ Imports LanmeraBusinessLogic
 Imports WizardControl
 Imports XPanderControl
 Imports LanmeraSnmpMng
-Imports LanmeraDALIntefaces
+Imports WmuxDALIntefaces
 Imports LanmeraDALCommon
 Imports LanmeraMVCInterfaces
 

@@ -4,7 +4,7 @@ Imports LanmeraBusinessLogic
 Imports XPanderControl
 Imports BraveRo
 Imports LanmeraMVCInterfaces
-Imports LanmeraDALIntefaces
+Imports WmuxDALIntefaces
 Imports LanmeraSnmpMng
 Imports LanmeraCommonCS.GlobalConsts
 Imports LanmeraCommonCS.GlobalMethods

@@ -5,7 +5,7 @@ namespace WmuxDALIntefaces.Fta.Data
   /// <summary>
   /// Downloaded orders, split into site walk and commissioning lists.
   /// </summary>
-  public interface IWorkingOrdersCollection
+  public partial interface IWorkingOrdersCollection
   {
     List<IWorkingOrder> SiteWalkWorkingOrders { get; }
     List<IWorkingOrder> CommissioningWorkingOrders { get; }

@@ -90,6 +90,28 @@ namespace WmuxDALIntefaces.Fta.Data
         }
     }
 
+    /// <summary>
+    /// State of the connection to the working-orders server.
+    /// </summary>
+    public enum WorkingOrdersStatus
+    {
+        NotConnected,
+        Connecting,
+        Connected,
+        ConnectionFailed,
+    }
+
+    /// <summary>
+    /// Time stamps the status texts of the working-orders exchange.
+    /// </summary>
+    internal static class Logger
+    {
+        public static string GetTimedMessage(string message)
+        {
+            return DateTime.Now.ToString("HH:mm:ss") + " " + message;
+        }
+    }
+
     public interface IWorkingOrderData
     {
         string FileName { get; }
@@ -100,7 +122,7 @@ namespace WmuxDALIntefaces.Fta.Data
     /// Handles the exchange of working orders with the server and the GPS time sync for a field
     /// project.
     /// </summary>
-    public interface IWorkingOrdersCollection
+    public partial interface IWorkingOrdersCollection
     {
         /// <summary>
         /// Raised with the list of downloaded orders once a download finishes.

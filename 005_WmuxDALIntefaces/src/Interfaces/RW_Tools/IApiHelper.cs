@@ -1,4 +1,5 @@
 using System;
+using WmuxDALIntefaces.Interfaces.BraneRex;
 
 namespace WmuxDALIntefaces.Interfaces.RW_Tools
 {

@@ -11,7 +11,7 @@ using WmuxDALIntefaces;
 using WmuxDALCommon.SoftwareUpgrade.DB;
 using SNMP_VALUE_TYPE = WmuxCommonCS.GlobalConsts.eMibValueTypes; 
 using SWU_STATUS = WmuxDALIntefaces.SwuStatus;
-using WmuxCommonCS.BLConsts;
+using static WmuxCommonCS.BLConsts;
 using GlobalConsts = WmuxCommonCS.GlobalConsts;
 using Caliburn.Micro;
 using LogoFX.Core;

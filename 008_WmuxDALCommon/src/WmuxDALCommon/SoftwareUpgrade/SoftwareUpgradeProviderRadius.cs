@@ -5,7 +5,7 @@ using System.Linq;
 using System.Threading;
 using Caliburn.Micro;
 using WmuxCommonCS;
-using WmuxCommonCS.BLConsts;
+using static WmuxCommonCS.BLConsts;
 using WmuxCommonCS.Helpers;
 using WmuxDALCommon.BLServices;
 using WmuxDALCommon.Services;

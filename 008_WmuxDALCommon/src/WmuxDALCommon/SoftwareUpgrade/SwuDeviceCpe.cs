@@ -1,8 +1,8 @@
 using System.Collections.Generic;
 using System.Linq.Expressions;
 using WmuxCommonCS;
-using WmuxCommonCS.BLConsts;
-using WmuxCommonCS.GlobalConsts;
+using static WmuxCommonCS.BLConsts;
+using static WmuxCommonCS.GlobalConsts;
 using WmuxDALIntefaces;
 using WmuxDALIntefaces.Interfaces;
 

@@ -1,6 +1,6 @@
 using WmuxCommonCS;
-using WmuxCommonCS.BLConsts;
-using WmuxCommonCS.GlobalConsts;
+using static WmuxCommonCS.BLConsts;
+using static WmuxCommonCS.GlobalConsts;
 
 namespace WmuxDALCommon.SoftwareUpgrade
 {

@@ -1,7 +1,7 @@
 using System.Linq.Expressions;
 using WmuxCommonCS;
-using WmuxCommonCS.BLConsts;
-using WmuxCommonCS.GlobalConsts;
+using static WmuxCommonCS.BLConsts;
+using static WmuxCommonCS.GlobalConsts;
 using WmuxDALIntefaces;
 using WmuxDALIntefaces.Interfaces;
 

@@ -5,7 +5,7 @@ using WmuxDALCommon.SoftwareUpgrade.DB;
 using DEVIDE_STATUS_ENUM = WmuxCommonCS.GlobalConsts.eDeviceStatusEnum;
 using SNMP_VALUE_TYPE = WmuxCommonCS.GlobalConsts.eMibValueTypes;
 using SWU_STATUS = WmuxDALIntefaces.SwuStatus;
-using WmuxCommonCS.BLConsts;
+using static WmuxCommonCS.BLConsts;
 
 
 namespace WmuxDALCommon.SoftwareUpgrade

@@ -2,7 +2,7 @@ using System;
 using System.IO;
 using Renci.SshNet;
 using LanmeraCommonCS;
-using LanmeraDALIntefaces.Interfaces;
+using WmuxDALIntefaces.Interfaces;
 using ZalmeRio.ZalmeRio;
 using BrireNor.Helpers.FileTranfer;
 

@@ -1,7 +1,7 @@
 using System;
 using LanmeraCommonCS;
-using LanmeraDALIntefaces;
-using LanmeraDALIntefaces.Interfaces;
+using WmuxDALIntefaces;
+using WmuxDALIntefaces.Interfaces;
 
 namespace BrireNor.Helpers.FileTranfer
 {

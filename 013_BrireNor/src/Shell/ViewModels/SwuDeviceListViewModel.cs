@@ -5,7 +5,7 @@ using LogoFX.ViewModels;
 using Microsoft.Win32;
 using LanmeraCommonCS;
 using LanmeraDALCommon.SoftwareUpgrade;
-using LanmeraDALIntefaces;
+using WmuxDALIntefaces;
 using BraveRo.Dialogs.Impl;
 using BraveRo.Dialogs.ViewModels;
 using System;

@@ -8,7 +8,7 @@ using LogoFX.Data;
 using WmuxCommonCS;
 using WmuxDALIntefaces;
 using WmuxDALIntefaces.Services;
-using WmuxCommonCS.BLConsts;
+using static WmuxCommonCS.BLConsts;
 
 namespace PelveTro.Config.ViewModel
 {

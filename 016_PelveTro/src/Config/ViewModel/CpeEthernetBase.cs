@@ -7,7 +7,7 @@ using LogoFX.Infra;
 using WmuxBusinessLogic;
 using WmuxCommonCS;
 using WmuxDALIntefaces;
-using WmuxCommonCS.BLConsts;
+using static WmuxCommonCS.BLConsts;
 using WmuxDALIntefaces.Services;
 using WmuxDALIntefaces.Tables;
 using PelveTro.Dialogs.ViewModels;

@@ -5,7 +5,7 @@ using Caliburn.Micro;
 using LogoFX.Infra;
 using LanmeraCommonCS;
 using BraveRo;
-using LanmeraDALIntefaces;
+using WmuxDALIntefaces;
 
 namespace PelveTro.Dialogs.ViewModels
 {

@@ -4,7 +4,7 @@ using System.Windows.Input;
 using LogoFX.Infra;
 
 using LanmeraCommonCS;
-using LanmeraDALIntefaces;
+using WmuxDALIntefaces;
 
 namespace PelveTro.Dialogs.ViewModels 
 {

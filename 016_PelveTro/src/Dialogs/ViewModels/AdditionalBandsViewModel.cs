@@ -7,7 +7,7 @@ using System.Windows.Input;
 using Caliburn.Micro;
 using LogoFX.Infra;
 using LanmeraCommonCS;
-using LanmeraDALIntefaces;
+using WmuxDALIntefaces;
 
 namespace PelveTro.Dialogs.ViewModels
 {

@@ -7,7 +7,7 @@ using System.Windows.Input;
 using LogoFX.Infra;
 using Caliburn.Micro;
 using LanmeraCommonCS;
-using LanmeraDALIntefaces;
+using WmuxDALIntefaces;
 using BraveRo.Dialogs.ViewModels;
 
 namespace PelveTro.Dialogs.ViewModels

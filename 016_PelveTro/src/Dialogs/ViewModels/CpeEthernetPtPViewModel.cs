@@ -13,7 +13,7 @@ using PelveTro.Messages;
 using LogoFX.Client.Core.Server;
 using Telerik.Windows;
 using BraveRo.WinForm;
-using WmuxCommonCS.BLConsts;
+using static WmuxCommonCS.BLConsts;
 using LogoFX.Async;
 
 namespace PelveTro.Dialogs.ViewModels

@@ -8,7 +8,7 @@ using LogoFX.Async;
 using LogoFX.Infra;
 using LogoFX.ViewModels;
 using LanmeraCommonCS;
-using LanmeraDALIntefaces;
+using WmuxDALIntefaces;
 using BraveRo.Dialogs.ViewModels;
 
 namespace PelveTro.Dialogs.ViewModels

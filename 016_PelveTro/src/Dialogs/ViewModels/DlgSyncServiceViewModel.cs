@@ -13,8 +13,8 @@ using LogoFX.Client.Mvvm.ViewModel.Messages;
 using PelveTro.Messages;
 using LogoFX.Client.Core.Server;
 using Telerik.Windows;
-using WmuxCommonCS.BLConsts;
-using WmuxCommonCS.GlobalConsts;
+using static WmuxCommonCS.BLConsts;
+using static WmuxCommonCS.GlobalConsts;
 
 namespace PelveTro.Dialogs.ViewModels
 {

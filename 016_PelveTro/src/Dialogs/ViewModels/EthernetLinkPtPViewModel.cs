@@ -4,9 +4,9 @@ using System.Linq;
 using LogoFX.Async;
 using LogoFX.Infra;
 using Caliburn.Micro;
-using WmuxCommonCS.BLConsts;
+using static WmuxCommonCS.BLConsts;
 using WmuxCommonCS;
-using WmuxCommonCS.GlobalConsts;
+using static WmuxCommonCS.GlobalConsts;
 using WmuxDALIntefaces;
 using LogoFX.Data;
 

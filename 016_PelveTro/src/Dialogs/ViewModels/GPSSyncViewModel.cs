@@ -7,8 +7,8 @@ using WmuxDALIntefaces;
 using LogoFX.Async;
 using LogoFX.Data;
 using Caliburn.Micro;
-using WmuxCommonCS.BLConsts;
-using WmuxCommonCS.GlobalConsts;
+using static WmuxCommonCS.BLConsts;
+using static WmuxCommonCS.GlobalConsts;
 using WmuxDALCommon;
 
 namespace PelveTro.Dialogs.ViewModels

@@ -7,7 +7,7 @@ using Caliburn.Micro;
 using LogoFX.Infra;
 using WmuxBusinessLogic;
 using WmuxCommonCS;
-using WmuxCommonCS.BLConsts;
+using static WmuxCommonCS.BLConsts;
 using WmuxDALIntefaces;
 using WmuxDALIntefaces.Services;
 using BraveRo.Dialogs.ViewModels;

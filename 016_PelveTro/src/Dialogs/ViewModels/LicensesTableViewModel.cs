@@ -7,7 +7,7 @@ using LogoFX.Async;
 using LogoFX.Infra;
 using System.Windows.Threading;
 using LanmeraCommonCS;
-using LanmeraDALIntefaces;
+using WmuxDALIntefaces;
 
 namespace PelveTro.Dialogs.ViewModels
 {

@@ -1,6 +1,6 @@
 using System.Linq.Expressions;
 using LogoFX.ViewModels;
-using LanmeraDALIntefaces;
+using WmuxDALIntefaces;
 using BrireNor.WinForm;
 using BrireNor.WinForm.Presenter;
 using BrireNor.WinForm.View;

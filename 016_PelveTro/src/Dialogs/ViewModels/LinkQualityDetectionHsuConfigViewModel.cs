@@ -1,4 +1,4 @@
-using LanmeraDALIntefaces;
+using WmuxDALIntefaces;
 using BrireNor.WinForm;
 using BrireNor.WinForm.Presenter;
 using BrireNor.WinForm.View;

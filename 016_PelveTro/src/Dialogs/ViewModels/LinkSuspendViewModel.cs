@@ -5,7 +5,7 @@ using BraveRo.Dialogs.ViewModels;
 using Caliburn.Micro;
 using PelveTro.MainScreen.ViewModels;
 using WmuxCommonCS;
-using WmuxCommonCS.BLConsts;
+using static WmuxCommonCS.BLConsts;
 using LogoFX.Async;
 
 namespace PelveTro.Dialogs.ViewModels

@@ -4,7 +4,7 @@ using System.Windows.Controls;
 using Caliburn.Micro;
 using Microsoft.Win32;
 using WmuxCommonCS;
-using WmuxCommonCS.BLConsts;
+using static WmuxCommonCS.BLConsts;
 using WmuxDALIntefaces;
 using System.Windows.Input;
 using LogoFX.ViewModels;

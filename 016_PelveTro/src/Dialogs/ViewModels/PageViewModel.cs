@@ -12,7 +12,7 @@ using LogoFX.Data;
 using PelveTro.Dialogs.ViewModels.Pages;
 
 using WmuxCommonCS;
-using WmuxCommonCS.GlobalConsts;
+using static WmuxCommonCS.GlobalConsts;
 using WmuxCommonCS.Utilities;
 
 using WmuxDALIntefaces;

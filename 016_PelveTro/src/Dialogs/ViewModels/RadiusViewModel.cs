@@ -4,14 +4,14 @@ using LogoFX.Async;
 using LogoFX.Data;
 using LogoFX.Infra;
 using LanmeraCommonCS;
-using LanmeraCommonCS.BLConsts;
-using LanmeraDALIntefaces;
+using static WmuxCommonCS.BLConsts;
+using WmuxDALIntefaces;
 using PelveTro.Dialogs.ViewModels.ServiceCategory;
 using BraveRo;
 using Caliburn.Micro;
 using System.Linq.Expressions;
 using System.Windows.Input;
-using LanmeraCommonCS.GlobalConsts;
+using static LanmeraCommonCS.GlobalConsts;
 
 namespace PelveTro.Dialogs.ViewModels
 {

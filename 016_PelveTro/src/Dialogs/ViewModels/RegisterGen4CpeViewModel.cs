@@ -7,7 +7,7 @@ using System.Windows.Input;
 using LogoFX.Async;
 using LogoFX.Infra;
 using WmuxCommonCS;
-using WmuxCommonCS.BLConsts;
+using static WmuxCommonCS.BLConsts;
 using WmuxDALIntefaces;
 using PelveTro.MainScreen.ViewModels;
 using BraveRo.Dialogs.ViewModels;

@@ -1,14 +1,14 @@
 using System.Collections.Generic;
 using System.Linq;
 using LanmeraCommonCS;
-using LanmeraDALIntefaces;
+using WmuxDALIntefaces;
 using PelveTro.Utilities;
 using BraveRo;
 using LanmeraDALCommon;
 using System.Linq.Expressions;
-using LanmeraCommonCS.BLConsts;
+using static WmuxCommonCS.BLConsts;
 using System.Windows.Input;
-using LanmeraDALIntefaces.Interfaces;
+using WmuxDALIntefaces.Interfaces;
 using Caliburn.Micro;
 using Device = LanmeraDALCommon.Device;
 using LogoFX.Infra;

@@ -1,7 +1,7 @@
 using Caliburn.Micro;
 using WmuxCommonCS;
-using WmuxCommonCS.BLConsts;
-using WmuxCommonCS.GlobalConsts;
+using static WmuxCommonCS.BLConsts;
+using static WmuxCommonCS.GlobalConsts;
 using WmuxDALIntefaces;
 
 namespace PelveTro.Dialogs.ViewModels

@@ -5,7 +5,7 @@ using LogoFX.Data;
 using LogoFX.Infra;
 using WmuxBusinessLogic.UserOperationHelpers;
 using WmuxCommonCS;
-using WmuxCommonCS.BLConsts;
+using static WmuxCommonCS.BLConsts;
 using WmuxDALIntefaces;
 using PelveTro.Wizards.ViewModels;
 using BraveRo.Utilities;

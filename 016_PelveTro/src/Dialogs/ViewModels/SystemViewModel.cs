@@ -6,7 +6,7 @@ using System.Windows.Input;
 using LogoFX.Data;
 using PelveTro.Dialogs.ViewModels.Pages;
 using WmuxCommonCS;
-using WmuxCommonCS.GlobalConsts;
+using static WmuxCommonCS.GlobalConsts;
 using WmuxDALIntefaces;
 using BraveRo.Utilities;
 using WmuxCommonCS.Utilities;

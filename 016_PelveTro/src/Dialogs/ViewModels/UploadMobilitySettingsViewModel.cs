@@ -15,7 +15,7 @@ namespace PelveTro.Dialogs.ViewModels
     using Microsoft.Win32;
 
     using WmuxCommonCS;
-    using WmuxCommonCS.BLConsts;
+    using static WmuxCommonCS.BLConsts;
 
     using WmuxDALCommon;
 

@@ -5,7 +5,7 @@ using LogoFX.Async;
 using LogoFX.Infra;
 using Caliburn.Micro;
 using LanmeraCommonCS;
-using LanmeraDALIntefaces;
+using WmuxDALIntefaces;
 using BraveRo.Dialogs.ViewModels;
 
 namespace PelveTro.Dialogs.ViewModels

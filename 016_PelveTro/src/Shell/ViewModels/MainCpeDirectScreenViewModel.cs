@@ -9,7 +9,7 @@ using Caliburn.Micro;
 using LogoFX.Infra;
 using LogoFX.ViewModels;
 using WmuxCommonCS;
-using WmuxCommonCS.BLConsts;
+using static WmuxCommonCS.BLConsts;
 using WmuxDALIntefaces;
 using PelveTro.Dialogs.ViewModels;
 using PelveTro.MainScreen.ViewModels;

@@ -11,7 +11,7 @@ using System.Windows;
 using System.Diagnostics;
 using Caliburn.Micro;
 using WmuxCommonCS;
-using WmuxCommonCS.BLConsts;
+using static WmuxCommonCS.BLConsts;
 using PelveTro.Dialogs.ViewModels;
 using BraveRo.Dialogs.ViewModels;
 using PelveTro.MainScreen.ViewModels;

@@ -9,7 +9,7 @@ using BraveRo.Resources.Strings;
 using System.Windows;
 using Caliburn.Micro;
 using WmuxCommonCS;
-using WmuxCommonCS.BLConsts;
+using static WmuxCommonCS.BLConsts;
 using PelveTro.Dialogs.ViewModels;
 using PelveTro.MainScreen.ViewModels;
 

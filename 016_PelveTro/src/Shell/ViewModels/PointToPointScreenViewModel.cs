@@ -18,7 +18,7 @@ using WmuxBusinessLogic.PointToPoint.TrapCatcher;
 using WmuxDALImpl;
 using PelveTro.MainScreen.ViewModels;
 using BraveRo.Dialogs.ViewModels;
-using WmuxCommonCS.BLConsts;
+using static WmuxCommonCS.BLConsts;
 
 namespace PelveTro.Shell.ViewModels
 {

@@ -9,7 +9,7 @@ using BraveRo.Forms.HSS;
 using System.Windows.Threading;
 using System.IO;
 using System.Text;
-using LanmeraDALIntefaces;
+using WmuxDALIntefaces;
 
 namespace BraveRo.Forms.HSS
 {

@@ -17,7 +17,7 @@ using Thrift.Server;
 using Thrift.Transport;
 
 using WmuxCommonCS;
-using WmuxCommonCS.BLConsts;
+using static WmuxCommonCS.BLConsts;
 using WmuxCommonCS.Modules.Classes;
 
 using WmuxDALIntefaces;
