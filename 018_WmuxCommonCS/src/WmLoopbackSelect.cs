@@ -285,7 +285,7 @@ namespace WmuxCommonCS
 				{
 					// Without both icons the combo switches to normal drawing, which shows plain
 					// text from then on.
-					LoopbackCbx1.DrawMode = DrawMode.Normal;
+					LoopbackCbx1.DrawMode = System.Windows.Forms.DrawMode.Normal;
 					return;
 				}
 				ComboBox cmb = (ComboBox)sender;
