@@ -20,9 +20,11 @@ namespace LogoFX.Data
     {
     }
 
-    /// <summary>An object that knows whether it has unsaved changes.</summary>
+    /// <summary>An object that knows whether it has unsaved changes (019 RuntimeSettings implements IsDirty and ClearDirty).</summary>
     public interface ICanBeDirty
     {
         bool IsDirty { get; }
+
+        void ClearDirty();
     }
 }
