@@ -3,7 +3,6 @@ namespace WmuxMVCInterfaces
     using System.Threading;
     using WmuxCommonCS;
     using System.Timers;
-    using WmuxCommonCS.Resources;
 
     public delegate IGetDiagnosticsViewer GetDiagnosticsViewFactory();
 
