@@ -2,7 +2,7 @@ using System;
 using System.Diagnostics;
 using System.IO;
 using System.Net;
-using System.Net.FtpClient;
+using FluentFTP;
 using System.Security.Cryptography.X509Certificates;
 
 namespace ZalmeRio
@@ -52,6 +52,7 @@ namespace ZalmeRio
                 }
                 source.Close();
             }
+            GetReply(); // FluentFTP leaves the transfer's final reply to the caller
         }
 
         public void Upload(string sourcePathName, string destinationPathName)
@@ -72,6 +73,7 @@ namespace ZalmeRio
                     source.Close();
                 }
             }
+            GetReply(); // FluentFTP leaves the transfer's final reply to the caller
         }
 
         public void UploadDirectory(string sourcePathName, string destinationPathName)

@@ -8,6 +8,7 @@ namespace WmuxCommonCS
         Disabled = 1,
         ReadOnly,
         ReadWrite,
+        NoAccess,
     }
 
     /// <summary>

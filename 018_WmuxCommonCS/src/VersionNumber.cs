@@ -134,13 +134,13 @@ namespace WmuxCommonCS
 			if (v1.FirstNumber > v2.FirstNumber)
 				return true;
 
-			if (v1.SecondNumber > v2.SecondNumber)
+			if (v1.FirstNumber == v2.FirstNumber && v1.SecondNumber > v2.SecondNumber)
 				return true;
 
-			if (v1.ThirdNumber > v2.ThirdNumber)
+			if (v1.FirstNumber == v2.FirstNumber && v1.SecondNumber == v2.SecondNumber && v1.ThirdNumber > v2.ThirdNumber)
 				return true;
 
-			if (v1.BuildNumber > v2.BuildNumber)
+			if (v1.FirstNumber == v2.FirstNumber && v1.SecondNumber == v2.SecondNumber && v1.ThirdNumber == v2.ThirdNumber && v1.BuildNumber > v2.BuildNumber)
 				return true;
 
 			return false;
@@ -151,13 +151,13 @@ namespace WmuxCommonCS
 			if (v1.FirstNumber < v2.FirstNumber)
 				return true;
 
-			if (v1.SecondNumber < v2.SecondNumber)
+			if (v1.FirstNumber == v2.FirstNumber && v1.SecondNumber < v2.SecondNumber)
 				return true;
 
-			if (v1.ThirdNumber < v2.ThirdNumber)
+			if (v1.FirstNumber == v2.FirstNumber && v1.SecondNumber == v2.SecondNumber && v1.ThirdNumber < v2.ThirdNumber)
 				return true;
 
-			if (v1.BuildNumber < v2.BuildNumber)
+			if (v1.FirstNumber == v2.FirstNumber && v1.SecondNumber == v2.SecondNumber && v1.ThirdNumber == v2.ThirdNumber && v1.BuildNumber < v2.BuildNumber)
 				return true;
 
 			return false;
@@ -171,13 +171,13 @@ namespace WmuxCommonCS
 			if (v1.FirstNumber > v2.FirstNumber)
 				return true;
 
-			if (v1.SecondNumber > v2.SecondNumber)
+			if (v1.FirstNumber == v2.FirstNumber && v1.SecondNumber > v2.SecondNumber)
 				return true;
 
-			if (v1.ThirdNumber > v2.ThirdNumber)
+			if (v1.FirstNumber == v2.FirstNumber && v1.SecondNumber == v2.SecondNumber && v1.ThirdNumber > v2.ThirdNumber)
 				return true;
 
-			if (v1.BuildNumber > v2.BuildNumber)
+			if (v1.FirstNumber == v2.FirstNumber && v1.SecondNumber == v2.SecondNumber && v1.ThirdNumber == v2.ThirdNumber && v1.BuildNumber > v2.BuildNumber)
 				return true;
 
 			return false;
@@ -191,13 +191,13 @@ namespace WmuxCommonCS
 			if (v1.FirstNumber < v2.FirstNumber)
 				return true;
 
-			if (v1.SecondNumber < v2.SecondNumber)
+			if (v1.FirstNumber == v2.FirstNumber && v1.SecondNumber < v2.SecondNumber)
 				return true;
 
-			if (v1.ThirdNumber < v2.ThirdNumber)
+			if (v1.FirstNumber == v2.FirstNumber && v1.SecondNumber == v2.SecondNumber && v1.ThirdNumber < v2.ThirdNumber)
 				return true;
 
-			if (v1.BuildNumber < v2.BuildNumber)
+			if (v1.FirstNumber == v2.FirstNumber && v1.SecondNumber == v2.SecondNumber && v1.ThirdNumber == v2.ThirdNumber && v1.BuildNumber < v2.BuildNumber)
 				return true;
 
 			return false;

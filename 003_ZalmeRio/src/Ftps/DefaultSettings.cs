@@ -7,7 +7,7 @@ using SBSimpleFTPSServer;
 using SBTypes;
 using SBUtils;
 using SBX509;
-using LanmeraCommonCS;
+using WmuxCommonCS;
 using ZalmeRio.Properties;
 
 namespace ZalmeRio.Ftps
@@ -89,11 +89,11 @@ namespace ZalmeRio.Ftps
         }
         public String SwuFolderPath
         {
-            get { return GlobalConsts.NmsTempFolderPath + "SWU_ULC"; }
+            get { return System.IO.Path.Combine(GlobalConsts.NmsTempFolderPath, "SWU_ULC"); }
         }
         public String BackupFolderPath
         {
-            get { return GlobalConsts.NmsTempFolderPath + "Backup"; }
+            get { return System.IO.Path.Combine(GlobalConsts.NmsTempFolderPath, "Backup"); }
         }
         public UserInfo FindUser(string userName)
         {
@@ -242,7 +242,7 @@ namespace ZalmeRio.Ftps
                 if (cert.LoadFromBufferAuto(Resources.FtpsSrv, 0, Resources.FtpsSrv.Length, "CERTIFICATE_PASSWORD") == 0 && cert.PrivateKeyExists)
                     CertStorage.Add(cert, true);
                 else
-                    ErrorLogger.addToLog("Cannot load FTPS server certificate!", "FTP Server", LogLevel.Error);
+                    ErrorLogger.addToLog("Cannot load FTPS server certificate!", "FTP Server", LogLevel.LL_ERROR);
             }
             catch (Exception exc)
             {

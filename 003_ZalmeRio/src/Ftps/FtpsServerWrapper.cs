@@ -6,9 +6,9 @@ using SBDiskFSAdapter;
 using SBFTPSServer;
 using SBSimpleFTPSServer;
 using SBUtils;
-using LanmeraCommonCS;
+using WmuxCommonCS;
 using ZalmeRio.Properties;
-using LogLevel = LanmeraCommonCS.LogLevel;
+using LogLevel = WmuxCommonCS.LogLevel;
 
 namespace ZalmeRio.Ftps
 {
@@ -44,7 +44,7 @@ namespace ZalmeRio.Ftps
                 }
                 _simpleFTPSServerList.Clear();
 
-                ErrorLogger.addToLog("FTP Server stopped.", "", LogLevel.Info);
+                ErrorLogger.addToLog("FTP Server stopped.", "", LogLevel.LL_INFO);
                 CleanUpDirectories();
             }
             catch (Exception exc)
@@ -173,7 +173,7 @@ namespace ZalmeRio.Ftps
 
                     //запускаем его
                     simpleFTPSServer.Start();
-                    ErrorLogger.addToLog("Server started on " + simpleFTPSServer.Host, "FTPS Server", LogLevel.Info);
+                    ErrorLogger.addToLog("Server started on " + simpleFTPSServer.Host, "FTPS Server", LogLevel.LL_INFO);
                 }
             }
             catch (Exception exc)
@@ -244,14 +244,14 @@ namespace ZalmeRio.Ftps
                 if (username.ToLower().Equals("anonymous"))
                 {
                     allow = DefaultSettings.Settings.AllowAnonymous;
-                    if (allow) ErrorLogger.addToLog("Access granted to anonymous user", "", LogLevel.Info);
-                    else ErrorLogger.addToLog("Access denied for anonymous user", "", LogLevel.Error);
+                    if (allow) ErrorLogger.addToLog("Access granted to anonymous user", "", LogLevel.LL_INFO);
+                    else ErrorLogger.addToLog("Access denied for anonymous user", "", LogLevel.LL_ERROR);
                 }
                 else
                 {
                     allow = info != null && info.PasswordValid(password);
-                    if (allow) ErrorLogger.addToLog("Access granted to user " + username, "", LogLevel.Info);
-                    else ErrorLogger.addToLog("Access denied for user " + username, "", LogLevel.Error);
+                    if (allow) ErrorLogger.addToLog("Access granted to user " + username, "", LogLevel.LL_INFO);
+                    else ErrorLogger.addToLog("Access denied for user " + username, "", LogLevel.LL_ERROR);
                 }
 
                 if (allow && info != null)
@@ -288,7 +288,7 @@ namespace ZalmeRio.Ftps
 				session.FTPSServer.SecurityOptions = secOptions;
 
                 GlobalMethods.Log(string.Format("Client connected from {0}:{1}", session.Socket.RemoteAddress, session.Socket.Port), false);
-                ErrorLogger.addToLog(string.Format("Client connected from {0}:{1}", session.Socket.RemoteAddress, session.Socket.Port), "", LogLevel.Info);
+                ErrorLogger.addToLog(string.Format("Client connected from {0}:{1}", session.Socket.RemoteAddress, session.Socket.Port), "", LogLevel.LL_INFO);
             }
             catch (Exception exc)
             {

@@ -13,6 +13,7 @@ using SBWinCertStorage;
 using SBX509;
 using SBHTTPCRL;
 using SBHTTPOCSPClient;
+using LanmeraCommonCS = WmuxCommonCS; // the old name of 018's namespace
 
 
 namespace ZalmeRio.Ftps
@@ -189,7 +190,7 @@ namespace ZalmeRio.Ftps
 			string logMessage = fatal ? "Fatal " : "";
 			logMessage = remote ? logMessage + "Remote " : logMessage + "Local ";
 			logMessage = logMessage + "Error " + errorCode.ToString();
-			LanmeraCommonCS.ErrorLogger.addToLog(logMessage, "FTPS client Client SSL Error", LanmeraCommonCS.LogLevel.Error);
+			LanmeraCommonCS.ErrorLogger.addToLog(logMessage, "FTPS client Client SSL Error", LanmeraCommonCS.LogLevel.LL_ERROR);
 		}
 
 		/// <summary>
@@ -200,7 +201,7 @@ namespace ZalmeRio.Ftps
 		{
 			if (_client.Active)
 			{
-				LanmeraCommonCS.ErrorLogger.addToLog("ERROR: Already connected", string.Empty, LanmeraCommonCS.LogLevel.Error);
+				LanmeraCommonCS.ErrorLogger.addToLog("ERROR: Already connected", string.Empty, LanmeraCommonCS.LogLevel.LL_ERROR);
 				return false;
 			}
 			_client.Address = ip;
@@ -246,7 +247,7 @@ namespace ZalmeRio.Ftps
 		{
 			if (!_client.Active)
 			{
-				LanmeraCommonCS.ErrorLogger.addToLog("ERROR: FTP server not connected", string.Empty, LanmeraCommonCS.LogLevel.Error);
+				LanmeraCommonCS.ErrorLogger.addToLog("ERROR: FTP server not connected", string.Empty, LanmeraCommonCS.LogLevel.LL_ERROR);
 				return false;
 			}
 			// The stream is opened outside the try block, so a missing or locked source file
@@ -273,7 +274,7 @@ namespace ZalmeRio.Ftps
 		{
 			if (!_client.Active)
 			{
-				LanmeraCommonCS.ErrorLogger.addToLog("ERROR: FTP server not connected", string.Empty, LanmeraCommonCS.LogLevel.Error);
+				LanmeraCommonCS.ErrorLogger.addToLog("ERROR: FTP server not connected", string.Empty, LanmeraCommonCS.LogLevel.LL_ERROR);
 				return false;
 			}
 			try
@@ -335,7 +336,7 @@ namespace ZalmeRio.Ftps
 		{
 			if (!_client.Active)
 			{
-				LanmeraCommonCS.ErrorLogger.addToLog("ERROR: FTP server not connected", string.Empty, LanmeraCommonCS.LogLevel.Error);
+				LanmeraCommonCS.ErrorLogger.addToLog("ERROR: FTP server not connected", string.Empty, LanmeraCommonCS.LogLevel.LL_ERROR);
 				return false;
 			}
 			try
@@ -361,7 +362,7 @@ namespace ZalmeRio.Ftps
 		{
 			if (!_client.Active)
 			{
-				LanmeraCommonCS.ErrorLogger.addToLog("ERROR: FTP server not connected", string.Empty, LanmeraCommonCS.LogLevel.Error);
+				LanmeraCommonCS.ErrorLogger.addToLog("ERROR: FTP server not connected", string.Empty, LanmeraCommonCS.LogLevel.LL_ERROR);
 				return false;
 			}
 			try

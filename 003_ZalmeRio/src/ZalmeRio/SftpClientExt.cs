@@ -1,6 +1,6 @@
 using System;
 using System.IO;
-using System.Net.FtpClient;
+using FluentFTP; // was System.Net.FtpClient, unused here
 using Renci.SshNet;
 using Renci.SshNet.Common;
 using Renci.SshNet.Sftp;

@@ -78,7 +78,7 @@ namespace WmuxCommonCS
 				{
 					// Splits on \r and \n separately and drops empty entries, so blank lines
 					// vanish and indices no longer follow file line numbers.
-					m_Ini = txt.Split(Environment.NewLine.ToCharArray(), StringSplitOptions.RemoveEmptyEntries);
+					m_Ini = txt.Split("\r\n".ToCharArray(), StringSplitOptions.RemoveEmptyEntries);
 				}
 				else
 				{
