@@ -13,7 +13,11 @@ namespace WmuxDALIntefaces
         SyncE = 6,
         PointMultiPointHsu = 7,
         HsuFtaActivation = 8,
-        HsuClients32 = 9
+        HsuClients32 = 9,
+        Invalid,
+        LifeTimeWith2WeeksEvalPeriod,
+        Lifetime,
+        Temporary,
     }
 
     public enum LinkConnectionTypes
@@ -45,14 +49,29 @@ namespace WmuxDALIntefaces
         eDownLink = 5,
         eDownLinkAir = 6,
         eDownLinkLan1 = 7,
-        eDownLinkLan2 = 8
+        eDownLinkLan2 = 8,
+        EthernetCpeIn,
+        EthernetCpeOut,
+        EthernetNetworkIn,
+        EthernetNetworkIn2,
+        EthernetNetworkOut2,
+        OnAir,
+        OnCounter,
+        OnNetwork,
+        OnRemote,
+        RfCpeIn,
+        RfSystemIn,
+        RfSystemOut,
     }
 
     public enum PmInterval
     {
         eCurrent = 0,
         e15Minutes = 1,
-        e24Hours = 2
+        e24Hours = 2,
+        Current = eCurrent,
+        Daily = e24Hours,
+        OverallNow,
     }
 
     public enum RadiusServerConnectivityStatus
@@ -63,7 +82,8 @@ namespace WmuxDALIntefaces
         NoServer = 3,
         Testing = 4,
         BadSecret = 5,
-        Timeout = 6
+        Timeout = 6,
+        Unknown,
     }
 
     public enum RadiusServerType
@@ -72,13 +92,28 @@ namespace WmuxDALIntefaces
         RadiusAuthentication = 1,
         RadiusAuthenticationDotx = 2,
         RadiusAccounting = 3,
-        RadiusAccountingDotx = 4
+        RadiusAccountingDotx = 4,
+        Accounting,
+        Authentication,
+        Dot_x_Accounting,
+        Dot_x_Authentication,
+        Dotx,
+        HBSServicedotXAcctType,
+        HBSServicedotXType,
+        RADIUS,
+        RADIUS_AUTHENTICATION,
+        RADIUS_DOTX,
+        RadiuAcctServerType,
+        RadiusAuthenticationForUser,
+        RadiusServerType,
+        UserAuthenticationRadiusServerType,
     }
 
     public enum ReAlignmentModes
     {
         Off = 1,
-        On = 2
+        On = 2,
+        AUTO_IMMEDIATE,
     }
 
     public enum SwFeature
@@ -232,7 +267,9 @@ namespace WmuxDALIntefaces
     public enum SyncEventID
     {
         ConnectionOff = 0,
-        TransceivingOn = 1
+        TransceivingOn = 1,
+        E_NO_CONNECTION = ConnectionOff,
+        ReceivedStrangeResponse,
     }
 
     /// <summary>
@@ -247,7 +284,8 @@ namespace WmuxDALIntefaces
         Fixed = 2,
         Variable = 4,
         Staggered = 8,
-        Long = 16
+        Long = 16,
+        GENERIC = 32,
     }
 
     /// <summary>
@@ -265,6 +303,32 @@ namespace WmuxDALIntefaces
         DeviceInRoModeSpectrum = 32,
         DeviceUpdateConfiguration = 64,
         SiteSurveyTputTest = 128,
-        RemoteDeviceAfterSwu = 256
+        RemoteDeviceAfterSwu = 256,
+        Default = 0,
+        None = 0,
+        ReadWrite = 0,
+        AgentVersion = 512,
+        AgentVersionMismatch = 1024,
+        DeviceInReadOnlyMode = ReadOnlyMode,
+        NotOperationalLinkPhase = 2048,
+        OduSetModeDistantDevice = 4096,
+        OduSetModeFrequencyOnly = 8192,
+        OduSetModeIfEquipped = 16384,
+        OduSetModeMinimalPower = 32768,
+        OduSetModeSingle = 65536,
+        OduSetModeStandalone = 131072,
+        Operator = 262144,
+        ReadOnlyByOduModeError = 524288,
+        ReadOnlyByOduModeMissing = 1048576,
+        ReadOnlyByOduModeOnlyWbd = 2097152,
+        ReadOnlyByOduModeUnknown = 4194304,
+        ReadOnlyByOduModeVersionOlder = 8388608,
+        ReadOnlyByUser = 16777216,
+        ReadOnlyByVersion = 33554432,
+        SetModeAntenna = 67108864,
+        SetModeDualPort = 134217728,
+        SetModePower = 268435456,
+        SetModeSerial = 536870912,
+        SetModeUnknown = 1073741824,
     }
 }

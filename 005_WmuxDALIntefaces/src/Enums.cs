@@ -29,7 +29,8 @@ namespace WmuxDALIntefaces
         Disabled = 1,
         Static,
         Dynamic,
-        NotSupported
+        NotSupported,
+        MANUAL,
     }
 
     /// <summary>
@@ -40,7 +41,8 @@ namespace WmuxDALIntefaces
         Off = 0,
         Max,
         Min,
-        Dynamic
+        Dynamic,
+        DownDisabled,
     }
 
     /// <summary>
@@ -50,7 +52,8 @@ namespace WmuxDALIntefaces
     {
         undefined = 1,
         integrated,
-        attached
+        attached,
+        ExternalAntenna,
     }
 
     public enum BtsEventID
@@ -59,7 +62,16 @@ namespace WmuxDALIntefaces
         InactiveOn,
         TransceivingOff,
         TransceivingOn,
-        BitFailed
+        BitFailed,
+        TRANSMITTING = TransceivingOn,
+        LinkDown = ConnectionOff,
+        NoLink = ConnectionOff,
+        btsevCommunicationFail = ConnectionOff,
+        NEGOTIATION_PENDING,
+        NEGOTIATION_READY,
+        NEGOTIATION_COMPLETED,
+        Abort,
+        LicenseViolation,
     }
 
     public enum Cpe2kEventID
@@ -88,7 +100,17 @@ namespace WmuxDALIntefaces
         LinkOn,
         LinkOff,
         NoService,
-        SeviceOn
+        SeviceOn,
+        BIT_FAILED = BitFailed,
+        TXCVR_ON = TransceivingOn,
+        LINK_ON = LinkOn,
+        Disconnect = ConnectionOff,
+        START_MEASURE,
+        STOP_MEASURE,
+        CHANGE_APPLICATION,
+        GeneralFailure,
+        ToConfigurationMode,
+        ToDiagnosticMode,
     }
 
     public enum CpeRemoteEventID
@@ -99,7 +121,25 @@ namespace WmuxDALIntefaces
         Initialized,
         RegisteredOff,
         NoService,
-        SessionIdChanged
+        SessionIdChanged,
+        LINK_ON = LinkOn,
+        ON = LinkOn,
+        OFF = LinkOff,
+        SERVICE_ON = RegisteredOn,
+        NoLink = LinkOff,
+        CPE_EVT_LINKON = LinkOn,
+        CPE_EVT_LINKOFF = LinkOff,
+        CPE_EVT_DBLINK = RegisteredOn,
+        ConnectionUp = LinkOn,
+        ConnectionDown = LinkOff,
+        Link = LinkOn,
+        LinkUp = LinkOn,
+        CPE_EVT_IRUP,
+        CPE_EVT_AGENTCHANGE,
+        RESTORE_REMOTE,
+        ResetRegisterConfigData,
+        ServiceChanged,
+        UpdateRegisterConfigIndicies,
     }
 
     /// <summary>
@@ -116,7 +156,10 @@ namespace WmuxDALIntefaces
         SoftwareUpgradeRemoteUpgradeRequired,
         SoftwareUpgradeLocalUpgradeRequired,
         VersionsIncompatibilityRemoteUpgradeRequired,
-        VersionsIncompatibilityLocalUpgradeRequired
+        VersionsIncompatibilityLocalUpgradeRequired,
+        Connected,
+        Registered,
+        Scanning,
     }
 
     public enum DeviceTypeState
@@ -126,6 +169,7 @@ namespace WmuxDALIntefaces
         Cpe,
         CpePointToPoint,
         BtsPointToPoint,
+        Active,
     }
 
     /// <summary>
@@ -136,7 +180,9 @@ namespace WmuxDALIntefaces
         none = -1,
         noConflict = 1,
         conflictSingle,
-        conflictDual
+        conflictDual,
+        CR_ERR,
+        None,
     }
 
     /// <summary>
@@ -195,7 +241,26 @@ namespace WmuxDALIntefaces
         eAgentVersion_3_3_0_5 = 3305,
         eAgentVersion_3_3_1_0 = 3310,
         eAgentVersion_3_3_1_5 = 3315,
-        eAgentVersion_3_3_2_0 = 3320
+        eAgentVersion_3_3_2_0 = 3320,
+        FeatureVersion3050 = 3050,
+        FeatureVersion3160 = 3160,
+        Release16 = 1600,
+        Release35 = 3500,
+        Release39 = 3900,
+        Release_3_5_0 = 3500,
+        Release_4_3_0 = 4300,
+        Release_4_6_0 = 4600,
+        Release_4_6_5 = 4650,
+        Release_4_7_0 = 4700,
+        Release_5_1_0 = 5100,
+        Release_7_5_17 = 7517,
+        Release_8_1_0 = 8100,
+        Soft3_1_3_0 = 3130,
+        Version3050 = 3050,
+        Version3065 = 3065,
+        Version3130 = 3130,
+        Version_3190 = 3190,
+        _3_0_5_0 = 3050,
     }
 
     public enum FtaEventIds
@@ -212,7 +277,17 @@ namespace WmuxDALIntefaces
         StartProcessing,
         BackToTaskTable,
         BackToProjectInput,
-        NewProjectEntered
+        NewProjectEntered,
+        UserAppLogIn = UserLogedIn,
+        PasswordValidated = PasswordAccepted,
+        UserAppLogOut = ApplicationStopped,
+        ManualSelectionWhenAnyConnected = ProjectExistsDeviceConnected,
+        OrderSelectionWhenAnyConnected = ProjectExistsNoDeviceConnected,
+        OnlyNotExistProjectWhenDeviceDisConnected = ProjectNotExistsNoDeviceConnected,
+        ManualSelectionWhenOnlyNotExistDeviceConnected = ProjectNotExistsDeviceConnected,
+        ManualSelection = ManualModeSelected,
+        BackToStart = BackToTaskTable,
+        ChangeProject = BackToProjectInput,
     }
 
     public enum HbsOperationType
@@ -220,5 +295,7 @@ namespace WmuxDALIntefaces
         Unknown,
         Carrier,
         Residential,
+        HBS_BASE,
+        IEEE802dot16j,
     }
 }

@@ -76,7 +76,29 @@ namespace WmuxDALIntefaces
         EgressFilter3 = 7,
         EgressFilter4 = 8,
         UntagFilteredBitmap = 9,
-        ProviderTPID = 10
+        ProviderTPID = 10,
+        EGRESS_MODE,
+        FILTER1,
+        FILTER2,
+        FILTER3,
+        FILTER4,
+        INGRESS_MODE,
+        MAJOR_MODE,
+        PRIORITY,
+        TAG,
+        TPID,
+        UNTAG_FILTERED,
+        VlanEgressMode,
+        VlanFilter1,
+        VlanFilter2,
+        VlanFilter3,
+        VlanFilter4,
+        VlanIngressMode,
+        VlanMode,
+        VlanProviderVlanId,
+        VlanProviderVlanPriority,
+        VlanTpidProviderLsbConnection,
+        VlanUntagFilteredFramesEnable,
     }
 
     /// <summary>
@@ -99,7 +121,13 @@ namespace WmuxDALIntefaces
         Undef = 0,
         Disabled = 1,
         Tag = 2,
-        Provider = 3
+        Provider = 3,
+        CustomDefined,
+        Q_in_Q,
+        SingleTag,
+        Tagged,
+        Transparent,
+        eUnspecified,
     }
 
     public enum eVlanIngressMode
@@ -107,6 +135,8 @@ namespace WmuxDALIntefaces
         Undef = 0,
         Transparent = 1,
         Tag = 2,
+        Network,
+        Tagged,
     }
 
     public enum eVlanEgressMode
@@ -115,6 +145,10 @@ namespace WmuxDALIntefaces
         Transparent = 1,
         UntagAll = 2,
         Filter = 3,
-        UntagFilter = 4
+        UntagFilter = 4,
+        AllFilteredOut,
+        Filtered,
+        SomeNotFilteredOut,
+        UntagFiltered,
     }
 }

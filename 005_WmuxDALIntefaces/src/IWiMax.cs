@@ -33,13 +33,20 @@ namespace WmuxDALIntefaces
         CbwInd5   = 2,
         CbwInd7   = 3,
         CbwInd10  = 4,
-        CbwInd14  = 5
+        CbwInd14  = 5,
+        Mhz_10_Index,
+        Mhz_15_Index,
+        Mhz_3_Index,
+        Mhz_5_Index,
+        Mhz_7_Index,
+        NA,
     }
 
     public enum WiMaxStandards
     {
         D,
-        E
+        E,
+        FIXED,
     }
 
     /// <summary>

@@ -32,7 +32,7 @@ namespace WmuxCommonCS
         Off = 3, //Disable
         AlwaysOn = 4, //Always on stands for operational without WiFi modulation
         OnAuto = 5, // Enable on auto
-        OnFor2MinOnly = 6 //Enable tx for 2 min only,
+        OnFor2MinOnly = 6, //Enable tx for 2 min only,
         Desired,
         Disable,
         NotSupported,

@@ -15,7 +15,14 @@ namespace WmuxDALIntefaces.AntennaAlignment
         Fixation,
         InProcess,
         Done,
-        Aborted
+        Aborted,
+        Uninitialized = None,
+        Aiming,
+        AimMeasuring,
+        Completed,
+        HaveStatistics,
+        OnAim,
+        ProcessStopped,
     }
 
     /// <summary>
@@ -31,6 +38,13 @@ namespace WmuxDALIntefaces.AntennaAlignment
         AbortedSyncLost,
         AbortedExternalCmd,
         Evaluating,
+        StatAbort,
+        StatAlignmentFailure,
+        StatCompleteFirst,
+        StatFinishedContiniousCyclic,
+        StatStable,
+        StatStoping,
+        StatWrongData,
     }
 
     /// <summary>

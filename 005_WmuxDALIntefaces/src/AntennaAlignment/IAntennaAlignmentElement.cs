@@ -22,7 +22,11 @@ namespace WmuxDALIntefaces.AntennaAlignment
         Evaluate3X3,
         Finished,
         StartOfContinues,
-        Continues        
+        Continues,
+        NA,
+        Running,
+        Running3X3,
+        Under3X3,        
     }
 
     /// <summary>
@@ -44,7 +48,20 @@ namespace WmuxDALIntefaces.AntennaAlignment
         FixationInProcess,
 
         AlignmentFailed,
-        AlignmentDone
+        AlignmentDone,
+        Initial = InitialState,
+        LockRequired = LockTheAntenna,
+        Fixation = FixationInProcess,
+        Failure = AlignmentFailed,
+        Success = AlignmentDone,
+        Error,
+        InProgress,
+        LastInProgress,
+        OperationalData,
+        OperationalLastData,
+        ProcessStopped,
+        ReadyToAlign,
+        WrongData,
     }
 
     /// <summary>

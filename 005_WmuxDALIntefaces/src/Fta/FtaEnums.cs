@@ -16,7 +16,9 @@ namespace WmuxDALIntefaces.Fta
 		SiteWalk = 1,
 		[Description("Commissioning")]
 		Commissioning = 2,
-		Viewer = 3
+		Viewer = 3,
+		Commission = Commissioning,
+		Online,
 	};
 
 	public enum ConnectionToDeviceErrors
@@ -44,6 +46,9 @@ namespace WmuxDALIntefaces.Fta
 		InProcess = 2,
 		[Description("Not Connected")]
 		Disconnected = 3,
+		CONNECTED = Connected,
+		CONNECTING = InProcess,
+		DISCONNECTED = Disconnected,
 	}
 
 	/// <summary>
@@ -66,6 +71,11 @@ namespace WmuxDALIntefaces.Fta
 		[Description("Manual Mode")]
 		ManualMode = 6,
 		[Description("Close")]
-		Close = 7
+		Close = 7,
+		AppTermination = Close,
+		ManualSelection = ManualMode,
+		OrdersSelection = Work,
+		ProjectCodeInput = ProjectSelection,
+		ViewerMode = Viewer,
 	}
 }

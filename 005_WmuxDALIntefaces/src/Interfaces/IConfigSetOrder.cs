@@ -11,7 +11,15 @@ namespace WmuxDALIntefaces.Interfaces
         SnmpV3Users = 3,
         Registration = 4,
         Service = 5,
-        Disconnection = 6
+        Disconnection = 6,
+        DefaultUserSet,
+        First,
+        IpAddress,
+        RegistrationCancel,
+        SnmpUser,
+        SnmpUsers,
+        TrapUserAndPassword,
+        UiOnly,
     }
 
     /// <summary>

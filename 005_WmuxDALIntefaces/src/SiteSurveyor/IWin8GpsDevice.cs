@@ -22,7 +22,9 @@ namespace WmuxDALIntefaces.SiteSurveyor
     NoData,
     Disabled,
     NotInitialized,
-    NotAvailable
+    NotAvailable,
+    GPS_STATUS_NOT_CONNECTED,
+    GPS_STATUS_OK,
   }
 
 }

@@ -8,6 +8,7 @@ namespace WmuxDALIntefaces.Fta.Data
     Unknown,
     SiteWalk,
     Commissioning,
-    Any
+    Any,
+    PropertyValidation,
   }
 }

@@ -14,6 +14,19 @@ namespace WmuxDALIntefaces.Fta.Data
     LocalCopy,
     SameOrders,
     UpgradeRequired,
-    ServerError
+    ServerError,
+    CannotReachHost,
+    ConnectionFailed,
+    ContentNotModified,
+    IncorrectFile,
+    IncorrectProjectIdFound,
+    LastUpdateStamp,
+    MobileNetworkNotConnected,
+    NoMatchingCriterion,
+    ServerInternalProblem,
+    Sucess,
+    UnknownError,
+    WifiNetworkNotConnected,
+    WorkingOrderRetrived,
   }
 }
