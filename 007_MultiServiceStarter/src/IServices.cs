@@ -16,5 +16,7 @@ namespace MultiServiceStarter
     {
         bool UpdateTrapService(string user, string password, string authProtocol, string privProtocol, out string message, int newPort = -1); 
         int GetTrapServiceVersion(out string errorMessage);
+        /// <summary>The trap receiver's Thrift port (020's third start argument).</summary>
+        int ServerPort { get; set; }
     }
 }

@@ -37,6 +37,11 @@ namespace MultiServiceStarter
             {
                 if (!trapParams.Validate())
                     return false;
+                // The service serves its Thrift interface on its third start argument when that is > 0
+                // (020 OnStart), so the client follows it.
+                int infoPort;
+                if (trapParams.Parameters.Length > 2 && int.TryParse(trapParams.Parameters[2], out infoPort) && infoPort > 0)
+                    WinSnmpHelper.ServerPort = infoPort;
 			
 			    var trapService = new ServiceController(trapParams.ServiceName);
 

@@ -8,9 +8,10 @@ namespace MultiServiceStarter
     internal class WinSnmpHelper : IWinSnmpHelper
     {
         /// <summary>
-        /// The trap receiver's Thrift endpoint on the local machine.
+        /// The trap receiver's Thrift endpoint on the local machine: 9024, or the port that the
+        /// manager passes the service as its third start argument (ServiceStarter.RunNmsTrapService).
         /// </summary>
-        private const int SERVER_PORT = 9024;
+        public int ServerPort { get; set; } = 9024;
         private const string LOCL_HOST = @"localhost";
 
         /// <summary>
@@ -27,7 +28,7 @@ namespace MultiServiceStarter
             try
             
             {
-                TTransport transport = new TSocket(LOCL_HOST, SERVER_PORT);
+                TTransport transport = new TSocket(LOCL_HOST, ServerPort);
                 var client = new TrapInfoService.Client(new TBinaryProtocol(transport));
                 transport.Open();
 
@@ -84,7 +85,7 @@ namespace MultiServiceStarter
             
             try
             {
-                TTransport transport = new TSocket(LOCL_HOST, SERVER_PORT);
+                TTransport transport = new TSocket(LOCL_HOST, ServerPort);
                 var client = new TrapInfoService.Client(new TBinaryProtocol(transport));
 
                 transport.Open();

@@ -3,6 +3,7 @@ using System.Diagnostics;
 using System.ServiceProcess;
 using System.Threading;
 using Dart.Snmp;
+using SimpleType = Dart.Snmp.SimpleType;
 using Thrift;
 using Thrift.Server;
 using Thrift.Transport;
@@ -259,6 +260,22 @@ namespace NMSTrapService
                 message.Version = SnmpVersion.Two;
             }
             SendTrap(message);
+        }
+
+        /// <summary>
+        /// Trap callback of both managers: forwards each trap or notification received on the trap
+        /// port to the destination port. A failure is only logged, like the service's others.
+        /// </summary>
+        private void MessageReceived(Manager manager, MessageBase message, object state)
+        {
+            try
+            {
+                SendNotification(message);
+            }
+            catch (Exception ex)
+            {
+                Log("Failed to forward the trap from " + message.Origin + "\n" + ex.Message, EventLogEntryType.Error);
+            }
         }
 
         #region Service Logger
