@@ -67,7 +67,10 @@ namespace WmuxDALIntefaces
         LinkDown = ConnectionOff,
         NoLink = ConnectionOff,
         btsevCommunicationFail = ConnectionOff,
-        NEGOTIATION_PENDING,
+        // 014 (spectrum): the connection to the unit is lost.
+        STATE_STATUS_CHANGE_EVENT = ConnectionOff,
+        Timeout = ConnectionOff,
+        NEGOTIATION_PENDING = BitFailed + 1,
         NEGOTIATION_READY,
         NEGOTIATION_COMPLETED,
         Abort,
@@ -105,7 +108,7 @@ namespace WmuxDALIntefaces
         TXCVR_ON = TransceivingOn,
         LINK_ON = LinkOn,
         Disconnect = ConnectionOff,
-        START_MEASURE,
+        START_MEASURE = SeviceOn + 1,
         STOP_MEASURE,
         CHANGE_APPLICATION,
         GeneralFailure,
@@ -127,6 +130,7 @@ namespace WmuxDALIntefaces
         OFF = LinkOff,
         SERVICE_ON = RegisteredOn,
         NoLink = LinkOff,
+        REMOTE_DEVICE_LINK_LOST = LinkOff,
         CPE_EVT_LINKON = LinkOn,
         CPE_EVT_LINKOFF = LinkOff,
         CPE_EVT_DBLINK = RegisteredOn,
@@ -134,7 +138,8 @@ namespace WmuxDALIntefaces
         ConnectionDown = LinkOff,
         Link = LinkOn,
         LinkUp = LinkOn,
-        CPE_EVT_IRUP,
+        REMOTE_DEVICE_LINK_CREATED = LinkOn,
+        CPE_EVT_IRUP = SessionIdChanged + 1,
         CPE_EVT_AGENTCHANGE,
         RESTORE_REMOTE,
         ResetRegisterConfigData,
@@ -170,6 +175,11 @@ namespace WmuxDALIntefaces
         CpePointToPoint,
         BtsPointToPoint,
         Active,
+        // Names that the upgrade devices (008) give their kind before the unit reports its own.
+        UNKNOWN = Unknown,
+        Pelterel = Bts,
+        Hsu = Cpe,
+        MASTER = Cpe,
     }
 
     /// <summary>

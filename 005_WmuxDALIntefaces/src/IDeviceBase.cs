@@ -36,7 +36,7 @@ namespace WmuxDALIntefaces
         /// Reads the data tied to the interrupt; mibIndex selects a table row, and 0 is the
         /// default.
         /// </summary>
-        void GetDataRequest(BLConsts.eMPBLInterrupts interrupt, ResultCallback<IUIResponse> callback, int mibIndex = 0);
+        void GetDataRequest(BLConsts.eMPBLInterrupts interrupt, ResultCallback<IUIResponse> callback = null, int mibIndex = 0);
 
         /// <summary>
         /// Stages a value under the MIB name and index; SetDataRequest sends it.
@@ -52,7 +52,7 @@ namespace WmuxDALIntefaces
         /// <summary>
         /// Sends the staged values that belong to the interrupt; the result goes to the callback.
         /// </summary>
-        void SetDataRequest(BLConsts.eMPBLInterrupts interrupt, ResultCallback<IUIResponse> callback);
+        void SetDataRequest(BLConsts.eMPBLInterrupts interrupt = BLConsts.eMPBLInterrupts.None, ResultCallback<IUIResponse> callback = null);
 
         /// <summary>
         /// Same as the other overload but with a given community type.

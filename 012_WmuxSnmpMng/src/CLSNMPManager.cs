@@ -22,7 +22,9 @@ namespace WmuxSnmpMng
     /// </summary>
     internal class CLSNMPManager : IDisposable
     {
-        private static ManualResetEvent _mre = new ManualResetEvent(false);
+        // One a manager (it was static): it keeps this manager's receive loop off its socket until the
+        // detection exchange, so another manager's earlier detection must not open it.
+        private readonly ManualResetEvent _mre = new ManualResetEvent(false);
         #region Consts
 
         /// <summary>
@@ -217,6 +219,15 @@ namespace WmuxSnmpMng
         private bool m_disposed;
 
         private IRuntimeSettings _settings;
+
+        /// <summary>
+        /// The SNMP mode of the runtime settings; without settings (none registered, or under Mono, where
+        /// IRuntimeSettings cannot load because it names WPF types) the settings' default, SNMPv1.
+        /// </summary>
+        private GlobalConsts.SnmpMode SnmpWorkingMode
+        {
+            get { return _settings == null ? default(GlobalConsts.SnmpMode) : _settings.SnmpWorkingMode; }
+        }
         #endregion
 
         #region Variables
@@ -237,7 +248,14 @@ namespace WmuxSnmpMng
         {
             UpdateControllerParams(blControllerParams);
             this.m_dartManager = new Manager();
-            _settings = Caliburn.Micro.IoC.Get<IRuntimeSettings>();
+            try
+            {
+                _settings = Caliburn.Micro.IoC.Get<IRuntimeSettings>();
+            }
+            catch (Exception)
+            {
+                _settings = null;   // no container or no settings in it: SNMPv1, see SnmpWorkingMode
+            }
             _receiveMessageDummy = new GetMessage();
             // Set after UpdateControllerParams, this overrides the configured short interval with
             // 5000 ms.
@@ -1315,9 +1333,18 @@ namespace WmuxSnmpMng
                 if (requestEntry.SNMPRequestMessage.Variables.Count > 0 && requestEntry.SNMPRequestMessage.Variables[0].Id.Equals("1.3.6.1.2.1.1.2.0"))
                 {
                     _mre.Reset();
-                    var response = m_dartManagerSlave.GetResponse
-                        (requestEntry.SNMPRequestMessage, requestEntry.RemoteIPEndPoint);
-                    _mre.Set();
+                    ResponseMessage response;
+                    try
+                    {
+                        response = m_dartManagerSlave.GetResponse
+                            (requestEntry.SNMPRequestMessage, requestEntry.RemoteIPEndPoint);
+                    }
+                    finally
+                    {
+                        // Also when no reply came here (the receive loop, already past the event,
+                        // may have taken it): otherwise the loop would stay blocked for good.
+                        _mre.Set();
+                    }
                     GlobalMethods.Log("Send message Id(detection received): "+requestEntry.SNMPRequestMessage.Id, true);
                     this.m_dartManager.Marshal(new MessageBase[] { response }, null, state);
                 }
@@ -1377,7 +1404,7 @@ namespace WmuxSnmpMng
                     }
 
                     ResponseMessage dartResponse;
-                    if (_settings.SnmpWorkingMode == GlobalConsts.SnmpMode.snmp_v3)
+                    if (SnmpWorkingMode == GlobalConsts.SnmpMode.snmp_v3)
                     {
                         // workaround to fix issue. Missing SNMP v3 credentials cause to lock.
                         if (String.IsNullOrEmpty(_receiveMessageDummy.Security.Username))
@@ -1390,7 +1417,7 @@ namespace WmuxSnmpMng
                     }
                     // In local mode with v3, once an engine id is known, responses from any other
                     // engine are dropped.
-                    if (IsLocalMode && _settings.SnmpWorkingMode == GlobalConsts.SnmpMode.snmp_v3 &&
+                    if (IsLocalMode && SnmpWorkingMode == GlobalConsts.SnmpMode.snmp_v3 &&
                         _engineId.Length != 0 && !IsMyResponse(dartResponse))
                     {
                        
@@ -1516,7 +1543,7 @@ namespace WmuxSnmpMng
 
               
                 var version = SnmpVersion.Ver1;
-                if (_settings.SnmpWorkingMode == GlobalConsts.SnmpMode.snmp_v3)
+                if (SnmpWorkingMode == GlobalConsts.SnmpMode.snmp_v3)
                 {
 
                     version = SnmpVersion.Ver3;
@@ -1600,7 +1627,7 @@ namespace WmuxSnmpMng
                     communicationVars.RemoteHost = this.m_remoteIPEndPoint;
                 }
                 var version = SnmpVersion.Ver1;
-                if (_settings.SnmpWorkingMode == GlobalConsts.SnmpMode.snmp_v3 &&
+                if (SnmpWorkingMode == GlobalConsts.SnmpMode.snmp_v3 &&
                     !communicationVars.CommunityString.Contains("@v1:IP="))
                 {
                     version = SnmpVersion.Ver3;
@@ -1668,7 +1695,7 @@ namespace WmuxSnmpMng
         {
             try
             {
-                if (_settings.SnmpWorkingMode == GlobalConsts.SnmpMode.snmp_v3)
+                if (SnmpWorkingMode == GlobalConsts.SnmpMode.snmp_v3)
                 {
                     p_snmpRequest.SNMPRequestMessage.Version = SnmpVersion.Ver3;
                     p_snmpRequest.SNMPRequestMessage.Security = GetV3Security(p_snmpRequest.SNMPRequestMessage.Community,
@@ -1704,7 +1731,7 @@ namespace WmuxSnmpMng
             try
             {
                 var version = SnmpVersion.Ver1;
-                if (_settings.SnmpWorkingMode == GlobalConsts.SnmpMode.snmp_v3)
+                if (SnmpWorkingMode == GlobalConsts.SnmpMode.snmp_v3)
                 {
                     version = SnmpVersion.Ver3;
                     snmpRequest.Security = GetV3Security(communicationVars.CommunityString, communicationVars.CommunityType);
@@ -1814,7 +1841,7 @@ namespace WmuxSnmpMng
                 }
 
                 var version = SnmpVersion.Ver1;
-                if (_settings.SnmpWorkingMode == GlobalConsts.SnmpMode.snmp_v3)
+                if (SnmpWorkingMode == GlobalConsts.SnmpMode.snmp_v3)
                 {
                     version = SnmpVersion.Ver3;
                     message.Security = GetV3Security(communicationVars.CommunityString, communicationVars.CommunityType);

@@ -3,6 +3,7 @@ using System.Collections.Generic;
 using System.Linq;
 using Dart.Snmp;
 using System.Net;
+using IPEndPoint = System.Net.IPEndPoint;
 using WmuxCommonCS;
 
 namespace WmuxSnmpMng

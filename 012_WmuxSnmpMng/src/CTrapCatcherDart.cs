@@ -4,6 +4,7 @@ using Dart.Snmp;
 using WmuxCommonCS;
 using System.Threading;
 using System.Net;
+using IPEndPoint = System.Net.IPEndPoint;
 using System.Net.Sockets;
 using System.Windows;
 using System.Windows.Forms;

@@ -142,7 +142,7 @@ namespace WmuxSnmpMng
                     if (servProcs.Length != 0)
                     {
                         string version = null;
-                        int currentMajorVersion = ServiceStarter.WinSnmpHelper.GetTrapServiceVersion(ref version);
+                        int currentMajorVersion = ServiceStarter.WinSnmpHelper.GetTrapServiceVersion(out version);
                         // A version of -1 means the query failed; the message is logged and, being
                         // below the limit, the service is still stopped and refreshed.
                         if (currentMajorVersion == -1)

@@ -497,6 +497,9 @@ namespace WmuxCommonCS
                                   .Append(CpeId).Append(",")
                                   .Append(MacAddress);
                             break;
+                        // The spectrum tool (014) names the same scans LOCAL_SPECTRUM and SCAN_FREQ, and the single-unit one REMOTE_SPECTRUM.
+                        case GlobalConsts.CpeOperation.LOCAL_SPECTRUM:
+                        case GlobalConsts.CpeOperation.SCAN_FREQ:
                         case GlobalConsts.CpeOperation.SpectrumStart:
                             // No unit identification is written, so the scan command holds only
                             // the frequency range and Time. For example, FromFreq 5000, ToFreq
@@ -510,6 +513,7 @@ namespace WmuxCommonCS
                             // Stopping the spectrum scan carries no fields after the code.
                             retVal.Append(7);
                             break;
+                        case GlobalConsts.CpeOperation.REMOTE_SPECTRUM:
                         case GlobalConsts.CpeOperation.SpectrumStartSingle:
                             // Single-unit form of the spectrum scan: the unit's MAC address comes
                             // before the frequency range and Time.
@@ -1817,7 +1821,8 @@ namespace WmuxCommonCS
 			PartlyOperating = 2,
 			Operating=3,
 			// Names callers use: new values go on from the last; a name for a declared member takes its value.
-			Off = 4
+			Off = 4,
+			Disable = Off,
 		}
 		#endregion
 

@@ -281,7 +281,7 @@ namespace WmuxCommonCS
             return true;
         }
 
-        public static bool IpAddressesInputValidation(string inputIp, out string errMessage)
+        public static bool IpAddressesInputValidation(string inputIp, ref string errMessage)
         {
             errMessage = string.Empty;
 

@@ -13,6 +13,13 @@ namespace System
             foreach (T item in items) action(item);
         }
 
+        /// <summary>Runs the action on each item with its index (0, 1, ...).</summary>
+        public static void For<T>(this IEnumerable<T> items, Action<T, int> action)
+        {
+            int index = 0;
+            foreach (T item in items) action(item, index++);
+        }
+
         public static void AddRange<T>(this ICollection<T> collection, IEnumerable<T> items)
         {
             foreach (T item in items) collection.Add(item);

@@ -9,6 +9,10 @@ namespace WmuxCommonCS
         ReadOnly,
         ReadWrite,
         NoAccess,
+        // Names of the SNMP user lists (008 SnmpUser, SnmpUserNew); Null: no profile read yet.
+        Null = 0,
+        Read_Only = ReadOnly,
+        Read_Write = ReadWrite,
     }
 
     /// <summary>

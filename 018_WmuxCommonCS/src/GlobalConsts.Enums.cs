@@ -191,6 +191,7 @@ namespace WmuxCommonCS
             operStateInitial }
         public enum eHSSSynchronizationStatus { eHSSSynchStatusSynchronized, eHSSSynchStatusNotSynchronized, eHSSSynchStatusNotApplicable,
             HSS_SNMP_DATA_UNKNOWN }
+        public enum eInterSynchMode { Disabled, Enabled }
         public enum eIDUDetectionMode { NotEditable_Disabled, NotEditable_Enabled, Editable_Disabled, Editable_Enabled, NoDetection }
         public enum eLanCurrentStatus { eLANCurHalfDuplex10Mbps, eLANCurHalfDuplex100Mbps, eLANCurFullDuplex10Mbps, eLANCurFullDuplex100Mbps,
             eLANCurFullDuplex1Gbps, eLANCurHalfDuplex1Gbps, eLANCurNotConnected }

@@ -14,6 +14,28 @@ namespace WmuxCommonCS
         LL_INFO = 1,
         LL_USER = 2,
         LL_ERROR = 4,
-        LL_EXCEPTION = 8
+        LL_EXCEPTION = 8,
+        // Names that 012 logs with, joined to the levels above.
+        Error = LL_ERROR,
+        Notice = LL_INFO,
+        INFO = LL_INFO,
+        APP_TRACE = LL_INFO,
+        Trace = LL_INFO,
+        Info = LL_INFO,
+        Debug = LL_INFO,
+        DEBUG = LL_INFO,
+        DetailedInfo = LL_INFO,
+        Minor = LL_INFO,
+        Event = LL_USER,
+        Warning = LL_USER,
+        WARNING = LL_USER,
+        ERROR = LL_ERROR,
+        LOG_ERROR = LL_ERROR,
+        DEBUG_ERROR = LL_ERROR,
+        iERROR_LEVEL = LL_ERROR,
+        WRITE_TO_FILE = 16,
+        // Names that 022 logs with.
+        info = LL_INFO,
+        warn = LL_USER,
     };
 }

@@ -17,12 +17,14 @@ namespace WmuxDALIntefaces.AntennaAlignment
         Done,
         Aborted,
         Uninitialized = None,
-        Aiming,
+        Aiming = Aborted + 1,
         AimMeasuring,
         Completed,
         HaveStatistics,
         OnAim,
         ProcessStopped,
+        // 022: the aim the antenna points at now.
+        Self,
     }
 
     /// <summary>

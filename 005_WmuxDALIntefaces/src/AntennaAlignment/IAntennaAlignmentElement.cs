@@ -62,6 +62,21 @@ namespace WmuxDALIntefaces.AntennaAlignment
         ProcessStopped,
         ReadyToAlign,
         WrongData,
+        // 022's names (alignment page converters): new states first, then the steps above by their names there.
+        Unknown,
+        Aligning,
+        GoingToBest,
+        GettingStartCommand,
+        WaitingForStartAlignmentCommand,
+        NoMeasurements,
+        FTACalibration,
+        Default = InitialState,
+        LookingForSector = WaitForFirstSync,
+        SectorFoundRecordData = FirstSynchToHbs,
+        Sweep = MeasuringProcess,
+        ModelBestLook = AimingProcess,
+        GoingToMove2Best = MoveToBest,
+        MoveToLocked = LockTheAntenna,
     }
 
     /// <summary>

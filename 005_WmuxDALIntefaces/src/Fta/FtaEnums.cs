@@ -18,7 +18,19 @@ namespace WmuxDALIntefaces.Fta
 		Commissioning = 2,
 		Viewer = 3,
 		Commission = Commissioning,
-		Online,
+		// Online is the mode while no unit answers (009 sets it on disconnection); it follows Viewer.
+		Online = 4,
+		// 022's names (field app): shown both ways.
+		Both = 5,
+		None = Unknown,
+		SiteSurvey = SiteWalk,
+		Surveyor = SiteWalk,
+		SurveyAndInstall = SiteWalk,
+		Ppsitesurvey = SiteWalk,
+		Installation = Commissioning,
+		InstallOnly = Commissioning,
+		RemoteMonitoring = Viewer,
+		Disconnect = Online,
 	};
 
 	public enum ConnectionToDeviceErrors
@@ -75,7 +87,20 @@ namespace WmuxDALIntefaces.Fta
 		AppTermination = Close,
 		ManualSelection = ManualMode,
 		OrdersSelection = Work,
-		ProjectCodeInput = ProjectSelection,
+		// 009 asks for the project code where 022's pages show the mode selection (project, manual).
+		ProjectCodeInput = ModeSelection,
 		ViewerMode = Viewer,
+		// 022's names: the pages it switches to (manual mode goes straight to the antenna alignment).
+		WorkingOrders = Work,
+		RemoteMonitoring = Viewer,
+		AntennaAlignment = ManualMode,
+		Closing = Close,
+		Default = Unknown,
+		// States that only 022's title and upload converters name.
+		LogedInAsLocalUser = 8,
+		LogedInAsCloudUser = 9,
+		DataDownloaded = 10,
+		DataUploadToCloud = 11,
+		DataUploadToDevice = 12,
 	}
 }

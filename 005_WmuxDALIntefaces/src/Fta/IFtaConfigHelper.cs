@@ -10,7 +10,7 @@ namespace WmuxDALIntefaces.Fta
     /// Holds the test configuration; IsConfigurationValid reports whether the current settings can
     /// be used.
     /// </summary>
-    public interface IFtaConfigHelper
+    public interface IFtaConfigHelper : IModel
     {
         bool IsSpectrumTestEnabled { get; set; }
         bool IsTputTestEnabled { get; set; }

@@ -25,6 +25,7 @@ namespace WmuxDALIntefaces.SiteSurveyor
     NotAvailable,
     GPS_STATUS_NOT_CONNECTED,
     GPS_STATUS_OK,
+    Unknown,
   }
 
 }

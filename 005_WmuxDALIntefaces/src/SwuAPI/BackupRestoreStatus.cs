@@ -24,6 +24,20 @@ namespace WmuxDALIntefaces.SwuAPI
     RollbackFinished,
     RollbackFailed,
     RestoreStoppedByUser,
-    RestoreCompletedWithReset
+    RestoreCompletedWithReset,
+
+    // Names of the converters (008 UpgradeStateToMessageConverter).
+    BackupFailedValidationData = BackupFailedDueToValidation,
+    RestoreFailedValidationData = RestoreFailedDueToValidation,
+    RestoreInvalidRelease = RestoreFailedDueToInvalidRestoreRelease,
+    RestoreFileCorrupted = RestoreFailedDueToCorruptedFile,
+    RestoreIncorrectConfiguration = RestoreConfigurationError,
+    RestoreFileDoesNotBelong = RestoreFileNotBelong,
+    RestoreIncorrectBandID = RestoreFailedDueToErrorBandIds,
+    RestoreSuccessAndReset = RestoreCompletedWithReset,
+    /// <summary>The backup did not end in time.</summary>
+    BackupTimeout,
+    /// <summary>Nothing was done; no message.</summary>
+    Bypass
   }
 }

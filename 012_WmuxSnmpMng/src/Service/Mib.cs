@@ -1,16 +1,11 @@
 using System.Security;
 using Dart.Snmp;
 using Dart.Snmp.OID;
-using WmuxCommonInterface.Enums;
-using WmuxCommonInterface.Config;
-using WmuxCommonInterface.Models;
 
-using WmuxDALIntefaces.EquipmentSnmpMibLanguage;
 
-using ServiceStarter;
+using static MultiServiceStarter.ServiceStarter;
 using System.Windows.Forms;
 
-using WmuxSnmpMng.Model;
 
 namespace WmuxSnmpMng.Service
 {

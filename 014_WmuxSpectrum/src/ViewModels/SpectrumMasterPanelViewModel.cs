@@ -179,6 +179,9 @@ namespace WmuxSpectrum.ViewModels
             // A single delegate slot, so the last panel built owns the lookup; RemoveEvents sets
             // it back to null.
             _communication.GetChartElementBySerialAction = GetChartElementBySerial;
+            var siteSurveyService = SpectrumDataProviderBase.SiteSurveyService;
+            if (siteSurveyService != null)
+                siteSurveyService.SaveSpectrumDataForSiteSurvey += SiteSurveyServiceOnSaveSpectrumDataForSiteSurvey;
         }
 
         private void CommunicationOnShowSpectrumElementInChart(ISpectrumElement spectrumElement,bool isActive,bool requestRequired)
@@ -200,6 +203,9 @@ namespace WmuxSpectrum.ViewModels
                 _communication.SaveConfigurationToStorage -= CommunicationOnSaveConfigurationToStorage;
                 _communication.ShowSpectrumElementInChart -= CommunicationOnShowSpectrumElementInChart;
                 _communication.GetChartElementBySerialAction = null;
+                var siteSurveyService = SpectrumDataProviderBase.SiteSurveyService;
+                if (siteSurveyService != null)
+                    siteSurveyService.SaveSpectrumDataForSiteSurvey -= SiteSurveyServiceOnSaveSpectrumDataForSiteSurvey;
             }
         }
 

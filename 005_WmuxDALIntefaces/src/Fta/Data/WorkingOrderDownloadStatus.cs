@@ -28,5 +28,12 @@ namespace WmuxDALIntefaces.Fta.Data
     UnknownError,
     WifiNetworkNotConnected,
     WorkingOrderRetrived,
+    // 022's names for the messages it shows.
+    UploadSuccess,
+    ProjectNotExist = IncorrectProjectIdFound,
+    ProjectHasNoOrders = NoMatchingCriterion,
+    ConfigNotchanged = ContentNotModified,
+    SoftwareUgradeInProgress = UpgradeRequired,
+    CommunicationProblem = ConnectionFailed,
   }
 }
