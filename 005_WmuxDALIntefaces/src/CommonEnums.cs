@@ -30,7 +30,9 @@ namespace WmuxDALIntefaces
     public enum MapProviderType
     {
         BingProvider = 0,
-        OpenStreetMapProvider = 1
+        OpenStreetMapProvider = 1,
+        // No map provider: the background is an image (019 RuntimeSettings' default).
+        None = -1
     }
 
     public enum MeasuringPoints
@@ -71,6 +73,15 @@ namespace WmuxDALIntefaces
         DownlinkAir = eDownLinkAir,
         DownlinkLAN1 = eDownLinkLan1,
         DownlinkLAN2 = eDownLinkLan2,
+        // Names of the same sites in 006's PerfMon converter (Ds = down link, Us = up link).
+        Ds = eDownLink,
+        DsAir = eDownLinkAir,
+        DsLan1 = eDownLinkLan1,
+        DsLan2 = eDownLinkLan2,
+        Us = eUpLink,
+        UsAir = eUpLinkAir,
+        UsLan1 = eUpLinkLan1,
+        UsLan2 = eUpLinkLan2,
     }
 
     public enum PmInterval
@@ -81,6 +92,10 @@ namespace WmuxDALIntefaces
         Current = eCurrent,
         Daily = e24Hours,
         OverallNow,
+        // Names of the intervals in 006's PerfMon converter.
+        IntervalCurr = eCurrent,
+        Interval15 = e15Minutes,
+        IntervalDay = e24Hours,
     }
 
     public enum RadiusServerConnectivityStatus
@@ -532,6 +547,37 @@ namespace WmuxDALIntefaces
         RestoreData = RestoreWithoutDownload,
         RestoreDataNoComplete = RestoreWithDownload,
         backupData = Start,
+
+        // The names that the upgrade, backup and restore engine (008 services and SwuDeviceUlcBase)
+        // sends under; its three state machines key their transitions by these numbers.
+        Prepare = Start,
+        DownloadMetadataFile = Start,
+        DownloadFile = StartWithBackup,
+        TimeOut = Timeout,
+        TimeOutOccured = Timeout,
+        EmptyMetadata = NotSamePackage,
+        COMMAND_SENT = PendingReset,
+        Snmp = ErrorOccured,
+        Error = ErrorOccured,
+        UpgradeError = ErrorOccured,
+        DeviceError = ErrorOccured,
+        VALIDATING_FILE_FAILED = ErrorOccured,
+        ulcEventErrorOccurredWithMessage = ErrorOccured,
+        SoftReset = ErrorOccured,
+        TransferFinished = TransferDone,
+        TransferingFinished = TransferDone,
+        FILE_TRANSFER_SUCCEEDED = TransferDone,
+        UploadingFinished = TransferDoneFinish,
+        BACKUP_DOWNLOAD_SUCCEEDED = TransferDoneFinish,
+        UPGRADING_SUCCEEDED = DeleteDone,
+        BACKUPING_SUCCEEDED = BackupDone,
+        ValidationFinished = Validate,
+        FileValidated = Validate,
+        GetMetadata = Validate,
+        Select = RestoreWithoutDownload,
+        Restore = RestoreWithDownload,
+        TaskDone = DownloadingBackupFinished,
+        TwoStepResetCanceled = ResetCancelled,
     }
 
     public enum SyncEventID
@@ -556,6 +602,8 @@ namespace WmuxDALIntefaces
         Staggered = 8,
         Long = 16,
         GENERIC = 32,
+        // No false-radar type chosen (019 CFalseRadarData's default).
+        NoRadar = None,
     }
 
     /// <summary>
@@ -563,7 +611,7 @@ namespace WmuxDALIntefaces
     /// member.
     /// </summary>
     [Flags]
-    public enum eReadOnlyStates
+    public enum eReadOnlyStates : long
     {
         ReadOnlyMode = 1,
         NewerVersion = 2,
@@ -602,5 +650,15 @@ namespace WmuxDALIntefaces
         SetModeUnknown = 1073741824,
         /// <summary>No read-only reason (the default of DeviceBase.ReadOnlyModeState).</summary>
         ProjectUnspecified = 0,
+        // The user-role and field states of 006's ReadOnlyModeConverter (past int's bits, so the enum is long).
+        EnableEditEndUser = 0,
+        DisabledEndUser = 1L << 31,
+        DisabledOperator = 1L << 32,
+        DisabledAdministrator = 1L << 33,
+        DisabledSU = 1L << 34,
+        DisabledInstaller = 1L << 35,
+        DisabledAll = 1L << 36,
+        ConfigEditNotAllowed = 1L << 37,
+        OverridenBySchema = 1L << 38,
     }
 }

@@ -165,6 +165,15 @@ namespace WmuxDALIntefaces
         Connected,
         Registered,
         Scanning,
+        // Names of the upgrade modes in 006's working-mode converter (DU: the remote side, AU: the local side).
+        DU_SW_Upgrade_Available = FullCompatibilityRemoteUpgradeAvailable,
+        AU_SW_Upgrade_Available = FullCompatibilityLocalUpgradeAvailable,
+        DU_SW_Upgrade_Recommended = RestrictedCompatibilityRemoteUpgradeRecomended,
+        AU_SW_Upgrade_Recommended = RestrictedCompatibilityLocalUpgradeRecomended,
+        DU_SW_Upgrade_Required_and_Freq_Mismatch = SoftwareUpgradeRemoteUpgradeRequired,
+        AU_SW_Upgrade_Required_and_Freq_Mismatch = SoftwareUpgradeLocalUpgradeRequired,
+        DU_Freq_Mismatch = VersionsIncompatibilityRemoteUpgradeRequired,
+        AU_Freq_Mismatch = VersionsIncompatibilityLocalUpgradeRequired,
     }
 
     public enum DeviceTypeState

@@ -10,7 +10,7 @@ namespace WmuxDALIntefaces
     /// Represents a Device object which must override the basic IDevice interface functionality 
     /// in order to support the different user interface screens
     /// </summary>
-    public interface IDeviceForSwu : IRestorable, IDisposable
+    public interface IDeviceForSwu : IRestorable, IDisposable, IModel
     {
         /// <summary>
         /// Indication for the progress status of the business logic command done.
@@ -53,6 +53,11 @@ namespace WmuxDALIntefaces
         /// The device identification.
         /// </summary>
         string SiteName { get; }
+
+        /// <summary>
+        /// The device's name (008 SwuDeviceBase, a LogoFX model); VxWorksRestoreDataSwu shows it.
+        /// </summary>
+        string Name { get; }
 
         /// <summary>
         /// The site location.

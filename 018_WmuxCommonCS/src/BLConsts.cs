@@ -794,6 +794,9 @@ namespace WmuxCommonCS
 				/// Major versions id different and local user software upgrade is required, software upgrade in local station is required
 				/// </summary>
 				VersionsIncompatibilityLocalUpgradeRequired = 0x09,
+				// Names of 017 (the service mode of a unit in a 2000-to-5000 conversion).
+				NormalMode = Normal,
+				RemoteMode = FullCompatibilityRemoteUpgradeAvailable,
 
 			}
 

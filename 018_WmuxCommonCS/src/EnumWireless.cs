@@ -8,6 +8,11 @@ namespace WmuxCommonCS
         MastersOnly,
         MyDomainOnly,
         MastersInMyDomain,
+        // The discovery that 019's diagnostics report asks of the other site of the link.
+        RetrieveOtherSite,
+        // Names of 025's HSS windows: discovery of all devices, and of the units without a master.
+        AllDevices = All,
+        AnyRootless = RetrieveOtherSite + 1,
     }
     #endregion
     #region BSA
@@ -20,6 +25,8 @@ namespace WmuxCommonCS
         Inactive = 1,
         Bwa,
         Scb,
+        // Mode of 006's channel-bandwidth list converter.
+        DynamicCbw,
     }
 
     #endregion

@@ -281,12 +281,14 @@ namespace WmuxCommonCS
             TypeCPEt, MANAGER, VSAT, Satellite, TDMA, PTP, PMP, eptSingleSiteSmall, eptSingleSiteLarge, eptSingleSiteMedium, ePT7000,
             ePT9000E7_MD1_BandD, ePT9000E3, SLink, DLink, ETSI, HUBEVAL, IUEVAL, HarmonyCPE, eMMX_BASE, eMMX_PRO, eDAG_4, eWPP2_MAS_MMX,
             eMMX_STANDALONE, eWPP2_VMS, GPS, Gps = GPS, GEOS4, GEOS3, SAVANNA, AVALON, GPS_P50C, GPSWI, _1K, _5K, _7k, _5k_1k, _5k_2k, _5kAxc7k,
-            Gs_600, S40_sway_620, SNMPc, eTMC, TS12xx, ALTO_NT, ALTO, ALTO_AR, ptMobile, prjMilRT, prjMilRT2000, prjGeneric, SDM, SRM, WMUX_1000,
-            LrStar, LrSc, ePrjType_GSS, eProjType_MCU, eProjType_PCU, ePmW2EHOP, ePmW2W, ePmR2, Safran, SKYEDGE_II, PTP25600, TORLALIO, BRS, Fibber,
-            DualLink, Hub, RENRELOR2000, RENRELOR1000, RADWINGSS, RENRELOR5000BS, RENRELOR5000SS, WMUX5000_GPS, WMUX5000, UNIT_UNKNOWN, WMUX2000,
-            WMUX4000, WMUX3000, ePTP800G20, ePMP450m, ePTP450, ePTP600, ePTP40G, BH_FDD, BH_TDD, BH_TDD_V2, BTS_FDD, EVNELIA_5378_BTS, BTS_UNKNOWN,
-            CPE_WOD, ULC_HIGH, ULC_MIDDLE, ULC_LOW, EVNELIA_5250, BH_EVNELIA_5100, eSA, WCT2KA, WCT1K03, e2000, e800, e2000FlexX, e1000, BS, BS2K,
-            Asn, Asn2K, SyncUnit, GeoSynchronizationUnit, eSite1000, Sync, RpCpeRpCpe, RpCpes, BalancedRpCpeRpCpe, BalancedRpCpes, PtpLink }
+            Gs_600, S40_sway_620, SNMPc, eTMC, TS12xx, ALTO_NT, ALTO, ALTO_AR, ptMobile, prjGeneric, SDM, SRM, LrStar, LrSc, ePrjType_GSS, eProjType_MCU, eProjType_PCU, ePmW2EHOP, ePmW2W, ePmR2, Safran, SKYEDGE_II, PTP25600, TORLALIO, BRS, Fibber,
+            DualLink, Hub, RADWINGSS, RENRELOR5000BS, RENRELOR5000SS, WMUX5000_GPS, WMUX5000, UNIT_UNKNOWN, WMUX4000, WMUX3000, ePTP800G20, ePMP450m, ePTP450, ePTP600, ePTP40G, BH_TDD_V2, BTS_FDD, EVNELIA_5378_BTS, BTS_UNKNOWN,
+            CPE_WOD, ULC_HIGH, ULC_MIDDLE, ULC_LOW, EVNELIA_5250, BH_EVNELIA_5100, eSA, WCT2KA, WCT1K03, e800, BS, BS2K,
+            Asn, Asn2K, SyncUnit, GeoSynchronizationUnit, eSite1000, Sync, RpCpeRpCpe, RpCpes, BalancedRpCpeRpCpe, BalancedRpCpes, PtpLink,
+            // One product family under the names its parts give it (012 detection, 009 detectors, 019 Link,
+            // 011/013/017): the 2000 series point-to-point unit, and the 1000 series one.
+            e2000FlexX = Type2K, e2000 = Type2K, prjMilRT2000 = Type2K, WMUX2000 = Type2K, RENRELOR2000 = Type2K, BH_TDD = Type2K,
+            e1000 = TypeUGS, prjMilRT = TypeUGS, WMUX_1000 = TypeUGS, RENRELOR1000 = TypeUGS, BH_FDD = TypeUGS }
         public enum eQoSDataArrays { eWeight, eVlanPriority, eDiffservDscpRange, eMir, itVLAN, itDiffServ, itMIR, itWei }
         public enum eQoSMode { None, NONE = None, eNone = None, Disabled, VLAN, Vlan = VLAN, eVlan = VLAN, VlanTagging, DiffServ,
             Diffserv = DiffServ, DIFFSERV = DiffServ, eDiffServ = DiffServ, eqmEnabled, LinkAggregation, DOT1P, TOS, MODE_STRICT, MODE_WEIGHTED,
@@ -406,7 +408,7 @@ namespace WmuxCommonCS
             siteMonitor_stage, eActiveAlarmsDataUpdated, GET_ANTENNA, GET_PRE_SPECTRUM_DATA, GET_SPECTRUM_DATA, GET_PRE_ASSOCIATED_DATA,
             GET_QOS_DATA, PortConfig, EhssConfig, EhssMembershipConfig, GET_SYNC_LOSS_THRESHOLD, GET_PREFERED_CHANNELS, GetCrcError,
             GetSpectrumTimeout, GET_PRE_ASSOCIATED_HSS_DATA, GET_ASSOCIATED_HSS_DATA, GET_PRE_HSS_DISCOVERY, GET_HSS_DISCOVERY, GetVlanTaggingConfig,
-            AgenVersion, OduSetMode, Connected, AirQuery, AdvancedAirQuery, AvailableSerivcesQuery, InitialQuery, ChannelQuery,
+            AgenVersion, OduSetMode, AirQuery, AdvancedAirQuery, AvailableSerivcesQuery, InitialQuery, ChannelQuery,
             HistoryEventsCounterQuery, HistoryEventsCounter = HistoryEventsCounterQuery, InstallationWizardQuery, LicenseKey,
             eQueryStageLicenseKey = LicenseKey, ChatData, SiteConfigData, VLANTaggingData, RingData, SetData, QueryAndSetData, AlarmQuery,
             AlarmHistoryQuery, RouterQuery, RSTEvaluationTestData, ETSIEvaluationTestData, QUERY_STAGE_ZERO, QUERY_STAGE_COMMON, QUERY_STAGE_TWO,
@@ -425,7 +427,9 @@ namespace WmuxCommonCS
             Stage50_Q, Stage52_Q, Stage53_Q, Stage55_Q, Stage21_Q, Stage54_Q, Stage81_Q, Stage82_Q, Stage85_Q, Stage86_Q, Stage87_Q, Stage98_Q,
             Stage99_Q, Stage102_Q, Stage100_Q, Stage101_Q, Stage114_Q, CpeRemoteStaticIp, eQueryStage2, eQueryStage5, eQueryStage7, eQueryStageIdle,
             eQueryStageBATCH_SET_DONE, eQueryStageBATCH_GET_DONE, eQueryStageGeneveRing, eQueryStageEX8, eQueryStageEX4, eQueryStage8,
-            eQueryStageStatus, eChatMessageUpdate }
+            eQueryStageStatus, eChatMessageUpdate,
+            // The agent version read that the point-to-point manager (019) calls "Connected".
+            Connected = eQUERY_AGENT_VERSION }
         public enum eRFPState { SUPPORTED, UNSUPPORTED, Unmonitored, eRFPSNotDefined, PPSCanNotBeSupported, NVOL, OFF, EDONotAvailable }
         public enum eRFPStateGSS { eNotDefined }
         // SNMP error-status codes (RFC 3416: 0 noError, 2 noSuchName, 3 badValue, 4 readOnly, 5 genErr); the manager's own statuses from 100 on

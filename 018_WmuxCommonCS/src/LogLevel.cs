@@ -37,5 +37,17 @@ namespace WmuxCommonCS
         // Names that 022 logs with.
         info = LL_INFO,
         warn = LL_USER,
+        // Names that 019 logs with.
+        LOG_LEVEL_INFO = LL_INFO,
+        logTRACE = LL_INFO,
+        Level_1 = LL_INFO,
+        LOG_LEVEL_ERROR = LL_ERROR,
+        eERROR = LL_ERROR,
+        Level_3 = LL_ERROR,
+        // Names that 013 and 017 log with.
+        CRITICAL = LL_ERROR,
+        CriticalError = LL_ERROR,
+        LERROR = LL_ERROR,
+        FullDebug = LL_INFO,
     };
 }

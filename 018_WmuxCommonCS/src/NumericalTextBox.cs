@@ -94,10 +94,13 @@ namespace WmuxCommonCS
 					PatternFull = _patternIntegerFull;
 					break;
 				case NumericalTypes.Natural:
+				case NumericalTypes.PositiveInteger:
 					PatternPartial = _patternNaturalPartial;
 					PatternFull = _patternNaturalFull;
 					break;
 				case NumericalTypes.IntegerNonNegative:
+				case NumericalTypes.UnsignedInt:
+				case NumericalTypes.UnsignedInteger:
 					PatternPartial = _patternIntegerNonNegPartial;
 					PatternFull = _patternIntegerNonNegFull;
 					break;
@@ -217,7 +220,11 @@ namespace WmuxCommonCS
             Integer,
             IntegerNonNegative,
 			Natural,
-            Other
+            Other,
+            // Names the designers of 025 use: a positive integer is a natural number; unsigned ones are non-negative integers.
+            PositiveInteger,
+            UnsignedInt,
+            UnsignedInteger
 		}
 	}
 }

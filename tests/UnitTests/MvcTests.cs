@@ -24,7 +24,7 @@ namespace UnitTests
             // As the dialog does while it is open: clear the cancel flag, ask for the system data.
             public void View() { C.ClearCancelled(); C.RequestedSystemData(); T.calls.Add("cancelled=" + C.OperationCancelled(false)); }
             public void DisposeView() { T.calls.Add("disposeView"); }
-            public void ResponseDataArrived(StringBuilder sb, int step, bool ok) { T.calls.Add("view:" + (eSteps)step + ":" + sb + ":" + ok); }
+            public void ResponseDataArrived(StringBuilder sb, int step, bool ok) { T.calls.Add("view:" + ((eSteps)step == eSteps.SystemData ? "SystemData" : step.ToString()) + ":" + sb + ":" + ok); }
         }
 
         private class DiagnosticsModel : IGetDiagnosticsModel
@@ -55,7 +55,7 @@ namespace UnitTests
             public void View() { c.GetVLANTaggingData(); T.calls.Add("dirty=" + c.IsDirtyData + ",lan2=" + c.LAN2Supported); c.SetVLANTaggingData(); }
             public void DisposeView() { T.calls.Add("disposeView"); }
             public void UpdateVLANTaggingParams(IVLANTaggingData d) { T.calls.Add("params supported=" + d.Supported); }
-            public void UpdateSetStatus(eSetStatus s) { T.calls.Add("set:" + s); }
+            public void UpdateSetStatus(eSetStatus s) { T.calls.Add("set:" + (s == eSetStatus.eNotChanged ? "eNotChanged" : s.ToString())); }
         }
 
         private class VlanModel : IVLANTaggingModel, IVLANTaggingData

@@ -21,6 +21,7 @@ namespace UnitTests
     /// settings validation, device list, zoom service, event hub, entry point). The devices and the
     /// data layer are stand-ins built from their 005 interfaces (Fake below).
     /// </summary>
+    [Collection("Caliburn IoC")]
     public class SpectrumTests : IDisposable
     {
         private readonly Dictionary<Type, object> _services = new Dictionary<Type, object>();

@@ -27,6 +27,15 @@ namespace WmuxDALIntefaces.AntennaAlignment
         Running,
         Running3X3,
         Under3X3,        
+        // The alignment states of a CPE that 006's AlignmentStateToVisibilityConverter shows.
+        AlignmentNotRequired,
+        AlignmentRequiredFirst,
+        AlignmentRequiredSecond,
+        AlignmentInProcessFirst,
+        AlignmentInProcessSecond,
+        RealignmentInProcess,
+        // 022: the unit reports a finished alignment.
+        Aligned = Finished,
     }
 
     /// <summary>

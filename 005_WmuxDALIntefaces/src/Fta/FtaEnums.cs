@@ -44,6 +44,17 @@ namespace WmuxDALIntefaces.Fta
 		ProxyServerBusy = 5,
 		ProxyServerUnreachable = 6,
 		OemNotSupported = 7,
+		// The login checks of 019 (AccessHelper) reject the input before connecting.
+		_ERROR_USER_INPUT = 8,
+		// Names that 019's detection gives the outcomes above.
+		WMUX_CONNECTED = Success,
+		WMUX_NOT_CONNECTED = Unknown,
+		WMUX_NOT_FOUND = NoResponce,
+		WMUX_UNSUPPORTED = NotSupported,
+		WMUX_UNKNOWN = NotRecongnized,
+		WMUX_PROXY_SERVER_BUSY = ProxyServerBusy,
+		WMUX_PROXY_SERVER_UNREACHABLE = ProxyServerUnreachable,
+		WMUX_EVNELIA5K_NOT_SUPPORTED = OemNotSupported,
 	}
 
 	/// <summary>

@@ -38,6 +38,12 @@ namespace WmuxDALIntefaces.SwuAPI
     /// <summary>The backup did not end in time.</summary>
     BackupTimeout,
     /// <summary>Nothing was done; no message.</summary>
-    Bypass
+    Bypass,
+    // Names of 006's restore dialogs: a rollback's end, and a restore that needs a reset (then
+    // triggered by the dialog) or has had it.
+    RollBackFinished = RollbackFinished,
+    RollBackFailed = RollbackFailed,
+    RestoreSuccessfulResetNeeded = Bypass + 1,
+    RestoreSuccessfulResetTriggered = RestoreCompletedWithReset
   }
 }

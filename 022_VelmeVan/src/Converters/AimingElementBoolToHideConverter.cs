@@ -3,7 +3,6 @@ using System.Windows;
 using System.Windows.Data;
 using WmuxDALIntefaces.AntennaAlignment;
 using WmuxDALIntefaces.Fta;
-using WmuxDALIntefaces.Map;
 
 namespace VelmeVan.Converters
 {

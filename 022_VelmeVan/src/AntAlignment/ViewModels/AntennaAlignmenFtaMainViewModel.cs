@@ -6,7 +6,6 @@ using WmuxDALIntefaces;
 using WmuxDALIntefaces.AntennaAlignment;
 using WmuxDALIntefaces.Fta;
 using WmuxDALIntefaces.Services;
-using WmuxDALIntefaces.Spectrum;
 using WmuxCommonCS;
 
 namespace VelmeVan.AntAlignment.ViewModels

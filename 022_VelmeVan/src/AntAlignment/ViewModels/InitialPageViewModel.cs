@@ -15,7 +15,7 @@ using WmuxDALIntefaces;
 using WmuxDALIntefaces.AntennaAlignment;
 using WmuxDALIntefaces.Fta;
 using WmuxDALIntefaces.Fta.Data;
-using BraveRo.Utilities;
+using VelmeVan.Common;
 
 namespace VelmeVan.AntAlignment.ViewModels
 {

@@ -4,7 +4,7 @@ using LogoFX.ViewModels;
 
 namespace VelmeVan.Commission.ViewModels
 {
-    internal class TestFinishedControlViewModel:ObjectViewModel
+    public class TestFinishedControlViewModel:ObjectViewModel
     {
         public double UpLinkCapacity { get; set; }
         public double DownlinkCapacity { get; set; }

@@ -16,8 +16,9 @@ namespace VelmeVan.Map.Provider
         private const string ON_LINE_TILE_NAMING_CONV = "\\{zoom}\\{x}\\{y}.png";
         /// <summary>
         /// Uri converts the backslashes in the online form to slashes for http.
+        /// The online tile server comes from the app settings (key ftatileserver).
         /// </summary>
-        private const string OSM_SERVER = "http://otile1.mqcdn.com/tiles/1.0.0/osm";
+        private static readonly string OSM_SERVER = WmuxCommonCS.GlobalMethods.GetAppSettingsKey("ftatileserver");
         private readonly string _fsTilePathFormat;
         private readonly string _onLineTileFormat;
 

@@ -16,7 +16,6 @@ namespace VelmeVan.Pages.ViewModels
 
     using WmuxDALIntefaces;
     using WmuxDALIntefaces.Fta;
-    using WmuxDALIntefaces.Osam;
 
     using System.Diagnostics;
     #endregion

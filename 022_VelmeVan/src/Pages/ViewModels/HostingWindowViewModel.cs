@@ -5,14 +5,13 @@ using System.Windows.Threading;
 using Caliburn.Micro;
 using LogoFX.Infra;
 using LogoFX.ViewModels;
-using LanmeraCommonCS;
+using WmuxCommonCS;
 using WmuxDALIntefaces;
 using WmuxDALIntefaces.Fta;
 using WmuxDALIntefaces.Fta.Data;
 using VelmeVan.AntAlignment.ViewModels;
 using VelmeVan.Commission.ViewModels;
 using VelmeVan.Surveyor.ViewModels;
-using VelmeVan.Util;
 
 namespace VelmeVan.Pages.ViewModels
 {

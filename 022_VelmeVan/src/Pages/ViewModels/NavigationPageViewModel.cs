@@ -8,6 +8,7 @@ using WmuxCommonCS;
 using WmuxDALIntefaces;
 using WmuxDALIntefaces.Fta;
 using VelmeVan.Common;
+using AntennaAlignment = WmuxDALIntefaces.AntennaAlignment;
 
 namespace VelmeVan.Pages.ViewModels
 {

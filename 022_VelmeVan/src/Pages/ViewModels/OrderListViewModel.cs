@@ -20,6 +20,7 @@ namespace VelmeVan.Pages.ViewModels
         Undefined,
         All,
         Done,
-        NotDone
+        NotDone,
+        None = Undefined
     }
 }
