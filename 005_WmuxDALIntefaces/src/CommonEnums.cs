@@ -514,6 +514,26 @@ namespace WmuxDALIntefaces
         ftpDownloadSucceeded = 132,
         nok = 133,
         operation_error = 134,
+
+        // States of 013's upgrade and backup controllers: the same meaning as a state above, or new.
+        CanceledByUser = Canceled,
+        SwuCanceled = Canceled,
+        InBackup = Backup,
+        TransmittingBackupFile = Backup,
+        BackupSucceeded = BackupSwuToFtpSuccess,
+        DataPackageTransferFailure = BackupSwuToFtpFailed,
+        Loading = SwUpgrading,
+        FAILED_OPEN_COMMUNICATION = ConnectivityProblem,
+        ResetInProgress = GoingToReset,
+        PackageTransferFailure = FailedToUploadPackagetoFtpServer,
+        FtpAccessFailure = FailedToStartFtpServer,
+        CantStartFtpServer = FailedToStartFtpServer,
+        CommunicationOk = 135,
+        DoNotUpgrade = 136,
+        TerminalLockByAnotherUser = 137,
+        FailedToSetReadWrite = 138,
+        SwDowngradeFailed = 139,
+        CantCreateFtpDirectory = 140,
     }
 
     /// <summary>
@@ -660,5 +680,25 @@ namespace WmuxDALIntefaces
         DisabledAll = 1L << 36,
         ConfigEditNotAllowed = 1L << 37,
         OverridenBySchema = 1L << 38,
+        // The states 004 and 016 name: no read-only reason, and the operations that a read-only state
+        // forbids on the main screens (each screen tests ReadOnlyModeState against its own set).
+        NoReadOnly = 0,
+        UNKNOWN = 1L << 39,
+        SNMP_READ_ONLY = 1L << 40,
+        PWD_READ_ONLY = 1L << 41,
+        WRONG_KEY = 1L << 42,
+        STM_PROTECTION = 1L << 43,
+        Reset = 1L << 44,
+        CpeConfiguration = 1L << 45,
+        RadiusConfiguration = 1L << 46,
+        SiteConfiguration = 1L << 47,
+        DisallowOperationOnPC = 1L << 48,
+        DisallowTroubleshootingReport = 1L << 49,
+        DisallowResetStatistics = 1L << 50,
+        DisallowChangeChangeBand = 1L << 51,
+        OperatorReadOnly = 1L << 52,
+        InstallerReadOnly = 1L << 53,
+        DisplaySiteTelnet = 1L << 54,
+        DisplaySiteSerial = 1L << 55,
     }
 }

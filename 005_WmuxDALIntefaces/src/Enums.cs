@@ -189,6 +189,8 @@ namespace WmuxDALIntefaces
         Pelterel = Bts,
         Hsu = Cpe,
         MASTER = Cpe,
+        // 013: a terminal's outdoor unit (its package tree is the CPE one).
+        CpeODU = Cpe,
     }
 
     /// <summary>

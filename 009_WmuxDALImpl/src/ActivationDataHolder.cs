@@ -1,4 +1,5 @@
 using System;
+using System.Linq;
 using WmuxDALIntefaces;
 using WmuxCommonCS;
 

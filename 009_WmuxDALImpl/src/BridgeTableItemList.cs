@@ -2,7 +2,6 @@ using System;
 using System.Linq;
 using System.Text;
 using WmuxDALCommon;
-using WmuxDALIntefaces.FileSystem_Interfaces;
 using WmuxDALIntefaces.Interfaces;
 
 namespace WmuxDALImpl

@@ -3,17 +3,9 @@ using System.Collections.Generic;
 using Caliburn.Micro;
 using WmuxCommonCS;
 using WmuxDALCommon;
-using WmuxDALCommon.EventArgsClass;
-using WmuxDALCommon.Interfaces;
 using WmuxDALIntefaces;
 using WmuxDALIntefaces.DebugTools;
 using WmuxDALIntefaces.Interfaces;
-using BraveRo.Utils;
-using WmuxDALIntefaces.Interfaces.Schedule;
-using BraveRo.Schedule;
-using WmuxDALImpl.Interfaces;
-using WmuxDALIntefaces.Report;
-using WmuxDALImpl.Failover;
 
 namespace WmuxDALImpl
 {
@@ -150,7 +142,7 @@ namespace WmuxDALImpl
             // stored as it is.
             if (TryExtractIntVal(Results, MibAttributes.OduCpuType + "0", out cpuType))
             {
-                m_productObj.CpuId = (GlobalConsts.eCPUId)cpuType;
+                ((ProductDataMp)m_productObj).CpuId = (GlobalConsts.eCPUId)cpuType;
             }
 
             var stateString = MibAttributes.BtsState + "0";
@@ -316,7 +308,7 @@ namespace WmuxDALImpl
 
             // Settings are updated only when the refresh reports no error. The err code is not
             // examined.
-            GlobalConsts.m_Info.Refresh(GlobalConsts.WmuxCompanyInfoName, m_productObj.ProductId, string.Empty, out isError, out err);
+            GlobalConsts.m_Info.Refresh(GlobalConsts.WmuxCompanyInfoName, m_productObj.ProductId, string.Empty, ref isError, ref err);
             if (!isError)
             {
                 m_settings.UpdateFromInfoFile(m_productObj.ProductId);

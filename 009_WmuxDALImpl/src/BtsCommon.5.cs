@@ -5,7 +5,6 @@ using System.Linq.Expressions;
 using LogoFX.Data;
 using WmuxCommonCS;
 using WmuxDALIntefaces;
-using WmuxDALIntefaces.Devices;
 using WmuxDALImpl.Classes;
 using WmuxDALImpl.Classes.Helpers;
 

@@ -5,9 +5,7 @@ using System.Linq;
 using LogoFX.Data;
 using WmuxCommonCS;
 using WmuxDALCommon;
-using WmuxDALCommon.Decoders;
 using WmuxDALIntefaces;
-using WmuxDALIntefaces.Decoders;
 using MD = WmuxDALIntefaces.MibAttributes;
 using GR = WmuxCommonCS.GlobalResource;
 

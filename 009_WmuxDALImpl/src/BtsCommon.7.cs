@@ -5,23 +5,10 @@ using System.Linq;
 using LogoFX.Data;
 using WmuxCommonCS;
 using WmuxDALCommon;
-using WmuxDALCommon.ActionResults.IsDeviceNameExist;
 using WmuxDALCommon.Converters;
-using WmuxDALCommon.ConvertersBase;
 using WmuxDALIntefaces;
-using WmuxDALIntefaces.Classes;
-using WmuxDALIntefaces.ConvertersBase;
 using WmuxDALIntefaces.Interfaces;
-using WmuxDALImpl.Bindings;
-using WmuxDALImpl.Bts910;
-using WmuxDALImpl.Classes.BtsCommonCS;
 using WmuxDALImpl.Classes.Helpers;
-using WmuxDALImpl.Classes.Loaders;
-using WmuxDALImpl.Classes.Savers;
-using ZalmeRio.Interfaces;
-using WmuxDALIntefaces.UiData.Restore;
-using WmuxDALImpl.Classes.BSAInfo;
-using WmuxDALImpl.Classes.ModelBaseClasses;
 
 namespace WmuxDALImpl
 {

@@ -12,11 +12,10 @@ using System.Windows.Threading;
 using WmuxDALIntefaces.Interfaces;
 using WmuxDALIntefaces;
 using WmuxCommonCS;
-using WmuxCommonCS.Logging;
 using Array = System.Array;
-using WmuxCommonCS.Resources;
 using LogoFX.Client.Mvvm.ViewModel;
 using LogoFX.Client.Core;
+using WmuxDALCommon;
 #endregion
 
 namespace WmuxDALImpl

@@ -11,15 +11,10 @@ using LogoFX.Data.UnitOfWork;
 using LogoFX.Core;
 using WmuxCommonCS;
 using WmuxDALCommon;
-using WmuxDALCommon.Monitoring;
-using WmuxDALCommon.Repositories;
 using WmuxDALCommon.Services;
 using WmuxDALCommon.SoftwareUpgrade;
 using WmuxDALCommon.Utilites;
 using WmuxDALIntefaces;
-using WmuxDALCommon.Internals;
-using WmuxDALCommon.VersionCompatibility;
-using WmuxDALIntefaces.Dal;
 using WmuxDALIntefaces.Interfaces;
 using LogoFX.Data;
 using System.Text;
@@ -27,7 +22,6 @@ using System.Net.NetworkInformation;
 using System.Diagnostics;
 using ZalmeRio.Ftps;
 using System.IO;
-using BraveRo.Managers;
 using static WmuxCommonCS.BLConsts;
 
 
@@ -318,10 +312,10 @@ namespace WmuxDALImpl
 
             if (Results.ContainsKey(MibAttributes.SectorId + "0"))
             {
-                var s = Results[MibAttributes.SectorId + "0"].Value;
-                if (s != null)
+                var sectorId = Results[MibAttributes.SectorId + "0"].Value;
+                if (sectorId != null)
                 {
-                    SectorId = s;
+                    SectorId = sectorId;
                     m_system.SectorId = SectorId;
                 }
             }

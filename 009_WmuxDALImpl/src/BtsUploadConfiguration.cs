@@ -655,8 +655,8 @@ namespace WmuxDALImpl
                 return;
             }
 
-            // Only a weak reference to the handler is registered.
-            m_service.ResultsRegistration(Results, IpParams.IPAddress, SessionId, new WeakReference<MessageReceivedEventHandler>(DeviceDataUpdated));
+            // The handler is registered as the other devices register theirs (CBLService keeps no weak references).
+            m_service.ResultsRegistration(Results, IpParams.IPAddress, SessionId, DeviceDataUpdated);
             InsertQueryToQueue(eQueryStages.TestMethod, SessionId);
         }
 

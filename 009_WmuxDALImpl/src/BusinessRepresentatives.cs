@@ -12,9 +12,7 @@ using System.Runtime.Serialization;
 using System.Text;
 using System.Windows.Media;
 using WmuxCommonCS;
-using WmuxCommonCS.ExtentionMethods;
 using WmuxDALIntefaces;
-using WmuxDALImpl.Properties;
 using Math = System.Math;
 
 namespace WmuxDALImpl
@@ -407,8 +405,18 @@ namespace WmuxDALImpl
         }
     }
 
-    public class MultipleAlertsManager : IDisposable, IMultipleAlertsManager
+    public class MultipleAlertsManager : Model, IDisposable, IMultipleAlertsManager
     {
+        /// <summary>Raised when listeners should read the alerts again (RequestAllMibsData).</summary>
+        public event Action OnAlertUpdated;
+
+        /// <summary>The manager keeps no device of its own: it tells its listeners to read the current alerts again.</summary>
+        public void RequestAllMibsData()
+        {
+            if (OnAlertUpdated != null)
+                OnAlertUpdated();
+        }
+
         private bool m_disposed;
         readonly string CONFIG_SITE_APPLY_GENERAL = GlobalResource.multiGeneralMsg;
         readonly string CONFIG_SITE_APPLY_QUESTION = GlobalResource.genMsg_IF_CONTINUE;

@@ -5,12 +5,10 @@ namespace WmuxDALImpl {
     using Caliburn.Micro;
     using LogoFX.Async;
     using WmuxCommonCS;
-    using WmuxCommonCS.LogManager.Interfaces;
     using WmuxDALCommon;
     using WmuxDALIntefaces;
-    using WmuxDALIntefaces.Exceptions;
     using WmuxDALIntefaces.Interfaces;
-    using WmuxDALIntefaces.MpToMpSecurity;
+    using LogoFX.Data;
     using BraveRo.Extentions;
 
     public class CBtsManager : BtsCommon, IBtsSector, IHaveAntenna {

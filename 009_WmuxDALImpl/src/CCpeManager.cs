@@ -27,7 +27,7 @@ namespace WmuxDALImpl
 
 		private CpeWorkingModes m_workingMode;
 		protected NumOfResources _numberOfResources;
-		private int m_range;
+		protected int m_range;
 		private eReadOnlyStates m_roState;
 		private int m_MgNumber;
 		protected CThroughput m_tput;
@@ -114,7 +114,7 @@ namespace WmuxDALImpl
 				if (!IsLocal)
 				{
 					IDataAccess provider = IoC.Get<IDataAccess>();
-					IDataLayer dal = provider.DataLayer;
+					IUserDataLayer dal = provider.DataLayer;
 				}
 				return m_roState;
 			}
@@ -793,7 +793,7 @@ namespace WmuxDALImpl
 
 			// The channel manager is replaced on every call, so anything stored in the previous
 			// instance is dropped.
-			m_channelMngr = m_productObj.IsHighResolution ? (IChannelManagerCommon)new ChannelManagerHR() : (IChannelManagerCommon)new ChannelManagerCommon();
+			m_channelMngr = m_productObj.IsHighResolution ? (CChannelManager)new ChannelManagerHR() : (CChannelManager)new ChannelManagerCommon();
 
 			m_channelMngr.Resolution = res;
 		}

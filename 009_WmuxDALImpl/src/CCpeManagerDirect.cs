@@ -13,20 +13,11 @@ using WmuxDALIntefaces.AntennaAlignment;
 using WmuxCommonCS;
 using ZalmeRio;
 using WmuxDALCommon;
-using BraveRo.Attributes;
-using WmuxDALImpl.DataObjects;
 using WmuxDALImpl.AntennaAlignment;
 using WmuxDALImpl.Helpers;
 using BraveRo;
-using WmuxDALImpl.MdoDateTime;
-using WmuxDALImpl.TxRxRateObjects;
 using System.Xml.XPath;
-using WmuxDALImpl.Security;
-using WmuxDALImpl.GlobalData;
 using LogoFX.Data;
-using WmuxDALImpl.RSS.HighResolution;
-using WmuxDALImpl.RSS.SingleHsu;
-using WmuxDALImpl.RSS;
 using static WmuxCommonCS.GlobalConsts;
 
 namespace WmuxDALImpl
@@ -870,28 +861,28 @@ namespace WmuxDALImpl
                     }
                     else
                     {
-                        if (TryExtractUnsignIntVal(Results, MibAttributes.TotalFrames + "0", ref tmpOutCounter))
+                        if (TryExtractUnsignIntVal(Results, MibAttributes.TotalFrames + "0", out tmpOutCounter))
                         {
                             // Frame deltas are scaled by the monitor interval to give a rate.
                             m_txRxRate.CalculateTotalFramesDelta(tmpOutCounter, m_settings.MonitorInterval);
                         }
 
-                        if (TryExtractUnsignIntVal(Results, MibAttributes.PortInBytes + "0", ref tmpOutCounter))
+                        if (TryExtractUnsignIntVal(Results, MibAttributes.PortInBytes + "0", out tmpOutCounter))
                         {
                             m_txRxRate.RxRateBytesLan1 = m_txRxRate.RxRateBytes = m_txRxRate.GetRxBytes(tmpOutCounter);
                         }
 
-                        if (TryExtractUnsignIntVal(Results, MibAttributes.PortOutBytes + "0", ref tmpOutCounter))
+                        if (TryExtractUnsignIntVal(Results, MibAttributes.PortOutBytes + "0", out tmpOutCounter))
                         {
                             m_txRxRate.TxRateBytesLan1 = m_txRxRate.TxRateBytes = m_txRxRate.GetTxBytes(tmpOutCounter);
                         }
 
-                        if (TryExtractUnsignIntVal(Results, MibAttributes.PortInFrames + "0", ref tmpOutCounter))
+                        if (TryExtractUnsignIntVal(Results, MibAttributes.PortInFrames + "0", out tmpOutCounter))
                         {
                             m_txRxRate.RxRateFramesLan1 = m_txRxRate.RxRateFrames = m_txRxRate.GetRxFrames(tmpOutCounter);
                         }
 
-                        if (TryExtractUnsignIntVal(Results, MibAttributes.PortOutFrames + "0", ref tmpOutCounter))
+                        if (TryExtractUnsignIntVal(Results, MibAttributes.PortOutFrames + "0", out tmpOutCounter))
                         {
                             m_txRxRate.TxRateFramesLan1 = m_txRxRate.TxRateFrames = m_txRxRate.GetTxFrames(tmpOutCounter);
                         }
@@ -1464,13 +1455,13 @@ namespace WmuxDALImpl
             {
                 MibAttributes.DFSState
             };
-            _queriesHelper.UpdateActivation(eQueryStages.CPE_DEVICE_DATA_INIT, attrNames);
+            _queriesHelper.UpdateActivation(eQueryStages.CPE_DEVICE_DATA_INIT, attrNames, true);
 
             attrNames = new List<string>()
             {
                 MibAttributes.ChannelAdminState
             };
-            _queriesHelper.UpdateActivation(eQueryStages.CHANNEL_ADMIN_STATE, attrNames);
+            _queriesHelper.UpdateActivation(eQueryStages.CHANNEL_ADMIN_STATE, attrNames, true);
         }
 
         private void ActivateGpsDataMonitoring(bool isActive)
@@ -1532,12 +1523,12 @@ namespace WmuxDALImpl
 
             try
             {
-                this._spectrumElement.AntenaA.CBW = ((IDeviceBase)this).ChannelManager.ChannelBW;
-                this._spectrumElement.AntenaB.CBW = ((IDeviceBase)this).ChannelManager.ChannelBW;
-                this._spectrumElement.AntenaA.CBWHeight = ((IDeviceBase)this).RssData.RssCpe;
-                this._spectrumElement.AntenaB.CBWHeight = ((IDeviceBase)this).RssData.RssCpe;
-                this._spectrumElement.AntenaA.WorkingFrequency = ((IDeviceBase)this).ChannelManager.Frequency;
-                this._spectrumElement.AntenaB.WorkingFrequency = ((IDeviceBase)this).ChannelManager.Frequency;
+                this._spectrumElement.AntenaA.CBW = ((ILocalDevice)this).ChannelManager.ChannelBW;
+                this._spectrumElement.AntenaB.CBW = ((ILocalDevice)this).ChannelManager.ChannelBW;
+                this._spectrumElement.AntenaA.CBWHeight = ((ICpe)this).RssData.RssCpe;
+                this._spectrumElement.AntenaB.CBWHeight = ((ICpe)this).RssData.RssCpe;
+                this._spectrumElement.AntenaA.WorkingFrequency = ((ILocalDevice)this).ChannelManager.Frequency;
+                this._spectrumElement.AntenaB.WorkingFrequency = ((ILocalDevice)this).ChannelManager.Frequency;
                 this._spectrumElement.AntenaA.Title = GlobalResource.frmSpectrumViewTxt_mnuAntennaA;
                 this._spectrumElement.AntenaB.Title = GlobalResource.frmSpectrumViewTxt_mnuAntennaB;
             }

@@ -6,22 +6,18 @@ using System.Linq;
 using Caliburn.Micro;
 using LogoFX.Async;
 using WmuxCommonCS;
-using WmuxCommonCS.MessageRouter;
 using WmuxDALCommon;
 using WmuxDALCommon.SoftwareUpgrade;
-using WmuxDALCommon.SolicitedServices;
 using WmuxDALIntefaces;
 using WmuxDALIntefaces.Interfaces;
-using WmuxDALIntefaces.interfaces.HSU;
 using WmuxDALImpl.AntennaAlignment;
 using WmuxDALImpl.Helpers;
 using WmuxDALIntefaces.AntennaAlignment;
-using WmuxDALIntefaces.Qos;
-using WmuxDALCommon.Qos;
 using IBtsSector = WmuxDALIntefaces.IBtsSector;
 using IServiceCategory = WmuxDALIntefaces.IServiceCategory;
 using IUIResponse = WmuxDALIntefaces.IUIResponse;
 using MibAttributes = WmuxDALIntefaces.MibAttributes;
+using LogoFX.Data;
 
 
 namespace WmuxDALImpl
@@ -671,7 +667,7 @@ namespace WmuxDALImpl
         {
             // A successful CPE_EMS reply marks the unit initialized before the base handler
             // processes it.
-            if (e.ErrorStatus == GlobalConsts.eStatuses.SUCCESS &&
+            if (e.ErrorStatus == GlobalConsts.ErrorStatusSNMP.ERR_NO_ERROR &&
                 e.QueryStage == GlobalConsts.eQueryStages.CPE_EMS)
             {
                 
@@ -934,7 +930,7 @@ namespace WmuxDALImpl
             if (GlobalMethods.IsResidentialHsu(MobilityTypeInCpe) && data.MobilityType == 1 &&
                 (data.DownTs > 1 || data.UpTs > 1))
             {
-                m_appAdminService.HsuAutoConfigurationRequired(Name, CpeId);
+                m_appAdminService.HsuAutoConfigurationRequired(Name, CpeId, 1); // aligned back to one slot each way
             }
 
             ((EthernetCpe)m_ethernet).PppoeFiltering = (BLConsts.PpoeFiltering)data.PppoeFilter;

@@ -10,27 +10,18 @@ using Caliburn.Micro;
 using LogoFX.Data;
 using LogoFX.Async;
 using WmuxCommonCS;
-using WmuxCommonCS.Classes;
-using WmuxCommonCS.Interfaces;
 using WmuxDALCommon;
 using WmuxDALCommon.Services;
-using WmuxDALFTPResources;
-using WmuxDALFTPResources.Interfaces;
-using WmuxDALFTPResources.MonitorFileHelpers;
-using WmuxDALFTPResources.UpgradeEvents;
-using WmuxDALFTPResources.UploadData;
 using WmuxDALIntefaces;
 using WmuxDALIntefaces.AntennaAlignment;
 using WmuxDALIntefaces.Interfaces;
 using WmuxDALIntefaces.Services;
 using WmuxDALIntefaces.SiteSurveyor;
-using WmuxDALIntefaces.ElberioAntennaAlignment;
 using WmuxDALImpl.AntennaAlignment;
 using WmuxDALImpl.Classes.Helpers;
 using WmuxDALImpl.SiteSurveyor;
 using System.Text.RegularExpressions;
 using LogoFX.Infra;
-using WmuxDALImpl.SessionManager;
 using GlobalConsts = WmuxCommonCS.GlobalConsts;
 using IMonitorFileHelper = WmuxDALIntefaces.Interfaces.IMonitorFileHelper;
 
@@ -947,7 +938,7 @@ namespace WmuxDALImpl
 				fixSettings.CpeId = cpe.CpeId;
 				fixSettings.Name = cpe.Name;
 				// Falls back to the air MAC reported by the BTS when the CPE's own MAC is empty.
-				fixSettings.MacAddress = String.IsNullOrEmpty(cpe.Product.MacAddress) ? cpe.Product.AirMacAddressInBts : cpe.Product.MacAddress;
+				fixSettings.MacAddress = String.IsNullOrEmpty(cpe.Product.MacAddress) ? ((IProductDataCpe)cpe.Product).AirMacAddressInBts : cpe.Product.MacAddress;
 				fixSettings.Location = cpe.Location;
 				fixSettings.GeoLocation = cpe.GeoInformation.DeviceLatitude + "," + cpe.GeoInformation.DeviceLongitude;
 				fixSettings.TimeSlots = cpe.NumOfResources.DownLink;
@@ -961,7 +952,7 @@ namespace WmuxDALImpl
 			{
 				fixSettings.CpeId = cpe.CpeId;
 				fixSettings.Name = cpe.Name;
-				fixSettings.MacAddress = String.IsNullOrEmpty(cpe.Product.MacAddress) ? cpe.Product.AirMacAddressInBts : cpe.Product.MacAddress;
+				fixSettings.MacAddress = String.IsNullOrEmpty(cpe.Product.MacAddress) ? ((IProductDataCpe)cpe.Product).AirMacAddressInBts : cpe.Product.MacAddress;
 				fixSettings.Location = cpe.Location;
 				fixSettings.GeoLocation = cpe.GeoInformation.DeviceLatitude + "," + cpe.GeoInformation.DeviceLongitude;
 				fixSettings.TimeSlots = cpe.NumOfResources.DownLink;

@@ -6,15 +6,12 @@ using System.Globalization;
 using System.Linq;
 using System.Threading;
 using WmuxCommonCS;
-using WmuxCommonCS.Attributes;
-using WmuxCommonCS.Attributes.Validators;
 using WmuxDALCommon;
 using WmuxDALImpl.Classes;
 using WmuxDALImpl.Classes.Helpers;
 using WmuxDALImpl.Classes.Holders;
 using WmuxDALIntefaces;
 using WmuxDALIntefaces.Interfaces;
-using WmuxDALIntefaces.Attributes;
 using WmuxDALIntefaces.Services;
 using Caliburn.Micro;
 using LogoFX.Async;
@@ -25,6 +22,12 @@ namespace WmuxDALImpl
 {
 	public abstract class CMpDeviceBase : DeviceBase
 	{
+		/// <summary>Sets the prepared changes without waiting for the answer (no callback).</summary>
+		public void SetDataRequest(BLConsts.eMPBLInterrupts type = BLConsts.eMPBLInterrupts.None)
+		{
+			SetDataRequest(type, null);
+		}
+
 		#region Protected fields
 
 		protected string m_minDualRateIndex = "136";

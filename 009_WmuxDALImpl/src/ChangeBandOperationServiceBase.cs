@@ -6,7 +6,6 @@ using System.Threading;
 using System.Windows.Threading;
 using LogoFX.Async;
 using WmuxCommonCS;
-using WmuxCommonCS.PhysAgent;
 using WmuxDALIntefaces;
 using LogoFX.Data;
 using Timer = System.Timers.Timer;
@@ -310,8 +309,8 @@ namespace WmuxDALImpl
                 }
                 else
                 {
-                    device.Bands = result.Responce.DataObject as List<IBand>;
-                    callback(new AsyncResponceEventArgs<IList<IBand>>(device.Bands));
+                    ((CMpDeviceBase)device).Bands = result.Responce.DataObject as List<IBand>;
+                    callback(new AsyncResponceEventArgs<IList<IBand>>(((CMpDeviceBase)device).Bands));
                 }
             });
         }

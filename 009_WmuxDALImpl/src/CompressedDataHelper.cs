@@ -2,7 +2,6 @@ using System;
 using System.Collections.Generic;
 using WmuxCommonCS;
 using WmuxDALIntefaces;
-using WmuxDALIntefaces.FileSystem_Interfaces;
 
 namespace WmuxDALImpl
 {

@@ -100,7 +100,15 @@ namespace WmuxDALImpl
                                new HsuCategoriesFeature(),
                                new RadiusFeature(),
                                new SecurityFeature(),
-                               new EthernetConfigurationFeature()
+                               new EthernetConfigurationFeature(),
+                               // Air interface, HSS, antenna, TX ratio and VLAN settings of the base unit;
+                               // the management IP last, since changing it ends the session.
+                               new AirInterfaceConfigurationFeature(),
+                               new HssConfigurationFeature(),
+                               new TxAntennaConfigurationFeature(),
+                               new TxRatioConfigurationFeature(),
+                               new VlanManagementFeature(),
+                               new IpManagementFeature()
                            };
         }
 

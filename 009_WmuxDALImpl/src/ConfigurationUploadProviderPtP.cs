@@ -30,8 +30,8 @@ namespace WmuxDALImpl
 
         protected override void CreateFeatures()
         {
-          // A point-to-point backup covers only these six features; the 5K provider adds mobility,
-          // HSU, RADIUS, security and Ethernet features.
+          // A point-to-point backup covers these features; the 5K provider adds mobility, HSU,
+          // RADIUS, security and Ethernet features.
           _features = new List<IFeature>
                            {
                                new SystemConfigurationFeature(),
@@ -40,6 +40,13 @@ namespace WmuxDALImpl
                                new DateTimeConfigurationFeature(),
                                new QosConfigurationFeature(),
                                new HbsTerminalsFeature(),
+                               new AirInterfaceConfigurationFeature(),
+                               new HssConfigurationFeature(),
+                               new TxAntennaConfigurationFeature(),
+                               new TxRatioConfigurationFeature(),
+                               new VlanManagementFeature(),
+                               // The management IP last, since changing it ends the session.
+                               new IpManagementFeature(),
                            };
         }
     }

@@ -107,7 +107,7 @@ namespace WmuxDALImpl
         /// </summary>
         public bool IsValid;
         public bool AntennaAutoSelectSupported { get; set; }
-        public AntennaAlignment.DeviceAlignmentStatuses AntennaAlignmentState { get; set; }
+        public WmuxDALIntefaces.AntennaAlignment.DeviceAlignmentStatuses AntennaAlignmentState { get; set; }
         public double LqdCurrentDl { get; set; }
         public double LqdCurrentUl { get; set; }
         public string AggregateCapacity;

@@ -4,19 +4,17 @@ using System.Globalization;
 using System.Windows;
 using System.Windows.Documents;
 using WmuxCommonCS;
-using WmuxCommonCS.Hardware;
 using WmuxDALCommon;
-using WmuxDALImpl.Entities;
 using WmuxDALIntefaces;
 using WmuxDALIntefaces.Interfaces;
-using WmuxDALIntefaces.Reports;
 using LogoFX.Client.Core;
-using BraveRo.Services.Interfaces;
 
 namespace WmuxDALImpl
 {
 	public sealed class CpeDirectSector : CCpeManagerDirect, ICpeDirectSector
 	{
+		// Monitor results come back tagged with this session as well as the device's own (IsMyResponse).
+		private const string sSessionIdMonitorOnly = "-1";
 		#region ICpeDirectSector
 
 		/// <summary>

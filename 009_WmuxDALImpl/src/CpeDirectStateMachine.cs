@@ -2,7 +2,6 @@ using System;
 using System.Linq;
 using WmuxDALCommon;
 using WmuxCommonCS;
-using WmuxCommonCS.CBL;
 using WmuxDALIntefaces;
 
 namespace WmuxDALImpl

@@ -492,8 +492,8 @@ namespace WmuxDALImpl
 
             Name = data.Name;
             Location = data.Location;
-            _numberOfResources.UpdateUpLinkResources(data.UpTs);
-            _numberOfResources.UpdateDownLinkResources(data.DownTs);
+            _numberOfResources.UpdateUpLinkResources(data.UpTs, true);
+            _numberOfResources.UpdateDownLinkResources(data.DownTs, true);
             ((EthernetCpe)m_ethernet).MIRDownLink = data.DownMir;
             ((EthernetCpe)m_ethernet).MIRUpLink = data.UpMir;
             m_antenna.AntennaTxMode = (GlobalConsts.eAntennaTxMode)data.DualAntennaTxMode;

@@ -7,8 +7,6 @@ using LogoFX.Data;
 using LogoFX.Async;
 using WmuxCommonCS;
 using Caliburn.Micro;
-using WmuxPresentationCommon.Enums;
-using WmuxDALIntefaces.Settings;
 
 namespace WmuxDALImpl
 {

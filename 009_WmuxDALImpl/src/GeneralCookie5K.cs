@@ -39,7 +39,9 @@ namespace WmuxDALImpl
             // or ChangeValue sets it.
             foreach (Consts.eGeneralCookie5K item in Enum.GetValues(typeof(Consts.eGeneralCookie5K)))
             {
-                _values.Add(item, String.Empty);
+                // The indexer, not Add: the enum has alias names (SUB_PROJECT_TYPE = SubProjectType),
+                // which GetValues lists once per name.
+                _values[item] = String.Empty;
             }
         }
 

@@ -210,6 +210,11 @@ namespace WmuxDALImpl
         /// </summary>
         /// <param name="device">Device to create working copy for</param>
         /// <param name="data">Not in use.</param>
+        // Nothing calls SetModelEc; the feature restores through SetModelData.
+        public override void SetModelEc(IDevice device, ResultCallback callback)
+        {
+        }
+
         public override void Backup(IDevice device, object data = null)
         {
             // Records the agent version as the feature version, which assumes device.Support is

@@ -2,11 +2,8 @@ using System;
 using System.Collections.Generic;
 using LogoFX.Async;
 using WmuxCommonCS;
-using WmuxDALCommon.OperationModes;
 using WmuxDALIntefaces;
-using WmuxDALImpl.Properties;
 using BraveRo;
-using WmuxDALIntefaces.Events;
 
 namespace WmuxDALImpl
 {

@@ -108,5 +108,12 @@ namespace WmuxDALImpl
 
     public class CMajorPerfDataList : CTableDataList<IPerformanceData>
     {
+        /// <summary>Header of the columns that MajorPerfData.ToRawString writes, in its order.</summary>
+        public override string GetTitle(string delimeter = "\t")
+        {
+            return string.Join(delimeter, new[] { "Integrity", "Date & Time", "UAS", "ES", "SES", "BBE", "Min RSL", "Max RSL",
+                "RSL Thresh 1", "RSL Thresh 2", "Min TSL", "Max TSL", "TSL Thresh", "BBER Thresh", "Rx MBytes", "Tx MBytes",
+                "Capacity Thresh", "Traffic Thresh", "Active Seconds" }) + delimeter + Environment.NewLine;
+        }
     }
 }

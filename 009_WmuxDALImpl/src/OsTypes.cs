@@ -23,6 +23,18 @@ namespace WmuxDALImpl
         winSrv2008R232,
         winSrv2008R264,
         winSrv201232,
-        winSrv201264
+        winSrv201264,
+        win64_seven,
+        win64_srv2008,
+        win64_srv2008R2,
+        win64_srv2012,
+        win64_vista,
+        win64_win8,
+        win7,
+        win8,
+        winSrv2008,
+        winSrv2008R2,
+        winSrv2012,
+        winVista,
     }
 }

@@ -560,5 +560,48 @@ namespace WmuxDALImpl
         }
 
         #endregion
+
+        #region Monitoring (IPerfMonitorManager)
+
+        private bool _isMonitoring;
+        private bool _isPaused;
+
+        /// <summary>Raised after each monitoring read of the performance table.</summary>
+        public event Action<IPerfMonitorManager> AgrCounterUpdated;
+
+        /// <summary>Starts monitoring and reads the table once.</summary>
+        public void StartMonitoringProcess()
+        {
+            _isMonitoring = true;
+            _isPaused = false;
+            RequestMonitoringData();
+        }
+
+        /// <summary>Reads the performance table while monitoring runs and is not paused; AgrCounterUpdated follows a good read.</summary>
+        public void RequestMonitoringData()
+        {
+            if (!_isMonitoring || _isPaused)
+                return;
+            GetRawData(result =>
+            {
+                if (result.Error == null && AgrCounterUpdated != null)
+                    AgrCounterUpdated(this);
+            });
+        }
+
+        /// <summary>true pauses the reads, false resumes them with a read.</summary>
+        public void PauseMonitoring(bool isPause)
+        {
+            _isPaused = isPause;
+            if (!isPause)
+                RequestMonitoringData();
+        }
+
+        public void StopMonitoring()
+        {
+            _isMonitoring = false;
+        }
+
+        #endregion
     }
 }

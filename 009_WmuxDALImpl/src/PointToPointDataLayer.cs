@@ -757,14 +757,14 @@ namespace WmuxDALImpl
 
         public override List<string> GetHsusSyncEServiceNoSupport()
         {
-            return _cpe.Ethernet.SyncEPerformance == BLConsts.SyncSrvSyncEPerfStates.SyncEPerfOverProposedToOverTheAirNotAvailable
+            return ((IEthernetCpe)_cpe.Ethernet).SyncEPerformance == BLConsts.SyncSrvSyncEPerfStates.SyncEPerfOverProposedToOverTheAirNotAvailable
                 ? new List<string> {_cpe.Name}
                 : new List<string>();
         }
 
         public override List<string> GetHsus1588ServiceNoSupport()
         {
-            return _cpe.Ethernet.TcPerformance == BLConsts.SyncSrv1588TcPerfStates.OverProposed1588PerfNotAvailable
+            return ((IEthernetCpe)_cpe.Ethernet).TcPerformance == BLConsts.SyncSrv1588TcPerfStates.OverProposed1588PerfNotAvailable
                 ? new List<string> { _cpe.Name }
                 : new List<string>();
         }

@@ -138,6 +138,11 @@ namespace WmuxDALImpl
             callback(new AsyncResponceEventArgs());
         }
         //this function is called for backing up the current feature data from the device
+        // Nothing calls SetModelEc; the feature restores through SetModelData.
+        public override void SetModelEc(IDevice device, ResultCallback callback)
+        {
+        }
+
         public override void Backup(IDevice device, object data = null)
         {
             // Records the agent version at backup time; the version gates in SetModelData depend

@@ -1,6 +1,5 @@
 using System;
 using WmuxDALIntefaces;
-using WmuxCommonCS.Network;
 using WmuxCommonCS;
 
 namespace WmuxDALImpl

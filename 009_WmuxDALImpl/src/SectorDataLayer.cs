@@ -14,9 +14,7 @@ using LogoFX.Data;
 using WmuxCommonCS;
 using WmuxDALIntefaces;
 using WmuxDALIntefaces.DebugTools;
-using WmuxDALIntefaces.Events;
 using WmuxDALIntefaces.Services;
-using WmuxDALImpl.BtsControl;
 using WmuxDALImpl.Classes.Helpers;
 using WmuxDALImpl.Classes.Services.ChangeBandServices;
 using WmuxDALImpl.Helpers;
@@ -24,6 +22,7 @@ using WmuxDALCommon;
 using LogoFX.Async;
 using WmuxDALImpl.Classes;
 using WmuxDALImpl.SiteSurveyor;
+using WmuxDALIntefaces.SiteSurveyor;
 
 namespace WmuxDALImpl
 {
@@ -1738,7 +1737,7 @@ namespace WmuxDALImpl
         public override List<string> GetDevicesForSWU()
 		{
 			var returnValue = new List<string>();
-			ISectorData sectorData = IoC.Get<IDataAccess>().Sector;
+			ISector sectorData = IoC.Get<IDataAccess>().Sector;
 			IBtsSector btsSector = sectorData.Bts;
 			if (btsSector != null && btsSector.IpParams.IPAddress != null)
 			{

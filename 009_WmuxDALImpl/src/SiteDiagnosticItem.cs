@@ -4,8 +4,6 @@ using System.Linq;
 using WmuxDALIntefaces;
 using WmuxCommonCS;
 using LogoFX.Async;
-using WmuxDALIntefaces.Settings;
-using WmuxCommonCS.BLInterrupts;
 using WmuxResources = WmuxCommonCS.GlobalResource;
 using WmuxDALImpl.Classes.GetDiagnostic;
 using LogoFX.Data;

@@ -10,13 +10,11 @@ using Caliburn.Micro;
 using LogoFX.Async;
 using LogoFX.Data;
 using WmuxCommonCS;
-using WmuxCommonCS.ExceptionsManager;
 using WmuxDALCommon;
 using WmuxDALCommon.Converters;
 using WmuxDALImpl.Classes.Holders;
 using WmuxDALImpl.Helpers;
 using WmuxDALIntefaces;
-using WmuxDALIntefaces.Core;
 using WmuxDALIntefaces.Interfaces;
 using ISnmpUser = WmuxDALIntefaces.ISnmpUser2;
 
@@ -89,7 +87,7 @@ namespace WmuxDALImpl
 			_wiFiConfig = new WiFiConfig();
             _security = new SecurityBts {
 				Aes256Enabled = false,
-				Aes256Status = Aes256Statuses.Disable,
+				Aes256Status = BLConsts.Aes256Statuses.Disable,
 				Aes256Supported = false
 			};
 
@@ -164,7 +162,7 @@ namespace WmuxDALImpl
         }
         public ISupportMp Support
         {
-            get { return m_support; }
+            get { return (ISupportMp)m_support; }
         }
         public ITxRxRate TxRxRate
         {
@@ -223,7 +221,7 @@ namespace WmuxDALImpl
         {
             get
             {
-                return m_productObj;
+                return (IProductDataMp)m_productObj;
             }
         }
 
@@ -1383,7 +1381,7 @@ namespace WmuxDALImpl
                 string value = Results[MibAttributes.MacAddress + 1].Value;
                 if (!string.IsNullOrEmpty(value))
                 {
-                    m_productObj.EthMacAddress = value;
+                    ((ProductDataMp)m_productObj).EthMacAddress = value;
                 }
             }
 
@@ -1410,7 +1408,7 @@ namespace WmuxDALImpl
                 string value = Results[MibAttributes.RadioRevision + "0"].Value;
                 if (!string.IsNullOrEmpty(value))
                 {
-                    m_productObj.RadioRevision = value;
+                    ((ProductDataMp)m_productObj).RadioRevision = value;
                 }
             }
 
@@ -1828,7 +1826,7 @@ namespace WmuxDALImpl
 
                     bag.Add(BLConsts.eConfigPages.NetworkConfig, m_ipParams.Clone() as IModel);
 
-                    bag.Add(BLConsts.eConfigPages.Product, m_productObj.Clone() as IModel);
+                    bag.Add(BLConsts.eConfigPages.Product, ((ProductDataMp)m_productObj).Clone() as IModel);
                     bag.Add(BLConsts.eConfigPages.HssSetting, m_hssData.Clone() as IModel);
                     bag.Add(BLConsts.eConfigPages.Security, _security.Clone() as IModel);
 
@@ -1987,7 +1985,7 @@ namespace WmuxDALImpl
                 string value = Results[MibAttributes.MacAddress + 1].Value;
                 if (!string.IsNullOrEmpty(value))
                 {
-                    m_productObj.EthMacAddress = value;
+                    ((ProductDataMp)m_productObj).EthMacAddress = value;
                 }
             }
 

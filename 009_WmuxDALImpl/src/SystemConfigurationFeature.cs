@@ -160,6 +160,11 @@ namespace WmuxDALImpl
         }
 
         //this function is called for backing up the current feature data from the device
+        // Nothing calls SetModelEc; the feature restores through SetModelData.
+        public override void SetModelEc(IDevice device, ResultCallback callback)
+        {
+        }
+
         public override void Backup(IDevice device, object data = null)
         {
             Version = (FeatureVersion5K)((Support)device.Support).AgentVersion;

@@ -2,7 +2,6 @@ using System;
 using System.Text;
 using WmuxCommonCS;
 using LogoFX.Async;
-using WmuxDALIntefaces.Settings;
 using WmuxResources = WmuxCommonCS.GlobalResource;
 using System.Reflection;
 

@@ -23,6 +23,14 @@ namespace WmuxDALImpl
         /// <summary>
         /// use existing caller thread
         /// </summary>
-        OnCallerThread = 4
+        OnCallerThread = 4,
+        /// <summary>
+        /// fires once and is dropped (the names 008's schedulers use)
+        /// </summary>
+        SingleShot = None,
+        /// <summary>
+        /// fires every interval until unregistered
+        /// </summary>
+        Repeat = Continuous
     }
 }

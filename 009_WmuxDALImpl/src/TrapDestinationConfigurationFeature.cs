@@ -4,6 +4,7 @@ using System.Runtime.Serialization;
 using LogoFX.Async;
 using WmuxCommonCS;
 using WmuxDALIntefaces;
+using LogoFX.Data;
 
 namespace WmuxDALImpl
 {

@@ -2,6 +2,7 @@ using System;
 using LogoFX.Async;
 using WmuxCommonCS;
 using WmuxDALIntefaces;
+using LogoFX.Data;
 
 namespace WmuxDALImpl
 {

@@ -3,6 +3,7 @@ using static WmuxCommonCS.GlobalConsts;
 using WmuxDALCommon;
 using WmuxDALIntefaces;
 using WmuxDALIntefaces.Interfaces;
+using WmuxCommonCS;
 
 namespace WmuxDALImpl
 {

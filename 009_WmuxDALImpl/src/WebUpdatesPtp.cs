@@ -1,5 +1,4 @@
 using Caliburn.Micro;
-using WmuxCommonCS.Settings;
 using WmuxDALIntefaces;
 using Consts = WmuxCommonCS.GlobalConsts;
 using WmuxCommonCS;

@@ -849,19 +849,20 @@ namespace WmuxCommonCS
                 ulcSwuDeletingFileCancelRestore = 43,
                 eMonitorStatic = 44,
                 // Names callers use: new values go on from the last; a name for a declared member takes its value.
+                // The upgrade engine's polls (008 services) are the ulcSwu* actions above under other names.
                 BROADCAST_SETTING = 45, ChangeCount = 46, CheckForUpdates = 47, CheckUpdates = 48, CheckUpdatesNotFirst = 49, CheckWiFiPower = 50,
-                CONFIGURATION_MONITOR = 51, DeletingFile = 52, eMpActionAcsDfsOff = 53, eMpActionAimingFixationTimeOut = 54,
+                CONFIGURATION_MONITOR = 51, DeletingFile = ulcSwuDeletingFileCancelRestore, eMpActionAcsDfsOff = 53, eMpActionAimingFixationTimeOut = 54,
                 eMpActionAimingStabilizeTimeOut = 55, eMpActionAlignmentDataMonitoring = 56, eMpActionAlignmentMeasuringPollingDataMonitoring = 57,
                 eMpActionMPStatusMonitoring = 58, eMpActionSincTimeout = 59, eSwuUpdateRadiusCredentials = 60, GET_COUNTERS = 61,
-                HistEventCount = 62, HttpTransfer = 63, LicenseKeyDiagnosticMonitor = 64, MmUtilizationMonitorToFile = 65,
+                HistEventCount = 62, HttpTransfer = ulcSwuHttpTransferring, LicenseKeyDiagnosticMonitor = 64, MmUtilizationMonitorToFile = 65,
                 MmUtilizationTransportElement = 66, MONITOR = 67, Monitor = 68, MONITORING = 69, MONITORING_CONFIG = 70, mpAgentIdRediscovery = 71,
                 mpCPEConfigAcquisitionData = 72, mpFreqParamsMonitor = 73, mpMIRAcquisitionData = 74, mpMonitor = 75,
                 mpRequestForEnablebroadcast = 76, OnlineGetRespondError = 77, READ_PROJECT_TYPE = 78, ReadCpesChanges = 79, ReadLinksData = 80,
-                RefreshBtsCpes = 81, RefreshBtsStaticMonitor = 82, RestoreDeleteFileTimeout = 83, RestoreFileVadation = 84,
-                RestoreFileVadationPreTranferring = 85, RestoreTimeout = 86, RestoreTransfer = 87, RunMonitorQueryInterval = 88,
+                RefreshBtsCpes = 81, RefreshBtsStaticMonitor = 82, RestoreDeleteFileTimeout = ulcSwuDeletingFile, RestoreFileVadation = ulcSwuValidatingFile,
+                RestoreFileVadationPreTranferring = ulcSwuStatus, RestoreTimeout = ulcSwuRestoring, RestoreTransfer = ulcSwuTransferring, RunMonitorQueryInterval = 88,
                 SaveUtilizationParamToFile = 89, SnmpConnectMonitorTimer = 90, SurveyorWriteToFile = 91, TransRecMode = 92,
-                ulcSwuCheckingFile = 93, ulcSwuDeviceStateSampling = 94, ulcSwuFTPTimeout = 95, ulcSwuStatusSampling = 96,
-                ulcSwuTransferCmdSent = 97, ulcSwuUploadingFile = 98, ulcSwuValidatingUpgrade = 99, WriteToFile = 100
+                ulcSwuCheckingFile = ulcSwuStatus, ulcSwuDeviceStateSampling = ulcSwuBackuping, ulcSwuFTPTimeout = ulcSwuHttpTransferring, ulcSwuStatusSampling = ulcSwuStatus,
+                ulcSwuTransferCmdSent = ulcSwuTransferring, ulcSwuUploadingFile = ulcSwuBackuping, ulcSwuValidatingUpgrade = ulcSwuValidatingFileTwoStep, WriteToFile = 100
             }
 
             public enum eComboSwitchOperations : int

@@ -37,6 +37,10 @@ namespace WmuxCommonCS
         Disable,
         NotSupported,
         wpmOff,
+        // The modes 004 and 016 name (exit warning, Wi-Fi page and status).
+        Enabled, Service, ACTIVE, ACTIVE_SCAN, AUTOMATIC, ActiveAp, ActiveSta, Auto, BBOnly, CurrentlyForced, DISABLE,
+        EnabledFor2Minutes, EnabledForever, EnabledTemporarily, NoWiFi, OffForced, OnForced, PwrOldSta, Security,
+        WifiPowerModeOff, WifiPowerModeOn, WifiPowerModeStandby,
     }
 
     /// <summary>

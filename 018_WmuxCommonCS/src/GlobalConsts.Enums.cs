@@ -99,7 +99,7 @@ namespace WmuxCommonCS
             CBW10, CBW20, eCBWBlocked }
         public enum eChannelOperState { eEnabled, eDisabled }
         // designers set 101 as a site community (CType(101, eCommunityType))
-        public enum eCommunityType { CommunityNone, NONE = CommunityNone, eNone = CommunityNone, Extended2, BTS, CPE, FAP_W_Multi, ComDefault, eRead,
+        public enum eCommunityType { CommunityNone, NONE = CommunityNone, eNone = CommunityNone, Extended2, BTS = Local, CPE = Remote, FAP_W_Multi = Extended2 + 3, ComDefault, eRead,
             Read = eRead, eSessionIdRead, DEFAULT_DYNAMIC, Local, LOCAL = Local, LocalHsu = Local, LOCAL_SPA = Local, Local_Site = Local,
             LOCAL_SITE = Local, eLocal = Local, LCT_Local = Local, LOCAL_COMM = Local, LocalSite = Local, cLocal = Local, LocalComm = Local,
             evpLocalCommunity = Local, LOCAL_COMMUNITY = Local, ST_SNMP_WRITE_COMMUNITY_LOCAL_SITE = Local, ctSingleLocal = Local, LOC = Local,
@@ -111,11 +111,12 @@ namespace WmuxCommonCS
             eLinkRemoteOdu = P2pRemoteWrite, ctSingleRemote = P2pRemoteWrite, eRemoteSiteCommunityType = P2pRemoteWrite, RemoteSite = P2pRemoteWrite,
             RemoteEthernetModem = P2pRemoteWrite, et_RemoteSite = P2pRemoteWrite, REMOTE_200 = P2pRemoteWrite, RemoteCommunity = P2pRemoteWrite,
             ctrRemote = P2pRemoteWrite, REMOTE_A = P2pRemoteWrite, ctRemote = P2pRemoteWrite, eSNMPRemote = P2pRemoteWrite,
-            community_remote = P2pRemoteWrite, eRemoteMember = P2pRemoteWrite, eCommunityTypeRemote = P2pRemoteWrite, MP, BtsUploadConfiguration,
-            read_write, ReadWriteCommunity = read_write, eReadWrite = read_write, eCommunityTypeUsrPtpMonitor, eCommunityTypeUsrPtpLink, NotValid,
-            NULL, COMMUNITY_NULL = NULL, Undefined, eUndefined = Undefined, Session, comUNDEFINED, NA, Custom, nullLoginCommunity, ULC, ctCommunity1,
-            ctCommunity2, Public_Site2, Public_Site1, ELeft, ERight, Both, eBoth = Both, ODUAir1, ODUAir2, UNKNOW_COMM, MASTER_SITE, SLAVE_SITE,
-            CommunityA, CommunityB, ePublic, communityPublic = ePublic, evpNone, eSLAVE, Slave = eSLAVE, eSlaveCommunity = eSLAVE,
+            community_remote = P2pRemoteWrite, eRemoteMember = P2pRemoteWrite, eCommunityTypeRemote = P2pRemoteWrite, MP = Local, BtsUploadConfiguration = Local,
+            read_write = eCommunityTypeRemote + 3, ReadWriteCommunity = read_write, eReadWrite = read_write, eCommunityTypeUsrPtpMonitor, eCommunityTypeUsrPtpLink, NotValid,
+            NULL, COMMUNITY_NULL = NULL, Undefined, eUndefined = Undefined, Session, comUNDEFINED, NA, Custom, nullLoginCommunity, ULC, ctCommunity1 = Local,
+            // 025 names the local and the remote site so too (the values after them are kept).
+            ctCommunity2 = P2pRemoteWrite, Public_Site2 = P2pRemoteWrite, Public_Site1 = Local, ELeft = Local, ERight = P2pRemoteWrite, Both = ULC + 7, eBoth = Both, ODUAir1 = Local, ODUAir2 = P2pRemoteWrite, UNKNOW_COMM = Both + 3, MASTER_SITE = Local, SLAVE_SITE = P2pRemoteWrite,
+            CommunityA = Local, CommunityB = P2pRemoteWrite, ePublic = UNKNOW_COMM + 5, communityPublic = ePublic, evpNone, eSLAVE, Slave = eSLAVE, eSlaveCommunity = eSLAVE,
             SLAVE_COMMUNITY_TYPE = eSLAVE, Subscriber, Agent, Misc, ODU, CommunityAll, community_all = CommunityAll, Administrator, Configuration,
             ReadOnlyCommunity, Community_1, Community_2, eGet_Set, cmtyPM, cmtyODU1, eLinkOdu, Unit, Radio, GSR_RT, eMILRT, GOLD_COMMUNITY,
             READ_COMM, eCommunity1_Set, ATPCMinimized, eCommL16000, eCommR1800, eCommPublicSite1, eCommPublicSite2, ideviceWriteCom, rwCMD, rwGET,
@@ -279,8 +280,11 @@ namespace WmuxCommonCS
             GC_PROJECT_TYPE_ODU, eBaseStationSW, Gss, GSS = Gss, TypeGSS = Gss, eGSS = Gss, PT_NA, PT_HALO2K, PT_NEPTUNE, PT_ORION, PT_VENUS,
             PT_URANUS_3K, PT_URANUS, PT_SEC, HubBaseStation, BANDIT, CPE_ULC, WMUX_GSU, WMUX_ISU, MP, TypeUGS, Type2K, _2K = Type2K, TypeCPE_SLAVE,
             TypeCPEt, MANAGER, VSAT, Satellite, TDMA, PTP, PMP, eptSingleSiteSmall, eptSingleSiteLarge, eptSingleSiteMedium, ePT7000,
-            ePT9000E7_MD1_BandD, ePT9000E3, SLink, DLink, ETSI, HUBEVAL, IUEVAL, HarmonyCPE, eMMX_BASE, eMMX_PRO, eDAG_4, eWPP2_MAS_MMX,
-            eMMX_STANDALONE, eWPP2_VMS, GPS, Gps = GPS, GEOS4, GEOS3, SAVANNA, AVALON, GPS_P50C, GPSWI, _1K, _5K, _7k, _5k_1k, _5k_2k, _5kAxc7k,
+            ePT9000E7_MD1_BandD, ePT9000E3, SLink, DLink, ETSI, HUBEVAL, IUEVAL, HarmonyCPE,
+            // 013's upgrade factory names the package types that 013's package reader sets (swu.xml
+            // project_type); GPS keeps the value it had after them.
+            eMMX_BASE = SAVANNA, eMMX_PRO = AVALON, eDAG_4 = GEOS4, eWPP2_MAS_MMX = GEOS3,
+            eMMX_STANDALONE = GPS, eWPP2_VMS = GPSWI, GPS = HarmonyCPE + 7, Gps = GPS, GEOS4, GEOS3, SAVANNA, AVALON, GPS_P50C, GPSWI, _1K, _5K, _7k, _5k_1k, _5k_2k, _5kAxc7k,
             Gs_600, S40_sway_620, SNMPc, eTMC, TS12xx, ALTO_NT, ALTO, ALTO_AR, ptMobile, prjGeneric, SDM, SRM, LrStar, LrSc, ePrjType_GSS, eProjType_MCU, eProjType_PCU, ePmW2EHOP, ePmW2W, ePmR2, Safran, SKYEDGE_II, PTP25600, TORLALIO, BRS, Fibber,
             DualLink, Hub, RADWINGSS, RENRELOR5000BS, RENRELOR5000SS, WMUX5000_GPS, WMUX5000, UNIT_UNKNOWN, WMUX4000, WMUX3000, ePTP800G20, ePMP450m, ePTP450, ePTP600, ePTP40G, BH_TDD_V2, BTS_FDD, EVNELIA_5378_BTS, BTS_UNKNOWN,
             CPE_WOD, ULC_HIGH, ULC_MIDDLE, ULC_LOW, EVNELIA_5250, BH_EVNELIA_5100, eSA, WCT2KA, WCT1K03, e800, BS, BS2K,
@@ -315,7 +319,7 @@ namespace WmuxCommonCS
             PreSpectrumViewData, SpectrumFrequencyData, BandPlanConfigData, PreSiteConfig, PreSiteConfigStage = PreSiteConfig,
             PreSiteConfigQuery = PreSiteConfig, cookieData, MonitorRestricted, GPSData, GpsDataStage = GPSData, BandMismatch,
             BandMismatchStage = BandMismatch, Alignment_AngleData, Alignment_LastReportStateData, Alignment_FinalData,
-            AlignmentFinalDataStage = Alignment_FinalData, MobilityCpeIds, DetectionData, ChangesCounter, CbwInitData, PtpRemoteData,
+            AlignmentFinalDataStage = Alignment_FinalData, MobilityCpeIds, ChangesCounter, CbwInitData, PtpRemoteData,
             PTP_RemoteDataQuery = PtpRemoteData, FreqIdSubBands, SC_Get, SC_Init, ATPC_Init, AtpcInit = ATPC_Init, AutomaticAlignment,
             ChangesCounter_BtsRemote, LocalChannelSetting, ComboChannelSettings, SoftwareUpgrade_Status, SoftwareUpgrade_Error,
             SoftwareUpgrade_Metadata, COMMON_RadiusAuthentication, PerfMon_ModulationData, BandDetails, BandConfig, SwCapability,
@@ -403,9 +407,7 @@ namespace WmuxCommonCS
             QueryStage_MasterODU_Complete, QueryStage_MasterIDU_failed, QueryStage_SlaveIDU_failed, ReadIDU, Completed, Background, Query_DeviceType,
             eIdu, eResetCard, eSWULocal, eNMI, eSWULocalCPUId, eSWULocalSetDescr, MONITOR_CONFIG, MonitorConfigQuery = MONITOR_CONFIG, ARA_SERVICES,
             CHANNELS_STATE, CHANNELS_AVAIL_STATE, CHANNELS_DEFAULT, IDU_CONFIG, IDUConfigQuery = IDU_CONFIG, CONFIG_IN_WORK, SERVICES,
-            ServicesQuery = SERVICES, CBASIC_DATA, CONFIG_SITE, AIR_RSL_RADIO, AIR_ECC_RADIO, CONFIG_VLANTAGGING, CONFIG_RING, PROJECT_TYPE,
-            SNMP_USER_PROFILE_1, UI_SET_MULTI, RADIUS_USER_AUTHENTICATION_ACCESS, INITIAL_HANDSHAKING_DATA, LOCAL_CONNECTION_MODE_DATA,
-            siteMonitor_stage, eActiveAlarmsDataUpdated, GET_ANTENNA, GET_PRE_SPECTRUM_DATA, GET_SPECTRUM_DATA, GET_PRE_ASSOCIATED_DATA,
+            ServicesQuery = SERVICES, CBASIC_DATA, CONFIG_SITE, AIR_RSL_RADIO, AIR_ECC_RADIO, CONFIG_VLANTAGGING, CONFIG_RING, UI_SET_MULTI, siteMonitor_stage, eActiveAlarmsDataUpdated, GET_ANTENNA, GET_PRE_SPECTRUM_DATA, GET_SPECTRUM_DATA, GET_PRE_ASSOCIATED_DATA,
             GET_QOS_DATA, PortConfig, EhssConfig, EhssMembershipConfig, GET_SYNC_LOSS_THRESHOLD, GET_PREFERED_CHANNELS, GetCrcError,
             GetSpectrumTimeout, GET_PRE_ASSOCIATED_HSS_DATA, GET_ASSOCIATED_HSS_DATA, GET_PRE_HSS_DISCOVERY, GET_HSS_DISCOVERY, GetVlanTaggingConfig,
             AgenVersion, OduSetMode, AirQuery, AdvancedAirQuery, AvailableSerivcesQuery, InitialQuery, ChannelQuery,
@@ -429,7 +431,12 @@ namespace WmuxCommonCS
             eQueryStageBATCH_SET_DONE, eQueryStageBATCH_GET_DONE, eQueryStageGeneveRing, eQueryStageEX8, eQueryStageEX4, eQueryStage8,
             eQueryStageStatus, eChatMessageUpdate,
             // The agent version read that the point-to-point manager (019) calls "Connected".
-            Connected = eQUERY_AGENT_VERSION }
+            Connected = eQUERY_AGENT_VERSION,
+            // The detection stages under the names 019's ProjectDetector gives them; the query catalogue
+            // (008 MpQueriesHelper) builds them under the first names.
+            DetectionData = DetectionStage, PROJECT_TYPE = DetectionStage, INITIAL_HANDSHAKING_DATA = COMMON_InitialHandshaking,
+            LOCAL_CONNECTION_MODE_DATA = LocalConnectionModes, RADIUS_USER_AUTHENTICATION_ACCESS = COMMON_RadiusAuthenticationAccess,
+            SNMP_USER_PROFILE_1 = COMMON_UserManagement }
         public enum eRFPState { SUPPORTED, UNSUPPORTED, Unmonitored, eRFPSNotDefined, PPSCanNotBeSupported, NVOL, OFF, EDONotAvailable }
         public enum eRFPStateGSS { eNotDefined }
         // SNMP error-status codes (RFC 3416: 0 noError, 2 noSuchName, 3 badValue, 4 readOnly, 5 genErr); the manager's own statuses from 100 on

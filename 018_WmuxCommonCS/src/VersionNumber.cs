@@ -66,6 +66,12 @@ namespace WmuxCommonCS
             BuildNumber = build;
         }
 
+        /// <summary>A release without a build number (013: the releases that change a run's steps).</summary>
+        public VersionNumber(int firstNumber, int secondNumber, int thirdNumber)
+            : this(firstNumber, secondNumber, thirdNumber, 0)
+        {
+        }
+
 		public static VersionNumber TryParse(string inputVersionString)
 		{
 			Regex expression = new Regex(@"(?<Version>(?<VA>[1-9][0-9]*)\.(?<VB>[0-9])\.(?<VC>[0-9][0-9]*))_b(?<Build>[0-9]*)_(?<Date>.*[0-9][0-9][0-9][0-9])");

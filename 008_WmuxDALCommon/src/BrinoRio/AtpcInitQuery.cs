@@ -1,8 +1,8 @@
 using System.Collections.Generic;
-using LanmeraCommonCS;
+using WmuxCommonCS;
 using WmuxDALIntefaces;
 
-namespace BrinoRio
+namespace WmuxDALCommon
 {
     /// <summary>
     /// Builds the AtpcInit stage for sector base stations. It reads per-rate RSS targets and the

@@ -1,8 +1,8 @@
 using System.Collections.Generic;
-using LanmeraCommonCS;
+using WmuxCommonCS;
 using WmuxDALIntefaces;
 
-namespace BrinoRio
+namespace WmuxDALCommon
 {
     /// <summary>
     /// Builds the AutomaticAlignment stage, a single scalar read for PTP and sector base stations.

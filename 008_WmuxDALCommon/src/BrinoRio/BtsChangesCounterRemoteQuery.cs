@@ -1,8 +1,8 @@
 using System.Collections.Generic;
-using LanmeraCommonCS;
+using WmuxCommonCS;
 using WmuxDALIntefaces;
 
-namespace BrinoRio
+namespace WmuxDALCommon
 {
     /// <summary>
     /// Builds BtsChangesCounterRemote, which reads sync settings from a remote PTP base station.

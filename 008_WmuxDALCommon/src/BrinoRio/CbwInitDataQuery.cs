@@ -1,8 +1,8 @@
-using LanmeraCommonCS;
+using WmuxCommonCS;
 using WmuxDALIntefaces;
 using System.Collections.Generic;
 
-namespace BrinoRio
+namespace WmuxDALCommon
 {
     /// <summary>
     /// Builds the CbwInitData stage, which reads channel bandwidth and channel setup attributes.

@@ -1,8 +1,8 @@
 using System.Collections.Generic;
-using LanmeraCommonCS;
+using WmuxCommonCS;
 using WmuxDALIntefaces;
 
-namespace BrinoRio
+namespace WmuxDALCommon
 {
     /// <summary>
     /// Builds the ChangeChannelAdminState stage, a single channel admin state attribute at index

@@ -1,8 +1,8 @@
 using System;
-using LanmeraCommonCS;
+using WmuxCommonCS;
 using WmuxDALIntefaces;
 
-namespace BrinoRio
+namespace WmuxDALCommon
 {
     /// <summary>
     /// Base for device data access; identifies the device family from its sysObjectID.

@@ -1,10 +1,10 @@
 // ReSharper disable CheckNamespace
 
 using System.Collections.Generic;
-using LanmeraCommonCS;
+using WmuxCommonCS;
 
 
-namespace BrinoRio
+namespace WmuxDALCommon
 {
     /// <summary>
     /// Query set used to detect a device and identify its type and capabilities.

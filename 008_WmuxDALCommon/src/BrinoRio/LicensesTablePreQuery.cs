@@ -1,8 +1,8 @@
-using LanmeraCommonCS;
+using WmuxCommonCS;
 using WmuxDALIntefaces;
 using System.Collections.Generic;
 
-namespace BrinoRio
+namespace WmuxDALCommon
 {
     /// <summary>
     /// Builds LicensesTablePre, which reads only the licence count. Its device mask and level value

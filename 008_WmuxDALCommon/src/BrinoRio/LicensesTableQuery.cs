@@ -1,8 +1,8 @@
-using LanmeraCommonCS;
+using WmuxCommonCS;
 using WmuxDALIntefaces;
 using System.Collections.Generic;
 
-namespace BrinoRio
+namespace WmuxDALCommon
 {
     /// <summary>
     /// Builds LicensesTable, which reads licence row data at index "0". Its device mask and level

@@ -1,8 +1,8 @@
-using LanmeraCommonCS;
+using WmuxCommonCS;
 using WmuxDALIntefaces;
 using System.Collections.Generic;
 
-namespace BrinoRio
+namespace WmuxDALCommon
 {
     /// <summary>
     /// Builds the PtpRemoteData stage for the far end of a point-to-point link. Each entry names

@@ -1,8 +1,8 @@
 using System.Collections.Generic;
-using LanmeraCommonCS;
+using WmuxCommonCS;
 using WmuxDALIntefaces;
 
-namespace BrinoRio
+namespace WmuxDALCommon
 {
     /// <summary>
     /// Builds ServiceCategoryInitData, a reduced read of the service category table covering only

@@ -1,7 +1,7 @@
-using LanmeraCommonCS;
+using WmuxCommonCS;
 using WmuxDALIntefaces;
 
-namespace BrinoRio
+namespace WmuxDALCommon
 {
     /// <summary>
     /// SNMP user account with change notification for binding; the profile is kept as a raw int so

@@ -1,7 +1,7 @@
-using LanmeraCommonCS;
+using WmuxCommonCS;
 using WmuxDALIntefaces;
 
-namespace BrinoRio
+namespace WmuxDALCommon
 {
     /// <summary>
     /// User with the newer profile set; IsNewVersion selects which enum the shared profile int is

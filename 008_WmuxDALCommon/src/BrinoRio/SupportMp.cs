@@ -1,8 +1,8 @@
 using System.Collections.Generic;
-using LanmeraCommonCS;
+using WmuxCommonCS;
 using WmuxDALIntefaces;
 
-namespace BrinoRio
+namespace WmuxDALCommon
 {
 	/// <summary>
 	/// Feature flags for a device's software; most flags prefer the device-reported capability
@@ -182,7 +182,7 @@ namespace BrinoRio
             }
         }
 
-		public bool AntennaDescription { get; protected set; }
+		public override bool AntennaDescription { get; protected set; }
 
 		public bool SfpSupported
         {

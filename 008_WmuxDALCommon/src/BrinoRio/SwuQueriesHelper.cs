@@ -1,9 +1,9 @@
 // ReSharper disable CheckNamespace
 
 using System.Collections.Generic;
-using  LanmeraCommonCS;
+using WmuxCommonCS;
 
-namespace BrinoRio
+namespace WmuxDALCommon
 {
 	/// <summary>
 	/// Query set used during software update, keyed by query stage; each stage maps to exactly one

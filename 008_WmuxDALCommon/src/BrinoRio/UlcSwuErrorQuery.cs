@@ -1,8 +1,8 @@
-using LanmeraCommonCS;
+using WmuxCommonCS;
 using WmuxDALIntefaces;
 using System.Collections.Generic;
 
-namespace BrinoRio
+namespace WmuxDALCommon
 {
     /// <summary>
     /// Builds UlcSwuError, which reads the software error scalar for ULC device types only. It has

@@ -4,12 +4,10 @@ using System.Linq;
 using System.Threading;
 
 using WmuxCommonCS;
-using WmuxCommonCS.Common;
 using WmuxDALIntefaces;
 using WmuxDALIntefaces.Interfaces;
 using WmuxDALCommon;
 using WmuxDALCommon.Holders;
-using WmuxCommonCS.LogConfigParamStructs;
 using ZalmeRio;
 
 namespace WmuxDALCommon
@@ -183,7 +181,7 @@ namespace WmuxDALCommon
 
                 // SECURED_SWU is always enabled and consumes no character of the string.
                 swCapabilitiesFeatures.Add(SwFeature.SECURED_SWU, FeatureLogicCreator.Create(SwFeature.SECURED_SWU, '1'));
-                foreach (SwFeature sf in Enum.GetValues(typeof(SwFeature)))
+                foreach (SwFeature sf in Enum.GetValues(typeof(SwFeature)).Cast<SwFeature>().Distinct()) // one character a value; other spellings share it
                 {
                     if (sf == SwFeature.SECURED_SWU)
                     {

@@ -14,7 +14,16 @@ namespace WmuxDALCommon
             eSANone = -1,               //Action was not specified
             eSAUpdateServices = 1,      //Update the HSU services
             eSAChangesActivated = 2,     //Track changes occur in the network (rather then SNMP get of HSU's)
-            eSASpectrum = 3             //Used to enable spectrum periodical read functionality
+            eSASpectrum = 3,            //Used to enable spectrum periodical read functionality
+            // Actions of the point-to-point link managers (019 CODUReflectionManager, CODULinkManager2000).
+            eSendServiceUpdatedEvent = 4,
+            eActivateMonitorConfigData = 5,
+            eSetNSCellsData = 6,
+            ACTION_GET_LINKID = 7,
+            GetHssData = 8,
+            GetConfigurationData = 9,
+            Update = 10,
+            eSetRefreshTimer = 11
         }
 
         /// <summary>

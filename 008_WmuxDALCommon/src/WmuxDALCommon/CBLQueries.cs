@@ -2,11 +2,9 @@ using System;
 using System.Collections.Generic;
 
 using WmuxCommonCS;
-using WmuxCommonCS.Common;
 
 using WmuxDALIntefaces;
 using WmuxDALIntefaces.Interfaces;
-using WmuxCommonCS.LogConfigParamStructs;
 
 
 namespace WmuxDALCommon
@@ -19,7 +17,7 @@ namespace WmuxDALCommon
 	{
         private string _ipAddress;
 
-		public BLQueryMP(GlobalConsts.eQueryStages queryType, GlobalConsts.eCommunityType community, List<string> variables, string sesId, GlobalConsts.eBusinessLogicTypes type)
+		public BLQueryMP(GlobalConsts.eQueryStages queryType, GlobalConsts.eCommunityType community, List<string> variables, string sesId, GlobalConsts.eBusinessLogicTypes type = GlobalConsts.eBusinessLogicTypes.eNORMAL_TYPE)
 		{
 			SesId = sesId;
 			Community = community;

@@ -6,6 +6,7 @@ using System.Text;
 using LogoFX.Core;
 using WmuxDALIntefaces;
 using WmuxCommonCS;
+using WmuxDALImpl;
 using Caliburn.Micro;
 using ZalmeRio;
 using System.Threading;
@@ -604,18 +605,20 @@ namespace WmuxDALCommon
         #region IBLService
 
         /// <summary>
-        /// Adds a query to the BTS queue or, for CPE and FAP_W_Multi, to the CPE queue. Duplicates
-        /// are found with Contains, which uses the query's equality. Any other community falls
-        /// through to the "already in queue" log and is not queued.
+        /// Adds a query to the BTS (local) queue or, for CPE and FAP_W_Multi, to the CPE (remote)
+        /// queue; the local and remote communities of the devices (Local, Remote and their other
+        /// names) go to the same queues. Duplicates are found with Contains, which uses the query's
+        /// equality. Any other community falls through to the "already in queue" log and is not
+        /// queued.
         /// </summary>
         public void EnqueueQuery(IBLQueryMP query, GlobalConsts.eCommunityType p_community)
         {
-            if (p_community == GlobalConsts.eCommunityType.BTS && !m_btsQueue.Contains(query))
+            if ((p_community == GlobalConsts.eCommunityType.BTS || p_community == GlobalConsts.eCommunityType.Local) && !m_btsQueue.Contains(query))
             {
                 GlobalMethods.Log(string.Format("Added to Local queue - {0}", query.QueryType), true);
                 m_btsQueue.Enqueue(query);
             }
-            else if (p_community == GlobalConsts.eCommunityType.CPE && !m_cpeQueue.Contains(query))
+            else if ((p_community == GlobalConsts.eCommunityType.CPE || p_community == GlobalConsts.eCommunityType.Remote) && !m_cpeQueue.Contains(query))
             {
                 GlobalMethods.Log(string.Format("Added to Remote queue - {0}", query.QueryType), true);
                 m_cpeQueue.Enqueue(query);

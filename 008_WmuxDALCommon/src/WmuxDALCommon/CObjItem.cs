@@ -1,7 +1,6 @@
 using System;
 
 using WmuxCommonCS;
-using WmuxCommonCS.LogConfigParamStructs;
 
 namespace WmuxDALCommon
 {

@@ -1,6 +1,5 @@
 using System.Collections.Generic;
 using WmuxCommonCS;
-using WmuxCommonCS.WmuxSqlUtils;
 using WmuxDALIntefaces;
 
 namespace WmuxDALCommon{

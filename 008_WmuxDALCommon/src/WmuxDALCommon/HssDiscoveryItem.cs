@@ -1,6 +1,5 @@
 using System;
 using System.Text;
-using WmuxCommonCS.DTO;
 using WmuxCommonCS;
 using WmuxDALIntefaces;
 using WmuxDALCommon.Converters;

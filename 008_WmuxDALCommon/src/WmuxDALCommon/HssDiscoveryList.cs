@@ -1,5 +1,3 @@
-using WmuxCommonCS.DTO;
-using WmuxCommonCS.Extensions;
 using WmuxDALIntefaces;
 
 namespace WmuxDALCommon

@@ -1,4 +1,5 @@
 using System.Collections.Generic;
+using WmuxCommonCS;
 using static WmuxCommonCS.GlobalConsts;
 using WmuxDALIntefaces;
 

@@ -93,24 +93,28 @@ namespace WmuxDALCommon
     /// </summary>
     public abstract class PassiveStateMachine : IPassiveStateMachine
     {
-        /// <summary>Event ids that the software-upgrade machines share.</summary>
+        /// <summary>
+        /// Event ids of the upgrade machine (SwChangeStateMachine). The services send them as
+        /// SwuUlcEventIds (SwChangeServiceBase.SendEvent), so each id is the number of the event
+        /// that leads to it.
+        /// </summary>
         public enum Event
         {
-            CheckFile,
-            ComparePackage,
-            UploadedPackageExists,
-            UploadedPackageSame,
-            UploadedPackageNotSame,
-            DownloadingFinished,
-            UpgradeFinished,
-            UpgradingNotWaitForReset,
-            Backup,
-            BackupFinished,
-            DeleteFinished,
-            Success,
-            Fail,
-            Timeout,
-            ReInit
+            CheckFile = (int)SwuUlcEventIds.Start,
+            ComparePackage = (int)SwuUlcEventIds.Validate,
+            UploadedPackageExists = (int)SwuUlcEventIds.TransferDoneFinish,
+            UploadedPackageSame = (int)SwuUlcEventIds.SamePackage,
+            UploadedPackageNotSame = (int)SwuUlcEventIds.NotSamePackage,
+            DownloadingFinished = (int)SwuUlcEventIds.DownloadingBackupFinished,
+            UpgradeFinished = (int)SwuUlcEventIds.PendingReset,
+            UpgradingNotWaitForReset = (int)SwuUlcEventIds.ResetCancelled,
+            Backup = (int)SwuUlcEventIds.StartWithBackup,
+            BackupFinished = (int)SwuUlcEventIds.BackupDone,
+            DeleteFinished = (int)SwuUlcEventIds.DeleteDone,
+            Success = (int)SwuUlcEventIds.TransferDone,
+            Fail = (int)SwuUlcEventIds.ErrorOccured,
+            Timeout = (int)SwuUlcEventIds.Timeout,
+            ReInit = (int)SwuUlcEventIds.Restrat
         }
 
         private readonly Queue<KeyValuePair<int, object[]>> _queue = new Queue<KeyValuePair<int, object[]>>();

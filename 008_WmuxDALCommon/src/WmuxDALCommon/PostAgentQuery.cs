@@ -1,8 +1,6 @@
 using System.Collections.Generic;
 using WmuxCommonCS;
-using WmuxCommonCS.Querying;
 using WmuxDALIntefaces;
-using WmuxDALIntefaces.PtpUnits;
 using GlobalConsts = WmuxCommonCS.GlobalConsts;
 
 namespace WmuxDALCommon

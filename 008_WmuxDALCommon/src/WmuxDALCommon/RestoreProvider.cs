@@ -1,7 +1,5 @@
 using WmuxCommonCS;
-using WmuxCommonCS.Interfaces;
 using WmuxDALCommon.SoftwareUpgrade;
-using WmuxDALIntefaces.Exceptions;
 using WmuxDALIntefaces.Interfaces;
 using WmuxDALIntefaces.Interfaces.SwuAPI;
 

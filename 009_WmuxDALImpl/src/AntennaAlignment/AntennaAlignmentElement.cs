@@ -7,7 +7,6 @@ using Caliburn.Micro;
 using LogoFX.Async;
 using WmuxCommonCS;
 using WmuxDALCommon;
-using WmuxDALImpl.Node;
 using WmuxDALIntefaces;
 using WmuxDALIntefaces.AntennaAlignment;
 using WmuxDALImpl.StateMachines;

@@ -28,7 +28,8 @@ namespace WmuxDALImpl.Fta
     /// </summary>
     public class FtaProcessController : Model, IFtaProcessController, IDisposable, IFtaStateMachineOwner
     {
-        private const string DEFAULT_IP_ADDRESS = "192.168.1.1";
+        // The unit's address when the settings hold none: app setting "ftadeviceip" (192.168.1.1 on the field units).
+        private static readonly string DEFAULT_IP_ADDRESS = GlobalMethods.GetAppSettingsKey("ftadeviceip");
         /// <summary>
         /// All intervals below are in milliseconds. This one is only the base tick of the schedule
         /// timer; each registered action carries its own interval.

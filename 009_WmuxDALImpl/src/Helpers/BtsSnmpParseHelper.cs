@@ -229,17 +229,17 @@ namespace WmuxDALImpl.Helpers
                     // alignment enum. Without byte 61 the state is set to -1.
                     if (connectionStatusBytes[61] >= 128)
                     {
-                        data.AntennaAlignmentState = (AntennaAlignment.DeviceAlignmentStatuses)(connectionStatusBytes[61] | (0xFF << 8));
+                        data.AntennaAlignmentState = (WmuxDALIntefaces.AntennaAlignment.DeviceAlignmentStatuses)(connectionStatusBytes[61] | (0xFF << 8));
                     }
                     else
                     {
                         data.AntennaAlignmentState =
-                            (AntennaAlignment.DeviceAlignmentStatuses)(connectionStatusBytes[61]);
+                            (WmuxDALIntefaces.AntennaAlignment.DeviceAlignmentStatuses)(connectionStatusBytes[61]);
                     }
                 }
                 else
                 {
-                    data.AntennaAlignmentState = (AntennaAlignment.DeviceAlignmentStatuses)(-1);
+                    data.AntennaAlignmentState = (WmuxDALIntefaces.AntennaAlignment.DeviceAlignmentStatuses)(-1);
                 }
 
                 // All six chain bytes, 62 to 67, must be present. Otherwise the chain RSS values

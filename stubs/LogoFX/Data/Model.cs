@@ -4,6 +4,7 @@ using System;
 using System.ComponentModel;
 using System.Linq.Expressions;
 using System.Reflection;
+using System.Runtime.Serialization;
 
 namespace Caliburn.Micro
 {
@@ -12,6 +13,7 @@ namespace Caliburn.Micro
     /// <summary>
     /// Base of objects that raise PropertyChanged. The handlers run on the calling thread.
     /// </summary>
+    [DataContract] // a data contract, so that the parts' [DataContract] models (backups, settings files) may derive from it
     public class NotifyPropertyChangedBase<T> : INotifyPropertyChanged where T : NotifyPropertyChangedBase<T>
     {
         public event PropertyChangedEventHandler PropertyChanged;
@@ -52,9 +54,32 @@ namespace LogoFX.Data
 {
     using global::Caliburn.Micro;
 
-    /// <summary>Base of the data objects (LogoFX.Data.Model).</summary>
-    public class Model : NotifyPropertyChangedBase<Model>, IModel
+    /// <summary>Base of the data objects (LogoFX.Data.Model): an int Id, a Name and a Description,
+    /// which the parts' models read and set without declaring them (009's devices, features, diagnostics).</summary>
+    [DataContract]
+    public class Model : NotifyPropertyChangedBase<Model>, IModel<int>
     {
+        private int _id;
+        private string _name;
+        private string _description;
+
+        public virtual int Id
+        {
+            get { return _id; }
+            set { _id = value; OnPropertyChanged("Id"); }
+        }
+
+        public virtual string Name
+        {
+            get { return _name; }
+            set { _name = value; OnPropertyChanged("Name"); }
+        }
+
+        public virtual string Description
+        {
+            get { return _description; }
+            set { _description = value; OnPropertyChanged("Description"); }
+        }
     }
 
     internal static class PropertyNames

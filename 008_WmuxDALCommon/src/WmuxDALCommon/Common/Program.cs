@@ -12,10 +12,12 @@ namespace WmuxDALCommon.Common
     {
         static void Main(string[] args)
         {
-            TelnetConnection tc = new TelnetConnection("203.0.113.10", 23);
+            // The unit, user and password come from App.config or the command line (RelaySettings).
+            RelaySettings.Load(args);
+            TelnetConnection tc = new TelnetConnection(RelaySettings.Host, RelaySettings.Port);
             
-            String user = "admin";
-            String pass = "<password>";
+            String user = RelaySettings.User;
+            String pass = RelaySettings.Password;
 
 
             // The last argument is passed to Login as is.

@@ -2,7 +2,6 @@ using System;
 using System.Windows.Data;
 using System.Globalization;
 using WmuxCommonCS;
-using WmuxDALCommon.HssAPI;
 using System.Windows;
 
 namespace WmuxDALCommon.Converters

@@ -25,6 +25,9 @@ namespace WmuxDALCommon.Helpers
 
         public const int TOKEN_LENGTH = 16;
 
+        // AES key of Files\radius.dat: app setting "radiusfilekey", as 009 RadiusTokenFileHelper reads the same file.
+        private static readonly string RadiusFileKey = GlobalMethods.GetAppSettingsKey("radiusfilekey");
+
         private int _currentMsgId;
 
         Random _random;
@@ -65,7 +68,7 @@ namespace WmuxDALCommon.Helpers
             {
                 try
                 {
-                    CAESCryptoNEW.DecryptFile(_systemEncryptedPath, _decryptedPath, "<FILE_ENCRYPTION_KEY>");
+                    CAESCryptoNEW.DecryptFile(_systemEncryptedPath, _decryptedPath, RadiusFileKey);
 
                     using (StreamReader sr = new StreamReader(_decryptedPath, true))
                     {
@@ -96,7 +99,7 @@ namespace WmuxDALCommon.Helpers
                     sw.WriteLine(tokenLineToMib);
                 }
 
-                CAESCryptoNEW.EncryptFile(_decryptedPath, _systemEncryptedPath, "<FILE_ENCRYPTION_KEY>");
+                CAESCryptoNEW.EncryptFile(_decryptedPath, _systemEncryptedPath, RadiusFileKey);
 
                 if (_systemEncryptedPath != _customEncryptedFileLocation)
                 {

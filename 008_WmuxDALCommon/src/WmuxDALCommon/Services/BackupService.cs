@@ -35,7 +35,7 @@ namespace WmuxDALCommon.Services
                 {
                     IDevice lDevice = IoC.Get<IDataAccess>().Sector != null ? IoC.Get<IDataAccess>().Sector.Bts : IoC.Get<IDataAccess>().DataLayer.LocalDevice;
 
-                    if (_device is ICpe && _device.Support.SwuWithoutIpSupported && lDevice is IBts && lDevice.Support.SwuWithoutIpSupported && GlobalConsts.IpStack.IPSix != lDevice.IpParams.IPStack && !IoC.Get<ISwuSettings>().IsIndirectForSnmpRadius)
+                    if (_device is ICpe && ConfigDevice.Support.SwuWithoutIpSupported && lDevice is IBts && lDevice.Support.SwuWithoutIpSupported && GlobalConsts.IpStack.IPSix != lDevice.IpParams.IPStack && !IoC.Get<ISwuSettings>().IsIndirectForSnmpRadius)
                         return "/Indirect";
                 }
                 else
@@ -52,6 +52,18 @@ namespace WmuxDALCommon.Services
         }
 
         public string BackupFileName { get; set; }
+
+        /// <summary>The device of a backup from the upgrade screens (not from configuration).</summary>
+        private SwuDeviceUlcBase SwuDevice
+        {
+            get { return (SwuDeviceUlcBase)_device; }
+        }
+
+        /// <summary>The device of a backup from its configuration dialog (009 device models).</summary>
+        private IDevice ConfigDevice
+        {
+            get { return (IDevice)_device; }
+        }
 
         public BackupService(DeviceBase device, bool fromConfig)
         {
@@ -141,12 +153,12 @@ namespace WmuxDALCommon.Services
                     {
                         remoteFileName = string.Format("{0}_at_HBS_{1}_{2}.backupl",
                             GlobalMethods.ValidateStringForFileName(_device.Name),
-                            _device.IpParams.IPAddress.Replace(":", "-"), DateTime.Now.ToString("dd.MM.yyyy"));
+                            ConfigDevice.IpParams.IPAddress.Replace(":", "-"), DateTime.Now.ToString("dd.MM.yyyy"));
                     }
                     else
                     {
                         remoteFileName = string.Format("{0}_{1}.backupl",
-                            _device.IpParams.IPAddress.Replace(":", "-"), DateTime.Now.ToString("dd.MM.yyyy"));
+                            ConfigDevice.IpParams.IPAddress.Replace(":", "-"), DateTime.Now.ToString("dd.MM.yyyy"));
                     }
 
                     // The target IP is replaced with the manager IP only after the file name has
@@ -160,7 +172,7 @@ namespace WmuxDALCommon.Services
                     {
                         remoteFileName = string.Format("{0}_at_HBS_{1}_{2}.backupl",
                             GlobalMethods.ValidateStringForFileName(_device.Name),
-                            _device.IpAddress.Replace(":", "-"), DateTime.Now.ToString("dd.MM.yyyy"));
+                            SwuDevice.IpAddress.Replace(":", "-"), DateTime.Now.ToString("dd.MM.yyyy"));
                     }
                     else
                     {
@@ -168,10 +180,10 @@ namespace WmuxDALCommon.Services
                             ip.Replace(":", "-"), DateTime.Now.ToString("dd.MM.yyyy"));
                     }
 
-                    _device.RemoteFilePath = remoteFileName;
-                    ip = _device.ManagerIp;
-                    _device.Progress = 50;
-                    _device.Status = SwuStatus.fileTransfer;
+                    SwuDevice.RemoteFilePath = remoteFileName;
+                    ip = SwuDevice.ManagerIp;
+                    SwuDevice.Progress = 50;
+                    SwuDevice.Status = SwuStatus.fileTransfer;
                 }
 
                 // An empty password would give an unusable FTP command, so the operation fails at
@@ -213,24 +225,24 @@ namespace WmuxDALCommon.Services
                 // In configuration mode the HTTP request goes straight to the device address
                 // matching its IP stack. Otherwise it uses the transfer IP chosen above.
                 var securityIp = _fromConfig
-                    ? (GlobalConsts.IpStack.IPSix == _device.IpParams.IPStack
-                        ? _device.IpParams.IPv6Address
-                        : _device.IpParams.IPAddress)
+                    ? (GlobalConsts.IpStack.IPSix == ConfigDevice.IpParams.IPStack
+                        ? ConfigDevice.IpParams.IPv6Address
+                        : ConfigDevice.IpParams.IPAddress)
                     : ip;
 
                 var isHttps = _fromConfig
-                    ? _device.GlobalData.WebProtocolState == GlobalConsts.eWISupportState.HttpsOnly ||
-                      _device.GlobalData.WebProtocolState == GlobalConsts.eWISupportState.Both
-                    : _device.HttpsSupported;
+                    ? ConfigDevice.GlobalData.WebProtocolState == GlobalConsts.eWISupportState.HttpsOnly ||
+                      ConfigDevice.GlobalData.WebProtocolState == GlobalConsts.eWISupportState.Both
+                    : SwuDevice.HttpsSupported;
 
-                var community = _fromConfig ? IoC.Get<IRuntimeSettings>().ReadWriteCommunity : _device.Community;
-                var agentVersion = _fromConfig ? _device.AgentVersion : _device.AgentVersion;
+                var community = _fromConfig ? IoC.Get<IRuntimeSettings>().ReadWriteCommunity : SwuDevice.Community;
+                var agentVersion = _fromConfig ? ConfigDevice.AgentVersion : SwuDevice.AgentVersion;
                 var userName = IoC.Get<IRuntimeSettings>() != null
                     ? IoC.Get<IRuntimeSettings>().SnmpUserName
-                    : _device.SnmpUserName;
+                    : SwuDevice.SnmpUserName;
                 var password = IoC.Get<IRuntimeSettings>() != null
                     ? IoC.Get<IRuntimeSettings>().SnmpUserName
-                    : _device.SnmpPassword;
+                    : SwuDevice.SnmpPassword;
 
                 try
                 {
@@ -267,7 +279,7 @@ namespace WmuxDALCommon.Services
 
                     if (!_fromConfig)
                     {
-                        _device.Progress = 50;
+                        SwuDevice.Progress = 50;
                     }
 
                     var webClient = new WebClient();
@@ -314,10 +326,10 @@ namespace WmuxDALCommon.Services
             }
             else
             {
-                _device.Progress = 100;
-                _device.IsFinishedSuccessfully = true;
-                _device.Status = SwuStatus.OK;
-                _device.ProccessFinished();
+                SwuDevice.Progress = 100;
+                SwuDevice.IsFinishedSuccessfully = true;
+                SwuDevice.Status = SwuStatus.OK;
+                SwuDevice.ProccessFinished();
             }
         }
 
@@ -327,7 +339,7 @@ namespace WmuxDALCommon.Services
             {
                 // Only the device view keeps a retry count. The configuration view reports through
                 // ILinuxBackupRestore instead.
-                _device.NumOfRetries = 3;
+                SwuDevice.NumOfRetries = 3;
             }
 
             BLMethods.SendReportSwOperationToDevice(_device, "Backup");
@@ -370,8 +382,8 @@ namespace WmuxDALCommon.Services
                 }
                 else
                 {
-                    _device.Status = SwuStatus.nok;
-                    _device.ProccessFinished();
+                    SwuDevice.Status = SwuStatus.nok;
+                    SwuDevice.ProccessFinished();
                 }
             }
             else
@@ -382,9 +394,9 @@ namespace WmuxDALCommon.Services
                 }
                 else
                 {
-                    _device.Status = SwuStatus.operation_error;
-                    _device.InsertQueryToQueue(GlobalConsts.eQueryStages.linuxGetCfgLogCmd);
-                    _device.ProccessFinished();
+                    SwuDevice.Status = SwuStatus.operation_error;
+                    SwuDevice.InsertQueryToQueue(GlobalConsts.eQueryStages.linuxGetCfgLogCmd);
+                    SwuDevice.ProccessFinished();
                 }
             }
         }
@@ -400,9 +412,9 @@ namespace WmuxDALCommon.Services
             }
             else
             {
-                _device.Status = SwuStatus.operation_error;
-                _device.UpdateSwuError(GlobalResource.SwuAndBackupTimeout);
-                _device.ProccessFinished();
+                SwuDevice.Status = SwuStatus.operation_error;
+                SwuDevice.UpdateSwuError(GlobalResource.SwuAndBackupTimeout);
+                SwuDevice.ProccessFinished();
             }
         }
 
@@ -413,9 +425,29 @@ namespace WmuxDALCommon.Services
 	        UlcDeviceSwuStatus = UlcSmStatuses.None;
 			if (!_fromConfig)
 			{
-				_device.ClearSwuData();
+				SwuDevice.ClearSwuData();
 			}
 		}
+
+        #region Steps of the upgrade flow (the shared SwChangeStateMachine), which a backup never enters
+        // A backup goes Init -> Backuping -> UploadingFile -> finished (OnUploadingFinished); the
+        // events that BackupService sends lead to no other state, so these steps only log.
+        private void NotABackupStep(string step)
+        {
+            GlobalMethods.Log("BackupService: " + step + " is not a step of a backup; ignored", false);
+        }
+
+        public void OnCheckingFile() { NotABackupStep("OnCheckingFile"); }
+        public void OnDownloadingFile() { NotABackupStep("OnDownloadingFile"); }
+        public void DownloadingBackupFinished() { NotABackupStep("DownloadingBackupFinished"); }
+        public void OnValidatingFile() { NotABackupStep("OnValidatingFile"); }
+        public void OnUpgrading() { NotABackupStep("OnUpgrading"); }
+        public void OnUpgradingFinishedNoReset() { NotABackupStep("OnUpgradingFinishedNoReset"); }
+        public void OnDeletingFile() { NotABackupStep("OnDeletingFile"); }
+        public void OnUpgradingFinished() { NotABackupStep("OnUpgradingFinished"); }
+        public void OnComparingPackage() { NotABackupStep("OnComparingPackage"); }
+        public void OnDeletingFileExt(object[] args) { NotABackupStep("OnDeletingFileExt"); }
+        #endregion
     }
 
 }

@@ -523,5 +523,35 @@ namespace WmuxDALCommon.Services
             }
             return ipAddressMe;
         }
+
+        #region Steps of the upgrade flow, which the restore state machines never enter
+        // RestoreStateMachine(Duo) call only the restore steps above; these members of the shared
+        // ISwChangeService contract only log.
+        private void NotARestoreStep(string step)
+        {
+            GlobalMethods.Log("RestoreService: " + step + " is not a step of a restore; ignored", false);
+        }
+
+        public void OnUpgrading() { NotARestoreStep("OnUpgrading"); }
+        public void OnUploadingFile() { NotARestoreStep("OnUploadingFile"); }
+        public void OnUploadingFinished() { NotARestoreStep("OnUploadingFinished"); }
+        public void OnUpgradingFinishedNoReset() { NotARestoreStep("OnUpgradingFinishedNoReset"); }
+        public void OnBackuping() { NotARestoreStep("OnBackuping"); }
+        public void OnUpgradingFinished() { NotARestoreStep("OnUpgradingFinished"); }
+        public void OnComparingPackage() { NotARestoreStep("OnComparingPackage"); }
+        public void DownloadingBackupFinished() { NotARestoreStep("DownloadingBackupFinished"); }
+
+        /// <summary>Delete with arguments: the plain restore delete (RestoreServiceDuo tells a cancel apart).</summary>
+        public virtual void OnDeletingFileExt(object[] args)
+        {
+            OnDeletingFile();
+        }
+
+        /// <summary>The unit refused the restore file: the same end as any other error of the restore.</summary>
+        public void OnValidatingError()
+        {
+            OnErrorOccured(null);
+        }
+        #endregion
     }
 }

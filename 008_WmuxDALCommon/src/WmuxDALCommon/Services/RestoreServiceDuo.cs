@@ -105,7 +105,7 @@ namespace WmuxDALCommon.Services
         /// A "cancel" argument deletes the file through the DeletingFile action. Anything else uses
         /// the standard restore delete.
         /// </summary>
-        public virtual void OnDeletingFileExt(object[] args)
+        public override void OnDeletingFileExt(object[] args)
         {
             if (args != null && args.Length > 0 && args[0].Equals("cancel"))
             {

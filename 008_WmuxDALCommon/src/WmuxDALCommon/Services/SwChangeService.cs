@@ -409,6 +409,12 @@ namespace WmuxDALCommon.Services
         }
 
         /// <summary>Called when [deleting file].</summary>
+        /// <summary>Delete with arguments (the restore flows tell a cancel apart): the upgrade's plain delete.</summary>
+        public void OnDeletingFileExt(object[] args)
+        {
+            OnDeletingFile();
+        }
+
         public void OnDeletingFile()
         {
             //Check if not aborted externally

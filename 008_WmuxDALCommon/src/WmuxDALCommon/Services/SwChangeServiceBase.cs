@@ -12,7 +12,7 @@ namespace WmuxDALCommon.Services
     using LogoFX.Core;
 
     using WmuxCommonCS;
-    using WmuxCommonCS.UDP;
+    using WmuxDALImpl;
 
     using WmuxDALIntefaces;
     using WmuxDALIntefaces.Interfaces;
@@ -33,6 +33,8 @@ namespace WmuxDALCommon.Services
         protected const int DELETING_FILE_TIMEOUT = 10000;
         protected const int DELETING_FILE_TIMEOUT_DUO = 6000;
         protected const int MAX_SAMPLING_TIMEOUT_COUNT = 150;
+        /// <summary>SNMP retries of a state's command (SwChangeService: "Three SNMP retries are used for this state's command").</summary>
+        protected const int SNMP_RETIES_3 = 3;
 
         protected const string ULC_SWU_COMMAND_VALIDATE_SWU = "1,1";
         protected const string ULC_SWU_COMMAND_VALIDATE_RESTORE = "1,2";
@@ -368,8 +370,17 @@ namespace WmuxDALCommon.Services
             };
         }
 
-        protected void FillHttpHeaders(WebHeaderCollection webHeaders, int agentVersion, string accessToken, string clientId, bool isUpload)
+        /// <summary>
+        /// Authorization headers of the unit's HTTP API. isUpload (the firmware and backup
+        /// transfers; the default) adds the Accept and user headers; doKeepAlive asks the unit to
+        /// keep the connection for a long transfer (the request keeps it open anyway).
+        /// </summary>
+        protected void FillHttpHeaders(WebHeaderCollection webHeaders, int agentVersion, string accessToken, string clientId, bool isUpload = true, bool doKeepAlive = false)
         {
+            if (doKeepAlive)
+            {
+                webHeaders.Add("Keep-Alive", "timeout=600");
+            }
             if (agentVersion >= AV_4_9_75)
             {
                 var deviceDetails = IoC.Get<IRuntimeSettings>();

@@ -8,7 +8,6 @@ using Caliburn.Micro;
 using WmuxCommonCS;
 
 using WmuxDALCommon.Common;
-using WmuxDALCommon.ViewModels;
 using WmuxDALIntefaces;
 
 using System.Windows.Threading;

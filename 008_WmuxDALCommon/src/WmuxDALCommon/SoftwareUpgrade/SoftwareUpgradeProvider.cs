@@ -9,6 +9,7 @@ using WmuxDALIntefaces;
 using WmuxDALIntefaces.Interfaces;
 using WmuxDALIntefaces.RW_Tools;
 using WmuxDALIntefaces.Interfaces.RW_Tools;
+using WmuxDALIntefaces.Interfaces.BraneRex;
 using GlobalConsts = WmuxCommonCS.GlobalConsts;
 
 namespace WmuxDALCommon.SoftwareUpgrade

@@ -6,8 +6,6 @@ using System.Threading;
 using Caliburn.Micro;
 using WmuxCommonCS;
 using static WmuxCommonCS.BLConsts;
-using WmuxCommonCS.Helpers;
-using WmuxDALCommon.BLServices;
 using WmuxDALCommon.Services;
 using WmuxDALIntefaces;
 using System.Diagnostics.Contracts;

@@ -1,7 +1,5 @@
 using System;
-using WmuxDALCommon.Entities;
 using WmuxDALIntefaces;
-using WmuxCommonCS.ConstsAndEnums;
 using WmuxCommonCS;
 using Newtonsoft.Json.Linq;
 

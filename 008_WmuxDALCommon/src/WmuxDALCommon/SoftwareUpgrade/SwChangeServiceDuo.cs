@@ -1,6 +1,5 @@
 using System.Diagnostics;
 using WmuxCommonCS;
-using WmuxDALCommon.Entities;
 using WmuxDALCommon.Utilites;
 using WmuxDALIntefaces;
 using LogoFX.Async;

@@ -3,16 +3,11 @@ using System.Collections.Generic;
 using Caliburn.Micro;
 using WmuxCommonCS;
 using WmuxDALIntefaces;
-using WmuxDALCommon.Wrappers;
 using WmuxDALIntefaces.Interfaces;
-using WmuxCommonCS.CommonStructs;
-using WmuxDALIntefaces.SwFeatures;
-using WmuxDALIntefaces.SwUpgradeLogics;
 using WmuxDALCommon.SoftwareUpgrade;
 using WmuxDALCommon.Helpers;
 using LogoFX.Core;
 using LogoFX.Async;
-using WmuxDALCommon.Flows;
 
 namespace WmuxDALCommon.SoftwareUpgrade
 {
@@ -264,7 +259,7 @@ namespace WmuxDALCommon.SoftwareUpgrade
         
         public IProductDataMp Product
         {
-            get { return m_productObj; }
+            get { return m_productObj as IProductDataMp; }
         }
 
         /// <summary>

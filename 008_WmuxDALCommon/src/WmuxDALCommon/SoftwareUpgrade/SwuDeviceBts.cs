@@ -8,11 +8,8 @@ using System.Text;
 using WmuxCommonCS;
 using WmuxDALIntefaces;
 using WmuxDALIntefaces.Interfaces;
-using WmuxCommonCS.ExceptionClasses;
-using Timer = WmuxCommonCS.CommonClasses.Timer;
 using System.Threading;
 using BLConsts = WmuxCommonCS.BLConsts;
-using WmuxCommonCS.CommonClasses;
 #endregion
 
 namespace WmuxDALCommon.SoftwareUpgrade

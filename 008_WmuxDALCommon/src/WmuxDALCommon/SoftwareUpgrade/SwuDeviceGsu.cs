@@ -1,6 +1,5 @@
 using WmuxCommonCS;
 using WmuxDALIntefaces;
-using WmuxDALCommon.SoftwareUpgrade.DB;
 
 using DEVIDE_STATUS_ENUM = WmuxCommonCS.GlobalConsts.eDeviceStatusEnum;
 using SNMP_VALUE_TYPE = WmuxCommonCS.GlobalConsts.eMibValueTypes;

@@ -1,9 +1,7 @@
 using WmuxDALIntefaces.Interfaces;
-using WmuxDALIntefaces.Runtime;
 using LogoFX.Client.StateMachine.Passive.Utils;
 using WmuxCommonCS;
 using WmuxDALIntefaces;
-using WmuxFtp.Ftp;
 using System;
 
 namespace WmuxDALCommon.SoftwareUpgrade

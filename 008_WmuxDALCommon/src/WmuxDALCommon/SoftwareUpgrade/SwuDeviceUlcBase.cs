@@ -17,7 +17,7 @@ namespace WmuxDALCommon.SoftwareUpgrade
     /// restore through a change-service state machine, and relays device answers and finish
     /// callbacks to the caller.
     /// </summary>
-    public class SwuDeviceUlcBase : SwuSnmpBasedDeviceBase, ISwuDeviceUlc
+    public class SwuDeviceUlcBase : SwuSnmpBasedDeviceBase, ISwuDeviceUlc, ILinuxBackupRestore
     {
         #region Fields
 
@@ -593,6 +593,16 @@ namespace WmuxDALCommon.SoftwareUpgrade
             {
                 _changeService.SendEvent(SwuUlcEventIds.DownloadFile);
             }
+        }
+
+        /// <summary>The backup of the ILinuxBackupRestore contract: StartBackup, reported as success and status.</summary>
+        public void BackupData(string filePath, Action<bool, string> callbackAction)
+        {
+            StartBackup(filePath, device =>
+            {
+                if (callbackAction != null)
+                    callbackAction(IsFinishedSuccessfully, Status.ToString());
+            });
         }
 
         public void GetManagerIp(Action<bool> callback)

@@ -1,5 +1,6 @@
 using System;
 using System.Collections.Generic;
+using System.Linq;
 using WmuxCommonCS;
 using WmuxDALIntefaces;
 using WmuxDALIntefaces.Interfaces;
@@ -31,7 +32,7 @@ namespace WmuxDALCommon.SoftwareUpgrade
                 int arrayIndex = 0;
                 SwCapabilitiesFeatures.Add(SwFeature.Minimal, new SwFeatureLogic('1'));
                 // skip SwFeature.Minimal because always supported
-                foreach (SwFeature val in Enum.GetValues(typeof(SwFeature)))
+                foreach (SwFeature val in Enum.GetValues(typeof(SwFeature)).Cast<SwFeature>().Distinct()) // one character a value; other spellings share it
                 {
                     if (val != SwFeature.Minimal)
                     {

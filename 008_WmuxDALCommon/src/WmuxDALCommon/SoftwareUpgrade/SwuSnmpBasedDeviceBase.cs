@@ -6,7 +6,6 @@ using Caliburn.Micro;
 using LogoFX.Async;
 using WmuxCommonCS;
 using WmuxDALCommon.Helpers;
-using WmuxDALCommon.RW_Tools;
 using WmuxDALIntefaces;
 using WmuxDALIntefaces.Interfaces;
 using WmuxDALIntefaces.RW_Tools;
@@ -60,6 +59,7 @@ namespace WmuxDALCommon.SoftwareUpgrade
         private const string DESCRIPTION = "Description";
 
         protected const string MAIN_DEVICE_ID = "0";
+        protected const GlobalConsts.eCommunityType LOCAL_COMMUNITY = GlobalConsts.eCommunityType.Local;
 
         #endregion Constants
 
@@ -495,7 +495,7 @@ namespace WmuxDALCommon.SoftwareUpgrade
         {
             get
             {
-                return m_support;
+                return m_support as ISupportMp;
             }
         }
 
@@ -1327,6 +1327,23 @@ namespace WmuxDALCommon.SoftwareUpgrade
             // Initialization finishes on every path, so callers waiting on it are released whether
             // or not the check passed.
             this.InvokeFinishInitialization();
+        }
+
+        /// <summary>The links stage (STAGE_GETTING_LINKS_CONFIGURATION) fills LinkHsusDict; base stations read their own stage.</summary>
+        protected override void UpdateLinksConfig()
+        {
+            UpdateLinks();
+        }
+
+        /// <summary>Only devices that read their remote side's address (JalnoVia) keep it.</summary>
+        protected override void UpdateRemoteIpAddres()
+        {
+        }
+
+        /// <summary>Devices without answer objects of their own answer with the interrupt only.</summary>
+        protected override object GetResponseDataObject(BLConsts.eMPBLInterrupts dataType)
+        {
+            return null;
         }
 
         protected override void UpdateLinks()

@@ -1,5 +1,4 @@
 using WmuxCommonCS;
-using WmuxCommonCS.CommonStructs;
 using WmuxDALCommon;
 using WmuxDALIntefaces;
 using WmuxDALIntefaces.Interfaces;

@@ -271,7 +271,7 @@ namespace WmuxDALImpl.Classes.GetDiagnostic
             }
             // Besides the support and mobility-type tests, the Channels page must hold a
             // high-resolution channel manager, or the cast on the next line throws.
-            if (device.Support.FrequencyShortListSupported && device is IMobilityDevice && ((IMobilityDevice)device).MobilityTypeInCpe == BLConsts.MobilityTypes.Fast && siteData.ContainsKey(BLConsts.eConfigPages.Channels))
+            if ((device.Support as ISupportCpe)?.FrequencyShortListSupported == true && device is IMobilityDevice && ((IMobilityDevice)device).MobilityTypeInCpe == BLConsts.MobilityTypes.Fast && siteData.ContainsKey(BLConsts.eConfigPages.Channels))
             {
                 IChannelManagerHR channelManagerHr = (IChannelManagerHR)siteData[BLConsts.eConfigPages.Channels];
                 // The frequency list is written only on high-resolution products with a non-null
@@ -1014,7 +1014,7 @@ namespace WmuxDALImpl.Classes.GetDiagnostic
                 }
                 if (((ISupportMp)device.Support).SysLogSupported)
                 {
-                    AddLine("Syslog IP Address: ", globalData.SysLogIpAddress, dataStr);
+                    AddLine("Syslog IP Address: ", ((IGlobalData)globalData).SysLogIpAddress, dataStr);
                 }
             }
 

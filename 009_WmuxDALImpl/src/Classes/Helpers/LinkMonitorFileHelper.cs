@@ -4,7 +4,6 @@ using System.Collections.Generic;
 using System.Linq;
 using System.Text;
 using WmuxCommonCS;
-using WmuxDALImpl.Classes.Converters;
 using WmuxDALIntefaces;
 using WmuxDALIntefaces.Interfaces;
 

@@ -5,7 +5,6 @@ using System.Linq;
 using System.Text;
 using Caliburn.Micro;
 using WmuxCommonCS;
-using WmuxCommonCS.ActionHelpers;
 using WmuxDALCommon.Converters;
 using WmuxDALIntefaces;
 using WmuxDALIntefaces.Interfaces;

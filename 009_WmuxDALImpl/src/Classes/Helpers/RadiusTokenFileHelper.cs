@@ -23,6 +23,9 @@ namespace WmuxDALImpl.Classes.Helpers
 
         public const int TOKEN_LENGTH = 16;
 
+        // AES key of Files\radius.dat: app setting "radiusfilekey" (the secret is not in the code).
+        private static readonly string RadiusFileKey = GlobalMethods.GetAppSettingsKey("radiusfilekey");
+
         public RadiusTokenFileHelper()
         {
             SetSystemFilesLocations();
@@ -49,7 +52,7 @@ namespace WmuxDALImpl.Classes.Helpers
             {
                 try
                 {
-                    CAESCryptoNEW.DecryptFile(_systemEncryptedPath, _decryptedPath, "<radius-file-password>");
+                    CAESCryptoNEW.DecryptFile(_systemEncryptedPath, _decryptedPath, RadiusFileKey);
                     using (var sr = new StreamReader(_decryptedPath, true))
                     {
                         // Radius token comes with checksum, so we have to cut it off here
@@ -85,7 +88,7 @@ namespace WmuxDALImpl.Classes.Helpers
                     sw.WriteLine(tokenWithChecksum);
                 }
 
-                CAESCryptoNEW.EncryptFile(_decryptedPath, _systemEncryptedPath, "<radius-file-password>");
+                CAESCryptoNEW.EncryptFile(_decryptedPath, _systemEncryptedPath, RadiusFileKey);
 
                 if (_systemEncryptedPath != _customEncryptedFileLocation)
                 {

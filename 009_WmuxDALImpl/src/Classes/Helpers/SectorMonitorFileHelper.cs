@@ -1,3 +1,4 @@
+using System;
 using System.Collections.Extensions;
 using System.Linq;
 using System.Text;

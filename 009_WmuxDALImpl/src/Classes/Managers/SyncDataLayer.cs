@@ -146,6 +146,24 @@ namespace WmuxDALImpl.Classes.Managers
             base.Dispose();
         }
 
+        /// <summary>A sync unit keeps no performance tables.</summary>
+        public override IPerfMonitorManager GetPerfMonitorManager(IDevice device)
+        {
+            return null;
+        }
+
+        /// <summary>A sync unit has no radio bands: the list is empty.</summary>
+        public override void GetBands(Action<AsyncResponceEventArgs<IList<IBand>>> resultCallback)
+        {
+            resultCallback(new AsyncResponceEventArgs<IList<IBand>>(new List<IBand>()));
+        }
+
+        /// <summary>A sync unit has no radio bands to change to.</summary>
+        public override void ChangeBand(IBand selectedBand, Action<AsyncResponceEventArgs<IChangeBandResponse>> resultCallback)
+        {
+            resultCallback(new AsyncResponceEventArgs<IChangeBandResponse>("A sync unit has no bands to change.", new NotSupportedException()));
+        }
+
         public override List<string> GetDevicesForSWU()
         {
             // The address is listed once always and again when the device is reachable.

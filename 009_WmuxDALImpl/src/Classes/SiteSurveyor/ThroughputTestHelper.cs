@@ -1,6 +1,5 @@
 using WmuxCommonCS;
 using WmuxDALIntefaces;
-using WmuxDALIntefaces.Classes.SiteSurveyor;
 
 namespace WmuxDALImpl.Classes.SiteSurveyor
 {

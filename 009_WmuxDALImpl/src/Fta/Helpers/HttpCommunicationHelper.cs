@@ -29,9 +29,9 @@ namespace WmuxDALImpl.Fta.Helpers
         private const string GET_URL = "http://{ServerUrl}/{ServerType}/api/WorkingOrders?workingOrderType={workingOrderType}&projectID={projectID}&lastUpdated={lastUpdated}&hostName={hostName}&majorInterfaceVersion={majorInterfaceVersion}&minorInterfaceVersion={minorInterfaceVersion}&clientVersion={clientVersion}";
 
         /// <summary>
-        /// The server url
+        /// The server url: host (and port) of the field server, from the app setting "ftaserverhost".
         /// </summary>  
-        private const string SERVER_URL = "deployment-server.example";
+        private static readonly string SERVER_URL = GlobalMethods.GetAppSettingsKey("ftaserverhost");
 
         /// <summary>
         /// The live server url

@@ -18,7 +18,7 @@ namespace VelmeVan.Util
     /// <summary>
     /// Helper class that containes all needed configurations for Fta execuation
     /// </summary> 
-    class FtaConfigHelper : Model, IFtaConfigHelper, ICloneable<IFtaConfigHelper>
+    class FtaConfigHelper : Model, IFtaConfigHelper, IClonable<IFtaConfigHelper>
     {
 
         #region Constanst
