@@ -114,7 +114,8 @@ namespace WmuxLogin
                 return;
             }
             _contentLoaded = true;
-            System.Uri resourceLocater = new System.Uri("/AlveRex;component/app.xaml", System.UriKind.Relative);
+            // app.xaml is compiled into this executable, whose name is the brand's (<Brand>Manager, see WmuxLogin.csproj).
+            System.Uri resourceLocater = new System.Uri("/" + typeof(App).Assembly.GetName().Name + ";component/app.xaml", System.UriKind.Relative);
 
             System.Windows.Application.LoadComponent(this, resourceLocater);
         }

@@ -18,6 +18,9 @@ namespace WmuxDALIntefaces
         LifeTimeWith2WeeksEvalPeriod,
         Lifetime,
         Temporary,
+        // Members 016 names (their own values, after the device values).
+        KEY_TYPE_32_SUBS = 1000,
+        KEY_TYPE_FTA_BACKUP = 1001,
     }
 
     public enum LinkConnectionTypes
@@ -32,7 +35,12 @@ namespace WmuxDALIntefaces
         BingProvider = 0,
         OpenStreetMapProvider = 1,
         // No map provider: the background is an image (019 RuntimeSettings' default).
-        None = -1
+        None = -1,
+        // Members 016 names (their own values, after the device values).
+        BingMaps = 1000,
+        Internal = 1001,
+        Online = 1002,
+        OpenStreetMaps = 1003,
     }
 
     public enum MeasuringPoints
@@ -82,6 +90,23 @@ namespace WmuxDALIntefaces
         UsAir = eUpLinkAir,
         UsLan1 = eUpLinkLan1,
         UsLan2 = eUpLinkLan2,
+        // Members 016 names (their own values, after the device values).
+        BtsDownLink = 1000,
+        BtsDownLinkBaseStation = 1001,
+        BtsUpLink = 1002,
+        BtsUpLinkBaseStation = 1003,
+        HostBTS = 1004,
+        HostBTSAir = 1005,
+        HostBTSLAN = 1006,
+        HostBTSLAN2 = 1007,
+        HsuDownLink = 1008,
+        HsuDownLinkBaseStation = 1009,
+        HsuUpLink = 1010,
+        HsuUpLinkBaseStation = 1011,
+        RemoteDevice = 1012,
+        RemoteDeviceAir = 1013,
+        RemoteDeviceLAN = 1014,
+        RemoteDeviceLAN2 = 1015,
     }
 
     public enum PmInterval
@@ -96,6 +121,9 @@ namespace WmuxDALIntefaces
         IntervalCurr = eCurrent,
         Interval15 = e15Minutes,
         IntervalDay = e24Hours,
+        // Members 016 names (their own values, after the device values).
+        ADayAgo = 1000,
+        QuarterAgo = 1001,
     }
 
     public enum RadiusServerConnectivityStatus
@@ -108,6 +136,11 @@ namespace WmuxDALIntefaces
         BadSecret = 5,
         Timeout = 6,
         Unknown,
+        // Members 016 names (their own values, after the device values).
+        RADIUS_SERVER_CONNECTIVITY_STATUS_CONNECTED = 1000,
+        ToMobileConnectivityNa = 1001,
+        ToMobileConnectivityVerified = 1002,
+        ToMobileInProgress = 1003,
     }
 
     public enum RadiusServerType
@@ -137,6 +170,14 @@ namespace WmuxDALIntefaces
         RADIUS_SERVER_TYPE_AUTHENTICATION_8021X = RadiusAuthenticationDotx,
         RADIUS_SERVER_TYPE_ACCOUNTING_SERVICE = RadiusAccounting,
         RADIUS_SERVER_TYPE_ACCOUNTING_8021X = RadiusAccountingDotx,
+        // Members 016 names (their own values, after the device values).
+        ACCOUNTING = 1000,
+        AccountingRadiusServerStbc = 1001,
+        DotxAccounting = 1002,
+        MAIN = 1003,
+        MANAGEMENT = 1004,
+        NmsRadiusServer = 1005,
+        PrwRadiusServer = 1006,
     }
 
     public enum ReAlignmentModes
@@ -147,6 +188,8 @@ namespace WmuxDALIntefaces
         // Manual re-alignment is the mode "off"; the wizard turns it on (008 ReAlignmentModeToCheckedConverter).
         MANUAL = Off,
         WIZARD = On,
+        // Members 016 names (their own values, after the device values).
+        Immediate = 1000,
     }
 
     public enum SwFeature
@@ -606,6 +649,8 @@ namespace WmuxDALIntefaces
         TransceivingOn = 1,
         E_NO_CONNECTION = ConnectionOff,
         ReceivedStrangeResponse = TransceivingOn + 1,
+        // Members 016 names (their own values, after the device values).
+        UnreachableDevice = 1000,
     }
 
     /// <summary>
@@ -700,5 +745,36 @@ namespace WmuxDALIntefaces
         InstallerReadOnly = 1L << 53,
         DisplaySiteTelnet = 1L << 54,
         DisplaySiteSerial = 1L << 55,
+        // Further states 016 names. Nothing in the data layer sets them, so the ones past bit 55
+        // share bits 56-62 (a long has no more); the no-restriction names are 0, All is every bit.
+        AlarmView = 1L << 56,
+        All = ~0L,
+        Available = 0,
+        ConfigOnlyView = 1L << 57,
+        DBaSubsystemUnavailable = 1L << 58,
+        DisallowConfiguration = 1L << 59,
+        DiverseIncompatible = 1L << 60,
+        HWSubsystemUnavailable = 1L << 61,
+        IncompatibleSwad = 1L << 62,
+        InsufVersion = 1L << 56,
+        InvalidKey = 1L << 57,
+        LinkBrokenReadOnly = 1L << 58,
+        LocalDisconnected = 1L << 59,
+        Nms = 1L << 60,
+        NoRestrictions = 0,
+        OK = 0,
+        ObserverReadOnly = 1L << 61,
+        OnMaintenance = 1L << 62,
+        PerformanceView = 1L << 56,
+        ReadOnly = ReadOnlyMode,
+        Registration = 1L << 57,
+        RemoteDisconnected = 1L << 58,
+        SWADConfirmation = 1L << 59,
+        ServiceSubsystemUnavailable = 1L << 60,
+        Settings = 1L << 61,
+        Supported = 0,
+        TestView = 1L << 62,
+        UnsupportedOperationalControl = 1L << 56,
+        UnsupportedOperationalMode = 1L << 57,
     }
 }

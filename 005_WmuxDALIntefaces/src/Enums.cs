@@ -31,6 +31,8 @@ namespace WmuxDALIntefaces
         Dynamic,
         NotSupported,
         MANUAL,
+        // Members 016 names (their own values, after the device values).
+        Dfs = 1000,
     }
 
     /// <summary>
@@ -43,6 +45,8 @@ namespace WmuxDALIntefaces
         Min,
         Dynamic,
         DownDisabled,
+        // Members 016 names (their own values, after the device values).
+        Disabled = 1000,
     }
 
     /// <summary>
@@ -54,6 +58,8 @@ namespace WmuxDALIntefaces
         integrated,
         attached,
         ExternalAntenna,
+        // Members 016 names (their own values, after the device values).
+        Mimo = 1000,
     }
 
     public enum BtsEventID
@@ -75,6 +81,16 @@ namespace WmuxDALIntefaces
         NEGOTIATION_COMPLETED,
         Abort,
         LicenseViolation,
+        // Members 016 names (their own values, after the device values).
+        DEVICE_UNREACHABLE = 1000,
+        DISCONNECTED = 1001,
+        DeviceUnreachable = 1002,
+        EXIT = 1003,
+        MibAccessFailure = 1004,
+        ON_STATE_MACHINE_EVENT_ID_SHUTDOWN = 1005,
+        RESET = 1006,
+        SectorNotAccessible = 1007,
+        Unreachable = 1008,
     }
 
     public enum Cpe2kEventID
@@ -91,7 +107,11 @@ namespace WmuxDALIntefaces
     public enum CpeCardViews
     {
         SmallView,
-        LargeView
+        LargeView,
+        // Members 016 names (their own values, after the device values).
+        Large = 1000,
+        Normal = 1001,
+        Small = 1002,
     }
 
     public enum CpeDirectEventID
@@ -145,6 +165,15 @@ namespace WmuxDALIntefaces
         ResetRegisterConfigData,
         ServiceChanged,
         UpdateRegisterConfigIndicies,
+        // Members 016 names (their own values, after the device values).
+        CLOSE_IDU_EVENT = 1000,
+        CPE_OP_EVENT = 1001,
+        DISCONNECTED = 1002,
+        EXIT = 1003,
+        HasBeenDisconnected = 1004,
+        LinkDisconnection = 1005,
+        TO_RESET_EVENT = 1006,
+        swLinkDown = 1007,
     }
 
     /// <summary>
@@ -191,6 +220,9 @@ namespace WmuxDALIntefaces
         MASTER = Cpe,
         // 013: a terminal's outdoor unit (its package tree is the CPE one).
         CpeODU = Cpe,
+        // Members 016 names (their own values, after the device values).
+        CPESource = 1000,
+        CPETarget = 1001,
     }
 
     /// <summary>
@@ -204,6 +236,9 @@ namespace WmuxDALIntefaces
         conflictDual,
         CR_ERR,
         None,
+        // Members 016 names (their own values, after the device values).
+        ConflictsDFS = 1000,
+        ConflictsHSSDFS = 1001,
     }
 
     /// <summary>
@@ -318,5 +353,16 @@ namespace WmuxDALIntefaces
         Residential,
         HBS_BASE,
         IEEE802dot16j,
+        // Members 016 names (their own values, after the device values).
+        Broadband = 1000,
+        HBS = 1001,
+        HCT = 1002,
+        HSU = 1003,
+        HbsDr = 1004,
+        NOT_LEGACY = 1005,
+        Paramount = 1006,
+        Professional = 1007,
+        Ptp = 1008,
+        TDD = 1009,
     }
 }

@@ -99,6 +99,14 @@ namespace WmuxDALIntefaces
         VlanProviderVlanPriority,
         VlanTpidProviderLsbConnection,
         VlanUntagFilteredFramesEnable,
+        // Members 016 names (their own values, after the device values).
+        TagVlanEgrFilter1 = 1000,
+        TagVlanEgrFilter2 = 1001,
+        TagVlanEgrFilter3 = 1002,
+        TagVlanEgrFilter4 = 1003,
+        TagVlanId = 1004,
+        TagVlanPriority = 1005,
+        VlanProvideTpid = 1006,
     }
 
     /// <summary>
@@ -128,6 +136,10 @@ namespace WmuxDALIntefaces
         Tagged,
         Transparent,
         eUnspecified,
+        // Members 016 names (their own values, after the device values).
+        CVLAN_QINQ = 1000,
+        PROVIDER_SUB_INF = 1001,
+        Unknown = 1002,
     }
 
     public enum eVlanIngressMode
@@ -137,6 +149,8 @@ namespace WmuxDALIntefaces
         Tag = 2,
         Network,
         Tagged,
+        // Members 016 names (their own values, after the device values).
+        Frame = 1000,
     }
 
     public enum eVlanEgressMode
@@ -150,5 +164,10 @@ namespace WmuxDALIntefaces
         Filtered,
         SomeNotFilteredOut,
         UntagFiltered,
+        // Members 016 names (their own values, after the device values).
+        CVLAN_SVLAN = 1000,
+        CVLAN_SVLAN_FILTERED = 1001,
+        PlainNoTag = 1002,
+        TAG_FILTERED = 1003,
     }
 }

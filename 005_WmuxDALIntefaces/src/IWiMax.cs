@@ -40,6 +40,9 @@ namespace WmuxDALIntefaces
         Mhz_5_Index,
         Mhz_7_Index,
         NA,
+        // Members 016 names (their own values, after the device values).
+        CBW_10 = 1000,
+        CBW_5 = 1001,
     }
 
     public enum WiMaxStandards
@@ -47,6 +50,8 @@ namespace WmuxDALIntefaces
         D,
         E,
         FIXED,
+        // Members 016 names (their own values, after the device values).
+        StandardD = 1000,
     }
 
     /// <summary>
@@ -64,6 +69,9 @@ namespace WmuxDALIntefaces
         Ratioe24_9 = 3456,
         Ratioe21_12 = 3024,
         Ratioe18_15 = 2592,
-        Ratioe15_18 = 2160
+        Ratioe15_18 = 2160,
+        // Members 016 names (their own values, after the device values).
+        ENone = 1000,
+        ENone2 = 1001,
     }
 }

@@ -23,5 +23,15 @@ namespace WmuxCommonCS
     {
         Up = 1,
         Down = 2,
+        // Members 016 names (their own values, after the device values).
+        DOWNLOAD = 1000,
+        DS = 1001,
+        Downlink = 1002,
+        InDirection = 1003,
+        OneWay = 1004,
+        OutDirection = 1005,
+        UPLOAD = 1006,
+        US = 1007,
+        Uplink = 1008,
     }
 }

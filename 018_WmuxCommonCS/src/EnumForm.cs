@@ -54,7 +54,11 @@ namespace WmuxCommonCS
         Undefined = 0,
         NotApplicable = 1,
         SingleHsu = 2,
-        MultipleHsus = 3
+        MultipleHsus = 3,
+        // Members 016 names (their own values, after the device values).
+        Multi = 1000,
+        NotSupported = 1001,
+        Single = 1002,
     }
     #endregion
 }

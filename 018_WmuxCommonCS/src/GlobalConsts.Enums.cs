@@ -124,8 +124,11 @@ namespace WmuxCommonCS
             MASTER_COMMUNITY_TYPE = Master, SNMP_CONFIGURATION, CT_MODEM, CT_TRAFFIC_SWITCH, SMU, IDU_4E, ARA_SUPPLIER_POLICE, ARA_PIPELINE,
             eInvalidCommunity, INVALID = eInvalidCommunity, EthernetModem, NETMAN, TEST, ctManagedCommunity, ctProtectionCommunity, Transmitter,
             COMMUNITY_GLOBAL_NEW, COMMUNITY_GLOBAL_OLD, eMasterCom, eCommunityType_101, eCommunityType_102, eSlaveCom, eSNMP_COMMUNITY_NAME_SET,
-            eSNMP_COMMUNITY_NAME_SET2, eOtherCommunity, comOdu1, comOdu2, WMUX_COMM_TYPE_PROXY, UNDEFINE, LocalInfo, RemoteInfo, PvtIrus, Write,
-            communityPrivate, PRIVATE = communityPrivate, COMM_MASTER, COMM_SLAVE, COMM_NA, wmPrivate, GENERAL, eCommunityTypeDevice, RemoteToSlave }
+            eSNMP_COMMUNITY_NAME_SET2, eOtherCommunity, comOdu1, comOdu2, UNDEFINE, LocalInfo, RemoteInfo, PvtIrus, Write,
+            communityPrivate, PRIVATE = communityPrivate, COMM_MASTER, COMM_SLAVE, COMM_NA, wmPrivate, GENERAL, eCommunityTypeDevice, RemoteToSlave,
+            // The detector's queries (019 ProjectDetector) go through the queue of the unit at the login
+            // address, which a proxy may stand in front of.
+            WMUX_COMM_TYPE_PROXY = Local }
         public enum eConnectionTypes { UART, Hyper, ctV3, CONNECTION_TYPE_INDIRECT, Indoors, serial, DIRECT_COMMUNITY, LOCAL_COMMUNITY,
             NETWORK_COMMUNITY, NetworkConnection, RemoteConnection, LocalConnection, CT_Transparent, CT_Irus, wmuxInDirectConnection }
         // CPUs from CPU_ID_2 on support the web interface (frmSoftwareUpgradeMain)

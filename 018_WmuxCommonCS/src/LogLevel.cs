@@ -49,5 +49,9 @@ namespace WmuxCommonCS
         CriticalError = LL_ERROR,
         LERROR = LL_ERROR,
         FullDebug = LL_INFO,
+        // Names that 016 logs with.
+        ErrorPopup = LL_ERROR,
+        Low = LL_INFO,
+        eError = LL_ERROR,
     };
 }

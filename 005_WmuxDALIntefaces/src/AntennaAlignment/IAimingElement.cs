@@ -47,6 +47,10 @@ namespace WmuxDALIntefaces.AntennaAlignment
         StatStable,
         StatStoping,
         StatWrongData,
+        // Members 016 names (their own values, after the device values).
+        AbortFinished = 1000,
+        AlignmentError = 1001,
+        AlignmentSuccess = 1002,
     }
 
     /// <summary>

@@ -36,6 +36,20 @@ namespace WmuxDALIntefaces.AntennaAlignment
         RealignmentInProcess,
         // 022: the unit reports a finished alignment.
         Aligned = Finished,
+        // Members 016 names (their own values, after the device values).
+        ALIGNMENT_MGT_ALIGNMENT_ERROR = 1000,
+        ALIGNMENT_MGT_ALIGNMENT_STATUS_UNKNOWN = 1001,
+        ALIGNMENT_MGT_SYSTEM_NOT_INITIALIZED = 1002,
+        ALIGNMENT_MGT_SYSTEM_SHUTDOWN = 1003,
+        ALIGNMENT_MGT_TRACKING_DEV_NOT_FOUND = 1004,
+        Aborted = 1005,
+        Aligning_Step1 = 1006,
+        Aligning_Step2 = 1007,
+        Aligning_Step3 = 1008,
+        Completed = 1009,
+        None = 1010,
+        Skipped = 1011,
+        Start = 1012,
     }
 
     /// <summary>

@@ -10,13 +10,10 @@ using Caliburn.Micro;
 using LogoFX.Infra;
 using WmuxCommonCS;
 using WmuxDALIntefaces;
-using WmuxDALIntefaces.Caliburn;
-using BraveRo.Caliburn.Micro;
 using BraveRo.Dialogs.ViewModels;
 using BraveRo;
 using System.Drawing;
 using System.IO;
-using WmuxCommonCS.BusinessObjects;
 using BraveRo.Dialogs.Views;
 
 
@@ -228,7 +225,8 @@ namespace WmuxLogin.Shell.ViewModels
             {
                 try
                 {
-                    CAESCryptoNEW.DecryptFile(tmp, tempCommunityFile, "<community-file-key>");
+                    // The key is the app setting "communityfilekey", the one 016 EncryptCommunityViewModel writes with.
+                    CAESCryptoNEW.DecryptFile(tmp, tempCommunityFile, GlobalMethods.GetAppSettingsKey("communityfilekey"));
 
                     string wcom;
                     string rcom;

@@ -14,7 +14,6 @@ using BraveRo.Dialogs.ViewModels;
 using BraveRo.Dialogs.Views;
 using System.ComponentModel;
 using System.Linq;
-using WmuxBusinessLogic.BusinessObjects;
 using MessageBox = System.Windows.MessageBox;
 using eUserType = WmuxCommonCS.GlobalConsts.eUserType;
 
@@ -687,7 +686,7 @@ namespace WmuxLogin.Shell.ViewModels
                                                                     MessageBoxImage.Warning,
                                                                     GlobalResource.genTxtResponseText,
                                                                     addAlways, _settings.WithLoginMode,
-                                                                    ref register);
+                                                                    out register);
                     }
                     else
                     {
@@ -796,7 +795,7 @@ namespace WmuxLogin.Shell.ViewModels
                     readOnlyMessage = GlobalResource.LocalConnectionReadWritePermission;
                 }
                 // The dialog can clear isReadWrite, which is applied just below as read-only mode.
-                if (MessageBoxViewModel.Show(GlobalResource.frmLoginMsg_UseLocal, ref isReadWrite, readOnlyMessage,
+                if (MessageBoxViewModel.Show(GlobalResource.frmLoginMsg_UseLocal, out isReadWrite, readOnlyMessage,
                     GlobalResource.frmLoginTitle, MessageBoxButton.OKCancel, MessageBoxImage.Exclamation) == MessageBoxResult.Cancel)
                 {
                     _logginIn = false;
