@@ -678,13 +678,13 @@ namespace BraveRo
                     case -1:
                     case 1:
                         if (parameter != null && parameter.Equals("tooltip"))
-                            return RssNotifier.RSS_BALANCE[bal + 2];
+                            return CRSSNotifier.RSS_BALANCE[bal + 2];
                         return new SolidColorBrush(Colors.Yellow);
 
                     case -2:
                     case 2:
                         if (parameter != null && parameter.Equals("tooltip"))
-                            return RssNotifier.RSS_BALANCE[bal + 2];
+                            return CRSSNotifier.RSS_BALANCE[bal + 2];
                         return new SolidColorBrush(Colors.Red);
 
                     default:

@@ -567,7 +567,7 @@ namespace WmuxDALImpl
 
         public void Init()
         {
-            _queriesHelper.FillQuery(_queries, GlobalConsts.eQueryStages.stFirstTime, _mibDeviceType, DateTime.UtcNow.Ticks);
+            _queriesHelper.FillQuery(_queries, GlobalConsts.eQueryStages.stFirstTime, _mibDeviceType, 0);
 
             // Results are registered under the proxy address when a proxy is used, since replies
             // then come from the proxy rather than the device.

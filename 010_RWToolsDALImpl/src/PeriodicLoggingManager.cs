@@ -1,14 +1,15 @@
 using System;
 using System.Collections.Generic;
+using System.Linq;
 using Caliburn.Micro;
 using WmuxCommonCS;
 using static WmuxCommonCS.BLConsts;
-using WmuxCommonCS.DbConreoller;
 using WmuxCommonCS.Modules.Classes;
 using WmuxDALCommon;
 using WmuxDALCommon.Helpers;
 using WmuxDALIntefaces;
 using WmuxDALIntefaces.Interfaces.RW_Tools;
+using WmuxDALIntefaces.Interfaces.BraneRex;
 using WmuxDALIntefaces.RW_Tools;
 using BrireNor.Helpers;
 using BrireNor.UpgradeTools;
@@ -26,6 +27,7 @@ namespace RW_ToolsDALImpl
         private readonly PeriodicLoggingHelper _pLogginghelper;
         private PeriodicLoggingProcessCotroller _controller;
         private string _thisCyclePath;
+        private readonly HashSet<string> _loggedIps = new HashSet<string>();
         public event Action OnTaskFinished;
 
         #endregion
@@ -176,10 +178,38 @@ namespace RW_ToolsDALImpl
         }
 
 
+        /// <summary>
+        /// Closes the cycle when every unit is done: each unit's XML file is written when its data
+        /// arrives (InjectPeriodicLoggingData); a unit whose file is still missing is written now if
+        /// it has data, and reported as not logged otherwise.
+        /// </summary>
         internal void WriteXmlFiles(List<IDeviceForSwu> devices)
         {
             try
             {
+                foreach (var device in (devices ?? new List<IDeviceForSwu>()).OfType<ISnmpBasedDeviceForSwu>().ToList())
+                {
+                    lock (_loggedIps)
+                    {
+                        if (_loggedIps.Contains(device.IpAddress))
+                        {
+                            continue;
+                        }
+                    }
+                    if (device.PeriodicLoggingData != null)
+                    {
+                        WriteFile(device.IpAddress, new List<IPeriodicLoggingData> { device.PeriodicLoggingData }, _thisCyclePath);
+                    }
+                    else
+                    {
+                        ErrorLogger.addToLog(string.Format("Device {0} was not logged", device.IpAddress), "WriteXmlFiles", LogLevel.Error);
+                        SysLogger.Log(string.Format("Device {0} logging failed", device.IpAddress), GlobalConsts.SysLogLevel.Error, GlobalConsts.SysLogFacility.User);
+                    }
+                }
+            }
+            catch (Exception e)
+            {
+                ErrorLogger.addToLog(e.Message, e.StackTrace);
             }
             finally
             {
@@ -195,6 +225,10 @@ namespace RW_ToolsDALImpl
                 var name = SwuProcessHelper.GetXmlFullName(thisCyclePath, ip);
                 if (_pLogginghelper.WriteToFile(hsusPeriodicLoggingDataDict, name))
                 {
+                    lock (_loggedIps)
+                    {
+                        _loggedIps.Add(ip);
+                    }
                     ErrorLogger.addToLog(string.Format("Device {0} successfully logged", ip), "WriteFile", LogLevel.Info);
                     SysLogger.Log(string.Format("Device {0} successfully logged", ip), GlobalConsts.SysLogLevel.Informational, GlobalConsts.SysLogFacility.User);
                 }

@@ -6,6 +6,7 @@ using WmuxDALCommon;
 using WmuxDALCommon.SoftwareUpgrade;
 using WmuxDALIntefaces;
 using WmuxDALIntefaces.Interfaces.RW_Tools;
+using WmuxDALIntefaces.Interfaces.BraneRex;
 using WmuxDALIntefaces.RW_Tools;
 using BrireNor.Helpers;
 using BrireNor.UpgradeTools;

@@ -60,9 +60,24 @@ namespace RW_ToolsDALImpl
 		}
 
 
+        /// <summary>
+        /// The unit family of the sysObjectID (DataAccessBase), as the kind of upgrade device that
+        /// the upgrade provider creates for it: HBS a base station, HSU a subscriber unit, ISU/GSU
+        /// the sync units, GSS and the 2000 series as they are named there.
+        /// </summary>
         GlobalConsts.eProjectType IToolAccess.GetMyProjectType(string sysObjectId)
         {
-            return base.GetMyProjectType(sysObjectId);
+            var family = base.GetMyProjectType(sysObjectId);
+            switch (family)
+            {
+                case GlobalConsts.eProjectType.PT_ORION: return GlobalConsts.eProjectType.eBtsUnii;
+                case GlobalConsts.eProjectType.PT_VENUS: return GlobalConsts.eProjectType.eBtsUlc;
+                case GlobalConsts.eProjectType.PT_URANUS: return GlobalConsts.eProjectType.eIsu;
+                case GlobalConsts.eProjectType.PT_URANUS_3K: return GlobalConsts.eProjectType.eGsu;
+                case GlobalConsts.eProjectType.PT_NEPTUNE: return GlobalConsts.eProjectType.Gss;
+                case GlobalConsts.eProjectType.PT_HALO2K: return GlobalConsts.eProjectType.JalnoVia;
+                default: return family;
+            }
         }
 	}
 }

@@ -6,6 +6,7 @@ using System.ComponentModel;
 using System.Timers;
 using System.Windows.Forms;
 using WmuxCommonCS;
+using WorkingModes = WmuxCommonCS.BLConsts.WorkingModes;
 using WmuxDALIntefaces;
 using WmuxSnmpMng;
 
@@ -414,7 +415,9 @@ namespace BrireNor.WinForm
 
                         // A GenErr on the description set is the path that continues the chain to
                         // the remote site or sector query.
-                        if (e.ErrorStatus == GlobalConsts.ErrorStatusSNMP.GenErr)
+                        // 012's manager hands a genErr reply over as a failure, so an accepted write
+                        // arrives here as no-error: both continue the chain.
+                        if (e.ErrorStatus == GlobalConsts.ErrorStatusSNMP.GenErr || e.ErrorStatus == GlobalConsts.ErrorStatusSNMP.NO_SNMP_ERROR)
                         {
                             GlobalConsts.eCommunityType communityType = e.Community;
                             // When the reply names no community, the session id chooses one: 0
@@ -494,6 +497,15 @@ namespace BrireNor.WinForm
                         // if query stage returned with GlobalConsts.ErrorStatusSNMP.Response
                         // the siteData will be populated from m_snmpResultsDict and erased from the dic
 
+                        // A refused write (wrong write community) is reported as the timeout is: with no
+                        // write community.
+                        else if (e.ErrorStatus != GlobalConsts.ErrorStatusSNMP.Response && m_snmpResultsDict.ContainsKey(ipAddress))
+                        {
+                            siteData = m_snmpResultsDict[ipAddress];
+                            m_snmpResultsDict.Remove(ipAddress);
+                            if (SiteDataResponseArrived != null)
+                                SiteDataResponseArrived(siteData, e.RemoteIPEndPoint, string.Empty);
+                        }
                         if (e.ErrorStatus == GlobalConsts.ErrorStatusSNMP.Response)
                         {
                             if (m_snmpResultsDict.ContainsKey(ipAddress))

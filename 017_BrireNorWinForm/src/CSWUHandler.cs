@@ -5,7 +5,6 @@ using System.Collections.Generic;
 using System.Diagnostics;
 using System.IO;
 using System.Net;
-using System.Net.FtpClient;
 using System.Net.NetworkInformation;
 using System.Text;
 using System.Threading;
@@ -13,6 +12,7 @@ using System.Timers;
 using System.Xml;
 using System.Xml.XPath;
 using WmuxCommonCS;
+using WorkingModes = WmuxCommonCS.BLConsts.WorkingModes;
 using WmuxDALCommon;
 using WmuxDALIntefaces;
 using ZalmeRio;
@@ -39,7 +39,11 @@ namespace BrireNor.WinForm
 
 		public const string FTP_USER_NAME = "renrelor";
 
-		public const string FTP_PASSWORD = "<ftp-password>";
+		// The units' FTP password and the package key come from configuration (app settings
+		// swuftppassword and swupackagekey, 018 App.config).
+		public static string FTP_PASSWORD { get { return GlobalMethods.GetAppSettingsKey("swuftppassword"); } }
+
+		private static string SwuPackageKey { get { return GlobalMethods.GetAppSettingsKey("swupackagekey"); } }
 
 		public const int BACKUPING_SOFTWARE_TIMEOUT = 30;
 
@@ -289,7 +293,7 @@ namespace BrireNor.WinForm
 					if (ftpClientExt.FileExists(d))
 					{
 						ftpClientExt.Download(d, str2);
-						IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<IFtpLoggerService>().AddToLog("{0} downloading file. {1}", new object[] { ftpClientExt.Host, d });
+						IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<IFtpLoggerService>().AddToLog("{0} downloading file. {1}", ftpClientExt.Host, d);
 					}
 					else
 					{
@@ -304,28 +308,28 @@ namespace BrireNor.WinForm
 					if (ftpClientExt.FileExists(d))
 					{
 						ftpClientExt.Download(d, str3);
-						IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<IFtpLoggerService>().AddToLog("{0} downloading file. {1}", new object[] { ftpClientExt.Host, d });
+						IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<IFtpLoggerService>().AddToLog("{0} downloading file. {1}", ftpClientExt.Host, d);
 					}
 					d = "/flashDisk/HighLink/Bin/idu.arj";
 					str3 = string.Concat(str1, "/Bin/idu.arj".Replace("/", "\\\\"));
 					if (ftpClientExt.FileExists(d))
 					{
 						ftpClientExt.Download(d, str3);
-						IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<IFtpLoggerService>().AddToLog("{0} downloading file. {1}", new object[] { ftpClientExt.Host, d });
+						IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<IFtpLoggerService>().AddToLog("{0} downloading file. {1}", ftpClientExt.Host, d);
 					}
 					d = "/flashDisk/HighLink/Bin/IduComp880";
 					str3 = string.Concat(str1, "/Bin/IduComp880".Replace("/", "\\\\"));
 					if (ftpClientExt.FileExists(d))
 					{
 						ftpClientExt.Download(d, str3);
-						IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<IFtpLoggerService>().AddToLog("{0} downloading file. {1}", new object[] { ftpClientExt.Host, d });
+						IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<IFtpLoggerService>().AddToLog("{0} downloading file. {1}", ftpClientExt.Host, d);
 					}
 					d = "/flashDisk/HighLink/CFG/cfg.ini";
 					str2 = string.Concat(str1, "/CFG/cfg.ini".Replace("/", "\\\\"));
 					if (ftpClientExt.FileExists(d))
 					{
 						ftpClientExt.Download(d, str2);
-						IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<IFtpLoggerService>().AddToLog("{0} downloading file. {1}", new object[] { ftpClientExt.Host, d });
+						IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<IFtpLoggerService>().AddToLog("{0} downloading file. {1}", ftpClientExt.Host, d);
 					}
 					else
 					{
@@ -336,7 +340,7 @@ namespace BrireNor.WinForm
 					if (ftpClientExt.FileExists(d))
 					{
 						ftpClientExt.Download(d, str2);
-						IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<IFtpLoggerService>().AddToLog("{0} downloading file. {1}", new object[] { ftpClientExt.Host, d });
+						IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<IFtpLoggerService>().AddToLog("{0} downloading file. {1}", ftpClientExt.Host, d);
 					}
 					else
 					{
@@ -347,21 +351,21 @@ namespace BrireNor.WinForm
 					if (ftpClientExt.FileExists(d))
 					{
 						ftpClientExt.Download(d, str3);
-						IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<IFtpLoggerService>().AddToLog("{0} downloading file. {1}", new object[] { ftpClientExt.Host, d });
+						IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<IFtpLoggerService>().AddToLog("{0} downloading file. {1}", ftpClientExt.Host, d);
 					}
 					d = "/flashDisk/HighLink/MNG/WICompOEM";
 					str3 = string.Concat(str1, "/MNG/WICompOEM".Replace("/", "\\\\"));
 					if (ftpClientExt.FileExists(d))
 					{
 						ftpClientExt.Download(d, str3);
-						IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<IFtpLoggerService>().AddToLog("{0} downloading file. {1}", new object[] { ftpClientExt.Host, d });
+						IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<IFtpLoggerService>().AddToLog("{0} downloading file. {1}", ftpClientExt.Host, d);
 					}
 					d = "/flashDisk/HighLink/Config/Odu/device.ini";
 					str3 = string.Concat(str1, "/Config/Odu/device.ini".Replace("/", "\\\\"));
 					if (ftpClientExt.FileExists(d))
 					{
 						ftpClientExt.Download(d, str3);
-						IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<IFtpLoggerService>().AddToLog("{0} downloading file. {1}", new object[] { ftpClientExt.Host, d });
+						IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<IFtpLoggerService>().AddToLog("{0} downloading file. {1}", ftpClientExt.Host, d);
 					}
 					else
 					{
@@ -379,7 +383,7 @@ namespace BrireNor.WinForm
 					if (ftpClientExt.FileExists(d))
 					{
 						ftpClientExt.Download(d, str3);
-						IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<IFtpLoggerService>().AddToLog("{0} downloading file. {1}", new object[] { ftpClientExt.Host, d });
+						IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<IFtpLoggerService>().AddToLog("{0} downloading file. {1}", ftpClientExt.Host, d);
 					}
 					else
 					{
@@ -394,7 +398,7 @@ namespace BrireNor.WinForm
 					if (ftpClientExt.FileExists(d))
 					{
 						ftpClientExt.Download(d, str3);
-						IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<IFtpLoggerService>().AddToLog("{0} downloading file. {1}", new object[] { ftpClientExt.Host, d });
+						IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<IFtpLoggerService>().AddToLog("{0} downloading file. {1}", ftpClientExt.Host, d);
 						if (Directory.Exists(string.Concat(CSWUHandler.SwuDestinationPath, backUpParameters.IpAddress, "\\SWUpgrade")))
 						{
 							File.Copy(str3, string.Concat(CSWUHandler.SwuDestinationPath, backUpParameters.IpAddress, "\\SWUpgrade\\ComboBands.ini"));
@@ -413,7 +417,7 @@ namespace BrireNor.WinForm
 			{
 				ErrorLogger.addToLog(exception.StackTrace, exception.Message);
 				CSWUHandler.RemoveIPFromSecurityRelease(backUpParameters.IpAddress);
-				IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<IFtpLoggerService>().AddToLog("{0} download failed. \n msg {1}, \n trace: {2}", new object[] { backUpParameters.IpAddress, exception.Message, exception.StackTrace });
+				IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<IFtpLoggerService>().AddToLog("{0} download failed. \n msg {1}, \n trace: {2}", backUpParameters.IpAddress, exception.Message, exception.StackTrace);
 				flag = false;
 			}
 			return flag;
@@ -433,7 +437,7 @@ namespace BrireNor.WinForm
 			}
 		}
 
-		internal static bool RunOpenSecurity(string ipAddress)
+		public static bool RunOpenSecurity(string ipAddress)
 		{
 			bool flag;
 			try
@@ -449,7 +453,7 @@ namespace BrireNor.WinForm
 			return flag;
 		}
 
-		internal static bool DownloadConfigurationFiles(string p_ipAddress)
+		public static bool DownloadConfigurationFiles(string p_ipAddress)
 		{
 			string str;
 			string str1 = string.Concat(CSWUHandler.SwuDestinationPath, p_ipAddress, "\\SWUpgrade\\device.ini");
@@ -472,19 +476,19 @@ namespace BrireNor.WinForm
 						if (ftpClientExt.FileExists(str))
 						{
 							ftpClientExt.Download(str, str1);
-							IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<IFtpLoggerService>().AddToLog("{0} downloading file. {1}", new object[] { ftpClientExt.Host, str });
+							IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<IFtpLoggerService>().AddToLog("{0} downloading file. {1}", ftpClientExt.Host, str);
 						}
 						else
 						{
 							str = "/flashDisk/HighLink/Config/Defaults/defaults.ini";
 							ftpClientExt.Download(str, str2);
-							IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<IFtpLoggerService>().AddToLog("{0} downloading file. {1}", new object[] { ftpClientExt.Host, str });
+							IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<IFtpLoggerService>().AddToLog("{0} downloading file. {1}", ftpClientExt.Host, str);
 						}
 						str = "/flashDisk/HighLink/Config/Defaults/ComboBands.ini";
 						if (ftpClientExt.FileExists(str))
 						{
 							ftpClientExt.Download(str, str3);
-							IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<IFtpLoggerService>().AddToLog("{0} downloading file. {1}", new object[] { ftpClientExt.Host, str });
+							IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<IFtpLoggerService>().AddToLog("{0} downloading file. {1}", ftpClientExt.Host, str);
 						}
 					}
 					flag = true;
@@ -493,7 +497,7 @@ namespace BrireNor.WinForm
 			catch (Exception exception)
 			{
 				ErrorLogger.addToLog(exception.StackTrace, exception.Message);
-				IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<IFtpLoggerService>().AddToLog("{0} download failed. \n msg {1}, \n trace: {2}", new object[] { p_ipAddress, exception.Message, exception.StackTrace });
+				IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<IFtpLoggerService>().AddToLog("{0} download failed. \n msg {1}, \n trace: {2}", p_ipAddress, exception.Message, exception.StackTrace);
 				flag = false;
 			}
 			return flag;
@@ -693,7 +697,7 @@ namespace BrireNor.WinForm
 			return siteForSWU;
 		}
 
-		internal static string GenerateNewFiles(string p_ipAddress, string p_CPUId, bool p_CPUIdSupported, out string p_copyDelete)
+		public static string GenerateNewFiles(string p_ipAddress, string p_CPUId, bool p_CPUIdSupported, out string p_copyDelete)
 		{
 			p_copyDelete = string.Empty;
 			try
@@ -874,6 +878,36 @@ namespace BrireNor.WinForm
 			}
 		}
 
+		/// <summary>
+		/// For the controllers of 013: keeps the CPE tree (isCpe) or the BTS tree of the package copied
+		/// to destinationPath as its "Highlink" folder. False when the copy holds neither tree.
+		/// </summary>
+		public static bool RenameHighLinkDirectory(bool isCpe, string destinationPath)
+		{
+			try
+			{
+				string str = string.Concat(destinationPath, "\\SWUpgrade\\FlashDisk\\");
+				if (!Directory.Exists(string.Concat(str, isCpe ? CSWUHandler.HIGHLINK_CPE : CSWUHandler.HIGHLINK_BTS)))
+				{
+					return Directory.Exists(string.Concat(str, CSWUHandler.HIGHLINK_DEF));
+				}
+				if (isCpe)
+				{
+					CSWUHandler.RemoveHbsHighLink(str);
+				}
+				else
+				{
+					CSWUHandler.RemoveCpeHighLink(str);
+				}
+				return true;
+			}
+			catch (Exception ex)
+			{
+				ErrorLogger.addToLog(ex.StackTrace, ex.Message);
+				return false;
+			}
+		}
+
 		private static void RemoveCpeHighLink(string l_currentFilePath)
 		{
 			// The BTS tree replaces any existing "Highlink" folder, and the CPE tree is discarded.
@@ -1031,7 +1065,7 @@ namespace BrireNor.WinForm
 			// The decrypted zip sits beside the package with ".swu" or ".backup" replaced by
 			// ".zip". On a failed unpack that zip is left behind.
 			string str = p_encryptedFileSWU.Replace(".swu", ".zip").Replace(".backup", ".zip");
-			CAESCryptoNEW.DecryptFile(p_encryptedFileSWU, str, "<swu-package-key>");
+			CAESCryptoNEW.DecryptFile(p_encryptedFileSWU, str, SwuPackageKey);
 			if (!CSWUHandler.UnPackageSWU(str, p_destinationDir))
 			{
 				return false;
@@ -1156,7 +1190,8 @@ namespace BrireNor.WinForm
 						// and a leading ".\" is stripped. This reverses the "." prefix that
 						// PackageSWU adds. Example: ".\SWU_2k\flashDisk\HighLink\CFG\cfg.ini"
 						// becomes "<dest>\flashDisk\HighLink\CFG\cfg.ini".
-						string str = nextEntry.Name.Replace(".\\", string.Empty).Replace("SWU_2k", p_destinationFolder).Replace("SWU_5k", p_destinationFolder).Replace("SWU_1k", p_destinationFolder).Replace("SWU_gs", p_destinationFolder);
+						// SharpZipLib (1.x) stores the names with "/": they are read back with "\\" as written.
+						string str = nextEntry.Name.Replace("/", "\\").Replace(".\\", string.Empty).Replace("SWU_2k", p_destinationFolder).Replace("SWU_5k", p_destinationFolder).Replace("SWU_1k", p_destinationFolder).Replace("SWU_gs", p_destinationFolder);
 						// Any entry whose resolved full path falls outside the destination folder
 						// is logged and skipped rather than written. This keeps a crafted name
 						// such as "..\..\x" from writing elsewhere on disk.
@@ -1211,7 +1246,7 @@ namespace BrireNor.WinForm
 			return Path.GetFullPath(p_path).StartsWith(folder, StringComparison.OrdinalIgnoreCase);
 		}
 
-		internal static string GetSourceType(GlobalConsts.eProjectType p_projectType)
+		public static string GetSourceType(GlobalConsts.eProjectType p_projectType)
 		{
 			string str;
 			switch (p_projectType)
@@ -1266,7 +1301,7 @@ namespace BrireNor.WinForm
 				}
 				else
 				{
-					CAESCryptoNEW.EncryptFile(str2, str3, "<swu-package-key>");
+					CAESCryptoNEW.EncryptFile(str2, str3, SwuPackageKey);
 					File.Delete(str2);
 					if (Directory.Exists(str1))
 					{
@@ -1376,7 +1411,7 @@ namespace BrireNor.WinForm
 									continue;
 								}
 								ftpClientExt.DeleteFile(swuRootFolder);
-								IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<IFtpLoggerService>().AddToLog("{0} deleting file. {1}", new object[] { ftpClientExt.Host, swuRootFolder });
+								IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<IFtpLoggerService>().AddToLog("{0} deleting file. {1}", ftpClientExt.Host, swuRootFolder);
 							}
 							foreach (string str1 in siteForSWU.OduBinFiles.Values)
 							{
@@ -1386,7 +1421,7 @@ namespace BrireNor.WinForm
 								// missing one throws and aborts the restore. IDU and text files
 								// are skipped when absent.
 								ftpClientExt.Upload(item, swuRootFolder);
-								IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<IFtpLoggerService>().AddToLog("{0} uploading file. {1}", new object[] { ftpClientExt.Host, item });
+								IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<IFtpLoggerService>().AddToLog("{0} uploading file. {1}", ftpClientExt.Host, item);
 							}
 							if (!string.IsNullOrEmpty(siteForSWU.BackupFileName))
 							{
@@ -1396,7 +1431,7 @@ namespace BrireNor.WinForm
 								if (ftpClientExt.FileExists(string.Concat(swuRootFolder, CSWUHandler.SWU_ODU_RC_EXT)))
 								{
 									ftpClientExt.DeleteFile(string.Concat(swuRootFolder, CSWUHandler.SWU_ODU_RC_EXT));
-									IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<IFtpLoggerService>().AddToLog("{0} deleting file. {1}", new object[] { ftpClientExt.Host, string.Concat(swuRootFolder, CSWUHandler.SWU_ODU_RC_EXT) });
+									IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<IFtpLoggerService>().AddToLog("{0} deleting file. {1}", ftpClientExt.Host, string.Concat(swuRootFolder, CSWUHandler.SWU_ODU_RC_EXT));
 								}
 							}
 							foreach (string str2 in siteForSWU.IduBinFiles.Values)
@@ -1408,7 +1443,7 @@ namespace BrireNor.WinForm
 									continue;
 								}
 								ftpClientExt.Upload(item, swuRootFolder);
-								IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<IFtpLoggerService>().AddToLog("{0} uploading file. {1}", new object[] { ftpClientExt.Host, item });
+								IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<IFtpLoggerService>().AddToLog("{0} uploading file. {1}", ftpClientExt.Host, item);
 							}
 							siteForSWU.IsWebIntSupported = true;
 							foreach (string str3 in siteForSWU.TextFiles.Values)
@@ -1420,7 +1455,7 @@ namespace BrireNor.WinForm
 									continue;
 								}
 								ftpClientExt.Upload(item, swuRootFolder);
-								IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<IFtpLoggerService>().AddToLog("{0} uploading file. {1}", new object[] { ftpClientExt.Host, item });
+								IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<IFtpLoggerService>().AddToLog("{0} uploading file. {1}", ftpClientExt.Host, item);
 							}
 						}
 						// Config files are uploaded in both full and config-only restores, and
@@ -1430,7 +1465,7 @@ namespace BrireNor.WinForm
 							swuRootFolder = string.Concat(CSWUHandler.SWU_ODU_ROOT_FOLDER, value1);
 							string str4 = string.Concat(str, value1.Replace("/", "\\\\"));
 							ftpClientExt.Upload(str4, swuRootFolder);
-							IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<IFtpLoggerService>().AddToLog("{0} uploading file. {1}", new object[] { ftpClientExt.Host, str4 });
+							IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<IFtpLoggerService>().AddToLog("{0} uploading file. {1}", ftpClientExt.Host, str4);
 						}
 					}
 					CSWUHandler.RemoveIPFromSecurityRelease(siteForSWU.SiteData.IPAddress);
@@ -1443,7 +1478,7 @@ namespace BrireNor.WinForm
 				CSWUHandler.RemoveIPFromSecurityRelease(p_site.SiteData.IPAddress);
 				// This uses siteForSWU, which is still null if InitSiteObject threw, so the
 				// logging line would then throw from inside the catch block.
-				IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<IFtpLoggerService>().AddToLog("{0} upload files failed. \n msg {1}, \n trace: {2}", new object[] { siteForSWU.SiteData.IPAddress, ex.Message, ex.StackTrace });
+				IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<IFtpLoggerService>().AddToLog("{0} upload files failed. \n msg {1}, \n trace: {2}", siteForSWU.SiteData.IPAddress, ex.Message, ex.StackTrace);
 				flag = false;
 			}
 			return flag;

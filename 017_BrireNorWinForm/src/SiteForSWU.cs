@@ -2,10 +2,10 @@ using System;
 using System.Collections.Generic;
 using System.Linq;
 using System.Net;
-using LanmeraCommonCS;
+using WmuxCommonCS;
 using System.Text.RegularExpressions;
-using LanmeraDALCommon.SNMP;
-using DALInterfaces.Entities;
+// WorkingModes is nested in BLConsts (018).
+using WorkingModes = WmuxCommonCS.BLConsts.WorkingModes;
 
 namespace BrireNor.WinForm
 {

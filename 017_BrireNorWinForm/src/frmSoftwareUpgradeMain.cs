@@ -10,7 +10,6 @@ using System.Text;
 using System.Threading;
 using System.Windows.Forms;
 using System.IO;
-using System.Net.FtpClient;
 
 using WmuxTreeGridView;
 
@@ -20,13 +19,13 @@ using ZalmeRio;
 using WmuxCommonCS;
 using BraveRo;
 using BraveRo.Events;
-using BraveRo.ExtraComponents;
 using BrireNor.WinForm.Properties;
 using WmuxSnmpMng;
 using Dart.Snmp;
 using Microsoft.Win32;
+// System.Net and Dart.Snmp both declare IPEndPoint; this screen means the framework's.
+using IPEndPoint = System.Net.IPEndPoint;
 
-using ZalmeRio.Logger;
 using Caliburn.Micro;
 
 using System.Diagnostics;
@@ -1679,7 +1678,7 @@ namespace BrireNor.WinForm
                 using (FtpClientExt client = new FtpClientExt())
                 {
                     client.Host = tempSite.SiteData.IPAddress;                    
-                    client.Credentials = new NetworkCredential("<ftp-user>", "<ftp-password>");
+                    client.Credentials = new NetworkCredential(CSWUHandler.FTP_USER_NAME, CSWUHandler.FTP_PASSWORD);
                     UpdateSWUCell(l_LinkIndex, l_SiteIndex, eColumnNames.Status, WmuxCommonCS.GlobalResource.i3018UploadFilesToTarget);
                     
                     if (!client.DirectoryExists("/flashDisk/HighLink"))
@@ -2018,7 +2017,7 @@ namespace BrireNor.WinForm
                 using (FtpClientExt client = new FtpClientExt())
                 {
                     client.Host = p_ipAddress;                    
-                    client.Credentials = new System.Net.NetworkCredential("<ftp-user>", "<ftp-password>");
+                    client.Credentials = new System.Net.NetworkCredential(CSWUHandler.FTP_USER_NAME, CSWUHandler.FTP_PASSWORD);
 
                     client.Connect();
                     client.Disconnect();

@@ -855,10 +855,10 @@ namespace WmuxCommonCS
                 eMpActionAimingStabilizeTimeOut = 55, eMpActionAlignmentDataMonitoring = 56, eMpActionAlignmentMeasuringPollingDataMonitoring = 57,
                 eMpActionMPStatusMonitoring = 58, eMpActionSincTimeout = 59, eSwuUpdateRadiusCredentials = 60, GET_COUNTERS = 61,
                 HistEventCount = 62, HttpTransfer = ulcSwuHttpTransferring, LicenseKeyDiagnosticMonitor = 64, MmUtilizationMonitorToFile = 65,
-                MmUtilizationTransportElement = 66, MONITOR = 67, Monitor = 68, MONITORING = 69, MONITORING_CONFIG = 70, mpAgentIdRediscovery = 71,
+                MmUtilizationTransportElement = 66, MONITOR = mpMonitor, Monitor = 68, MONITORING = 69, MONITORING_CONFIG = 70, mpAgentIdRediscovery = 71,
                 mpCPEConfigAcquisitionData = 72, mpFreqParamsMonitor = 73, mpMIRAcquisitionData = 74, mpMonitor = 75,
                 mpRequestForEnablebroadcast = 76, OnlineGetRespondError = 77, READ_PROJECT_TYPE = 78, ReadCpesChanges = 79, ReadLinksData = 80,
-                RefreshBtsCpes = 81, RefreshBtsStaticMonitor = 82, RestoreDeleteFileTimeout = ulcSwuDeletingFile, RestoreFileVadation = ulcSwuValidatingFile,
+                RefreshBtsCpes = mpMonitor, RefreshBtsStaticMonitor = 82, RestoreDeleteFileTimeout = ulcSwuDeletingFile, RestoreFileVadation = ulcSwuValidatingFile,
                 RestoreFileVadationPreTranferring = ulcSwuStatus, RestoreTimeout = ulcSwuRestoring, RestoreTransfer = ulcSwuTransferring, RunMonitorQueryInterval = 88,
                 SaveUtilizationParamToFile = 89, SnmpConnectMonitorTimer = 90, SurveyorWriteToFile = 91, TransRecMode = 92,
                 ulcSwuCheckingFile = ulcSwuStatus, ulcSwuDeviceStateSampling = ulcSwuBackuping, ulcSwuFTPTimeout = ulcSwuHttpTransferring, ulcSwuStatusSampling = ulcSwuStatus,
@@ -936,7 +936,7 @@ namespace WmuxCommonCS
                 RadarFound = 68, RECOVERY = 69, SectorOobeSended = 70, ServiceActive = 71, StandAlone = 72, Standby = standby,
                 STATE_ALIGNMENT = 73, STATE_BOOT_MASTER = 74, STATE_BOOT_SLAVE = 75, STATE_BOOT_STANDALONE = 76, STATE_DISABLED = 77,
                 STATE_INSTALL = 78, STATE_NONCERTIFIED = 79, STATE_OPERATIONAL = 80, STATE_SERVICE = 81, STATE_SPECTRUM = 82, STATUS_NON = 83,
-                STATUS_UPDATE = 84, stLocalFlash = 85, stNoCommunication = 86, SwitchFrequencyInProgress = 87, Transmitting = 88, TX_ON = 89,
+                STATUS_UPDATE = 84, stLocalFlash = 85, stNoCommunication = 86, SwitchFrequencyInProgress = 87, Transmitting = transceiving, TX_ON = 89,
                 Unconfigured = 90, Unknown = 91, Up = 92, Upgrade = 93
             }
 

@@ -92,8 +92,10 @@ namespace WmuxCommonCS
             SwuReceiveHardwareManufacturingList, MULTIPLE_ATTR_GET, SIMPLE_GET, PERIODIC_ATTR_SET, HBS, Data, SoftwareUpgrade, BLMQueryResponse,
             BLUpdateOnce, blInit, Init, UI, MIB, GeneralConfigurationBL, SNMPGet, SNMPSet, eBLT_WMUX_CLIENT, Utility, Configuration, SERVICE_BL,
             CONFIG_BL, UI_REQUEST, ALWAYS_REQUEST, MPMainBL, StatusMsgs, Changes, Other, Undefined, SWU, eSWULogic = SWU, MultiGetType, Unknown,
-            eUnknown = Unknown, Device, NOT_KNOWN, CLEAR_LOOPBACK, Wmux, Rtc, Status, DO_NOT_LOG, SystemSelection, BL_SET_REQUEST, BL_GET_REQUEST,
-            BL_auto_manual, eDiagnostics, BLTypeCPM, BLTypeAPM }
+            eUnknown = Unknown, Device, NOT_KNOWN, CLEAR_LOOPBACK, Wmux, Rtc, Status, DO_NOT_LOG, SystemSelection, BL_GET_REQUEST,
+            BL_auto_manual, eDiagnostics, BLTypeCPM, BLTypeAPM,
+            // The set that 019's detector waits on (the SNMP service answers the UI kind with UISetResponseArrived).
+            BL_SET_REQUEST = BLUI }
         public enum eCBWACSStates { eCBWACSStateNone, NotSupported, NotSelected, Selected, Configured, eCBWACSStateShouldBeAdded,
             eCBWACSStateAlreadyAssigned, eEnabled, ENABLED = eEnabled, eRestricted, eAutoDisabled, ENABLED_NO_ACS, ENABLED_ACS_SUPPORTED, CBW5,
             CBW10, CBW20, eCBWBlocked }
@@ -288,13 +290,19 @@ namespace WmuxCommonCS
             // project_type); GPS keeps the value it had after them.
             eMMX_BASE = SAVANNA, eMMX_PRO = AVALON, eDAG_4 = GEOS4, eWPP2_MAS_MMX = GEOS3,
             eMMX_STANDALONE = GPS, eWPP2_VMS = GPSWI, GPS = HarmonyCPE + 7, Gps = GPS, GEOS4, GEOS3, SAVANNA, AVALON, GPS_P50C, GPSWI, _1K, _5K, _7k, _5k_1k, _5k_2k, _5kAxc7k,
-            Gs_600, S40_sway_620, SNMPc, eTMC, TS12xx, ALTO_NT, ALTO, ALTO_AR, ptMobile, prjGeneric, SDM, SRM, LrStar, LrSc, ePrjType_GSS, eProjType_MCU, eProjType_PCU, ePmW2EHOP, ePmW2W, ePmR2, Safran, SKYEDGE_II, PTP25600, TORLALIO, BRS, Fibber,
+            Gs_600, S40_sway_620, SNMPc, ptMobile, Safran, SKYEDGE_II, PTP25600, TORLALIO, BRS, Fibber,
             DualLink, Hub, RADWINGSS, RENRELOR5000BS, RENRELOR5000SS, WMUX5000_GPS, WMUX5000, UNIT_UNKNOWN, WMUX4000, WMUX3000, ePTP800G20, ePMP450m, ePTP450, ePTP600, ePTP40G, BH_TDD_V2, BTS_FDD, EVNELIA_5378_BTS, BTS_UNKNOWN,
             CPE_WOD, ULC_HIGH, ULC_MIDDLE, ULC_LOW, EVNELIA_5250, BH_EVNELIA_5100, eSA, WCT2KA, WCT1K03, e800, BS, BS2K,
             Asn, Asn2K, SyncUnit, GeoSynchronizationUnit, eSite1000, Sync, RpCpeRpCpe, RpCpes, BalancedRpCpeRpCpe, BalancedRpCpes, PtpLink,
             // One product family under the names its parts give it (012 detection, 009 detectors, 019 Link,
             // 011/013/017): the 2000 series point-to-point unit, and the 1000 series one.
             e2000FlexX = Type2K, e2000 = Type2K, prjMilRT2000 = Type2K, WMUX2000 = Type2K, RENRELOR2000 = Type2K, BH_TDD = Type2K,
+            // 011 names the 2000 series SRM, LrStar, ePmW2W, ALTO_NT, TS12xx and eProjType_PCU, the 1000 series
+            // SDM, ePmW2EHOP, ALTO, eTMC and eProjType_MCU, and the GPS sync unit prjGeneric, LrSc, ePmR2,
+            // ALTO_AR and ePrjType_GSS.
+            SRM = Type2K, LrStar = Type2K, ePmW2W = Type2K, ALTO_NT = Type2K, TS12xx = Type2K, eProjType_PCU = Type2K,
+            SDM = TypeUGS, ePmW2EHOP = TypeUGS, ALTO = TypeUGS, eTMC = TypeUGS, eProjType_MCU = TypeUGS,
+            prjGeneric = Gss, LrSc = Gss, ePmR2 = Gss, ALTO_AR = Gss, ePrjType_GSS = Gss,
             e1000 = TypeUGS, prjMilRT = TypeUGS, WMUX_1000 = TypeUGS, RENRELOR1000 = TypeUGS, BH_FDD = TypeUGS }
         public enum eQoSDataArrays { eWeight, eVlanPriority, eDiffservDscpRange, eMir, itVLAN, itDiffServ, itMIR, itWei }
         public enum eQoSMode { None, NONE = None, eNone = None, Disabled, VLAN, Vlan = VLAN, eVlan = VLAN, VlanTagging, DiffServ,
@@ -308,7 +316,7 @@ namespace WmuxCommonCS
             eConfigDataPtpQosStage, eMobilityLevelsStructureStage, MobilityLevelsStructure = eMobilityLevelsStructureStage, eHssPreAssociatedStage,
             HSS_PreAssociated = eHssPreAssociatedStage, eHssAssociatedStage, HSS_Associated = eHssAssociatedStage, eHssPreDiscoveryStage,
             HSS_PreDiscovery = eHssPreDiscoveryStage, eHssDiscoveryStage, HSS_Discovery = eHssDiscoveryStage, HssDiscoveryQuery = eHssDiscoveryStage,
-            Monitor, MonitorQuery = Monitor, eMonitor = Monitor, monitor_stage = Monitor, Init_Bts, Init_Cpe, Agent, AGENT = Agent, PostAgent,
+            Monitor, HbsGettingCompressedMonitor = Monitor, bts_regular = Monitor, LinksMonitor = Monitor, stMpHaveHeadConfig = Monitor, GET_RAW_MONITOR_VALUES = Monitor, wm_BpmpMpBasicHierarchyGet = Monitor, MonitoringAttributes = Monitor, MonitorQuery = Monitor, eMonitor = Monitor, monitor_stage = Monitor, Init_Bts, Init_Cpe, Agent, AgtVersTest = Agent, stFirstTime = Agent, AGENT = Agent, PostAgent, PnmTestQuery = PostAgent,
             POST_AGENT = PostAgent, Site, Links, ChangesCounter_Bts, ChangesCounter_Cpe, CpeRegister, CPERegisterQuery = CpeRegister,
             PortConnections, PortConnectionsQuery = PortConnections, CpeRegisterConfig, CPERegisterConfigQuery = CpeRegisterConfig,
             PerfMonThresholdsRemote_Bts, PerfMonThresholdsRemoteBtsQuery = PerfMonThresholdsRemote_Bts, VlanConfigData, GeoInformationAgent,
@@ -325,7 +333,7 @@ namespace WmuxCommonCS
             AlignmentFinalDataStage = Alignment_FinalData, MobilityCpeIds, ChangesCounter, CbwInitData, PtpRemoteData,
             PTP_RemoteDataQuery = PtpRemoteData, FreqIdSubBands, SC_Get, SC_Init, ATPC_Init, AtpcInit = ATPC_Init, AutomaticAlignment,
             ChangesCounter_BtsRemote, LocalChannelSetting, ComboChannelSettings, SoftwareUpgrade_Status, SoftwareUpgrade_Error,
-            SoftwareUpgrade_Metadata, COMMON_RadiusAuthentication, PerfMon_ModulationData, BandDetails, BandConfig, SwCapability,
+            SoftwareUpgrade_Metadata, COMMON_RadiusAuthentication, PerfMon_ModulationData, BandDetails, BandConfig, SwCapability, eQS_SW_UPDATE_CAPABILITY = SwCapability, SwCapabilitiesQuery = SwCapability, SwCapabilities = SwCapability,
             SW_CAPABILITY = SwCapability, SoftwareUpgrade_UpTimeForSwuBackupRestore, LQD, SecuredSwuOtp, BridgeTableCounter, BridgeTableRead,
             COMMON_RadiusAuthenticationAccess, COMMON_UserManagement, COMMON_InitialHandshaking, LocalConnectionModes, eQS_GET_COMPRESSED_BAND,
             eQS_SHOW_RADIUS_AUTHENTICATION, SubProjectTypeStage, SUB_PROJECT_TYPE = SubProjectTypeStage, SubprojectType = SubProjectTypeStage,
@@ -338,13 +346,13 @@ namespace WmuxCommonCS
             GetRFInfoNetworksListPerBand, GetBlackList_D2D, GetMVPower, GetFirmwareVersion, GetL1NBRSignal, GetBTSInfo, GetL1AirStats, GetIPStats,
             GetInternetDVDUpload, GetCheckSetup, GetDownloadStatus, SetBandScan, GetCurrentPM, GetIPStatsTable, GetBTSInfo2, SetConfigParameters,
             GetAllPM, GetSystemInfo, SetDataBytes, GetTimeStamp, GetRFInfo, GetL1ServingCode, ScnDownloadFile, SetTimeStamp, EQS_BtsWizard,
-            eQS_SW_UPDATE_CAPABILITY, RestrictedMonitorStage, EQS_ChangesCounterBtsWizard, RestoreValidation, FreqIdSubBandData,
+            RestrictedMonitorStage, EQS_ChangesCounterBtsWizard, RestoreValidation, FreqIdSubBandData,
             CheckUpdatesValidation, PerfMonThresholds, SpectrumNumberOfChannels, SpectrumViewPreData, eQS_GET_COMBO_FREQ_BAND_ID,
             HISTORYCOUNTER_TABLE, EQS_Inventory, SetModeStage, SET_MODE = SetModeStage, eQS_UPDATE_UPTIME_FOR_SWU_BACKUP_RESTORE, eQS_LQD_REPORT,
             ACTIVEALARM_ROOT_TABLE, eQS_GET_COMBO_BAND, ACTIVEALARMS_TABLE, ActiveAlarmsTableQuery = ACTIVEALARMS_TABLE,
             eQueryStage_ActiveAlarmsTable = ACTIVEALARMS_TABLE, SoftwareUpgrade_SwuVxWorks2Linux, ConnectionTypeStage,
             CONNECTION_TYPE = ConnectionTypeStage, AlignmentAngleStage, MacAddressStage, MAC_ADDRESS = MacAddressStage, MacAddress = MacAddressStage,
-            SERVICE_CHANGED_REMOTE_BTS, IpAddressStage, IP_ADDRESS = IpAddressStage, HISTORYEVENTS_TABLE, CookieStage, MonitoringAttributes,
+            SERVICE_CHANGED_REMOTE_BTS, IpAddressStage, IP_ADDRESS = IpAddressStage, HISTORYEVENTS_TABLE, CookieStage,
             PRE_COMBO, DetectionStage, DETECTION = DetectionStage, Detection = DetectionStage, e_Init_Sync, e_Init_BTS, e_Init_CPE,
             IpAddressInCpeStage, IP_ADDRESS_IN_CPE = IpAddressInCpeStage, CONFIG_MONITOR, ConfigMonitor = CONFIG_MONITOR, EQS_LinksConfig,
             BackupRestoreFinishedOnProblem, GetBackupSetData, UlcSwuStatus, linuxGetCfgLogCmd, checkComparingPackage, checkReset, SwuStartImage,
@@ -361,11 +369,11 @@ namespace WmuxCommonCS
             SWUPDATE_CONFIRM, SWUPADTE_QUERY_BUR, KPI, VXWORKS2LINUX, VALIDATION_RESTORE_BACKUP, EXIT_SECURED_SWU, ChangeChannelAdminState,
             LicensesTable, UlcSwuMetadata, UlcSwuError, ServiceCategoryInitData, ServiceCategoryData, ComboChangeChannelAdminState, LicensesTablePre,
             BtsChangesCounterRemote, daQosCPE, daServiceCategoriesData, daPortConnectionTableInit, daLinkQualityDetectionHsuData,
-            daLinkQualityDetectionData, daServiceCategoriesAdvancedData, daAtpcInitData, daUtilizationMonitorInit, daAtpcMonitor, bts_regular,
+            daLinkQualityDetectionData, daServiceCategoriesAdvancedData, daAtpcInitData, daUtilizationMonitorInit, daAtpcMonitor,
             bts_register_only, cpe_static, ModificationReset, SiteConfig, InitAlignment, RadiusAuthenticationData, InterfacesTable,
             InterfacesTableQuery = InterfacesTable, ActiveAlarmsPre, ActiveAlarms, CommonConfig, LicencesIndicesQuery, LicencesTable, SysUpTimeQuery,
-            RadiusAthenticationAccessResponse, RadiusSessionKeepAlive, RecentEvents, AgtVersTest, SwCapabilitiesQuery,
-            SwCapabilities = SwCapabilitiesQuery, PnmTestQuery, RecentEventsCounter, Combo, ComboBandsData, ComboBands, ComboBandsValidation,
+            RadiusAthenticationAccessResponse, RadiusSessionKeepAlive, RecentEvents,
+            RecentEventsCounter, Combo, ComboBandsData, ComboBands, ComboBandsValidation,
             ComboFreqIdSubBandsData, CheckUpdateGeneral, GetActivationKey, AgtPdmPmCurr, AgtPdmPmPrev, AgtPdmPmInt, AgtPdmPmTresh,
             NumSpectrumChannels, SpectrumViewPre, SpectrumView, MinMaxSpectrumChannels, CookieUpdate, CloudLogin, ConfigurationMonitor,
             eConfigurationMonitor = ConfigurationMonitor, RemoteConfigurationMonitor, wm_BpmpMpBasicPerformanceCurrent, wm_BpmpMpBasicPerformanceDay,
@@ -373,16 +381,16 @@ namespace WmuxCommonCS
             wm_BpmpMpBasicCpesSnmpGet, wm_BpmpMpBasicCpeDlAllocationIndicationGet, wm_BpmpMpDiagnosticBcuFramingErrorGet,
             wm_BpmpMpBasicWanNumberOfCpesGet, wm_BpmpMpBasicNetworkStatusGet, wm_BpmpMpBasicLowLevelHierarchyGet,
             wm_BpmpMpBasicServiceCategoryIndexPppoeGet, wm_BpmpMpBasicServiceCategoryPppoeGet, wm_BpmpMpDiagnosticBitHbsCpesGet,
-            wm_BpmpMpBasicHierarchyGet, wm_BpmpMpDiagnosticBcuGetLinkStatus, HbsGettingCompressedMonitor, BtsGettingCpeStatusOpenLoop, ReadCpeData,
+            wm_BpmpMpDiagnosticBcuGetLinkStatus, BtsGettingCpeStatusOpenLoop, ReadCpeData,
             ReadCpeDataAndResource, ReadBtsStatus, StartTxPower, StartRSL, ReadGreenField, SRV_SYNC, BTS_LINK_CONFIG, BTS_GPS_MONITOR, CRP_REG_CONIG,
             CPE_DEVICE_DATA_INIT, COUNTERS_UPDATE, CPE_BIT_FAILED, CPE_STATS_UPDATE, ALIGNMENT_INIT, ALIGNMENT_MANUAL_ANGLE, ALIGNMENT_LAST_REPORT,
-            ALIGNMENT_FINAL, PRE_TILT, CHANNEL_ADMIN_STATE, ChannelAdminState = CHANNEL_ADMIN_STATE, ComboPage, LinksMonitor, S0101ConfigCounter,
+            ALIGNMENT_FINAL, PRE_TILT, CHANNEL_ADMIN_STATE, ChannelAdminState = CHANNEL_ADMIN_STATE, ComboPage, S0101ConfigCounter,
             S0102SMRegistrationTimeout, S0205ThresholdsPerfMonCurrent, S0207ThresholdsPerfMon15MinutesIntervalDay,
             S0206ThresholdsPerfMon15MinutesInterval, S0209ThresholdsRemotePerfMonThreshold, S0402BVlanTableSupported, S0519CpeGeoLocationsInfo,
             S0508HssUpaIpTable, S0507HssMonitor, S0511HssAssosiatedCU, S0510HssAssosiatedCUDescription, S0509HssDiscoverOdu,
             S0512HssDiscoverOduDescription, S0521AutoRealignmentConfigurationTable, S0104DefaultValues, StMoThresholds, ComboBandCfgValidation,
             QosSyncStatus, ReadComplete, BTSUploadMethod, TestMethod, BTSUploadMethod2, BtsGetConfAllMethod, BTSGetCurrStationMethod,
-            BtsGetStationLevelMethod, SetDataMethod, GET_REGISTERED_CPES_INIT_DATA, GET_RAW_MONITOR_VALUES, GET_CPE_REGISTER_CONFIG,
+            BtsGetStationLevelMethod, SetDataMethod, GET_REGISTERED_CPES_INIT_DATA, GET_CPE_REGISTER_CONFIG,
             GET_INITIAL_VALUES, GET_COUNTER_VALUES, GET_CPES_VALUES, GET_INIT_ESTABLISH_ACTIVATION_VALUES, GET_CPE_REGISTER_PARAMS,
             GET_PERFMON_THRESH, GET_VLAN_CONFIGURATION, GET_REGISTERED_INDICIES, GET_MOBILITY_LEVELS_STRUCTURE, GET_HSS_ASSOCIATED_HSCS_INDICIES,
             GET_HSS_ASSOCIATED_HSCS_DATA, GET_HSS_DISCOVERY_INDICIES, GET_HSS_DISCOVERY_DATA, GET_AUTOMATIC_REALIGNMENT_CONFIG,
@@ -395,7 +403,7 @@ namespace WmuxCommonCS
             CPE_CONFIG_PAGE, Cpe_EMS_QosSupport, AgentVersionCheckQuery, MonitorCountersQuery, MonitorSiteConfigQuery, InitValuesQuery,
             CapabilitiesQuery, HistEventsQuery, HistEventCountQuery, ActiveAlarmCountQuery, HssAssociatedHscQuery, HssDiscoveredOdusNumber,
             GeneralCookieQuery, PreInterfaceTableQuery, PreHssAssociatedHscNumberQuery, eRemoteInitStage, eRemoteDataStage, eConfig, eQos,
-            eJsonConfig, eQST_CHECK_TX, stGeneric, stBasicBroadcast, stMpCpeMgmtGeneric, stMpHaveHeadConfig, stMpToBtsDiffParams, stFirstTime,
+            eJsonConfig, eQST_CHECK_TX, stGeneric, stBasicBroadcast, stMpCpeMgmtGeneric, stMpToBtsDiffParams,
             stMpCpeRegsiterConfig, Changes, SwuGetUlcStatus, SwuGetUlcError, SwuGetUlcMetadata, PerffMonCurr, PerffMonInt, PerffMonHist,
             PerffMonCompressed, PreSiteConfigValues, AlarmsGet, Keepalive, eSTATICVARIABLES, NA, NetStatusNextGet, NextScannedNetworkTableGet,
             NextPPPTunnelInfoTableGet, PerformanceTableGet, WinTraxDataExtenderNextGet, WinTraxDataMonitoringNextGet, Unknown, oduGetQosData,
@@ -410,7 +418,7 @@ namespace WmuxCommonCS
             QueryStage_MasterODU_Complete, QueryStage_MasterIDU_failed, QueryStage_SlaveIDU_failed, ReadIDU, Completed, Background, Query_DeviceType,
             eIdu, eResetCard, eSWULocal, eNMI, eSWULocalCPUId, eSWULocalSetDescr, MONITOR_CONFIG, MonitorConfigQuery = MONITOR_CONFIG, ARA_SERVICES,
             CHANNELS_STATE, CHANNELS_AVAIL_STATE, CHANNELS_DEFAULT, IDU_CONFIG, IDUConfigQuery = IDU_CONFIG, CONFIG_IN_WORK, SERVICES,
-            ServicesQuery = SERVICES, CBASIC_DATA, CONFIG_SITE, AIR_RSL_RADIO, AIR_ECC_RADIO, CONFIG_VLANTAGGING, CONFIG_RING, UI_SET_MULTI, siteMonitor_stage, eActiveAlarmsDataUpdated, GET_ANTENNA, GET_PRE_SPECTRUM_DATA, GET_SPECTRUM_DATA, GET_PRE_ASSOCIATED_DATA,
+            ServicesQuery = SERVICES, CBASIC_DATA, CONFIG_SITE, AIR_RSL_RADIO, AIR_ECC_RADIO, CONFIG_VLANTAGGING, CONFIG_RING, siteMonitor_stage, eActiveAlarmsDataUpdated, GET_ANTENNA, GET_PRE_SPECTRUM_DATA, GET_SPECTRUM_DATA, GET_PRE_ASSOCIATED_DATA,
             GET_QOS_DATA, PortConfig, EhssConfig, EhssMembershipConfig, GET_SYNC_LOSS_THRESHOLD, GET_PREFERED_CHANNELS, GetCrcError,
             GetSpectrumTimeout, GET_PRE_ASSOCIATED_HSS_DATA, GET_ASSOCIATED_HSS_DATA, GET_PRE_HSS_DISCOVERY, GET_HSS_DISCOVERY, GetVlanTaggingConfig,
             AgenVersion, OduSetMode, AirQuery, AdvancedAirQuery, AvailableSerivcesQuery, InitialQuery, ChannelQuery,
@@ -439,7 +447,9 @@ namespace WmuxCommonCS
             // (008 MpQueriesHelper) builds them under the first names.
             DetectionData = DetectionStage, PROJECT_TYPE = DetectionStage, INITIAL_HANDSHAKING_DATA = COMMON_InitialHandshaking,
             LOCAL_CONNECTION_MODE_DATA = LocalConnectionModes, RADIUS_USER_AUTHENTICATION_ACCESS = COMMON_RadiusAuthenticationAccess,
-            SNMP_USER_PROFILE_1 = COMMON_UserManagement }
+            SNMP_USER_PROFILE_1 = COMMON_UserManagement,
+            // The detector's set of several attributes (019), answered as the UI set stage.
+            UI_SET_MULTI = SetConfigParameters}
         public enum eRFPState { SUPPORTED, UNSUPPORTED, Unmonitored, eRFPSNotDefined, PPSCanNotBeSupported, NVOL, OFF, EDONotAvailable }
         public enum eRFPStateGSS { eNotDefined }
         // SNMP error-status codes (RFC 3416: 0 noError, 2 noSuchName, 3 badValue, 4 readOnly, 5 genErr); the manager's own statuses from 100 on
@@ -473,7 +483,9 @@ namespace WmuxCommonCS
             BothSides = Both, LOCAL_REMOTE = Both, bothSites = Both, BTS, CPE, BTS_AND_CPE, AT_BTS, AT_CPE, Master, MASTER_SITE = Master, SLAVE_SITE,
             Slave = SLAVE_SITE, Site_100, ODU, IDU, IDU1, IDU2, enMaster, UnKnown }
         public enum eSNMPcFeatures { BACKUP_LOG, KPIS, KPI_DAILY, KPI_MONTHLY, KPI_YEARLY, AGG_DAILY, AGG_MONTHLY, AGG_YEARLY, SWU, BULK_BACKUP,
-            PREFERENCES, SHOW_RESTORE_ALL_TAB }
+            PREFERENCES, SHOW_RESTORE_ALL_TAB,
+            // the periodic run that the tools' command line names "periodicBackup" (015)
+            PERIODIC_LOGGING }
         public enum eStatuses { SUCCESS }
         public enum eSupportSnmpOptions { Basic }
         public enum eTaskName { }
@@ -543,7 +555,7 @@ namespace WmuxCommonCS
         public enum MapDefaultViewOption { road, aerial, hybrid, OpenStreetMap }
         // role of a JalnoVia unit, cast from its SNMP value (005 ISwuDeviceJalnoVia, 008)
         public enum MasterSlaveMode { }
-        public enum PeriodicLoggingMode { DecodedAndConfigOnly }
+        public enum PeriodicLoggingMode { DecodedAndConfigOnly, BackupAndDecodedConfig }
         public enum PeriodicLoggingTimeType { }
         public enum PreferredIpDisplay { ShortIPv6, NoIPv6 }
         public enum RadiusAuthenticationProtocols { Snmp, Telnet, SNMPV3, SSH }

@@ -23,7 +23,7 @@ namespace WmuxCommonCS
         public static string MIBObjectName = "RENRELOR-MIB-WINLINK1000";
         public static readonly string COMPUTER_NAME = Environment.MachineName;
         public static readonly string NmsTempFolderPath = Path.Combine(Path.GetTempPath(), "NMS");  // logs, SWU files, decrypted info
-        public static readonly string NmsTempFolderRnmsPath = Path.Combine(NmsTempFolderPath, "RNMS");
+        public static readonly string NmsTempFolderRnmsPath = Path.Combine(NmsTempFolderPath, "RNMS") + Path.DirectorySeparatorChar;  // callers append file names
         public static Info m_Info;  // product information (Files/info.dat), created by CBLController.InitApplication
         public static CultureInfo DefaultCulture = new CultureInfo("en-US");
         public static eGSSLocationFormat GSSLocationFormat = eGSSLocationFormat.gssDecimalDegrees;

@@ -728,6 +728,15 @@ namespace WmuxCommonCS
         public static GlobalConsts.eSNMPcFeatures GetFeature(string feature)
         {
             GlobalConsts.eSNMPcFeatures f;
+            // The names that the tools' command line and web links use (015 App, AppInitHelperV2);
+            // the others (the Thrift clients') are the feature names themselves.
+            switch ((feature ?? string.Empty).Trim().ToLowerInvariant())
+            {
+                case "backup": return GlobalConsts.eSNMPcFeatures.BACKUP_LOG;
+                case "bulkbackup": return GlobalConsts.eSNMPcFeatures.BULK_BACKUP;
+                case "restore": return GlobalConsts.eSNMPcFeatures.SHOW_RESTORE_ALL_TAB;
+                case "periodicbackup": return GlobalConsts.eSNMPcFeatures.PERIODIC_LOGGING;
+            }
             return Enum.TryParse((feature ?? string.Empty).Trim(), true, out f) && Enum.IsDefined(typeof(GlobalConsts.eSNMPcFeatures), f)
                 ? f
                 : (GlobalConsts.eSNMPcFeatures)(-1);

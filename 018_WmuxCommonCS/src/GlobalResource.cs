@@ -1278,5 +1278,12 @@ namespace WmuxCommonCS {
                 return ResourceManager.GetString("genMsg_WmuxLSInstallRestrictedComp", resourceCulture);
             }
         }
+        
+        /// <summary>File-dialog filter of the configuration backup files (011 frmCnfgMilRTGSS).</summary>
+        public static string frmCnfgMilRTMsg_FiltersForBackupFiles {
+            get {
+                return ResourceManager.GetString("frmCnfgMilRTMsg_FiltersForBackupFiles", resourceCulture);
+            }
+        }
     }
 }

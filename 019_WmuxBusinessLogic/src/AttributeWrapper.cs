@@ -26,6 +26,14 @@ namespace WmuxBusinessLogic
         bool m_activatedRemote;
         CDeviceManagerBase.eMonitorAttrType m_monitorType;
 
+        /// <summary>
+        /// An attribute without a release mask: every release has it.
+        /// </summary>
+        internal AttributeWrapper(GlobalConsts.eQueryStages p_queryStage, string p_attrName,
+                                    List<string> p_attrIndices, List<string> p_attrIndicesRemote)
+            : this(p_queryStage, p_attrName, p_attrIndices, p_attrIndicesRemote, -1L)
+        { }
+
         internal AttributeWrapper(GlobalConsts.eQueryStages p_queryStage, string p_attrName,
                                     List<string> p_attrIndices, List<string> p_attrIndicesRemote, long p_mask)
             : this(p_queryStage, p_attrName, p_attrIndices, p_attrIndicesRemote, p_mask, CDeviceManagerBase.eMonitorAttrType.eMonitorAttrTypeNone)

@@ -64,6 +64,12 @@ namespace WmuxBusinessLogic
             eTDMURImproperExtPulseType = 5,
             eTDMURIncompatibleSWVersion = 6,
             eTDMURAsymmetricTDD = 7,
+            // The names 026's services pages give these reasons.
+            eHSS = eTDMURImproperExtPulseType, eHSCUnconfigured = eTDMURImproperExtPulseType,
+            RFUnprefferedStateInSideALpc = eTDMURImproperExtPulseType,
+            Throughput = eTDMURInsufficientThroughput, eThroughput = eTDMURInsufficientThroughput,
+            eThroughputRestrictions = eTDMURInsufficientThroughput,
+            AtddMismatch = eTDMURAsymmetricTDD,
         }
 
         private bool m_isAvailble;

@@ -35,7 +35,24 @@ namespace WmuxBusinessLogic
             EIDRemoteWakedUp = 13,
             EIDReadOnlyStateChanged = 14,
             EIDEcCounterChanged = 15,
-
+            // The names 026's wizard managers and radio view give these notifications.
+            eOpEvent_CONNECT = EIDLinkOff, eOpEvent_START = EIDConnectionOff, eOpEvent_STOP = EIDNoServices,
+            eOpEvent_SWITCH_2_NORMAL_MODE = EIDLinkOn, eOpEvent_OM_SEND_LINK_PARAMS = EIDTDMChanged,
+            eOpEvent_INSTALLED = EIDInstallOn, eOpEvent_SWITCH_2_EXTENDED_MODE = EIDOperationModeChanged,
+            eOpEvent_SWITCH_2_TX_CONSTEL_TEST_SIGNAL_MODE = EIDEthernetOn, eOpEvent_SWITCH_TDM_BACKUP_MODE = EIDTDMOn,
+            eOpEvent_SWITCH_2_LOOPBACK_TEST = EIDProductIDChanged, eOpEvent_RETEST = EIDRemoteWakedUp,
+            eOpEvent_RF_DRIVER_CONFIG_CHANGE = EIDReadOnlyStateChanged,
+            evTxOut = EIDConnectionOff, evOperationFaild = EIDLinkOff, evActivateLink = EIDLinkOn,
+            evSetTxAntennaGain = EIDAgentVersionChanged, evMuteLink = EIDNoServices, evUnMuteLink = EIDEthernetOn,
+            evSetTdmParams = EIDTDMChanged, evAsyncDeInit = EIDVersionMismatchChanged, evSpawnProbe = EIDProductIDChanged,
+            evProbeReply = EIDRemoteWakedUp, evProbeTimeout = EIDRemoteNotResponding, evSetServices = EIDTDMOn,
+            evInstallationDone = EIDInstallOn, evStartMonitor = EIDOperationModeChanged,
+            evACConnectLink = EIDRemoteNotResponding, evACDisconnectLink = EIDConnectionOff,
+            e_PowerOffLocal = EIDConnectionOff, e_PowerOffRemote = EIDRemoteNotResponding,
+            // Events that 025 raises on the link state machine.
+            AppShutdown = 100, BL2BL_IS_DISCONNECTED, BL2BL_LINK_BROKEN_IND, ComboBandOperationFinished, DisconnectLink,
+            DisconnectedFromUnit, DisconnectionDetected, LinkOffExecuted, LinkOnExecuted, OperatingStateIndependent,
+            OperatingStateMaster, ReconnectSucceeded, RemoteCommDisconnected
         }
 
         /// <summary>

@@ -1,7 +1,7 @@
 using System;
 using WmuxCommonCS;
 using WmuxDALImpl;
-using WmuxBusinessLogic.Link;
+using static WmuxBusinessLogic.Link;
 
 namespace WmuxBusinessLogic
 {

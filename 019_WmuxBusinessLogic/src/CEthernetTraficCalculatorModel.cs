@@ -1,7 +1,7 @@
 using System;
 using System.Collections.Generic;
 using System.Linq;
-using Link;
+using static WmuxBusinessLogic.Link;
 using System.Diagnostics;
 using WmuxCommonCS;
 using WmuxDALIntefaces;

@@ -26,7 +26,28 @@ namespace WmuxBusinessLogic
             DFSOffAutoSupportedAuto = 2,
             DFSOffAutoSupportedManual = 3,
             DFSNotSupported = 4,
-            Mismatch = 5
+            Mismatch = 5,
+            // The names 026's link wizards give these states (each wizard file its own), the value 0
+            // that State keeps until the first update, and the channel-bandwidth states the
+            // wizards derive from them (combineCurrentStatus).
+            Unknown = 0, Error = Unknown, fsStartUp = Unknown, Active = Unknown,
+            Pending = DFSOn, NoDFS = DFSOn, NOTAVAILABLE = DFSOn, eManual = DFSOn, MANUAL_MODE = DFSOn,
+            Single_Frequency_Operation = DFSOn,
+            Down = DFSOffAutoSupportedAuto, Aligned = DFSOffAutoSupportedAuto, SINGLEFREQUENCY = DFSOffAutoSupportedAuto,
+            eAuto_Apply_ETSI_Restrictions = DFSOffAutoSupportedAuto, AUTO_MODE = DFSOffAutoSupportedAuto,
+            Multi_Requency_Operation = DFSOffAutoSupportedAuto,
+            MULTIFREQUENCY = DFSOffAutoSupportedManual, eRestart = DFSOffAutoSupportedManual,
+            TEMP_AUTO_MODE = DFSOffAutoSupportedManual, Frequency_Re_Use_Operation = DFSOffAutoSupportedManual,
+            Assigned = DFSNotSupported, AlreadyAligned = DFSNotSupported, MANUALCHANNEL = DFSNotSupported,
+            eAuto_Continue_ETSI_Restrictions = DFSNotSupported,
+            Failed = Mismatch, ModemModeMismatch = Mismatch, UNINITIALIZED = Mismatch, eStartup_Preparer = Mismatch,
+            eStateNoCBWIsConfigured = 6, eAutoSearch = eStateNoCBWIsConfigured,
+            eStateWaitForCBWChange = 7, eAutoSearchCBW = eStateWaitForCBWChange,
+            eStateCentralFrequency = 8, eAutoSearchFreq = eStateCentralFrequency,
+            eStateInstallFreqMode = 9, eFixedCorrect = eStateInstallFreqMode,
+            eStateDirtyCentralFrequency = 10, eFixedIncorrect = eStateDirtyCentralFrequency,
+            // 025: the hot-standby state.
+            EHotStandby = 11
         }
 
         /// <summary>

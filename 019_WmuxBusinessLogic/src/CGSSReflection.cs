@@ -129,6 +129,22 @@ namespace WmuxBusinessLogic
         /// </summary>
         public override CIDU IDUObj { get { return null; } }
 
+        // A GSS unit keeps no general cookie and no false-radar control: the cookie steps of
+        // CDeviceReflection have nothing to read or write here.
+        protected override string GetFromGeneralCookie(CReflectionObj.eGeneralCookies p_feature)
+        {
+            return String.Empty;
+        }
+
+        protected override bool SetToGeneralCookie(String p_value, CReflectionObj.eGeneralCookies p_feature, ref String p_generalCookie)
+        {
+            return false;
+        }
+
+        protected override void InitCookieAttribute() { }
+
+        protected override void ReleaseReadonly() { }
+
 
     }
 }

@@ -14,7 +14,9 @@ namespace WmuxBusinessLogic
             ConnectionOn,
             ConnectionOff,
             ReadOnlyStateChanged,
-            LinkStatusChanged
+            LinkStatusChanged,
+            // 025: the independent operating state.
+            OperatingStateIndependent = 100
         }
 
         public enum StateID

@@ -8,6 +8,7 @@ using System.ComponentModel;
 using WmuxDALIntefaces;
 using WmuxDALCommon;
 using System.Reflection;
+using eSteps = WmuxBusinessLogic.CDataStep;
 
 namespace WmuxBusinessLogic
 {

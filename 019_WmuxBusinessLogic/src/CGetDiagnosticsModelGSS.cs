@@ -4,7 +4,6 @@ using System.Windows.Forms;
 using System.Collections.Generic;
 using System.Text;
 using WmuxCommonCS;
-using Logger = WmuxCommonCS.Logger;
 using WmuxMVCInterfaces;
 using System.Reflection;
 

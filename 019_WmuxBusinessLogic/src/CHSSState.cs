@@ -2,8 +2,6 @@ using System;
 using System.Collections.Generic;
 using System.Linq;
 using System.Text;
-using WmuxMVC.Common;
-using WmuxMVC.Common.Statistics;
 using System.Diagnostics;
 using WmuxCommonCS;
 using WmuxDALCommon;

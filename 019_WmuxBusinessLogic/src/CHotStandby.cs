@@ -16,6 +16,8 @@ namespace WmuxBusinessLogic
             primary = 1,
             secondary = 2,
             disabled = 3,
+            // 025's names.
+            Unknown = none, Primary = primary, Secondary = secondary, Disabled = disabled,
         }
 
         public enum eHotStandbyStatuses

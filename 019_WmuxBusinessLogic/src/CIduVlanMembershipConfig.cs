@@ -12,8 +12,10 @@ namespace WmuxBusinessLogic
         /// </summary>
         Undefined = 0,
         Tag = 1,
-        Membership = 2
-    }
+        Membership = 2,
+            // 025's names.
+        VLANTagging = Tag, VLANMembership = Membership, PriorityBased = Tag, NetworkMgmtBased = Membership
+        }
 
     /* *
     * This enum contains Untagged Handle options for IDU VLAN membership
@@ -27,6 +29,8 @@ namespace WmuxBusinessLogic
         Undefined,
         Discard,
         Tag,
-        LeaveUnmodified
-    }
+        LeaveUnmodified,
+            // 025's names.
+        DISCARD_ALL = Discard, All_TAG_UNTAG = Tag, UNMODIFIED = LeaveUnmodified, IDUVLAN_HANDLE_ADD_VLAN_TAG = Tag
+        }
 }

@@ -476,7 +476,9 @@ namespace WmuxBusinessLogic
             /// </summary>
             eNone = NOT_FOUND,
             eLimited = 1,
-            eNormal = 2
+            eNormal = 2,
+            // 025's name.
+            eNormalApplicationState = eNormal
         }
 
         public enum eLimitedFeatures

@@ -1,5 +1,4 @@
 using System;
-using WmuxBusinessLogic.LinkManager;
 using WmuxCommonCS;
 
 namespace WmuxBusinessLogic

@@ -16,43 +16,8 @@ namespace WmuxBusinessLogic
     /// decides which groups are active, and holds the supported features of the local and remote
     /// units.
     /// </summary>
-    public class CODULinkManager2000 : CODUReflectionManager
+    public partial class CODULinkManager2000 : CODUReflectionManager
     {
-        /// <summary>
-        /// MIN_RATE_INDEX and MAX_RATE_INDEX bound the rate indices to 128 through 143, which is
-        /// sixteen values.
-        /// </summary>
-        private const int MIN_RATE_INDEX = 128;
-        private const int MAX_RATE_INDEX = 143;
-        /// <summary>
-        /// Subtracting this offset maps the rate index range to 1 through 16. For example, 128 -
-        /// 127 = 1 and 143 - 127 = 16.
-        /// </summary>
-        public const int RATE_INDEX_OFFSET = 127;
-        private const string ATTR_TDM_CURRENT_BLOCKS = "winlink1000IduTdmCurrentBlocks";
-        private const string ATTR_TDM_CURRENT_BLOCKS_HIGH = "winlink1000IduTdmCurrentBlocksHigh";
-        private const string ATTR_TOTAL_TX_POWER = "winlink1000OduAirTotalTxPower";
-        private const string ATTR_ANTENNA_TYPE = "winlink1000OduAirAntennaType";
-        private const string ATTR_RSS_BALANCE = "winlink1000OduAirRssBalance";
-
-        private const int MAX_RFP_VALUES_NUMBER = 40;
-        private const int MAX_DISTANCE_VALUES_NUMBER = 30;
-
-        #region Attributes - HSS
-
-        private const string ATTR_ODU_PORT_VLANSUPPORTED   = "winlink1000OduSrvVlanSupport";
-        private const string ATTR_HSS_SYNC_STAT_ETH = "winlink1000OduAirHssSyncStatusEth";
-        private const string ATTR_HSS_DOMAIN_ID = "winlink1000OduAirHssDomainID";
-        private const string ATTR_HSS_DESIRED_SYNC_PROTO = "winlink1000OduAirHssDesiredSynchronizationProtocol";
-        private const string ATTR_HSS_SUPPORTED_SYNC_PROTO = "winlink1000OduAirHssSupportedSynchronizationProtocol";
-        private const string ATTR_HSS_ETHERNET_VLAN = "winlink1000OduAirHssEthVLANTag";
-        
-        private const string ATTR_HSS_EHSM_IP_ADDRESS = "winlink1000OduAirHssHSMIPAddress";
-        private const string ATTR_HSS_DELAY_TO_EHSM = "winlink1000OduAirHssDelayToHSM";
-        private const string ATTR_HSS_SYNC_ACQUSITION_SEC = "winlink1000OduAirHssSyncAcquisitionSeconds";
-
-        #endregion Attributes - HSS
-
         //This function initializes a table of all managed attributes, these attributes will be monitored in case they are activated.
         protected override void InitOIDMonitorTable()
         {

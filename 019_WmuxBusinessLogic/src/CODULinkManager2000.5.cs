@@ -5,7 +5,6 @@ using System.Collections.Generic;
 using WmuxDALImpl;
 using WmuxDALCommon;
 
-using WmuxMVCInterfaces.Data;
 
 using WmuxCommonCS;
 
@@ -15,62 +14,8 @@ namespace WmuxBusinessLogic
     /// <summary>
     /// represents link manager for 2000 ODU .
     /// </summary>
-    public class CODULinkManager2000 : CODUReflectionManager
+    public partial class CODULinkManager2000 : CODUReflectionManager
     {
-        #region Members
-        private CSpectrumAnalysis m_localSpectrumAnalysis = null;
-
-        private Dictionary<int, SPossibleServices> m_localPossibleServices = null;
-
-        // this is a list of remaning rates for all the possible sevices
-        // the bigger the index is, the higer the rate is.
-        // the remaining rates table is reduced - remain only the ones that are greater then 0
-        private List<double> m_localRemainingRates = null;
-
-        private CSpectrumAnalysis m_remoteSpectrumAnalysis = null;
-        private Dictionary<int, SPossibleServices> m_remotePossibleServices = null;
-
-        private List<double> m_remoteRemainingRates = null;
-        #endregion
-
-        /// <summary>
-        /// Rate calculations in this manager start from index 1.
-        /// </summary>
-        public override int MinRateIndex
-        {
-            get 
-            {
-                return 1;
-            }
-        }
-        #region Attributes names consts
-        private const string ATTR_TOTAL_TX_POWER = "winlink1000OduAirTotalTxPower";
-        private const string ATTR_ODU_SPEC_OPER_STATE = "winlink1000OduAirSpectrumAnalysisOperState";
-        /// <summary>
-        /// This is the value mapped to CBW index 4 in InitCBWMappingTable.
-        /// </summary>
-        private const int MAX_RFP_VALUES_NUMBER = 40;
-
-        private const string ATTR_ODU_ETH_GBESUPPORTED = "winlink1000OduEthernetGbeSupported";
-        private const string ATTR_ODU_ANTENNA_CONNECTION_TYPE = "winlink1000OduAirAntConnectionType";
-        private const string ATTR_ODU_PORT_VLANSUPPORTED = "winlink1000OduSrvVlanSupport";
-
-        private const string ATTR_HSS_SYNC_STAT_ETH = "winlink1000OduAirHssSyncStatusEth";
-        private const string ATTR_HSS_DOMAIN_ID = "winlink1000OduAirHssDomainID";
-        private const string ATTR_HSS_DESIRED_SYNC_PROTO = "winlink1000OduAirHssDesiredSynchronizationProtocol";
-        private const string ATTR_HSS_SUPPORTED_SYNC_PROTO = "winlink1000OduAirHssSupportedSynchronizationProtocol";
-        private const string ATTR_HSS_ETHERNET_VLAN = "winlink1000OduAirHssEthVLANTag";
-        private const string ATTR_HSS_EHSM_IP_ADDRESS = "winlink1000OduAirHssHSMIPAddress";
-        private const string ATTR_HSS_DELAY_TO_EHSM = "winlink1000OduAirHssDelayToHSM";
-        private const string ATTR_HSS_SYNC_ACQUSITION_SEC = "winlink1000OduAirHssSyncAcquisitionSeconds";      
-        #endregion
-
-        WmuxDALImpl.ValueWrapperInt m_localTotalTxPowerValue;
-        WmuxDALImpl.ValueWrapperInt m_localAntennaType;
-
-        WmuxDALImpl.ValueWrapperInt m_remoteTotalTxPowerValue;
-        WmuxDALImpl.ValueWrapperInt m_remoteAntennaType;
-
 
         #region Protected Methods
         /// <summary>

@@ -3,7 +3,6 @@ using System.Collections;
 using System.Collections.Generic;
 using WmuxCommonCS;
 using static WmuxCommonCS.BLConsts;
-using WmuxDALCommon.DBObjects;
 using WmuxDALImpl;
 using System.Windows;
 using WmuxDALCommon;
@@ -207,7 +206,7 @@ namespace WmuxBusinessLogic
             try
             {
                 GlobalMethods.Log("State - Link turned on action.");
-                m_stateMachine.LinkOn(args);
+                ((CBLStateMachine)m_stateMachine).LinkOn(args);
                 m_bRemoteMonitorIgnore = false;
                 if (m_isFirstTime)
                 {
@@ -266,7 +265,7 @@ namespace WmuxBusinessLogic
             try
             {
                 GlobalMethods.Log("State - Link turned off action.");
-                m_stateMachine.LinkOff(args);
+                ((CBLStateMachine)m_stateMachine).LinkOff(args);
                 StopMonitoring();
                 ResetAllMonitorAttributes(false);
                 ResetRemoteData();
@@ -310,7 +309,7 @@ namespace WmuxBusinessLogic
             try
             {
                 GlobalMethods.Log("State - Connection is off action.");
-                m_stateMachine.ConnectionOff(args);
+                ((CBLStateMachine)m_stateMachine).ConnectionOff(args);
                 StopMonitoring();
                 ResetAllMonitorAttributes();
                 if (m_scheduleTimer != null)

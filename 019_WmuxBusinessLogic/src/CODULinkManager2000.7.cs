@@ -5,7 +5,6 @@ using System.Linq;
 using System.Windows;
 using WmuxCommonCS;
 using WmuxDALCommon;
-using WmuxCommonCS.BLAttributes;
 
 namespace WmuxBusinessLogic
 {

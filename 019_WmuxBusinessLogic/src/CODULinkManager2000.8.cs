@@ -3,16 +3,9 @@ using System.Collections;
 using System.Collections.Generic;
 using WmuxCommonCS;
 
-using WmuxMVC.Common;
 using WmuxMVCInterfaces;
 using WmuxDALCommon;
-using WmuxDALCommon.SerializeInfo;
-using WmuxBusinessLogic.ATDD;
 using WmuxDALIntefaces;
-using WmuxDALCommon.SaveRecall;
-using WmuxBusinessLogic.Consts;
-using WmuxBusinessLogic.Consts.SourceConsts;
-using WmuxCommonCS.CommonCS.BusinessLogic;
 using WmuxDALCommon.Converters;
 
 namespace WmuxBusinessLogic

@@ -4,8 +4,6 @@ using WmuxCommonCS;
 using WmuxDALCommon;
 using WmuxDALIntefaces;
 using WmuxDALImpl;
-using Wmux.DataModel;
-using WmuxInetrfaces;
 using BLConstants = WmuxCommonCS.BLConsts;
 
 namespace WmuxBusinessLogic
@@ -183,6 +181,15 @@ namespace WmuxBusinessLogic
         /// This is the maximum number of distance values handled.
         /// </summary>
         private const int MAX_DISTANCE_VALUES_NUMBER = 30;
+        /// <summary>
+        /// Release bit of the TDD-ratio (ATDD) attributes of the monitor table: units whose agent
+        /// release has the ATDD feature.
+        /// </summary>
+        private const long CARRIER2_HW_INDEX = (long)CSupportedFeatures2000.eSupportedFeatures.eAtddSupported;
+        /// <summary>
+        /// Remaining rates arrive in bits per second and are shown in Mbps.
+        /// </summary>
+        private const double MEGA = 1000000;
 
         private const string ATTR_ODU_ETH_GBESUPPORTED = "winlink1000OduEthernetGbeSupported";
         private const string ATTR_IDU_ETH_GBESUPPORTED = "winlink1000IduEthernetGbeSupported";

@@ -3,7 +3,6 @@ using System.Collections;
 using System.Linq;
 using WmuxCommonCS;
 using WmuxDALCommon;
-using WmuxDALCommon.DALTypes;
 using WmuxDALImpl;
 using WmuxDALIntefaces;
 using WmuxMVCInterfaces;

@@ -5,7 +5,6 @@ using WmuxDALImpl;
 using WmuxDALCommon;
 using WmuxCommonCS;
 using WmuxDALIntefaces;
-using WmuxMVCInterfaces.Common;
 using static WmuxCommonCS.GlobalMethods;
 
 namespace WmuxBusinessLogic
@@ -176,14 +175,14 @@ namespace WmuxBusinessLogic
         {
             get
             {
-                // These five states count as the link being available, and every other state
-                // counts as unavailable. The down states are included on purpose, so code relying
-                // on this does not mean the radio link is up.
-                return m_stateMachine.CurrentStateID == (int)CBLStateMachine.StateID.M_STATE_INSTALL ||
-                    m_stateMachine.CurrentStateID == (int)CBLStateMachine.StateID.M_STATE_IDLE ||
-                    m_stateMachine.CurrentStateID == (int)CBLStateMachine.StateID.M_STATE_PLANNED_DOWN ||
-                    m_stateMachine.CurrentStateID == (int)CBLStateMachine.StateID.M_STATE_UNPLANNED_DOWN ||
-                    m_stateMachine.CurrentStateID == (int)CBLStateMachine.StateID.M_STATE_LINK_UP;                    
+                // These five states count as the link being available: the link-on state and its
+                // service substates (install, no services, TDM, Ethernet). Link-off and
+                // connection-off count as unavailable.
+                return m_stateMachine.CurrentStateID == (int)CBLStateMachine.StateID.SIDInstallOn ||
+                    m_stateMachine.CurrentStateID == (int)CBLStateMachine.StateID.SIDNoServices ||
+                    m_stateMachine.CurrentStateID == (int)CBLStateMachine.StateID.SIDTDMOn ||
+                    m_stateMachine.CurrentStateID == (int)CBLStateMachine.StateID.SIDEthernetOn ||
+                    m_stateMachine.CurrentStateID == (int)CBLStateMachine.StateID.SIDLinkOn;                    
             }
         }
 

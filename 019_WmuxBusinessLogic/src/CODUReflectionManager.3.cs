@@ -1,21 +1,10 @@
 using System;
 using System.Net;
 using WmuxCommonCS;
-using WmuxCommonCS.Exceptions;
 using WmuxMVCInterfaces;
-using WmuxMVCInterfaces.EventArguments;
-using WmuxMVCInterfaces.ViewInterfaces;
 using WmuxDALCommon;
-using WmuxDALCommon.MIBTablesAPI;
-using WmuxDALCommon.MIBTablesUtil;
 using WmuxDALIntefaces;
 
-using WmuxBusinessLogic.Events;
-using WmuxBusinessLogic.Data;
-using WmuxBusinessLogic.Utils;
-using WmuxBusinessLogic.DummyData;
-using WmuxBusinessLogic.DALExceptions;
-using WmuxBusinessLogic.ReflectionManagers.QueryManagers;
 
 
 

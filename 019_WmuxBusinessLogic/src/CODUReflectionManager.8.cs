@@ -5,19 +5,10 @@ using System.Windows.Controls;
 using System.Windows.Threading;
 using System.Collections;
 using System.Collections.Generic;
-using Wmux.Snmp;
-using WmuxExceptions;
 using WmuxCommonCS;
 using WmuxDALCommon;
 using WmuxDALImpl;
 using WmuxDALIntefaces;
-using WmuxDALCommon.Entities.Alarms;
-using DALWmuxBusinessesInterface.Entities;
-using DALWmuxBusinessesCommon.Entities;
-using DALWmuxBusinessesCommon.Entities.Attributes;
-using DALWmuxBusinessesCommon.Helpers;
-using DALWmuxBusinessesCommon.DALAccess;
-using DALWmuxBusinessesCommon.Enums.ODU;
 
 
 

@@ -3,21 +3,14 @@ using System.Collections;
 using System.Collections.Generic;
 using System.Windows.Forms;
 
-using WmuxBaseClasses;
 using WmuxCommonCS;
 using WmuxMVCInterfaces;
-using WmuxBusinessLogic.CIduHandlers;
-using WmuxBusinessLogic.PortsHandler;
 using WmuxDALImpl;
-using WmuxBusinessLogic.VLAN;
 using WmuxDALCommon;
-using WmuxBusinessLogic.Products.ODU.Core;
 using WmuxBusinessLogic;
 using System.Linq;
 using WmuxDALIntefaces;
-using WmuxBusinessLogic.Products.ODU.FOV4000;
 using GlobalConsts = WmuxCommonCS.GlobalConsts;
-using SNMPAdapter = WmuxDALImpl.SNMPAdapter;
 
 namespace WmuxBusinessLogic
 {
@@ -1439,7 +1432,6 @@ namespace WmuxBusinessLogic
         {
             get;
         }
-        protected abstract void UpdateHSSRfpTableValues(GlobalConsts.eCommunityType p_communityType);
         #endregion
         internal abstract bool IsSingleStream { get; }
         internal abstract int get_TotalTxPower(bool p_isLocal);

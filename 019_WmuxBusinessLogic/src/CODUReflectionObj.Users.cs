@@ -10,7 +10,6 @@ using System.Collections.Generic;
 using System.Linq;
 using System.Linq.Expressions;
 using System.Reflection;
-using WmuxCommonCS.Helpers;
 
 namespace WmuxBusinessLogic
 {

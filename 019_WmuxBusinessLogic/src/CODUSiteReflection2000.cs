@@ -34,7 +34,7 @@ namespace WmuxBusinessLogic
 
         #region CComponents methods
 
-        public CODUSiteReflection2000(WmuxDALIntefaces.CODUReflectionManager p_ODUReflectionManager, bool p_isLocal) : base (p_ODUReflectionManager, p_isLocal) { }
+        public CODUSiteReflection2000(CODUReflectionManager p_ODUReflectionManager, bool p_isLocal) : base (p_ODUReflectionManager, p_isLocal) { }
 
         /// <summary>
         /// Runs base.Dispose at most once. Any exception is logged and not rethrown.

@@ -796,12 +796,12 @@ namespace WmuxBusinessLogic
         {
             try
             {
-                Services = eService.SrvNone;
+                Services = CPMModelBase.eService.SrvNone;
                 Trunks = CPerformanceMonitorModel1000.eTrunks.tdmNone;
                 Index = -1;
-                EthPort = eEthPorts.thpNone;
-                Interval = eIntervalType.itNone;
-                Table = eTables.tblNone;
+                EthPort = CPMModelBase.eEthPorts.thpNone;
+                Interval = CPMModelBase.eIntervalType.itNone;
+                Table = CPMModelBase.eTables.tblNone;
             }
             catch (Exception ex)
             {

@@ -1563,7 +1563,19 @@ namespace WmuxBusinessLogic
             /// <summary>
             /// Non-compatible versions - the local device has to be upgraded
             /// </summary>
-            eMSMVersionsIncompatibilityLocalUpgradeRequired = 10
+            eMSMVersionsIncompatibilityLocalUpgradeRequired = 10,
+            // Names the diagnostics report gives these states (full, restricted, software-upgrade
+            // and no compatibility, each with the remote or the local unit to be upgraded).
+            eFullComp = eMSMFullCompatibilityRemoteUpgradeAvailable,
+            eFullCompWithWarning = eMSMFullCompatibilityLocalUpgradeAvailable,
+            eRestrictedComp = eMSMRestrictedCompatibilityRemoteUpgradeRecomended,
+            eRestrictedCompWithWarning = eMSMRestrictedCompatibilityLocalUpgradeRecomended,
+            eComp_SU = eMSMSoftwareUpgradeRemoteUpgradeRequired,
+            eCompWithWarning_SU = eMSMSoftwareUpgradeLocalUpgradeRequired,
+            eNOComp = eMSMVersionsIncompatibilityRemoteUpgradeRequired,
+            eNOCompWithWarning = eMSMVersionsIncompatibilityLocalUpgradeRequired,
+            // 025: the best-effort mismatches.
+            eLinkIsMajorBestEffort = 100, eRequiredIsMissingMajorBestEffort = 101
         }
         #endregion
 

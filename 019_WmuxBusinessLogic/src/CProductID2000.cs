@@ -1,7 +1,6 @@
 using System;
 using WmuxCommonCS;
 using WmuxMVCInterfaces;
-using WmuxBusinessLogic.DomainModels;
 
 
 namespace WmuxBusinessLogic
@@ -178,7 +177,7 @@ namespace WmuxBusinessLogic
                 if (Version > 0)
                 {
                     //this in reflection
-                    int ReflectionValue = m_pODUReflectionObj.SupportedFeaturesObj.SupportedBitmask(Version);
+                    int ReflectionValue = m_pODUReflectionObj.SupportedFeaturesObj.get_SupportedBitmask(Version);
                     // Only the fields assigned below are written; any other Res field keeps the
                     // value the caller passed in.
                     if (ReflectionValue > 0)

@@ -30,7 +30,9 @@ namespace WmuxBusinessLogic
             none = -1,
             NotPartOfRing = 1,
             NonRPL = 2,
-            RPL = 3
+            RPL = 3,
+            // 025's names of the ring states.
+            RPLblockageClosd = NonRPL, RPLblockageOpen = RPL
         }
       
 

@@ -1,7 +1,6 @@
 using System.Collections.Generic;
 using System.Windows;
 using WmuxCommonCS;
-using WmuxBusinessLogic.DomainModels;
 
 namespace WmuxBusinessLogic
 {

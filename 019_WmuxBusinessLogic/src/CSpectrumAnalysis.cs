@@ -20,7 +20,9 @@ namespace WmuxBusinessLogic
             eStop = 2,
             eStart = 3,
             eRestart = 4,
-         }
+            // 025's names.
+            Disabled = eNotSupported, ERestart = eRestart, Init = eStart,
+        }
        #endregion
 
         #region member fields

@@ -17,6 +17,13 @@ namespace WmuxBusinessLogic
         eUseExternalLinkAsBackupLink = 2,
         eUseExternalLinkAsMainLink = 3,
         eUseAirLinkAsMainLink = 4,
+        // The names 026's TDM backup wizard pages give these modes: the main link first, and
+        // ENABLED / Enabled when the other link backs it up.
+        UNKNOWN = eNone, Unknown = eNone, Disable = eNone,
+        BACKUP_LINK_AIR_EXTERNAL_ENABLED = eUseExternalLinkAsBackupLink, BackupByAirEnabled = eUseExternalLinkAsBackupLink,
+        BACKUP_LINK_EXTERNAL_AIR_ENABLED = eUseAirLinkAsBackupLink, BackupByExternalEquipmentEnabled = eUseAirLinkAsBackupLink,
+        BACKUP_LINK_AIR_EXTERNAL = eUseAirLinkAsMainLink, BackupByAirDisabled = eUseAirLinkAsMainLink,
+        BACKUP_LINK_EXTERNAL_AIR = eUseExternalLinkAsMainLink, BackupByExternalEquipmentDisabled = eUseExternalLinkAsMainLink,
     }
 
     public enum eTDMBackupCurrentActiveLinks
@@ -34,6 +41,9 @@ namespace WmuxBusinessLogic
         eIndependent = 1,
         eRepeater = 2,
         eLine = 3,
+        // The names 026's TDM backup wizard pages give these links (this end first).
+        UNKNOWN = eNone, Unknown = eNone,
+        AsLineOnly = eIndependent, AsRepeaterToLine = eRepeater, AsLineToRepeater = eLine, Active = eLine,
     }
 
      public const int TDM_DEFAULT_AVAILABLE_LINKS = 0;

@@ -6,7 +6,6 @@ using System.Windows.Controls;
 
 using WmuxBusinessLogic;
 using Caliburn.Micro;
-using WmuxCommonCS.DataTypes;
 
 namespace WmuxBusinessLogic
 {

@@ -45,6 +45,42 @@ namespace WmuxBusinessLogic
         private string _productType;
         #endregion
 
+        /// <summary>
+        /// The detector of the unit at the login address: it reads through the given SNMP service
+        /// on the local community, with the detection stages of the query catalogue.
+        /// </summary>
+        public ProjectDetector(IBLService blService)
+            : base(blService)
+        {
+            SessionId = "0";
+            RemoteDevicesessionId = "1";
+            m_communityType = GlobalConsts.eCommunityType.LOCAL;
+            _mibDeviceType = MibDeviceTypes.Detector;
+            ClearErrors();
+            FillQueriesForDetection();
+        }
+
+        /// <summary>
+        /// The SNMP service hands the responses of this detector's session at the login address
+        /// to its result table; the service runs again after a detection that stopped it.
+        /// </summary>
+        private void RegisterToSnmpServiceIfRequired()
+        {
+            if (!m_service.IsRunning)
+            {
+                m_service.StartWork();
+            }
+            m_service.ResultsDeRegistration(IpParams.IPAddress, SessionId);
+            m_service.ResultsRegistration(Results, IpParams.IPAddress, SessionId, DeviceDataUpdated);
+        }
+
+        /// <summary>Detection again on the same detector (CBLController's repeated login).</summary>
+        public void DetectProject()
+        {
+            ClearErrors();
+            DetectProjectType(checkProxy: true);
+        }
+
         #region IProjectDetect Interface Implementation
 
         public bool IsProjectDetected { get; set; }
@@ -440,6 +476,38 @@ namespace WmuxBusinessLogic
                 m_service.EnqueueQuery(query, GlobalConsts.eCommunityType.WMUX_COMM_TYPE_PROXY);
             }
 
+        }
+
+        /// <summary>
+        /// The detector's own reads, each one stage of the detection queries: the handshake (agent
+        /// version, CPU, product type), the local connection mode and the SNMPv3 user profiles. A
+        /// stage the unit's queries leave empty sends nothing and is answered at once.
+        /// </summary>
+        protected override void GetDataRequestSwitch(BLConsts.eMPBLInterrupts type, out int queriesCounter)
+        {
+            GlobalConsts.eQueryStages stage;
+            switch (type)
+            {
+                case BLConsts.eMPBLInterrupts.INITIAL_HANDSHAKING:
+                    stage = GlobalConsts.eQueryStages.INITIAL_HANDSHAKING_DATA;
+                    break;
+                case BLConsts.eMPBLInterrupts.LOCAL_CONNECTION_MODE:
+                    stage = GlobalConsts.eQueryStages.LOCAL_CONNECTION_MODE_DATA;
+                    break;
+                case BLConsts.eMPBLInterrupts.UPDATE_V3_SNMP_USER_PROFILES:
+                    stage = GlobalConsts.eQueryStages.SNMP_USER_PROFILE_1;
+                    break;
+                default:
+                    base.GetDataRequestSwitch(type, out queriesCounter);
+                    return;
+            }
+            queriesCounter = BuildVariablesList(stage).Count > 0 ? 1 : 0;
+            if (queriesCounter > 0)
+            {
+                // The UI kind: the SNMP service hands its answer to the waiting request
+                // (UIResponseArrived), not only to the result table.
+                InsertQueryToQueue(stage, SessionId, GlobalConsts.eBusinessLogicTypes.BLUI);
+            }
         }
 
         private void SendProxyRegistrationRequest()

@@ -3,6 +3,7 @@ using System.Collections;
 using System.Collections.Generic;
 
 using WmuxCommonCS;
+using WmuxBusinessLogic;
 
 namespace BraveRo
 {

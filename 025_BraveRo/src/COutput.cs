@@ -1,5 +1,5 @@
 using System;
-using LanmeraMVCInterfaces;
+using WmuxMVCInterfaces;
 using System.Text;
 using System.IO;
 
@@ -30,7 +30,7 @@ namespace BraveRo
             catch (Exception error)
             {
                 m_FileStream = null;
-                LanmeraCommonCS.ErrorLogger.addToLog(error.StackTrace, error.Message);
+                WmuxCommonCS.ErrorLogger.addToLog(error.StackTrace, error.Message);
             }
 
             return false;

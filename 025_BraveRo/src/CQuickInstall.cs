@@ -2,8 +2,8 @@ using System;
 using System.Windows.Forms;
 using Microsoft.Win32;
 using System.Diagnostics;
-using LanmeraCommonCS;
-using LanmeraBusinessLogic;
+using WmuxCommonCS;
+using WmuxBusinessLogic;
 
 namespace BraveRo
 {

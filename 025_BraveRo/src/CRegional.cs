@@ -3,7 +3,7 @@ using System.Windows.Forms;
 using System.Text;
 using Microsoft.Win32;
 using WmuxDALIntefaces;
-using LanmeraCommonCS;
+using WmuxCommonCS;
 
 namespace BraveRo
 {
@@ -89,7 +89,7 @@ namespace BraveRo
                         // The pair value is cast to Control, so an ISNMPControl that is not a
                         // Control throws and the method returns false.
                         thisControl = (Control)((System.Collections.Generic.KeyValuePair<string, ISNMPControl>)control).Value;
-                        text = ((ISNMPControl)thisControl).VarValue;
+                        text = ((ISNMPControl)thisControl).get_VarValue(0);
                     }
                     else
                     {

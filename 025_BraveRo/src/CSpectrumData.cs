@@ -1,7 +1,7 @@
 using WmuxCommonCS;
 using System;
 using System.Collections.Generic;
-using WmuxGraph;
+using ZedGraph;
 
 namespace BraveRo
 {

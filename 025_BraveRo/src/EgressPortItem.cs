@@ -1,4 +1,4 @@
-using LanmeraCommonCS;
+using WmuxCommonCS;
 namespace BraveRo
 {
 	/// <summary>

@@ -4,7 +4,7 @@ using System.Drawing;
 using System.Windows.Forms;
 using WmuxBusinessLogic;
 using WmuxCommonCS;
-using WmuxCommonCS.Render;
+using WmuxCommonCS;
 
 namespace BraveRo
 {

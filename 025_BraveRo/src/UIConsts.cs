@@ -44,7 +44,8 @@ namespace BraveRo
             Information = 5,
             Question = 6,
             Stop = 7,
-            Warning = 8
+            Warning = 8,
+            EX_SYSTEM_WARNING = Warning
         }
 
         #endregion MessageBoxEx

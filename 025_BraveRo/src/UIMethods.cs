@@ -11,7 +11,7 @@ using System.Reflection;
 using WmuxCommonCS;
 using WmuxDALCommon;
 using WmuxDALIntefaces;
-using WmuxMVCInterfaces.ILocalization;
+using WmuxMVCInterfaces;
 
 namespace BraveRo
 {

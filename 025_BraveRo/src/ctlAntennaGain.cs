@@ -3,9 +3,9 @@ using System.ComponentModel;
 using System.Drawing;
 using System.Linq;
 using System.Windows.Forms;
-using LanmeraBusinessLogic;
-using LanmeraCommonCS;
-using LanmeraCommonCS;
+using WmuxBusinessLogic;
+using WmuxCommonCS;
+using WmuxCommonCS;
 
 namespace BraveRo
 {
@@ -290,8 +290,8 @@ namespace BraveRo
 			this.lblFeederUnit = new System.Windows.Forms.Label();
 			this.lblMaxEIRPUnit = new System.Windows.Forms.Label();
 			this.EIRP = new System.Windows.Forms.Label();
-			this.nmFeederLoss = new LanmeraCommonCS.CNumericUpDown(this.components);
-			this.nmAntennaGain = new LanmeraCommonCS.CNumericUpDown(this.components);
+			this.nmFeederLoss = new WmuxCommonCS.CNumericUpDown(this.components);
+			this.nmAntennaGain = new WmuxCommonCS.CNumericUpDown(this.components);
 			this.grAntennaParams = new System.Windows.Forms.GroupBox();
 			((System.ComponentModel.ISupportInitialize)(this.nmFeederLoss)).BeginInit();
 			((System.ComponentModel.ISupportInitialize)(this.nmAntennaGain)).BeginInit();

@@ -5,8 +5,8 @@ using System.Drawing;
 using System.Windows.Forms;
 using System.Diagnostics;
 
-using LanmeraCommonCS;
-using LanmeraBusinessLogic;
+using WmuxCommonCS;
+using WmuxBusinessLogic;
 
 namespace BraveRo
 {

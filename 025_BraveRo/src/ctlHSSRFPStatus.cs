@@ -5,9 +5,9 @@ using System.Windows.Forms;
 using System.Collections.Generic;
 using System.ComponentModel;
 
-using LanmeraCommonCS;
+using WmuxCommonCS;
 
-using LanmeraBusinessLogic;
+using WmuxBusinessLogic;
 
 namespace BraveRo
 {

@@ -48,8 +48,8 @@ namespace BraveRo
             this.colheadBandDescription = new System.Windows.Forms.ColumnHeader();
             this.colheadInstallFreq = new System.Windows.Forms.ColumnHeader();
             this.toolTipNotify = new System.Windows.Forms.ToolTip(this.components);
-            this.lblSSIDwarning = new LanmeraCommonCS.CLabelNotify(this.components);
-            this.clblNotification = new LanmeraCommonCS.CLabelNotify(this.components);
+            this.lblSSIDwarning = new WmuxCommonCS.CLabelNotify(this.components);
+            this.clblNotification = new WmuxCommonCS.CLabelNotify(this.components);
             this.pnlComboTable.SuspendLayout();
             this.SuspendLayout();
             // 
@@ -237,9 +237,9 @@ namespace BraveRo
         private System.Windows.Forms.ColumnHeader colheadRadio;
         private System.Windows.Forms.Label lblInstruction;
         private System.Windows.Forms.Button btnRefresh;
-        private LanmeraCommonCS.CLabelNotify clblNotification;
+        private WmuxCommonCS.CLabelNotify clblNotification;
         private System.Windows.Forms.Panel pnlComboTable;
         private System.Windows.Forms.ToolTip toolTipNotify;
-        private LanmeraCommonCS.CLabelNotify lblSSIDwarning;
+        private WmuxCommonCS.CLabelNotify lblSSIDwarning;
     }
 }

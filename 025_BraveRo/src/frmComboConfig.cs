@@ -5,8 +5,8 @@ using System.Drawing;
 using System.Text;
 using System.Threading;
 using System.Windows.Forms;
-using LanmeraBusinessLogic;
-using LanmeraCommonCS;
+using WmuxBusinessLogic;
+using WmuxCommonCS;
 
 namespace BraveRo
 {

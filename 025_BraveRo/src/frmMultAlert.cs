@@ -2,7 +2,7 @@ using System;
 using System.Drawing;
 using System.Windows.Forms;
 using System.Linq;
-using LanmeraCommonCS;
+using WmuxCommonCS;
 
 namespace BraveRo
 {

@@ -45,7 +45,7 @@ namespace BraveRo
             this.toolStripSeparator2 = new System.Windows.Forms.ToolStripSeparator();
             this.tlsClose = new System.Windows.Forms.ToolStripButton();
             this.pnlGraph = new System.Windows.Forms.Panel();
-            this.zedGraphControl1 = new LanmeraGraph.ZedGraphControl();
+            this.zedGraphControl1 = new ZedGraph.ZedGraphControl();
             this.menuStripMain = new System.Windows.Forms.MenuStrip();
             this.fileToolStripMenuItem = new System.Windows.Forms.ToolStripMenuItem();
             this.mnuSaveImage = new System.Windows.Forms.ToolStripMenuItem();
@@ -545,7 +545,7 @@ namespace BraveRo
         private System.Windows.Forms.ToolStripMenuItem tlsAntennaA;
         private System.Windows.Forms.ToolStripMenuItem tlsAntennaB;
         private System.Windows.Forms.Panel pnlGraph;
-        private LanmeraGraph.ZedGraphControl zedGraphControl1;
+        private ZedGraph.ZedGraphControl zedGraphControl1;
         private System.Windows.Forms.MenuStrip menuStripMain;
         private System.Windows.Forms.ToolStripMenuItem fileToolStripMenuItem;
         private System.Windows.Forms.ToolStripMenuItem mnuActions;

@@ -7,9 +7,10 @@ using System.IO;
 using System.Text;
 using System.Windows.Forms;
 
-using LanmeraCommonCS;
-using LanmeraGraph;
-using LanmeraBusinessLogic;
+using WmuxCommonCS;
+using ZedGraph;
+using WmuxBusinessLogic;
+using Link = WmuxBusinessLogic.Link; // ZedGraph has a Link class too
 
 namespace BraveRo
 {
@@ -1253,7 +1254,7 @@ namespace BraveRo
         /// <summary>
         /// Add 'Show Max', 'Show Avg' and 'Show DFS' menu items to ZedGraph's default context menu
         /// </summary>        
-        private void zedGraphControl1_ContextMenuBuilder(ZedGraphControl sender, ContextMenuStrip menuStrip, Point mousePt, LanmeraGraph.ZedGraphControl.ContextMenuObjectState objState)
+        private void zedGraphControl1_ContextMenuBuilder(ZedGraphControl sender, ContextMenuStrip menuStrip, Point mousePt, ZedGraph.ZedGraphControl.ContextMenuObjectState objState)
         {                      
             // Update the default menu items text
             if (menuStrip.Items.Count >= DEFAULT_MENU_ITEMS_NUM)
@@ -1684,7 +1685,7 @@ namespace BraveRo
             
             gfx.BaseDimension = 6;
             gfx.Legend.IsVisible = false;
-            gfx.BarSettings.Type = BarType.ClusterHiLow;
+            gfx.BarSettings.Type = BarType.Cluster;
 
             gfx.XAxis.MajorGrid.IsVisible = false;
             gfx.XAxis.MinorGrid.IsVisible = false;

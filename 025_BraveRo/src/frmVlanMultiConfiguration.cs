@@ -53,7 +53,7 @@ namespace BraveRo
             // cast to the local one's type.
             _site =
                 communityType == GlobalConsts.eCommunityType.LocalSite
-                    ? Link.LocalSiteReflector
+                    ? (CODUSiteReflection2000) Link.LocalSiteReflector
                     : (CODUSiteReflection2000) Link.RemoteSiteReflector;
 
             InitializeComponent();

@@ -433,7 +433,7 @@ namespace BraveRo.Controls
                 {
                     // rssBalance + 2 shifts -2..2 onto 0..4 of RSS_BALANCE; a value outside the
                     // array's bounds throws.
-                    rect.ToolTip = RssNotifier.RSS_BALANCE[rssBalance + 2];
+                    rect.ToolTip = CRSSNotifier.RSS_BALANCE[rssBalance + 2];
                 }
                 rect.Visibility = rssBalance == 0 ? Visibility.Collapsed : Visibility.Visible;
             }

@@ -8,7 +8,7 @@ using System.Windows.Data;
 using LogoFX.Data;
 using WmuxCommonCS;
 using WmuxDALIntefaces;
-using WmuxDALIntefaces.BsaExplorer;
+using WmuxDALIntefaces;
 
 namespace BraveRo.Converters
 {

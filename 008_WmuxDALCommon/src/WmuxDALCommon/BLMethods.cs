@@ -156,9 +156,9 @@ namespace WmuxDALCommon
             switch (deviceType)
             {
                 case "hbs":
-                    return GlobalConsts.eProjectType.Washington;
+                    return GlobalConsts.eProjectType.eBtsUnii;
                 case "su":
-                    return GlobalConsts.eProjectType.Lido;
+                    return GlobalConsts.eProjectType.eBtsUlc;
                 default:
                     return GlobalConsts.eProjectType.None;
             }

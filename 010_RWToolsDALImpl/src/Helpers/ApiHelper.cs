@@ -3,6 +3,7 @@ using System.IO;
 using Newtonsoft.Json;
 using WmuxDALIntefaces;
 using WmuxDALIntefaces.Interfaces.RW_Tools;
+using WmuxDALIntefaces.Interfaces.BraneRex;
 
 namespace RW_ToolsDALImpl.Helpers
 {

@@ -1,5 +1,5 @@
 using System;
-using LanmeraCommonCS;
+using WmuxCommonCS;
 
 namespace BrireNor.Helpers
 {

@@ -1,13 +1,12 @@
 using System;
 using System.Linq;
-using System.Collections.Extensions;
 using System.Threading;
 using System.Windows.Threading;
 using Caliburn.Micro;
-using LanmeraCommonCS;
-using LanmeraDALCommon;
-using LanmeraDALCommon.SoftwareUpgrade;
-using LanmeraDALCommon.Utilites;
+using WmuxCommonCS;
+using WmuxDALCommon;
+using WmuxDALCommon.SoftwareUpgrade;
+using WmuxDALCommon.Utilites;
 using WmuxDALIntefaces;
 using WmuxDALIntefaces.RW_Tools;
 using ZalmeRio.Ftps;

@@ -4,20 +4,19 @@ using System.Linq;
 using System.Threading;
 using System.Windows;
 using System.Windows.Threading;
-using LanmeraCommonCS;
+using WmuxCommonCS;
 using WmuxDALIntefaces;
 using BrireNor.Helpers;
 using System.Text;
-using LanmeraCommonCS.UI;
 using LogoFX.Async;
 using System.IO;
 using System.Diagnostics;
-using LanmeraDALCommon;
-using LanmeraDALCommon.SoftwareUpgrade;
+using WmuxDALCommon;
+using WmuxDALCommon.SoftwareUpgrade;
 using ZalmeRio.Ftps;
 using Caliburn.Micro;
 using BraveRo.Dialogs.ViewModels;
-using LanmeraDALCommon.Utilites;
+using WmuxDALCommon.Utilites;
 
 namespace BrireNor.UpgradeTools
 {

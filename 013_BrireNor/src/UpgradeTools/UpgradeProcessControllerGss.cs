@@ -1,7 +1,7 @@
 using System.Collections.Generic;
-using LanmeraCommonCS;
-using LanmeraDALCommon;
-using LanmeraDALCommon.Utilites;
+using WmuxCommonCS;
+using WmuxDALCommon;
+using WmuxDALCommon.Utilites;
 using WmuxDALIntefaces;
 using WmuxDALIntefaces.RW_Tools;
 

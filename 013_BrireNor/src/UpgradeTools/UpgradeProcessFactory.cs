@@ -1,4 +1,4 @@
-using LanmeraCommonCS;
+using WmuxCommonCS;
 using WmuxDALIntefaces;
 
 namespace BrireNor.UpgradeTools
@@ -20,7 +20,8 @@ namespace BrireNor.UpgradeTools
 
             // Both restore modes are handled before the package is read, so the project type never
             // affects a restore and packageProvider is not used on this path.
-            if (mode == GlobalConsts.SwuProviderMode.RESTORE || mode == GlobalConsts.SwuProviderMode.AUTHORIZED_RESTORE)
+            // With no package (bulk backup, 010's scheduled backup) the run is a backup too.
+            if (mode == GlobalConsts.SwuProviderMode.RESTORE || mode == GlobalConsts.SwuProviderMode.AUTHORIZED_RESTORE || packageProvider == null)
                 return new BackupProcessController(provider, null);
             
             GlobalConsts.eProjectType projType = packageProvider.PackageProjectType;
@@ -33,6 +34,7 @@ namespace BrireNor.UpgradeTools
                 case GlobalConsts.eProjectType.eDAG_4:
                 case GlobalConsts.eProjectType.eWPP2_MAS_MMX:
                 case GlobalConsts.eProjectType.eMMX_STANDALONE:
+                case GlobalConsts.eProjectType.GPS_P50C:
                 case GlobalConsts.eProjectType.eWPP2_VMS: return new UpgradeProcessController5K(provider, packageProvider);
                 default:
                 {

@@ -87,11 +87,11 @@ namespace BraneRex
                 {
                     filePath = Path.Combine(GlobalMethods.GetNmsServicePath(), "RENRELORManager.exe");
                 }
-				else if (GlobalConsts.WmuxCompany.Equals("WBB"))
+				else if (GlobalConsts.WmuxCompany.Equals("TALSANIA"))
 				{
 					filePath = Path.Combine(GlobalMethods.GetNmsServicePath(), "LinkManager.exe");
 				}
-                else if (GlobalConsts.WmuxCompany.Equals("OblaTro"))
+                else if (GlobalConsts.WmuxCompany.Equals("Northwind Networks"))
                 {
                     filePath = Path.Combine(GlobalMethods.GetNmsServicePath(), "AirMuxManager.exe");
                 }

@@ -1,7 +1,7 @@
 using System;
 using LogoFX.Data;
 using System.Linq.Expressions;
-using WmuxDALIntefaces.BraneRex;
+using WmuxDALIntefaces.RW_Tools;
 
 namespace BraneRex
 {

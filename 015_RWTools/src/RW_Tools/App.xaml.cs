@@ -11,6 +11,8 @@ using RW_Tools.Helpers;
 using WmuxCommonCS;
 using WmuxDALIntefaces;
 using WmuxDALIntefaces.Interfaces.RW_Tools;
+using WmuxDALIntefaces.Interfaces.BraneRex;
+using BraneRex;
 using BraveRo.Dialogs.ViewModels;
 using Application = System.Windows.Application;
 using MessageBoxImage = System.Windows.MessageBoxImage;
@@ -131,6 +133,8 @@ namespace RW_Tools
 				if (transport.IsOpen)
 				{
 					createWindow = false;
+					// The running instance takes the launch request (ShellViewModel.ShowApplication).
+					client.ShowApplication(starterParams);
 				}
 
 				try

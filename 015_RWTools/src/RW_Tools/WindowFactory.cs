@@ -2,14 +2,12 @@ using System;
 using System.Collections.Generic;
 using Caliburn.Micro;
 using RW_Tools.Dialogs.ViewModels;
-using RW_Tools.Tools_CPE.Bulk_Backup.Viewmodels;
-using RW_Tools.Tools_CPE.SW_Upgrade.Views;
 using WmuxCommonCS;
 using WmuxDALIntefaces;
-using WShell = WmuxDALIntefaces.Interfaces.RW_Tools.IShellViewModel;
 using System.Diagnostics;
 using System.Linq;
 using WmuxDALIntefaces.Interfaces.RW_Tools;
+using WmuxDALIntefaces.Interfaces.SwuAPI;
 
 namespace RW_Tools
 {

@@ -1,8 +1,8 @@
 using System;
 using System.Collections.Generic;
-using LanmeraCommonCS;
+using WmuxCommonCS;
 
-namespace VelmeVia
+namespace WmuxBusinessLogic
 {
     /// <summary>
     /// This class was based upon the CODULinkManager which contained access to attributes requeqired for WiMax-Winlink2k (Platino) platform

@@ -2,7 +2,7 @@ using System.Windows.Forms;
 using WmuxBusinessLogic;
 using WmuxCommonCS;
 using WmuxDALCommon;
-using WmuxGraph;
+using ZedGraph;
 
 namespace BraveRo.Interfaces
 {

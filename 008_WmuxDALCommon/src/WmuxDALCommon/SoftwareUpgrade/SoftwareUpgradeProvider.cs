@@ -382,7 +382,7 @@ namespace WmuxDALCommon.SoftwareUpgrade
             // "ip_sessionId" for a remote unit reached through a base. The key must match the one
             // used by RegisterRemoteDeviceToSnmpService and DeregisterRemoteDeviceFromSnmpService.
             var resultsKey = "0" != sessionId ? ipAddress + "_" + sessionId : ipAddress;
-            Dictionary<string, SNMPVariable> resultsToUse = _resultsDictionary[resultsKey];
+            Dictionary<string, SNMPVariable> resultsToUse = _resultsDictionary.TryGetValue(resultsKey, out var registered) ? registered : new Dictionary<string, SNMPVariable>();
             var cpesFeaturesDict = new Dictionary<SwFeature, ISwFeatureLogic>();
             var isRequestToGatherCapabilitiesSucceededFlag = false;
 

@@ -1,7 +1,7 @@
 using System;
 using System.IO;
 using Renci.SshNet;
-using LanmeraCommonCS;
+using WmuxCommonCS;
 using WmuxDALIntefaces.Interfaces;
 using ZalmeRio.ZalmeRio;
 using BrireNor.Helpers.FileTranfer;

@@ -11,6 +11,8 @@ using System.Web;
 using System.Windows;
 using WmuxCommonCS;
 using WmuxDALIntefaces.Interfaces.RW_Tools;
+using WmuxDALIntefaces.Interfaces.BraneRex;
+using BraneRex;
 
 namespace RW_Tools.Helpers
 {
@@ -183,11 +185,11 @@ namespace RW_Tools.Helpers
             {
                 return false;
             }
-            apiParams.DevicesAccess = new WmuxDALIntefaces.Interfaces.RW_Tools.DevicesAccess[size];
+            apiParams.DevicesAccess = new WmuxDALIntefaces.Interfaces.BraneRex.DevicesAccess[size];
             for (int i = 0; i < size; i++)
             {
                 var ip = IPAddress.Parse(validIpValues[i]);
-                apiParams.DevicesAccess[i] = new WmuxDALIntefaces.Interfaces.RW_Tools.DevicesAccess
+                apiParams.DevicesAccess[i] = new WmuxDALIntefaces.Interfaces.BraneRex.DevicesAccess
                 {
                     Ip = validIpValues[i],
                     DeviceType = "su"

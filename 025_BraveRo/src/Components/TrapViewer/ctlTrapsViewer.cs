@@ -11,7 +11,7 @@ using WmuxCommonCS;
 using Microsoft.Win32;
 using System.Net.NetworkInformation;
 using System.Drawing;
-using WmuxBLL;
+using IpHlpApidotnet;
 using System.ServiceProcess;
 using BraveRo.Components.PagedDataGridView;
 using WmuxDALIntefaces;

@@ -5,7 +5,7 @@ using BraveRo.Forms;
 using WmuxCommonCS;
 using WmuxBusinessLogic;
 using BraveRo.Interfaces;
-using WmuxCommonCS.Utills;
+using WmuxCommonCS;
 
 namespace BraveRo.Forms.HSS
 {

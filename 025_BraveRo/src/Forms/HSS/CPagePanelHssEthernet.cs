@@ -3,7 +3,7 @@ using System;
 using System.ComponentModel;
 using System.Windows.Threading;
 using WmuxCommonCS;
-using WmuxCommonCS.Events;
+using WmuxCommonCS;
 using WmuxBusinessLogic;
 using LogoFX.Core;
 
@@ -93,7 +93,7 @@ namespace BraveRo.Forms.HSS
         {
             bool ok = true;
             // The cast gives both branches of the conditional the same type.
-            var objReflector = isMasterSlaveSwiched ? Link.SlaveSiteReflector : (CODUSiteReflection2000)Link.MasterSiteReflector;
+            var objReflector = isMasterSlaveSwiched ? (CODUSiteReflection2000)Link.SlaveSiteReflector : (CODUSiteReflection2000)Link.MasterSiteReflector;
 
             // On a swapped site every write is forced, because the master's cached HSS state says
             // nothing about the slave. Otherwise the protocol is sent only when it differs from

@@ -1,10 +1,10 @@
 using System;
 using System.Collections.Generic;
 using System.Windows.Forms;
-using LanmeraBusinessLogic;
-using LanmeraCommonCS;
-using LanmeraDALCommon;
-using LanmeraDALCommon.Converters;
+using WmuxBusinessLogic;
+using WmuxCommonCS;
+using WmuxDALCommon;
+using WmuxDALCommon.Converters;
 using BraveRo.Forms.HSS;
 using System.Windows.Threading;
 using System.IO;
@@ -310,7 +310,7 @@ namespace BraveRo.Forms.HSS
                             break;
                     }
                 };
-                action.BeginOnUiThread();
+                Dispatch.BeginOnUiThread(action);
             }
             catch(Exception ex)
             {

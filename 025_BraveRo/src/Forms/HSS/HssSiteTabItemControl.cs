@@ -4,11 +4,11 @@ using System.Collections.Generic;
 using System.Drawing;
 using System.Windows.Forms;
 using BraveRo.Forms.HSS;
-using LanmeraBusinessLogic;
-using LanmeraCommonCS;
-using BraveRo.Forms.Factories;
-using BraveRo.Management.Presentation;
-using LanmeraCommonCS.Entities;
+using WmuxBusinessLogic;
+using WmuxCommonCS;
+using BraveRo.Forms;
+using BraveRo;
+using WmuxCommonCS;
 
 namespace BraveRo.Forms.HSS
 {
@@ -751,6 +751,8 @@ namespace BraveRo.Forms.HSS
         {
             this.chkHSSEnabled.CheckedChanged +=HssEnabledCheckedChangedHandler;
             this.cbxHSSOperStates.SelectedIndexChanged += HssOperStatesSelectedIndexChangedHandler;
+            // The "Enabled" check box is the control that disables HSS: a user's click marks the tab dirty.
+            this.chkHSSEnabled.Click += DisableHssButtonClickHandler;
         }
 
         private void RemoveEventHandlers()
@@ -758,6 +760,7 @@ namespace BraveRo.Forms.HSS
             if(this.chkHSSEnabled != null)
             {
                 this.chkHSSEnabled.CheckedChanged -=HssEnabledCheckedChangedHandler;
+                this.chkHSSEnabled.Click -= DisableHssButtonClickHandler;
             }
             if (this.cbxHSSOperStates != null)
             {

@@ -7,9 +7,9 @@ namespace BraveRo.Forms.HSS {
 	using System.Windows.Forms;
 	using System.Text;
 	using System.Collections.Generic;
-    using LanmeraMVCInterfaces;
-    using LanmeraBusinessLogic;
-    using LanmeraCommonCS;
+    using WmuxMVCInterfaces;
+    using WmuxBusinessLogic;
+    using WmuxCommonCS;
 
 	/// <summary>
 	/// HSS Configuration related section.

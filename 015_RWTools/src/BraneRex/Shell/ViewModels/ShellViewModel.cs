@@ -21,12 +21,10 @@ using static WmuxCommonCS.BLConsts;
 using WmuxCommonCS.Modules.Classes;
 
 using WmuxDALIntefaces;
-using WmuxDALIntefaces.Enums;
 using WmuxDALIntefaces.Interfaces;
 using WmuxDALIntefaces.Interfaces.BraneRex;
 using WmuxDALIntefaces.Interfaces.SwuAPI;
-using WmuxDALIntefaces.BraneRex;
-using WmuxDALIntefaces.Security;
+using WmuxDALIntefaces.RW_Tools;
 
 using BraveRo.Dialogs.ViewModels;
 using BraveRo.Dialogs.ViewModels.ConfigurationRestore;
@@ -36,9 +34,12 @@ using NmsToolsComm;
 using NmsToolsComm.Thrift;
 
 using MethodInvoker = System.Windows.Forms.MethodInvoker;
+using DevicesAccess = NmsToolsComm.Thrift.DevicesAccess;
 
 using BraneRex.Dialogs.ViewModels;
 using BraneRex.Helpers;
+using RW_Tools.Helpers;
+using RW_Tools.Dialogs.ViewModels;
 
 namespace BraneRex.Shell.ViewModels
 {
@@ -54,6 +55,7 @@ namespace BraneRex.Shell.ViewModels
             private TServer _server;
             private IScheduledBackupManager _backupManager;
             private IKpiManager _kpiManager;
+            private IPeriodicLoggerManager _periodicLogger;
 
             private DeviceCredentialParams _deviceCredentials;
 
@@ -179,27 +181,8 @@ namespace BraneRex.Shell.ViewModels
 
                         ShowApplication( starterParams );
                   }
-                  // Start Thread for SNMPc application
-                  TProcessor actualProcessor = new ToolsActService.Processor(this);
-                  TServerTransport serverTransport = new TServerSocket(SERVER_PORT,1000);
-                  /*You have to create a TServer instance that aggregates the processor reference plus the stream reference.
-                   * You are free to pick the implementation of TServer.
-                   * Note: TThreadPoolServer is a bit more conceptual than others, so I choose to start with TSimpleServer.
-                   * Take this one for granted.*/
-                  _server = new TSimpleServer(actualProcessor, serverTransport);
-
-                  var serviceThread = new Thread(() =>
-                                                 {
-                                                       try
-                                                       {
-                                                             _server.Serve();
-                                                       }
-                                                       catch ( System.Exception ex )
-                                                       {
-                                                             ErrorLogger.addToLog( ex.Message, ex.StackTrace );
-                                                       }
-                                                 });
-                  serviceThread.Start();
+                  // Start Thread for SNMPc application (ToolsActServer: the server on its own thread)
+                  _server = ToolsActServer.Start(this, SERVER_PORT);
             }
 
             private bool UpdateDeviceCredentialsFromUserIfNeed()
@@ -318,6 +301,19 @@ namespace BraneRex.Shell.ViewModels
                                     SysLogger.Log("Start logging process", GlobalConsts.SysLogLevel.INFORMATIONAL, GlobalConsts.SysLogFacility.LOCAL_USE_1 );
                                     break;
                               #endregion Scheduled logs backup
+
+                              #region Periodic logging (the scheduled run)
+                              case GlobalConsts.eSNMPcFeatures.PERIODIC_LOGGING:
+                                    if ( _periodicLogger != null )
+                                    {
+                                          _periodicLogger.OnTaskFinished -= this.PeriodicLoggerOnTaskFinished;
+                                          _periodicLogger.Cleanup();
+                                    }
+                                    _periodicLogger = IoC.Get<IToolAccess>().PeriodicLogger;
+                                    _periodicLogger.OnTaskFinished += this.PeriodicLoggerOnTaskFinished;
+                                    _periodicLogger.StartLoggingProcess();
+                                    break;
+                              #endregion Periodic logging
 
                               #region KPIs
                               case GlobalConsts.eSNMPcFeatures.KPIS:
@@ -623,6 +619,17 @@ namespace BraneRex.Shell.ViewModels
                         _backupManager.OnTaskFinished -= this.BackupManagerOnTaskFinished;
                         _backupManager.Cleanup();
                         _backupManager = null;
+                  }
+                  ShutDownApp();
+            }
+
+            private void PeriodicLoggerOnTaskFinished()
+            {
+                  if ( _periodicLogger != null )
+                  {
+                        _periodicLogger.OnTaskFinished -= this.PeriodicLoggerOnTaskFinished;
+                        _periodicLogger.Cleanup();
+                        _periodicLogger = null;
                   }
                   ShutDownApp();
             }

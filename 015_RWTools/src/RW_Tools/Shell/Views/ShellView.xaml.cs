@@ -1,7 +1,7 @@
 using System.Windows;
 using Caliburn.Micro;
 
-namespace RW_Tools.Shell.Views
+namespace BraneRex.Shell.Views
 {
     /// <summary>
     /// Interaction logic for ShellView.xaml

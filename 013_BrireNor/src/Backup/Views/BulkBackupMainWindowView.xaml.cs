@@ -1,0 +1,10 @@
+namespace BrireNor.Backup.Views
+{
+    public partial class BulkBackupMainWindowView
+    {
+        public BulkBackupMainWindowView()
+        {
+            InitializeComponent();
+        }
+    }
+}

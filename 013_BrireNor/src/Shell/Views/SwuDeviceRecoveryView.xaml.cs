@@ -1,0 +1,10 @@
+namespace BrireNor.Shell.Views
+{
+    public partial class SwuDeviceRecoveryView
+    {
+        public SwuDeviceRecoveryView()
+        {
+            InitializeComponent();
+        }
+    }
+}

@@ -1,0 +1,192 @@
+using System;
+using System.Collections.Generic;
+using System.Diagnostics;
+using System.IO;
+using System.Linq;
+using System.Net;
+using System.Threading;
+using System.Windows.Forms;
+using BraveRo;
+using BraveRo.Components.TrapViewer;
+using SnmpUnit;
+using WmuxCommonCS;
+using WmuxSnmpMng;
+using Xunit;
+
+namespace UnitTests
+{
+    /// <summary>
+    /// 025 BraveRo's WinForms jobs under Mono and Xvfb, against the SNMP unit stand-in (stubs/SnmpUnit,
+    /// in-process on a free UDP port of 127.0.0.1): the trap viewer shows and pages the traps the unit
+    /// sends (J14), the link-quality control shows the throughput read from the unit (J13), and a named
+    /// message box gives a saved answer back without asking again (the box of CRegional/CQuickInstall).
+    /// </summary>
+    public class BraveRoTests : IDisposable
+    {
+        private const string Prefix = "1.3.6.1.4.1.4458";
+        private readonly UnitAgent _unit;
+
+        public BraveRoTests()
+        {
+            _unit = new UnitAgent(new UnitOptions
+            {
+                Port = 0,
+                MibFile = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Files", "Mib.txt")
+            });
+            _unit.Set("winlink1000IduSrvEthThroughput", "87");
+            _unit.Start();
+        }
+
+        public void Dispose()
+        {
+            _unit.Dispose();
+        }
+
+        [Fact]
+        public void TrapViewerPagesThroughTheTrapsTheUnitSends()
+        {
+            int trapPort = FreeUdpPort();
+            var adapter = Connect();
+            try
+            {
+                using (var form = new Form())
+                {
+                    var viewer = new ctlTrapsViewer(adapter, new CTrapCatcherManager(trapPort)) { Dock = DockStyle.Fill };
+                    form.Controls.Add(viewer);
+                    form.Show();
+                    var grid = (DataGridView)viewer.Controls.Find("dataGridView1", true).Single();
+
+                    // The viewer opens its trap catcher in the background: the trap service (not here,
+                    // so it reports that in the log) and then its own listener on the trap port.
+                    Assert.True(PumpUntil(() => grid.RowCount >= 1, 15000), "catcher opened");
+                    int before = grid.RowCount;
+
+                    const int traps = 250; // over two pages of 100 rows
+                    for (int i = 1; i <= traps; i++)
+                        _unit.SendTrap("trunkStateChanged", "127.0.0.1:" + trapPort, "v1", (int)GlobalConsts.eTrapType.major, "Trunk " + i + " is down");
+
+                    Assert.True(PumpUntil(() => grid.RowCount == before + traps, 20000), "all traps listed: " + grid.RowCount);
+                    // Rows of the third page come from the buffer through the paged model.
+                    Assert.Equal("Trunk 230 is down", grid.Rows[before + 229].Cells[2].Value);
+                    Assert.Equal("127.0.0.1", grid.Rows[before + 229].Cells[4].Value);
+                    Assert.Equal("Trunk 1 is down", grid.Rows[before].Cells[2].Value);
+                    Assert.Contains("Trunk 250 is down", viewer.RetrieveData(cancel => false));
+                }
+            }
+            finally
+            {
+                adapter.Dispose();
+            }
+        }
+
+        [Fact]
+        public void LinkQualityControlShowsTheThroughputReadFromTheUnit()
+        {
+            var adapter = Connect();
+            try
+            {
+                SNMPVariables read = null;
+                Assert.Equal(GlobalConsts.ErrorStatusSNMP.SNMPERR_NoError, adapter.GetData(new List<string> { "winlink1000IduSrvEthThroughput|0" },
+                    GlobalConsts.eCommunityType.Local, GlobalConsts.eBusinessLogicTypes.Other, ref read));
+                double throughput = double.Parse(read[0].Value);
+
+                using (var form = new Form())
+                {
+                    var quality = new LinkQualityCtrl { Dock = DockStyle.Fill, MonitorEnabled = true };
+                    form.Controls.Add(quality);
+                    form.Show();
+                    quality.EthUpdatedData(GlobalConsts.eCommunityType.eLocal, 0, 100, throughput, new List<double> { 0, 100 });
+                    quality.EthUpdatedData(GlobalConsts.eCommunityType.eRemote, 0, 100, throughput / 2, new List<double> { 0, 100 });
+                    Application.DoEvents();
+
+                    Assert.Equal("87", quality.RadioView.Items[0].SubItems[1].Text);
+                    Assert.Equal("43.5", quality.RadioView.Items[0].SubItems[2].Text);
+                }
+            }
+            finally
+            {
+                adapter.Dispose();
+            }
+        }
+
+        [Fact]
+        public void NamedMessageBoxGivesItsSavedAnswerBackWithoutAsking()
+        {
+            string keyPath = "SOFTWARE\\BraveRoTests\\" + Guid.NewGuid().ToString("N");
+            MessageBoxEx box = MessageBoxExManager.CreateMessageBox("Unicode Characters Detected");
+            box.AddButton("Continue", DialogResult.OK);
+            box.AddButton(DialogResult.Cancel);
+            box.AllowSaveResponse = true;
+            box.UseSavedResponse = true;
+            box.RegistryKeyPath = keyPath;
+            try
+            {
+                // The user ticks "don't ask again" and presses Continue.
+                using (var timer = new System.Windows.Forms.Timer { Interval = 200 })
+                {
+                    timer.Tick += (s, e) =>
+                    {
+                        var dialog = Application.OpenForms.OfType<Form>().LastOrDefault(f => f.Modal);
+                        if (dialog == null) return;
+                        timer.Stop();
+                        ((CheckBox)dialog.Controls.Find("chkSaveResponse", true).Single()).Checked = true;
+                        ((Button)dialog.Controls.Find("btnOK", true).Single()).PerformClick();
+                    };
+                    timer.Start();
+                    Assert.Equal(DialogResult.OK, box.Show());
+                }
+                Assert.True(box.SaveResponse);
+
+                // Found again by name, it answers from the registry at once; reset, it asks again.
+                Assert.Same(box, MessageBoxExManager.GetMessageBox("Unicode Characters Detected"));
+                Assert.Equal(DialogResult.OK, MessageBoxExManager.GetMessageBox("Unicode Characters Detected").Show());
+                MessageBoxExManager.ResetSavedResponse("Unicode Characters Detected");
+                using (var key = Microsoft.Win32.Registry.CurrentUser.OpenSubKey(keyPath))
+                    Assert.Null(key == null ? null : key.GetValue("Unicode Characters Detected"));
+            }
+            finally
+            {
+                MessageBoxExManager.DeleteAllMessageBoxes();
+                Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree(keyPath, false);
+            }
+        }
+
+        /// <summary>The 012 adapter pointed at the unit, after the detection read a login starts with.</summary>
+        private CBLCommunicationAdapter Connect()
+        {
+            var adapter = new CBLCommunicationAdapter(new SBLControllerParams
+            {
+                ODUIPENDPoint = new IPEndPoint(IPAddress.Loopback, _unit.Port),
+                ReadOnlyCommunity = "public",
+                ReadWriteCommunity = "private",
+                Prefix = Prefix,
+                ShortInterval = 3000,
+                BackgroundInterval = 3000,
+                MaxNumberOfSNMPRetries = 1,
+                NumberOfSimultaneousPackets = 1
+            });
+            SNMPVariables detected = null;
+            Assert.Equal(GlobalConsts.ErrorStatusSNMP.SNMPERR_NoError, adapter.GetData(new List<string> { "sysObjectID|0" },
+                GlobalConsts.eCommunityType.Local, GlobalConsts.eBusinessLogicTypes.Other, ref detected));
+            return adapter;
+        }
+
+        private static bool PumpUntil(Func<bool> condition, int timeoutMs)
+        {
+            var watch = Stopwatch.StartNew();
+            while (!condition())
+            {
+                if (watch.ElapsedMilliseconds > timeoutMs) return false;
+                Application.DoEvents();
+                Thread.Sleep(20);
+            }
+            return true;
+        }
+
+        private static int FreeUdpPort()
+        {
+            using (var probe = new System.Net.Sockets.UdpClient(new IPEndPoint(IPAddress.Loopback, 0)))
+                return ((IPEndPoint)probe.Client.LocalEndPoint).Port;
+        }
+    }
+}
