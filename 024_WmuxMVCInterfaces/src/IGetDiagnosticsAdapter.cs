@@ -14,7 +14,11 @@ namespace WmuxMVCInterfaces
     /// </summary>
     public enum eSteps
     {
-        SystemData, EventLog, LinkStatistics, SiteConfig, ActiveAlarms, PerfMonitor, Monitor, Spectrum, HssEthernet
+        SystemData, EventLog, LinkStatistics, SiteConfig, ActiveAlarms, PerfMonitor, Monitor, Spectrum, HssEthernet,
+        // Names of the steps in 025's diagnostics form.
+        SYSTEM_INFO = SystemData, EVENT_LOGS = EventLog, LINK_INFO = LinkStatistics, SITES_INFO = SiteConfig,
+        ALARMS_INFO = ActiveAlarms, PM_INFO = PerfMonitor, MONITOR_DATA = Monitor, SPECTRUM_INFO = Spectrum,
+        HSS_ETHERNET_INFO = HssEthernet
     }
 
     /// <summary>
@@ -22,7 +26,9 @@ namespace WmuxMVCInterfaces
     /// </summary>
     public enum eStepsGPS
     {
-        e1System, e2Events, e3Sites, e4AA
+        e1System, e2Events, e3Sites, e4AA,
+        // Names of the steps in 025's diagnostics form (its third step reads the sites).
+        SYSTEM_INFO = e1System, EVENT_LOGS = e2Events, MONITOR_DATA = e3Sites, ALARMS_INFO = e4AA
     }
 
 }

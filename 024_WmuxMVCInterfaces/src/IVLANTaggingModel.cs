@@ -34,7 +34,15 @@ namespace WmuxMVCInterfaces
     {
         notApplicable = -1, //Not valid for the port
         transparent = 1, //no tag (standard or priority tag) is accepted in received frames
-        tagFields = 2 //received frames must be tagged (standard or priority tag)
+        tagFields = 2, //received frames must be tagged (standard or priority tag)
+        // Names that 019's VLAN tagging data (indoor unit ports) give these modes.
+        Unknown = notApplicable,
+        imTransparent = transparent,
+        Disable = transparent,
+        imTagAll = tagFields,
+        UntaggedVLANPositive = tagFields,
+        // Name that 025's HSS configuration gives untagged ingress.
+        UNTAG = transparent
     }
 
     /// <summary>
@@ -49,7 +57,24 @@ namespace WmuxMVCInterfaces
         unTagSelected = 3,      //for each VID a list of egress ports and/or a list of untag ports can be configured
         provider = 4,           //adds to tags an additional tag, as a service delimiter
         providerNoFilter = 5,   //participate in provider services (as opposed to customer services) without VLAN filtering of received frames
-        Filtered = 6            //Filtered interfaces
+        Filtered = 6,           //Filtered interfaces
+        // Names that 019's VLAN tagging data (indoor unit ports) give these modes.
+        Unknown = notApplicable,
+        Transparent = transparent,
+        emTransparent = transparent,
+        emUntagAll = unTagAll,
+        UntaggedRemLANTrans = unTagAll,
+        Untagged = unTagSelected,
+        emUntagSelected = unTagSelected,
+        Tagged = provider,
+        emTaggingSelected = provider,
+        TaggedRemLANTrans = providerNoFilter,
+        emTaggingWithoutFiltering = providerNoFilter,
+        Filtering = Filtered,
+        emUntagFiltered = Filtered,
+        // Names that 025's HSS configuration gives these modes.
+        TRANSPARENT = transparent,
+        UNTAG = unTagAll
     }
 
     /// <summary>
@@ -59,6 +84,9 @@ namespace WmuxMVCInterfaces
     {
         notSupported = 1,       //hardware not support VLAN tagging
         supported = 2,          //GSS VLAN Tagging configuration is supported
-        supportedLimited = 3    //VLAN tagging is supported, but the interface VID config supports only the first 2 VIDs
+        supportedLimited = 3,   //VLAN tagging is supported, but the interface VID config supports only the first 2 VIDs
+        // Names that 019's VLAN tagging data give these states.
+        NONE = notSupported,
+        LIMITED = supportedLimited
     }
 }
