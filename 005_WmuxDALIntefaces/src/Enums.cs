@@ -33,6 +33,7 @@ namespace WmuxDALIntefaces
         MANUAL,
         // Members 016 names (their own values, after the device values).
         Dfs = 1000,
+        Auto = 1001,
     }
 
     /// <summary>

@@ -16,8 +16,6 @@ using PelveTro.MainScreen.Views;
 using WmuxCommonCS;
 using WmuxDALIntefaces;
 using BraveRo.Dialogs.ViewModels;
-using WmuxDALIntefaces.ConditionalFormatting;
-using WmuxUI;
 
 namespace PelveTro
 {

@@ -8,7 +8,6 @@ using Telerik.Windows.Controls.DragDrop;
 using Telerik.Windows.Controls.Map;
 using PelveTro.MainScreen.ViewModels;
 using System.Collections;
-using WmuxUI;
 using Caliburn.Micro;
 using WmuxCommonCS;
 using WmuxDALIntefaces;

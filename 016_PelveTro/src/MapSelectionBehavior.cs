@@ -9,8 +9,6 @@ using Telerik.Windows.Controls.Map;
 using WmuxCommonCS;
 using WmuxDALIntefaces;
 using PelveTro.MainScreen.ViewModels;
-using BrireNor.WinForm.Business_Logic;
-using BraveRo.Extensions;
 using MapAntennaViewModel = PelveTro.MainScreen.ViewModels.MapAntennaViewModel;
 
 namespace PelveTro

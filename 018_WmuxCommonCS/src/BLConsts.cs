@@ -17,6 +17,8 @@ namespace WmuxCommonCS
     public sealed class BLConsts
     {
         #region MIBs defaults
+            /// <summary>Milliseconds in a second (016 monitor intervals).</summary>
+            public const int MILLISECONDS_IN_SECOND = 1000;
             /// <summary>
             /// The inclusive index range for history event rows, from 1 to 256.
             /// </summary>
@@ -2139,7 +2141,7 @@ namespace WmuxCommonCS
             // Names callers use: new values go on from the last; a name for a declared member takes its value.
             ABR = 4, AlwaysAvailable = 5, Assured = 6, BestEffort = 7, CIR = 8, DataResource = 9, eRegularCpe = 10, Extended = 11, GEN_IV = 12,
             None = none, ReqBestEffort = 13, ReqCIR = 14, ResidentialHsu = 15, ResourceBlocks = 16, Throughput = 17, Unassigned = 18,
-            Volume = 19
+            Volume = 19, PacketSwitch = 20
         }
 
         public enum MobilityLevels : int

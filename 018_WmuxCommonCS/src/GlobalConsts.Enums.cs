@@ -30,7 +30,8 @@ namespace WmuxCommonCS
             OPERATION_ESTIMATED_TPUT, CpeReplacement, TurnOff, Replace, SCAN_FREQ, LOCAL_SPECTRUM, REMOTE_SPECTRUM, EvaluationStart, EvaluationStop,
             EstimateTput, Registration, RegistrationGen4, LinkSuspend, SpectrumStart, SpectrumStop, SpectrumStartSingle, CpeRegistrationMobile,
             CpeRegistrationMobileGen4, StartSiteWalkTputTest, StopSiteWalkTputTest, AuthorizateNow, UnRegisterAndSuspend, EvaluationStartRemote,
-            EvaluationStopRemote, DfsAndAcsDisable, HsuInstallationConfirmation, UpdateResources }
+            EvaluationStopRemote, DfsAndAcsDisable, HsuInstallationConfirmation, UpdateResources,
+            RegisterWithHsuDelaySensitivityAndHsuResourceType, ChangeHsuParameters }
         public enum DelaySensitivities { Normal, DelaySensitive, ThroughputOptimized }
         public enum eAdminState { asEnable, Enabled = asEnable, Activate = asEnable, on = asEnable, eEnabled = asEnable, asEnabled = asEnable,
             asDisable, off = asDisable, eDisabled = asDisable, asDisabled = asDisable, Disabled = asDisable }
@@ -58,7 +59,8 @@ namespace WmuxCommonCS
             RFP_CHANNEL_WIDTH_NOT_COMPILED, RFP_CHANNEL_WIDTH_NOT_COMPILED_WITH_HSS, HSSServicesMisMatchAlert, HSSServicesMismatch,
             RFP_anyStateChanged, OperStateRfpOffDfs, alertHSSCurrentStateUnplugged, alertHSSCurrentStateOpen,
             alertHSSNotSupportedByDeviceOperationDial, alertHSSNotSupportedByDeviceOperationVoxDataPortCombo, alertDetectPulseFailed,
-            alertHSSRequestDialNotSupored, alertHSSDetectInProgressReattempt }
+            alertHSSRequestDialNotSupored, alertHSSDetectInProgressReattempt,
+            ApplyChanges_mitigations, ApplyChanges_mitigationsCPE, ApplyChanges_mitigationsBTS }
         public enum eAntennaConfigStatus { eAntennaConfigNone, Unknown, SingleToSingle, SingleToDual, DualToSingle, TwoSM, eDual }
         public enum eAntennaConnectionType { NONE, Incorrect, H, H2, V, Connected, eUnknown, IntegratedAntenna, Integrated = IntegratedAntenna,
             INTEGRATED = IntegratedAntenna, MIMO2x2, eGpsInternal, eEmbedded, EMBEDDED = eEmbedded, eExternalFlex, eTriple, externalConnector,
@@ -255,7 +257,7 @@ namespace WmuxCommonCS
         public enum eMibValueTypes { }
         public enum eNodeNames { e_NONE, e_RF, e_HSS, e_Advanced_Ethernet, e_MNG, e_Mobility, e_Wifi, e_SyncService, NODE_HSS, eHSS = NODE_HSS,
             Hss = NODE_HSS, TYPE_MOPMP, ANTENNA_UNII_TRANSCEIVER, SIG, CPE_ID_STR, Cn, BTS, GPSA20, Btsoam, IP, ConnectionLevel, eConfigSite, eAir,
-            eEthernet, eManagement, eSecurity, eAdvanced, eHSSWizard, Wizard_HSS, LINK_CLASS_NAME, DEVICE, HssDev }
+            eEthernet, eManagement, eSecurity, eAdvanced, eHSSWizard, Wizard_HSS, LINK_CLASS_NAME, DEVICE, HssDev, CPE }
         public enum eNotifyIcon { None, FB_RSSI_BALANCE_GR, FB_RSSI_BALANCE_YW, FB_RSSI_BALANCE_RD, ERROR, Error = ERROR, error = ERROR,
             ERROR_ICON = ERROR, INFO, info = INFO, INFO_ICON = INFO, QUESTION, notify_Arrow_Dwn_Alpha, eWarning, Warning = eWarning, eInformation,
             Information = eInformation, NOTIF_ERROR_ICON, MiniInfo, MiniSettings, Active, BRSLocked, Stopwatch, Notify, ACTIVATE, Error_6,
@@ -316,7 +318,12 @@ namespace WmuxCommonCS
             eConfigDataPtpQosStage, eMobilityLevelsStructureStage, MobilityLevelsStructure = eMobilityLevelsStructureStage, eHssPreAssociatedStage,
             HSS_PreAssociated = eHssPreAssociatedStage, eHssAssociatedStage, HSS_Associated = eHssAssociatedStage, eHssPreDiscoveryStage,
             HSS_PreDiscovery = eHssPreDiscoveryStage, eHssDiscoveryStage, HSS_Discovery = eHssDiscoveryStage, HssDiscoveryQuery = eHssDiscoveryStage,
-            Monitor, HbsGettingCompressedMonitor = Monitor, bts_regular = Monitor, LinksMonitor = Monitor, stMpHaveHeadConfig = Monitor, GET_RAW_MONITOR_VALUES = Monitor, wm_BpmpMpBasicHierarchyGet = Monitor, MonitoringAttributes = Monitor, MonitorQuery = Monitor, eMonitor = Monitor, monitor_stage = Monitor, Init_Bts, Init_Cpe, Agent, AgtVersTest = Agent, stFirstTime = Agent, AGENT = Agent, PostAgent, PnmTestQuery = PostAgent,
+            // The stages that 008's query catalogue fills (MonitorQuery, AgentQuery, ...) under the names that
+            // 009's device models ask for, answer and pass on (sector and point-to-point data layers).
+            Monitor, HbsGettingCompressedMonitor = Monitor, bts_regular = Monitor, LinksMonitor = Monitor,
+            stMpHaveHeadConfig = Monitor, GET_RAW_MONITOR_VALUES = Monitor, wm_BpmpMpBasicHierarchyGet = Monitor,
+            MonitoringAttributes = Monitor, MonitorQuery = Monitor, eMonitor = Monitor, monitor_stage = Monitor, Init_Bts, Init_Cpe, Agent,
+            AgtVersTest = Agent, stFirstTime = Agent, AGENT = Agent, PostAgent, PnmTestQuery = PostAgent,
             POST_AGENT = PostAgent, Site, Links, ChangesCounter_Bts, ChangesCounter_Cpe, CpeRegister, CPERegisterQuery = CpeRegister,
             PortConnections, PortConnectionsQuery = PortConnections, CpeRegisterConfig, CPERegisterConfigQuery = CpeRegisterConfig,
             PerfMonThresholdsRemote_Bts, PerfMonThresholdsRemoteBtsQuery = PerfMonThresholdsRemote_Bts, VlanConfigData, GeoInformationAgent,
@@ -333,7 +340,8 @@ namespace WmuxCommonCS
             AlignmentFinalDataStage = Alignment_FinalData, MobilityCpeIds, ChangesCounter, CbwInitData, PtpRemoteData,
             PTP_RemoteDataQuery = PtpRemoteData, FreqIdSubBands, SC_Get, SC_Init, ATPC_Init, AtpcInit = ATPC_Init, AutomaticAlignment,
             ChangesCounter_BtsRemote, LocalChannelSetting, ComboChannelSettings, SoftwareUpgrade_Status, SoftwareUpgrade_Error,
-            SoftwareUpgrade_Metadata, COMMON_RadiusAuthentication, PerfMon_ModulationData, BandDetails, BandConfig, SwCapability, eQS_SW_UPDATE_CAPABILITY = SwCapability, SwCapabilitiesQuery = SwCapability, SwCapabilities = SwCapability,
+            SoftwareUpgrade_Metadata, COMMON_RadiusAuthentication, PerfMon_ModulationData, BandDetails, BandConfig, SwCapability,
+            eQS_SW_UPDATE_CAPABILITY = SwCapability, SwCapabilitiesQuery = SwCapability, SwCapabilities = SwCapability,
             SW_CAPABILITY = SwCapability, SoftwareUpgrade_UpTimeForSwuBackupRestore, LQD, SecuredSwuOtp, BridgeTableCounter, BridgeTableRead,
             COMMON_RadiusAuthenticationAccess, COMMON_UserManagement, COMMON_InitialHandshaking, LocalConnectionModes, eQS_GET_COMPRESSED_BAND,
             eQS_SHOW_RADIUS_AUTHENTICATION, SubProjectTypeStage, SUB_PROJECT_TYPE = SubProjectTypeStage, SubprojectType = SubProjectTypeStage,
@@ -353,7 +361,7 @@ namespace WmuxCommonCS
             eQueryStage_ActiveAlarmsTable = ACTIVEALARMS_TABLE, SoftwareUpgrade_SwuVxWorks2Linux, ConnectionTypeStage,
             CONNECTION_TYPE = ConnectionTypeStage, AlignmentAngleStage, MacAddressStage, MAC_ADDRESS = MacAddressStage, MacAddress = MacAddressStage,
             SERVICE_CHANGED_REMOTE_BTS, IpAddressStage, IP_ADDRESS = IpAddressStage, HISTORYEVENTS_TABLE, CookieStage,
-            PRE_COMBO, DetectionStage, DETECTION = DetectionStage, Detection = DetectionStage, e_Init_Sync, e_Init_BTS, e_Init_CPE,
+            PRE_COMBO, DetectionStage, DETECTION = DetectionStage, e_Init_Sync, e_Init_BTS, e_Init_CPE,
             IpAddressInCpeStage, IP_ADDRESS_IN_CPE = IpAddressInCpeStage, CONFIG_MONITOR, ConfigMonitor = CONFIG_MONITOR, EQS_LinksConfig,
             BackupRestoreFinishedOnProblem, GetBackupSetData, UlcSwuStatus, linuxGetCfgLogCmd, checkComparingPackage, checkReset, SwuStartImage,
             SwuActivateImage, SwuSetImage, SwuFeatureInstall, SwuFeatureReset, SwuCapabilities, SwuProductAttributes, SHDR_S_GATHER_PROJECT,
@@ -421,12 +429,12 @@ namespace WmuxCommonCS
             ServicesQuery = SERVICES, CBASIC_DATA, CONFIG_SITE, AIR_RSL_RADIO, AIR_ECC_RADIO, CONFIG_VLANTAGGING, CONFIG_RING, siteMonitor_stage, eActiveAlarmsDataUpdated, GET_ANTENNA, GET_PRE_SPECTRUM_DATA, GET_SPECTRUM_DATA, GET_PRE_ASSOCIATED_DATA,
             GET_QOS_DATA, PortConfig, EhssConfig, EhssMembershipConfig, GET_SYNC_LOSS_THRESHOLD, GET_PREFERED_CHANNELS, GetCrcError,
             GetSpectrumTimeout, GET_PRE_ASSOCIATED_HSS_DATA, GET_ASSOCIATED_HSS_DATA, GET_PRE_HSS_DISCOVERY, GET_HSS_DISCOVERY, GetVlanTaggingConfig,
-            AgenVersion, OduSetMode, AirQuery, AdvancedAirQuery, AvailableSerivcesQuery, InitialQuery, ChannelQuery,
+            AgenVersion, AirQuery, AdvancedAirQuery, AvailableSerivcesQuery, InitialQuery, ChannelQuery,
             HistoryEventsCounterQuery, HistoryEventsCounter = HistoryEventsCounterQuery, InstallationWizardQuery, LicenseKey,
             eQueryStageLicenseKey = LicenseKey, ChatData, SiteConfigData, VLANTaggingData, RingData, SetData, QueryAndSetData, AlarmQuery,
             AlarmHistoryQuery, RouterQuery, RSTEvaluationTestData, ETSIEvaluationTestData, QUERY_STAGE_ZERO, QUERY_STAGE_COMMON, QUERY_STAGE_TWO,
             QUERY_STAGE_SIX, QUERY_STAGE_ONE, QUERY_STAGE_FOUR, QUERY_STAGE_TWELVE, QUERY_STAGE_ELEVEN, QUERY_STAGE_TEN, QUERY_STAGE_FIFTY,
-            QUERY_STAGE_TWENTY_ONE, BroadcastIp, Connection, AccessSiteParametersState, InitialConfiguration, RecentEventsState, InterfaceTableQuery,
+            QUERY_STAGE_TWENTY_ONE, AccessSiteParametersState, InitialConfiguration, RecentEventsState, InterfaceTableQuery,
             SetCommand, General, SetCommandAsync, VLANAdjustedParams, eGetActAlarmSiteDesc, eGetHistoryEvents, GetHistoryEvents = eGetHistoryEvents,
             eSpectrumBinListRetrieved, eGetIduVlanData, eGetOduSfpPortsData, eOduHubBridgeModeRetrieved, ePortConnectionRetrieved,
             eAfterSyncLossThreshold, eSnmpDiscovery, eHssDiscoveryData, eRetrieveCrcData, eAfterCrcConfiguration, eRingConfigurationRetrieved,
@@ -448,8 +456,14 @@ namespace WmuxCommonCS
             DetectionData = DetectionStage, PROJECT_TYPE = DetectionStage, INITIAL_HANDSHAKING_DATA = COMMON_InitialHandshaking,
             LOCAL_CONNECTION_MODE_DATA = LocalConnectionModes, RADIUS_USER_AUTHENTICATION_ACCESS = COMMON_RadiusAuthenticationAccess,
             SNMP_USER_PROFILE_1 = COMMON_UserManagement,
+            // The detection devices' (019) steps: the connection type, the unit's own address (read
+            // through a transparent link), and the set mode, as the query catalogue (008) builds them.
+            Connection = ConnectionTypeStage, BroadcastIp = IpAddressStage, OduSetMode = SetModeStage,
             // The detector's set of several attributes (019), answered as the UI set stage.
-            UI_SET_MULTI = SetConfigParameters}
+            UI_SET_MULTI = SetConfigParameters,
+            // The SNMP adapter's (012) own detection read, answered through its DetectionResponse
+            // event; a stage apart from the data layer's DetectionStage, whose answers go to the service.
+            Detection}
         public enum eRFPState { SUPPORTED, UNSUPPORTED, Unmonitored, eRFPSNotDefined, PPSCanNotBeSupported, NVOL, OFF, EDONotAvailable }
         public enum eRFPStateGSS { eNotDefined }
         // SNMP error-status codes (RFC 3416: 0 noError, 2 noSuchName, 3 badValue, 4 readOnly, 5 genErr); the manager's own statuses from 100 on
@@ -473,7 +487,7 @@ namespace WmuxCommonCS
             RemoteIDUSWVersion, RemoteIDUHWVersion, RemoteIDUName, RemoteIDUType, SysUpTimeRemote, AccumulatedUasRemote, RSSBalanceRemote }
         public enum eSeverities { INFO, eWarning, Warning = eWarning, warning = eWarning, Single, SEVERITY_BLOCKING, SEVERITY_CRITICAL, Minor,
             MINOR = Minor, eMinor = Minor, NORMAL, SEVERITY_WARNING, Warn, Clear, Major, eMajor = Major, eCritical, eInformational, Waiting, error,
-            message }
+            message, Information }
         // flags: local | remote = both (frmHSSConfigurationOld)
         public enum eSites { esNone, eNoSites = esNone, NONE = esNone, NEITHER_SITE = esNone, DISPLAY_SITES_NONE = esNone, Local, LOCAL = Local,
             esLocal = Local, eLocalSite = Local, LOCAL_SITE = Local, LocalSite = Local, LOC = Local, eLocal = Local, DISPLAY_LEFT_SITE = Local,
@@ -561,7 +575,7 @@ namespace WmuxCommonCS
         public enum RadiusAuthenticationProtocols { Snmp, Telnet, SNMPV3, SSH }
         public enum ResetType { SiteFullReset }
         public enum SecuritySyncTypes { AUTOMATIC, Enabled, Regular, NetworkID }
-        public enum SelectionRestriction { None, MultipleDevices, Link, Multiple }
+        public enum SelectionRestriction { None, MultipleDevices, Link, Multiple, ResetMultipleRestricted = 4 }
         public enum SnmpMode { None, SnmpMode_V2, SnmpV2c = SnmpMode_V2, SNMP_V2 = SnmpMode_V2, V2 = SnmpMode_V2, v2c = SnmpMode_V2,
             V2c = SnmpMode_V2, NoStatus, Snmpv3, SnmpV3 = Snmpv3, SNMP_V3 = Snmpv3, snmp_v3 = Snmpv3, V3 = Snmpv3, v3 = Snmpv3, eSNMPModeV3 = Snmpv3,
             SnmpV1, V1 = SnmpV1, v1 = SnmpV1, eSNMPModeV1 = SnmpV1, V3AuthNoPriv, SnmpOff, Auto, AUTO = Auto, mode1, mode3, Secure,

@@ -1029,10 +1029,18 @@ namespace WmuxCommonCS
 
         #region Mobility
         /// <summary>Fixed subscriber units (no mobility level applies).</summary>
-        public static bool IsFixedHsu(BLConsts.MobilityTypes type)
+        public static bool IsFixedHsu(this BLConsts.MobilityTypes type)
         {
             return type == BLConsts.MobilityTypes.Fixed || type == BLConsts.MobilityTypes.Fixed_ULC ||
                    type == BLConsts.MobilityTypes.eFixedHsu || type == BLConsts.MobilityTypes.MobilityType_Fixed;
+        }
+
+        /// <summary>Subscriber units that move (mobile or nomadic): the mobility levels apply to them.</summary>
+        public static bool IsMobileNomadicHsu(this BLConsts.MobilityTypes type)
+        {
+            return type == BLConsts.MobilityTypes.Mobile || type == BLConsts.MobilityTypes.Nomadic ||
+                   type == BLConsts.MobilityTypes.MobilityType_Mobile || type == BLConsts.MobilityTypes.MobilityType_Nomadic ||
+                   type == BLConsts.MobilityTypes.eRoamingHsu;
         }
 
         /// <summary>Residential subscriber units.</summary>

@@ -1285,5 +1285,40 @@ namespace WmuxCommonCS {
                 return ResourceManager.GetString("frmCnfgMilRTMsg_FiltersForBackupFiles", resourceCulture);
             }
         }
-    }
+            /// <summary>016: highest MIR (kbps) the sector offers.</summary>
+        public static string MaxMirDownLink250 {
+            get {
+                return ResourceManager.GetString("MaxMirDownLink250", resourceCulture);
+            }
+        }
+        
+        /// <summary>016: highest MIR (kbps) the sector offers.</summary>
+        public static string MaxMirDownLink100 {
+            get {
+                return ResourceManager.GetString("MaxMirDownLink100", resourceCulture);
+            }
+        }
+        
+        /// <summary>016: highest MIR (kbps) the sector offers.</summary>
+        public static string MaxMirUpLink250 {
+            get {
+                return ResourceManager.GetString("MaxMirUpLink250", resourceCulture);
+            }
+        }
+        
+        /// <summary>016: highest MIR (kbps) the sector offers.</summary>
+        public static string MaxMirUpLink100 {
+            get {
+                return ResourceManager.GetString("MaxMirUpLink100", resourceCulture);
+            }
+        }
+        
+        /// <summary>016: title of the activation wizard ({0}: the unit).</summary>
+        public static string wizardTxtHeader {
+            get {
+                return ResourceManager.GetString("wizardTxtHeader", resourceCulture);
+            }
+        }
+        
+}
 }

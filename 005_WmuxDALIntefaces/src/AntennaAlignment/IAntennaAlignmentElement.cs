@@ -50,6 +50,21 @@ namespace WmuxDALIntefaces.AntennaAlignment
         None = 1010,
         Skipped = 1011,
         Start = 1012,
+        // The top-LED antenna states of a remote unit (016 shows them in the HSU list).
+        TOP_LED_SBT_ANT_STATE_ALIGNED = 1013,
+        TOP_LED_SBT_ANT_STATE_PASSIVE = 1014,
+        TOP_LED_SBT_ANT_STATE_REMOVED = 1015,
+        TOP_LED_SBT_ANT_STATE_SYNCED = 1016,
+        TOP_LED_SBT_ANT_STATE_UNSPECIFIED = 1017,
+        // The alignment steps of a remote unit (016: channel and command checks).
+        Calibration1 = 1018,
+        Calibration2 = 1019,
+        Coarse = 1020,
+        CoarseAzi = 1021,
+        CoarseElevation = 1022,
+        FineAziWithFreezeInitiator = 1023,
+        FineAZIResponder = 1024,
+        FineElevationResponder = 1025,
     }
 
     /// <summary>

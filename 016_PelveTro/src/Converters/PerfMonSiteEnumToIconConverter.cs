@@ -2,7 +2,6 @@ using System;
 using System.Globalization;
 using System.Windows.Data;
 using WmuxDALIntefaces;
-using BraveRo.Resources.Icons;
 
 namespace PelveTro.Converters
 {

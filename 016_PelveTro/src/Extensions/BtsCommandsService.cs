@@ -1,3 +1,4 @@
+using PelveTro.BTS.ViewModels;
 using System;
 using System.Linq;
 using System.Windows;
@@ -5,15 +6,13 @@ using System.Windows.Input;
 using Caliburn.Micro;
 using LogoFX.Async;
 using LogoFX.Infra;
-using LanmeraBusinessLogic.Falcon;
-using LanmeraCommonCS;
+using WmuxCommonCS;
 using WmuxDALIntefaces;
 using PelveTro.Dialogs.ViewModels;
 using PelveTro.Dialogs.ViewModels.ServiceCategory;
 using PelveTro.MainScreen.ViewModels;
 using BrireNor.WinForm;
 using BraveRo.Dialogs.ViewModels;
-using BraveRo.Resources.Icons;
 
 namespace PelveTro.Extensions
 {

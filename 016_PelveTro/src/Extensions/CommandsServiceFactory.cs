@@ -2,8 +2,6 @@ namespace PelveTro.Extensions
 {
     using Caliburn.Micro;
     using LogoFX.ViewModels;
-    using WmuxBusinessLogic.Commands;
-    using WmuxBusinessLogic.Commands.DbCommands;
     using WmuxCommonCS;
     using WmuxDALIntefaces;
 

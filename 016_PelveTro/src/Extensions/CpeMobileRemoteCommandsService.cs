@@ -1,13 +1,9 @@
 using Caliburn.Micro;
 using LogoFX.Infra;
-using LanmeraBusinessLogic.Falcon;
 using WmuxDALIntefaces;
-using PelveTro.CCPE;
-using PelveTro.DEF.Common;
 using PelveTro.Dialogs.ViewModels;
-using LanmeraCommonCS;
+using WmuxCommonCS;
 using BraveRo.Dialogs.ViewModels;
-using BraveRo.Resources.Icons;
 
 namespace PelveTro.Extensions
 {

@@ -1,3 +1,5 @@
+using MapServiceRestriction = WmuxCommonCS.GlobalConsts.SelectionRestriction;
+using AntennaAlignment = WmuxDALIntefaces.AntennaAlignment;
 using System;
 using System.Collections.Generic;
 using System.Linq;
@@ -10,12 +12,9 @@ using WmuxBusinessLogic;
 using WmuxCommonCS;
 using WmuxCommonCS.Properties;
 using WmuxDALIntefaces;
-using WmuxDALIntefaces.MPDataHandler;
 using PelveTro.Dialogs.ViewModels;
-using PelveTro.ViewModels;
 using BraveRo;
 using BraveRo.Dialogs.ViewModels;
-using BraveRo.Resources.Icons;
 using System.Windows;
 using System.Diagnostics;
 using System.Windows.Threading;

@@ -8,15 +8,11 @@ namespace PelveTro.Extensions
     using LogoFX.Data;
     using LogoFX.Infra;
     using LogoFX.ViewModels;
-    using WmuxBusinessLogic.Commands;
-    using WmuxBusinessLogic.Commands.DbCommands;
     using WmuxCommonCS;
     using WmuxDALCommon;
     using WmuxDALIntefaces;
     using PelveTro.Dialogs.ViewModels;
     using BraveRo.Dialogs.ViewModels;
-    using BraveRo.Resources;
-    using BraveRo.Resources.Icons;
 
     /// <summary>
     ///     An implementation of <see cref="ICommandsService" /> that provides commands relevant to a <see cref="IDevice" />

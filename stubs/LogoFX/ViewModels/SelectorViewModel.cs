@@ -218,6 +218,12 @@ namespace LogoFX.ViewModels
             }
         }
 
+        /// <summary>Unselects every selected child (016: before the list's filter changes).</summary>
+        public void ClearSelection()
+        {
+            SelectedItem = null;
+        }
+
         private void SetSelectedItem(IObjectViewModel<TChild> value)
         {
             if (ReferenceEquals(_selectedItem, value))

@@ -1,3 +1,7 @@
+using System.Windows;
+using BraveRo.Dialogs.ViewModels;
+using PelveTro.Config.ViewModel;
+using System;
 using System.Collections.ObjectModel;
 using System.Collections.Generic;
 using System.Linq;
@@ -5,6 +9,7 @@ using Caliburn.Micro;
 using LogoFX.Data;
 using WmuxCommonCS;
 using WmuxDALIntefaces;
+using PelveTro.Dialogs.ViewModels;
 
 namespace PelveTro.BTS.ViewModels
 {
@@ -196,10 +201,9 @@ namespace PelveTro.BTS.ViewModels
                         {
                             CloseSession();
 
-                            var dialogParams =
-                                new MessageBoxParams(
-                                    deviceUnreachable + System.Environment.NewLine + AppVM.ConfiguredPasswordMessage);
-                            GlobalResources.ConfigurationWindowAlertManager().AddAlert(dialogParams);
+                            // The configuration window's alert: the unit is unreachable with the configured password.
+                            var dialogParams = deviceUnreachable;
+                            MessageBoxViewModel.Show(dialogParams, string.Empty, MessageBoxButton.OK, MessageBoxImage.None, false, null);
                         });
                     }
                     break;
@@ -330,9 +334,9 @@ namespace PelveTro.BTS.ViewModels
             // Uses the third and fourth decimal digits of the band id. For example, 1201 gives
             // "01", which hides the page on ULC-capable sectors. The id needs at least four
             // digits, otherwise Substring throws.
-            if(sector!=null && m_device.Antenna.FrequencyBandId  > 0)
+            if(sector!=null && ((IHaveAntenna)m_device).Antenna.FrequencyBandId  > 0)
             {
-                if(m_device.Antenna.FrequencyBandId.ToString().Substring(2, 2).Equals("01") && sector.Support.ULCSupported)
+                if(((IHaveAntenna)m_device).Antenna.FrequencyBandId.ToString().Substring(2, 2).Equals("01") && sector.Support.ULCSupported)
                     return false;
             }
 

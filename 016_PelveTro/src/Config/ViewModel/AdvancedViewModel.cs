@@ -1,3 +1,4 @@
+using System;
 using System.Collections.Generic;
 using System.Collections.ObjectModel;
 using System.Collections.Extensions;
@@ -9,6 +10,7 @@ using WmuxCommonCS;
 using WmuxDALIntefaces;
 using WmuxDALIntefaces.Services;
 using static WmuxCommonCS.BLConsts;
+using PelveTro.Dialogs.ViewModels;
 
 namespace PelveTro.Config.ViewModel
 {

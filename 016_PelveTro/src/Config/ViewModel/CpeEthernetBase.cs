@@ -9,7 +9,6 @@ using WmuxCommonCS;
 using WmuxDALIntefaces;
 using static WmuxCommonCS.BLConsts;
 using WmuxDALIntefaces.Services;
-using WmuxDALIntefaces.Tables;
 using PelveTro.Dialogs.ViewModels;
 
 namespace PelveTro.Config.ViewModel
@@ -65,7 +64,7 @@ namespace PelveTro.Config.ViewModel
                     var bts = IoC.Get<IDataAccess>().Sector.Bts;
                     var maxMirDownLink = bts.Support.Mir250Supported ? GlobalResource.MaxMirDownLink250 : GlobalResource.MaxMirDownLink100;
                     var maxMirUpLink = bts.Support.Mir250Supported ? GlobalResource.MaxMirUpLink250 : GlobalResource.MaxMirUpLink100;
-                    _mir = new MaximumInformationRateViewModel(device) { IsExpanderExpanded = true, MaxMIRDownLink = maxMirDownLink, MaxMIRUpLink = maxMirUpLink };
+                    _mir = new MaximumInformationRateViewModel(device) { IsExpanderExpanded = true, MaxMIRDownLink = double.Parse(maxMirDownLink, System.Globalization.CultureInfo.InvariantCulture), MaxMIRUpLink = double.Parse(maxMirUpLink, System.Globalization.CultureInfo.InvariantCulture) };
                 }
         }
         #endregion

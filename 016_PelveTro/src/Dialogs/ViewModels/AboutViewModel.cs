@@ -3,7 +3,7 @@ using System.Diagnostics;
 using System.Windows.Input;
 using Caliburn.Micro;
 using LogoFX.Infra;
-using LanmeraCommonCS;
+using WmuxCommonCS;
 using BraveRo;
 using WmuxDALIntefaces;
 

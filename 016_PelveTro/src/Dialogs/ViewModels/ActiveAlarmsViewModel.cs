@@ -1,9 +1,10 @@
+using System;
 using System.Collections.ObjectModel;
 using System.Windows.Input;
 
 using LogoFX.Infra;
 
-using LanmeraCommonCS;
+using WmuxCommonCS;
 using WmuxDALIntefaces;
 
 namespace PelveTro.Dialogs.ViewModels 

@@ -6,7 +6,7 @@ using System.Windows;
 using System.Windows.Input;
 using Caliburn.Micro;
 using LogoFX.Infra;
-using LanmeraCommonCS;
+using WmuxCommonCS;
 using WmuxDALIntefaces;
 
 namespace PelveTro.Dialogs.ViewModels

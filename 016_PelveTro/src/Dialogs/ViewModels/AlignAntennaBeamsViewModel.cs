@@ -8,14 +8,11 @@ using Caliburn.Micro;
 using LogoFX.Async;
 using LogoFX.Core.Extensions;
 using LogoFX.Infra;
-using WmuxBusinessLogic.Parsers.AntennaAlignment;
 using WmuxCommonCS;
-using WmuxCommonCS.Interfaces;
 using WmuxDALIntefaces;
 using WmuxDALIntefaces.AntennaAlignment;
 using WmuxDALIntefaces.Services;
 using BraveRo.Dialogs.ViewModels;
-using BraveRo.General.ViewModels;
 
 namespace PelveTro.Dialogs.ViewModels
 {

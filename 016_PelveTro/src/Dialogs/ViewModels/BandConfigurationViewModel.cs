@@ -6,7 +6,7 @@ using System.Windows.Input;
 
 using LogoFX.Infra;
 using Caliburn.Micro;
-using LanmeraCommonCS;
+using WmuxCommonCS;
 using WmuxDALIntefaces;
 using BraveRo.Dialogs.ViewModels;
 

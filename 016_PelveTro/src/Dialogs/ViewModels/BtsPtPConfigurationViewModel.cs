@@ -1,3 +1,4 @@
+using PelveTro.Config.ViewModel;
 using Caliburn.Micro;
 using LogoFX.Data;
 using System;
@@ -209,12 +210,12 @@ namespace PelveTro.Dialogs.ViewModels
             }
 
             var retVal = m_device as IBtsPtp;
-            if (retVal != null&&m_device.Antenna.FrequencyBandId>0)
+            if (retVal != null&&((IHaveAntenna)m_device).Antenna.FrequencyBandId>0)
             {
                 // Takes the third and fourth digits of the band id, so the id needs at least four
                 // digits. For example, 12019 gives "01", and on a ULC-capable PtP device that
                 // hides the mitigation page.
-                if (m_device.Antenna.FrequencyBandId.ToString().Substring(2,2).Equals("01")&& retVal.Support.ULCSupported)
+                if (((IHaveAntenna)m_device).Antenna.FrequencyBandId.ToString().Substring(2,2).Equals("01")&& retVal.Support.ULCSupported)
                 {
                     return false;
                 }

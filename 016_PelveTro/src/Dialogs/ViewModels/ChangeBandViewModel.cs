@@ -1,3 +1,4 @@
+using Consts = WmuxCommonCS.BLConsts;
 using System;
 using System.Collections.Generic;
 using System.Linq;

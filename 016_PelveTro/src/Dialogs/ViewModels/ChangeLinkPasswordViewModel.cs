@@ -9,7 +9,6 @@ using LogoFX.Infra;
 using WmuxCommonCS;
 using WmuxDALIntefaces;
 using BraveRo.Dialogs.ViewModels;
-using BraveRo.Utilities;
 
 namespace PelveTro.Dialogs.ViewModels
 {

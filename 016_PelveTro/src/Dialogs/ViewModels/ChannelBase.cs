@@ -1,3 +1,4 @@
+using AntennaAlignment = WmuxDALIntefaces.AntennaAlignment;
 using System;
 using System.Collections.Generic;
 using System.Linq;

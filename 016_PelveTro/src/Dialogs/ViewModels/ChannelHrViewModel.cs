@@ -86,7 +86,7 @@ namespace PelveTro.Dialogs.ViewModels
 
                 // The rate is compared only when ATPC is not disabled, so a rate change under
                 // Disabled does not make the page dirty.
-                if (IsAtpcSupported && (AtpcMode != _atpcConfig.Mode || (AtpcMode != AtpcModes.Disabled && AtpcRate != _atpcConfig.Rate)))
+                if (IsAtpcSupported && (AtpcMode != _atpcConfig.Mode || (AtpcMode != WmuxDALIntefaces.AtpcModes.Disabled && AtpcRate != _atpcConfig.Rate)))
                     return true;
 
                 if (WiMaxConfigViewModel != null && IsWiMaxSupported && WiMaxConfigViewModel.IsDirty)

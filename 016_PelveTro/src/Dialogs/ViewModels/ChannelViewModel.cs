@@ -12,10 +12,7 @@ using LogoFX.Infra;
 using WmuxCommonCS;
 using WmuxDALIntefaces;
 using Caliburn.Micro;
-using PelveTro.Base;
 using Extensions = WmuxCommonCS.ExtensionMethods;
-using WiMaxConfigUI.Models;
-using Wmux.SoftwareUpgrade.UI;
 using LogoFX.Async;
 
 namespace PelveTro.Dialogs.ViewModels
@@ -135,7 +132,7 @@ namespace PelveTro.Dialogs.ViewModels
                 {
                     // The rate is compared only outside Auto mode, so a rate change alone does not
                     // dirty the page while Auto is selected.
-                    if (AtpcMode != _atpcConfig.Mode || (AtpcMode != AtpcModes.Auto && AtpcRate != _atpcConfig.Rate))
+                    if (AtpcMode != _atpcConfig.Mode || (AtpcMode != WmuxDALIntefaces.AtpcModes.Auto && AtpcRate != _atpcConfig.Rate))
                     {
                         m_isPageDirty = true;
                         return true;
@@ -1207,6 +1204,11 @@ namespace PelveTro.Dialogs.ViewModels
                     && !m_initialValues.IsAcsEnabled
                     && GetNumOfAllowableChannels() > 1;
             }
+        }
+            /// <summary>True when the unit is the base station of a sector (point-to-multipoint) data layer.</summary>
+        private static bool IsInterSector(IDevice device)
+        {
+            return device is IBts && IoC.Get<IDataAccess>().DataLayer is ISector;
         }
     }
 }

@@ -1,7 +1,6 @@
 using Caliburn.Micro;
 using System;
 using WmuxDALIntefaces;
-using WmuxDALImpl.Settings;
 using WmuxCommonCS;
 using System.Windows.Input;
 using LogoFX.Infra;

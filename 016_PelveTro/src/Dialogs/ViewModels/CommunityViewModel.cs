@@ -6,13 +6,10 @@ using System.Windows.Input;
 using WmuxCommonCS;
 using Caliburn.Micro;
 using LogoFX.Infra;
-using WmuxCommonCS.Constants;
 using WmuxDALIntefaces;
 using BraveRo.Dialogs.ViewModels;
-using BraveRo.Utilities;
 using System.Windows.Threading;
 using LogoFX.Async;
-using WmuxCommonCS.DataObjects;
 
 namespace PelveTro.Dialogs.ViewModels
 {

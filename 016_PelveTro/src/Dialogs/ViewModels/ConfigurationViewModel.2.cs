@@ -1,3 +1,4 @@
+using static WmuxCommonCS.GlobalConsts;
 using System;
 using System.Collections;
 using System.Collections.Generic;
@@ -17,27 +18,16 @@ using LogoFX.Infra;
 using LogoFX.Core;
 using LogoFX.Caliburn.Micro;
 using Telerik.Windows.Controls;
-using LanmeraBusinessLogic;
-using LanmeraCommonCS;
-using LanmeraCommonCS.ObjectsContainers;
+using WmuxBusinessLogic;
+using WmuxCommonCS;
 using WmuxDALIntefaces;
 using WmuxDALIntefaces.Services;
 using BraveRo;
 using BraveRo.Dialogs.ViewModels;
 using BraveRo.Dialogs.ViewModels.ConfigurationRestore;
-using BraveRo.Dialogs.Wizards.ViewModels;
 using BraveRo.Helpers;
-using BraveRo.HostWinForms.Interfaces;
-using BraveRo.HostWinForms.ViewModels;
-using BraveRo.Interfaces;
-using BraveRo.Resources.Icons;
-using BraveRo.Resources.Icons.Interfaces;
-using BraveRo.Views.Interfaces;
 using WmuxDALIntefaces.SwuAPI;
 using WmuxDALIntefaces.Interfaces;
-using WmuxDALIntefaces.LicusterServices;
-using LanmeraBusinessLogic.Servers;
-using LanmeraBusinessLogic.SessionServices;
 using System.Threading;
 
 

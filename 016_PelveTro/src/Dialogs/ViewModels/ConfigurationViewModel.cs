@@ -1,3 +1,4 @@
+using PelveTro.Config.ViewModel;
 using System;
 using System.Linq;
 using System.Windows.Threading;

@@ -1,3 +1,4 @@
+using PelveTro.Config.ViewModel;
 using System;
 using System.Collections.Generic;
 using System.Collections.ObjectModel;
@@ -11,7 +12,6 @@ using WmuxDALIntefaces;
 using WmuxDALIntefaces.Services;
 using BrireNor.WinForm;
 using BraveRo.Dialogs.ViewModels;
-using BraveRo.Utilities;
 using System.Windows;
 using System.Windows.Input;
 
@@ -299,7 +299,7 @@ namespace PelveTro.Dialogs.ViewModels
                     return new OperationsViewModel(m_device)
                                {
                                    CustomAction = delegate(bool newState) { IsBusy = newState; },
-                                   SendCloseOrder = acp
+                                   SendCloseOrder = TryCloseWindow
                                };
                 }
                  return new NotApplicableViewModel(m_device) {Name = "Operations"};

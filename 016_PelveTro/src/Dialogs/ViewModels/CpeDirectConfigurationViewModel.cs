@@ -1,3 +1,5 @@
+using PelveTro.Config.ViewModel;
+using DialogResult = System.Windows.Forms.DialogResult;
 using System;
 using System.Collections.Generic;
 using System.Collections.ObjectModel;
@@ -9,16 +11,10 @@ using LogoFX.Data;
 using LogoFX.Infra;
 using WmuxCommonCS;
 using WmuxDALIntefaces;
-using WmuxDALIntefaces.Components;
 using WmuxDALIntefaces.Services;
-using WmuxDALIntefaces.View;
-using PelveTro.Common;
-using PelveTro.Dialogs.View;
-using PelveTro.Messages;
 using BraveRo;
-using BraveRo.FunctionalWrappers;
-using WmuxPagesViewModels;
 using KeyboardMessage = PelveTro.Messages.KeyboardMessage;
+using PelveTro.Messages;
 
 namespace PelveTro.Dialogs.ViewModels
 {

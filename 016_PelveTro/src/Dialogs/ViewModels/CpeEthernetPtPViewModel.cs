@@ -9,10 +9,8 @@ using BraveRo.Dialogs.ViewModels;
 using System.Collections.Extensions;
 using System.Collections.ObjectModel;
 using LogoFX.Client.Mvvm.ViewModel.Messages;
-using PelveTro.Messages;
 using LogoFX.Client.Core.Server;
 using Telerik.Windows;
-using BraveRo.WinForm;
 using static WmuxCommonCS.BLConsts;
 using LogoFX.Async;
 

@@ -1,14 +1,15 @@
+using System;
 using System.Collections.Generic;
 using System.Collections.ObjectModel;
 using System.Linq;
 using WmuxCommonCS;
-using WmuxCommonCS.Helpers;
 using WmuxDALImpl;
 using WmuxDALIntefaces;
 using LogoFX.Data;
 using LogoFX.Async;
 using Caliburn.Micro;
 using WmuxDALIntefaces.Interfaces;
+using PelveTro.Config.ViewModel;
 
 namespace PelveTro.Dialogs.ViewModels
 {

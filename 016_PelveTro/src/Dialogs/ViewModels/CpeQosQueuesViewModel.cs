@@ -9,7 +9,6 @@ using Caliburn.Micro;
 using LogoFX.ViewModels;
 using WmuxCommonCS;
 using WmuxDALIntefaces;
-using WmuxDALIntefaces.Ptp;
 using PelveTro.Extensions;
 
 namespace PelveTro.Dialogs.ViewModels

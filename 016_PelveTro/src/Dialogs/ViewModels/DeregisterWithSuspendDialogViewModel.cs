@@ -4,7 +4,6 @@ using LogoFX.Infra;
 using WmuxCommonCS;
 using WmuxDALIntefaces;
 using BraveRo.Dialogs.ViewModels;
-using BraveRo.Utilities;
 using System.Windows.Input;
 using System.Windows.Media.Imaging;
 using System.Windows;

@@ -7,7 +7,7 @@ using Caliburn.Micro;
 using LogoFX.Async;
 using LogoFX.Infra;
 using LogoFX.ViewModels;
-using LanmeraCommonCS;
+using WmuxCommonCS;
 using WmuxDALIntefaces;
 using BraveRo.Dialogs.ViewModels;
 

@@ -3,9 +3,7 @@ using System.Collections.Generic;
 using LogoFX.ViewModels;
 using LogoFX.Infra;
 using WmuxDALIntefaces;
-using PelveTro.Common;
 using WmuxDALIntefaces.Services;
-using PelveTro.Messages;
 using Caliburn.Micro;
 
 namespace PelveTro.Dialogs.ViewModels

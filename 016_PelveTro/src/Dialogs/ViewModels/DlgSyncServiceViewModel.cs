@@ -10,7 +10,6 @@ using BraveRo.Dialogs.ViewModels;
 using System.Collections.Extensions;
 using Caliburn.Micro;
 using LogoFX.Client.Mvvm.ViewModel.Messages;
-using PelveTro.Messages;
 using LogoFX.Client.Core.Server;
 using Telerik.Windows;
 using static WmuxCommonCS.BLConsts;

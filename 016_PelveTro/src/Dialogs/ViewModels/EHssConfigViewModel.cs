@@ -5,14 +5,10 @@ using System.Linq;
 using System.Windows.Input;
 using Caliburn.Micro;
 using WmuxCommonCS;
-using WmuxCommonCS.Exceptions;
 using WmuxDALIntefaces;
-using BrireNor.WinForm.Managers;
-using BraveRo.Utilities;
 using LogoFX.Infra;
 using LogoFX.ViewModels;
 using PelveTro.Dialogs.Views;
-using PelveTro.MVM.ViewModels;
 
 namespace PelveTro.Dialogs.ViewModels
 {

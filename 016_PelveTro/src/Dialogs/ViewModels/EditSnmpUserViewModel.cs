@@ -13,7 +13,6 @@ using WmuxDALCommon;
 using WmuxDALIntefaces;
 using BraveRo;
 using BraveRo.Dialogs.ViewModels;
-using BraveRo.Utilities;
 using IDevice = WmuxDALIntefaces.IDevice;
 
 namespace PelveTro.Dialogs.ViewModels

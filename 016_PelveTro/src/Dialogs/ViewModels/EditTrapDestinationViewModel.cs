@@ -8,7 +8,6 @@ using System.Net;
 using Caliburn.Micro;
 using WmuxCommonCS;
 using WmuxDALIntefaces;
-using PelveTro.ViewModels;
 using BraveRo.Dialogs.ViewModels;
 using LogoFX.Infra;
 

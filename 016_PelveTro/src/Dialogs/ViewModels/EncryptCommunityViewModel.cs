@@ -335,7 +335,8 @@ namespace PelveTro.Dialogs.ViewModels
 
                 // The temp file is deleted only after encryption returns. If EncryptFile throws,
                 // the catch runs and the plain-text file is left on disk.
-                CAESCryptoNEW.EncryptFile(tempCommunityFile, dataEncryptedFile, "COMM_PASS_PHRASE_PLACEHOLDER");
+                // The key is the app setting "communityfilekey", the one the login screen (004) decrypts with.
+                CAESCryptoNEW.EncryptFile(tempCommunityFile, dataEncryptedFile, GlobalMethods.GetAppSettingsKey("communityfilekey"));
                 if (System.IO.File.Exists(tempCommunityFile))
                 {
                     System.IO.File.Delete(tempCommunityFile);

@@ -5,7 +5,6 @@ using WmuxDALIntefaces;
 using WmuxCommonCS;
 using LogoFX.ViewModels;
 using LogoFX.Infra;
-using WmuxPagesViewModels;
 using System.Windows.Input;
 
 namespace PelveTro.Dialogs.ViewModels

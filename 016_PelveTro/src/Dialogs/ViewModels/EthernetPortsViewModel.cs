@@ -1,3 +1,4 @@
+using System;
 using LogoFX.ViewModels;
 using System.Collections;
 using System.Collections.Generic;

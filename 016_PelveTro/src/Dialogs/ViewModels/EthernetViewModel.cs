@@ -1,3 +1,4 @@
+using System;
 namespace PelveTro.Dialogs.ViewModels
 {
     using System.Collections;

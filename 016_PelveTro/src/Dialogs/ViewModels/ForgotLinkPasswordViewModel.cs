@@ -5,7 +5,6 @@ using Caliburn.Micro;
 using LogoFX.Infra;
 using WmuxCommonCS;
 using WmuxDALIntefaces;
-using PelveTro.Messages;
 using Screen = Caliburn.Micro.Screen;
 
 namespace PelveTro.Dialogs.ViewModels

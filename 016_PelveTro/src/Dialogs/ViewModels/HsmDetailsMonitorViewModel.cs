@@ -8,6 +8,7 @@ using LogoFX.Infra;
 using WmuxCommonCS;
 using WmuxDALCommon;
 using WmuxDALIntefaces;
+using LogoFX.Async;
 
 namespace PelveTro.Dialogs.ViewModels
 {

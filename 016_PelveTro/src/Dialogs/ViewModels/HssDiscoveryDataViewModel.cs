@@ -1,3 +1,4 @@
+using System;
 using System.Collections.Extensions;
 using System.Collections.ObjectModel;
 using System.Windows.Input;

@@ -6,7 +6,7 @@ using System.Windows.Input;
 using LogoFX.Async;
 using LogoFX.Infra;
 using System.Windows.Threading;
-using LanmeraCommonCS;
+using WmuxCommonCS;
 using WmuxDALIntefaces;
 
 namespace PelveTro.Dialogs.ViewModels

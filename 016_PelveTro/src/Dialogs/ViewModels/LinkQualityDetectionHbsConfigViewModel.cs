@@ -2,8 +2,6 @@ using System.Linq.Expressions;
 using LogoFX.ViewModels;
 using WmuxDALIntefaces;
 using BrireNor.WinForm;
-using BrireNor.WinForm.Presenter;
-using BrireNor.WinForm.View;
 using BraveRo.Dialogs.ViewModels;
 using LogoFX.Async;
 using System.Windows;

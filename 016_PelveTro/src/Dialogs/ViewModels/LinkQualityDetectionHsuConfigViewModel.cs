@@ -1,8 +1,6 @@
 using WmuxDALIntefaces;
 using BrireNor.WinForm;
-using BrireNor.WinForm.Presenter;
-using BrireNor.WinForm.View;
-using LanmeraCommonCS;
+using WmuxCommonCS;
 using System.Windows;
 using Caliburn.Micro;
 using LogoFX.Async;

@@ -9,8 +9,6 @@ using WmuxDALIntefaces;
 using System.Windows.Input;
 using LogoFX.ViewModels;
 using LogoFX.Infra;
-using BraveRo.Interfaces;
-using BraveRo.Services;
 
 namespace PelveTro.Dialogs.ViewModels
 {

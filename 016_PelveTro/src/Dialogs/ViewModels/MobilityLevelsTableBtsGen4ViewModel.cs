@@ -2,7 +2,6 @@ namespace PelveTro.Dialogs.ViewModels
 {
     using System.Collections.Generic;
     using System.Linq;
-    using WmuxBusinessLogic.SnmpEngine;
     using WmuxCommonCS;
     using WmuxDALIntefaces;
 

@@ -13,10 +13,8 @@ using PelveTro.Dialogs.ViewModels.Pages;
 
 using WmuxCommonCS;
 using static WmuxCommonCS.GlobalConsts;
-using WmuxCommonCS.Utilities;
 
 using WmuxDALIntefaces;
-using BraveRo.Utilities;
 using BrireNor;
 using LogoFX.Infra;
 

@@ -3,7 +3,7 @@ using System.Linq;
 using LogoFX.Async;
 using LogoFX.Data;
 using LogoFX.Infra;
-using LanmeraCommonCS;
+using WmuxCommonCS;
 using static WmuxCommonCS.BLConsts;
 using WmuxDALIntefaces;
 using PelveTro.Dialogs.ViewModels.ServiceCategory;
@@ -11,7 +11,7 @@ using BraveRo;
 using Caliburn.Micro;
 using System.Linq.Expressions;
 using System.Windows.Input;
-using static LanmeraCommonCS.GlobalConsts;
+using static WmuxCommonCS.GlobalConsts;
 
 namespace PelveTro.Dialogs.ViewModels
 {

@@ -14,7 +14,6 @@ using WmuxDALIntefaces;
 using PelveTro.MainScreen.ViewModels;
 using BraveRo.Converters;
 using BraveRo.Dialogs.ViewModels;
-using BraveRo.Utilities;
 
 namespace PelveTro.Dialogs.ViewModels
 {

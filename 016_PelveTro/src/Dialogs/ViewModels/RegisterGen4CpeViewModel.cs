@@ -1,3 +1,4 @@
+using static WmuxCommonCS.GlobalConsts;
 using System;
 using System.Collections.Generic;
 using System.Collections.ObjectModel;
@@ -187,7 +188,7 @@ namespace PelveTro.Dialogs.ViewModels
             _resourcesTypeConverter = new ResourceTypeConverter();
             // An unregistered unit opens the dialog in register mode with Register disabled until
             // a choice enables it; any other link state opens it in update mode.
-            if (m_cpe.LinkState == GlobalConsts.eCpeStates.Unregistered)
+            if (m_cpe.LinkState == BLConsts.eCpeStates.Unregistered)
             {
                 IsRegistrationEnabled = false;
                 IsRegisterWindow = true;
@@ -463,7 +464,7 @@ namespace PelveTro.Dialogs.ViewModels
                         return;
                     }
                     IsEvaluationInProcess = false;//need to clear timers to avoid timeout event handler to be invoked
-                    if (m_cpe.LinkState == GlobalConsts.eCpeStates.Unregistered)
+                    if (m_cpe.LinkState == BLConsts.eCpeStates.Unregistered)
                         RegisterCpeDevice();
                     else
                         UpdateCpeServiceParams();
@@ -472,7 +473,7 @@ namespace PelveTro.Dialogs.ViewModels
                 // callback.
                 return;
             }
-            if (m_cpe.LinkState == GlobalConsts.eCpeStates.Unregistered)
+            if (m_cpe.LinkState == BLConsts.eCpeStates.Unregistered)
                 RegisterCpeDevice();
             else
                 UpdateCpeServiceParams();

@@ -1,3 +1,4 @@
+using AntennaAlignment = WmuxDALIntefaces.AntennaAlignment;
 using System.Collections.ObjectModel;
 using System.Linq;
 using Caliburn.Micro;

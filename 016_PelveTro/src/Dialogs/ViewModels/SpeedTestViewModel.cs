@@ -8,9 +8,9 @@ using System.Windows.Threading;
 using Caliburn.Micro;
 using LogoFX.Async;
 using LogoFX.Infra;
-using LanmeraCommonCS;
+using WmuxCommonCS;
 using static WmuxCommonCS.BLConsts;
-using static LanmeraCommonCS.GlobalConsts;
+using static WmuxCommonCS.GlobalConsts;
 using WmuxDALIntefaces;
 using PelveTro.MainScreen.ViewModels;
 using BraveRo;
@@ -281,7 +281,7 @@ namespace PelveTro.Dialogs.ViewModels
                 Dispatch.BeginOnUiThread(() =>
                 {
                     MessageBoxViewModel.Show(
-                                    GlobalResource.genMsg_LanmeraDeviceUnreachable + Environment.NewLine +
+                                    GlobalResource.genMsg_WmuxDeviceUnreachable + Environment.NewLine +
                                         GlobalResource.DialogWillBeClosed,
                                     WindowTitle, MessageBoxButton.OK, MessageBoxImage.None);
 

@@ -6,7 +6,6 @@ using Caliburn.Micro;
 using LogoFX.Infra;
 using WmuxCommonCS;
 using WmuxDALIntefaces;
-using BraveRo.Views;
 #endregion using...
 
 namespace PelveTro.Dialogs.ViewModels

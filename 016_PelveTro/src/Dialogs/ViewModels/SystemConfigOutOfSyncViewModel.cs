@@ -3,12 +3,9 @@ using Caliburn.Micro;
 using LogoFX.Core;
 using LogoFX.Data;
 using LogoFX.Infra;
-using WmuxBusinessLogic.UserOperationHelpers;
 using WmuxCommonCS;
 using static WmuxCommonCS.BLConsts;
 using WmuxDALIntefaces;
-using PelveTro.Wizards.ViewModels;
-using BraveRo.Utilities;
 
 namespace PelveTro.Dialogs.ViewModels
 {

@@ -8,11 +8,7 @@ using LogoFX.Data;
 using Telerik.Windows;
 using WmuxCommonCS;
 using WmuxDALIntefaces;
-using PelveTro.Dialogs.Events;
-using BraveRo.Utilities;
-using WmuxBusinessLogic.Entities;
 using BraveRo;
-using WmuxCommonCS.Converter;
 using BraveRo.Helpers;
 
 namespace PelveTro.Dialogs.ViewModels

@@ -8,8 +8,6 @@ using PelveTro.Dialogs.ViewModels.Pages;
 using WmuxCommonCS;
 using static WmuxCommonCS.GlobalConsts;
 using WmuxDALIntefaces;
-using BraveRo.Utilities;
-using WmuxCommonCS.Utilities;
 using Caliburn.Micro;
 using LogoFX.Async;
 using LogoFX.Infra;

@@ -14,9 +14,7 @@ using WmuxBusinessLogic;
 using WmuxCommonCS;
 using WmuxDALIntefaces;
 using BraveRo.Converters;
-using BraveRo.Utils;
 using ICpe = WmuxDALIntefaces.ICpe;
-using CpeStates = WmuxDALIntefaces.CpeStates;
 
 #endregion
 

@@ -13,7 +13,6 @@ using Caliburn.Micro;
 using LogoFX.Async;
 using LogoFX.Infra;
 using WmuxBusinessLogic;
-using WmuxBusinessLogic.BO;
 using WmuxCommonCS;
 using WmuxDALIntefaces;
 using BrireNor.WinForm;

@@ -4,7 +4,7 @@ using System.Windows.Input;
 using LogoFX.Async;
 using LogoFX.Infra;
 using Caliburn.Micro;
-using LanmeraCommonCS;
+using WmuxCommonCS;
 using WmuxDALIntefaces;
 using BraveRo.Dialogs.ViewModels;
 
@@ -268,7 +268,7 @@ namespace PelveTro.Dialogs.ViewModels
 
         private void CommunicationProblemMessage()
         {
-            MessageBoxViewModel.Show(GlobalResource.genMsg_LanmeraUnableToCommunicate, DisplayName);
+            MessageBoxViewModel.Show(GlobalResource.genMsg_WmuxUnableToCommunicate, DisplayName);
         }
 
         private void InvalidConfigurationMessage()

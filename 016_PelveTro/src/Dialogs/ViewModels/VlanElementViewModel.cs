@@ -9,7 +9,6 @@ using Caliburn.Micro;
 using WmuxCommonCS;
 using WmuxDALIntefaces;
 using LogoFX.ViewModels;
-using WmuxBusinessLogic.LogicCollection;
 using BraveRo;
 using System.Linq.Expressions;
 

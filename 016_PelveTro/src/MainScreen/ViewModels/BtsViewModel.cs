@@ -1,3 +1,4 @@
+using PelveTro.BTS.ViewModels;
 namespace PelveTro.MainScreen.ViewModels
 {
     using Caliburn.Micro;
@@ -10,14 +11,9 @@ namespace PelveTro.MainScreen.ViewModels
     using System.Linq;
     using WmuxCommonCS;
     using WmuxDALIntefaces;
-    using WmuxDALIntefaces.Events;
-    using WmuxDALIntefaces.WmuxDynamicEntities;
-    using PelveTro.Bridge;
-    using PelveTro.Controllers;
     using PelveTro.Dialogs.ViewModels;
     using PelveTro.Dialogs.ViewModels.ServiceCategory;
     using PelveTro.Extensions;
-    using BrireNor.WinForm.Pgr;
     using BraveRo;
     using BraveRo.Dialogs.ViewModels;
     using System.Windows;

@@ -13,7 +13,6 @@ namespace PelveTro.MainScreen.ViewModels
     using Telerik.Windows.Controls.Map;
     using WmuxCommonCS;
     using WmuxDALIntefaces;
-    using BrireNor.Data;
     #endregion
 
     /// <summary>

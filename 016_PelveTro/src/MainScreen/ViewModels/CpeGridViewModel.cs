@@ -10,7 +10,6 @@ using WmuxCommonCS;
 using PelveTro.Extensions;
 using BraveRo;
 using PelveTro.Dialogs.ViewModels;
-using PelveTro.Infra.Mvms;
 
 namespace PelveTro.MainScreen.ViewModels
 {

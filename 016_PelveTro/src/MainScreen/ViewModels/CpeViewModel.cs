@@ -6,10 +6,8 @@ namespace PelveTro.MainScreen.ViewModels
     using LogoFX.Client.Mvvm.ViewModel;
     using WmuxDALIntefaces;
     using PelveTro.Extensions;
-    using WmuxDALIntefaces.WmuxDynamicEntities;
     using PelveTro.Dialogs.ViewModels;
     using WmuxCommonCS;
-    using BrireNor.WinForm.Pgr;
     using BraveRo.Dialogs.ViewModels;
     using System.Windows;
     using LogoFX.Infra;

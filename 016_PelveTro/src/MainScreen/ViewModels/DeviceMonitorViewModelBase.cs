@@ -1,3 +1,4 @@
+using AntennaAlignment = WmuxDALIntefaces.AntennaAlignment;
 using System;
 using System.Collections;
 using System.Collections.Generic;
@@ -772,7 +773,7 @@ namespace PelveTro.MainScreen.ViewModels
 
 			// A unit with a predefined antenna type opens antenna-type configuration instead of a
 			// registration dialog.
-			if (device.Antenna.AntennaType == GlobalConsts.eAntennaType.ePredefined)
+			if (((IHaveAntenna)device).Antenna.AntennaType == GlobalConsts.eAntennaType.ePredefined)
 			{
 				IoC.Get<IWindowManager>().ShowDialog(new ConfigureAntennaTypeViewModel(SelectedItem.Model as ICpeRemote));
 			}

@@ -29,7 +29,7 @@ namespace PelveTro.MainScreen.ViewModels
         private const double DETAILED_ZOOM_LAYER = 9;
         private Location _centerLocation; /// map Center - update map UI 
         private int _zoomLevel; /// map zoom Level - update map UI 
-        private UIConstsWPF.MapMouseDragModeOptions _dragMode; /// map DragMode - update map UI 
+        private UIConsts.MapMouseDragModeOptions _dragMode; /// map DragMode - update map UI 
         private bool _isLoaded;
         private bool _showLegend = true;
         private MapProviderBase _mapProvider;
@@ -137,7 +137,7 @@ namespace PelveTro.MainScreen.ViewModels
             }
         }
 
-        public UIConstsWPF.MapMouseDragModeOptions DragMode
+        public UIConsts.MapMouseDragModeOptions DragMode
         {
             get { return _dragMode; }
             set

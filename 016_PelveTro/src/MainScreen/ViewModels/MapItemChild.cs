@@ -14,9 +14,7 @@ namespace PelveTro.MainScreen.ViewModels
     using LogoFX.Data;
     using LogoFX.Infra;
     using Telerik.Windows.Controls.Map;
-    using WmuxBusinessLogic.DataObjects;
     using WmuxCommonCS;
-    using WmuxCommonCS.Interfaces;
     using WmuxDALIntefaces;
     using BraveRo.Dialogs.ViewModels;
 

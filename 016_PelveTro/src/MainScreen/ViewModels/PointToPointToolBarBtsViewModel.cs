@@ -3,7 +3,6 @@ using System.Windows.Input;
 using Caliburn.Micro;
 using LogoFX.Infra;
 using WmuxCommonCS;
-using WmuxCommonCS.Alarms;
 using WmuxDALIntefaces;
 using PelveTro.Dialogs.ViewModels;
 using BraveRo.Dialogs.ViewModels;

@@ -7,7 +7,6 @@ using WmuxCommonCS;
 using WmuxDALIntefaces;
 using PelveTro.Dialogs.ViewModels;
 using BraveRo.Dialogs.ViewModels;
-using BraveRo.Utilities;
 
 namespace PelveTro.MainScreen.ViewModels
 {
@@ -16,6 +15,9 @@ namespace PelveTro.MainScreen.ViewModels
     /// </summary>
     public class PointToPointToolBarCpeViewModel : DeviceViewModel<ICpePtp>
     {
+        // The read-only states in which the toolbar's device commands are not offered (as the command services).
+        private const eReadOnlyStates ALL_READ_ONLY_STATES = (eReadOnlyStates)121;
+
         private readonly IPtpDataLayer _dataLayer;
         private readonly IBtsPtp _bts;
 

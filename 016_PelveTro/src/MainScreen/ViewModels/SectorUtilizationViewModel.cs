@@ -14,7 +14,6 @@ using Microsoft.Win32;
 using WmuxCommonCS;
 using WmuxDALIntefaces;
 using PelveTro.Utilization;
-using PelveTro.Utilization.ViewModels;
 using IoC = Caliburn.Micro.IoC;
 using Timer = System.Timers.Timer;
 

@@ -14,8 +14,6 @@ using Telerik.Windows.Data;
 using WmuxCommonCS;
 using WmuxDALIntefaces;
 using PelveTro.Extensions;
-using BraveRo.Contracts;
-using WmuxDALIntefaces.Extensions;
 using System.Windows.Input;
 using System.Windows.Threading;
 

@@ -5,8 +5,6 @@ using LogoFX.Infra;
 using LogoFX.ViewModels;
 using WmuxDALIntefaces;
 using WmuxDALIntefaces.Services;
-using BrireNor.WinForm.SwUpgrade;
-using BraveRo.Resources.Icons;
 using System.Windows;
 using System.Diagnostics;
 using Caliburn.Micro;

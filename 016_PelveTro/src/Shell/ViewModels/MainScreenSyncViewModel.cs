@@ -4,8 +4,6 @@ using System.Windows.Input;
 using LogoFX.Infra;
 using WmuxDALIntefaces;
 using WmuxDALIntefaces.Interfaces;
-using BrireNor.WinForm.SwUpgrade;
-using BraveRo.Resources.Strings;
 using System.Windows;
 using Caliburn.Micro;
 using WmuxCommonCS;

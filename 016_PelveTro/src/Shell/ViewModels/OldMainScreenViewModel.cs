@@ -2,7 +2,6 @@ using System.Windows;
 using System.Windows.Input;
 using Caliburn.Micro;
 using LogoFX.Infra;
-using WmuxBusinessLogic.Provider;
 using WmuxDALIntefaces;
 using System.Diagnostics;
 
@@ -99,7 +98,7 @@ namespace PelveTro.Shell.ViewModels
                 _uiManager.ClearMonitor();
                 _uiManager.Dispose();
                 IoC.Get<IDataAccess>().Logout();
-                ((IPelveTroViewModel)Parent).ActivateLogin();
+                ((IPelveTroViewModel)Parent).ActivateLogin(false);
                 return;
             }
 

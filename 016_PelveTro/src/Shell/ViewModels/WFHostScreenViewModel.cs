@@ -3,8 +3,6 @@ using System.Windows;
 using Caliburn.Micro;
 using WmuxDALIntefaces;
 using BrireNor.WinForm;
-using PelveTro.MainScreen.Views.PointToPoint;
-using BraveRo.WinForm;
 
 namespace PelveTro.Shell.ViewModels
 {
@@ -24,7 +22,7 @@ namespace PelveTro.Shell.ViewModels
             WFDialog = form;
             form.WinFormMesage += formType_WinFormMesage;
             // With no close action supplied, closing just deactivates this screen.
-            CloseItem = closeAction ?? (() => Deactivate(true));
+            CloseItem = closeAction ?? (() => ((IDeactivate)this).Deactivate(true));
             m_deactivated = false;
         }
         #endregion
@@ -33,7 +31,7 @@ namespace PelveTro.Shell.ViewModels
         {
             if (e.IsCloseRequired)
             {
-                Deactivate(true);
+                ((IDeactivate)this).Deactivate(true);
             }
         }
         #region Angel
@@ -90,7 +88,7 @@ namespace PelveTro.Shell.ViewModels
 
         void IMultiWindowItem.TryClose()
         {
-            Deactivate(true);
+            ((IDeactivate)this).Deactivate(true);
         }
 
         private bool m_deactivated;

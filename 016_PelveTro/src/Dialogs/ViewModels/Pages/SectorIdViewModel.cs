@@ -5,7 +5,6 @@ using Caliburn.Micro;
 using LogoFX.ViewModels;
 using WmuxCommonCS;
 using WmuxDALIntefaces;
-using BraveRo.Utilities;
 
 namespace PelveTro.Dialogs.ViewModels.Pages
 {

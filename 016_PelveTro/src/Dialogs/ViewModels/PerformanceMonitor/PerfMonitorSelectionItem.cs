@@ -4,7 +4,6 @@ namespace PelveTro.Dialogs.ViewModels.PerformanceMonitor
     using LogoFX.ViewModels;
     using Caliburn.Micro;
     using WmuxDALIntefaces.Interfaces;
-    using WmuxDALImpl.DataContainers;
 
     /// <summary>
     /// Menu entry wrapping a command; the name overrides the display name when not null.

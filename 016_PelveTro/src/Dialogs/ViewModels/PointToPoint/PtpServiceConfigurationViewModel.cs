@@ -3,14 +3,12 @@ namespace PelveTro.Dialogs.ViewModels.PointToPoint
     using System.Collections.ObjectModel;
     using Caliburn.Micro;
     using LogoFX.Async;
-    using WmuxBusinessLogic.Utilities;
     using WmuxCommonCS;
     using WmuxDALIntefaces;
     using BraveRo.Dialogs.ViewModels;
     using System;
     using System.Timers;
     using System.Windows;
-    using BraveRo.Model;
     using System.Windows.Threading;
 
     /// <summary>

@@ -7,7 +7,6 @@ namespace PelveTro.Dialogs.ViewModels.PointToPoint
     using Caliburn.Micro;
     using LogoFX.Async;
     using LogoFX.Infra;
-    using WmuxBusinessLogic.Utilities;
     using WmuxCommonCS;
     using WmuxDALIntefaces;
     using BraveRo.Dialogs.ViewModels;

@@ -10,7 +10,6 @@ using WmuxCommonCS;
 using WmuxDALIntefaces;
 using WmuxDALImpl.Classes.Helpers;
 using BraveRo.Dialogs.ViewModels;
-using BraveRo.Utilities;
 using System.Windows.Input;
 using Clipboard = System.Windows.Forms.Clipboard;
 

@@ -10,7 +10,6 @@ namespace PelveTro.Dialogs.ViewModels.ServiceCategory
     using WmuxCommonCS;
     using WmuxDALIntefaces;
     using WmuxDALIntefaces.Interfaces;
-    using BraveRo.Utilities;
     
 
     /// <summary>

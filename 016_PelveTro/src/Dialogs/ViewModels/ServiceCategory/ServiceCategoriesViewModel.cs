@@ -1,3 +1,4 @@
+using static WmuxCommonCS.BLConsts;
 using System.Collections.ObjectModel;
 using System.Linq;
 using System.Windows;
@@ -14,7 +15,6 @@ using WmuxDALIntefaces;
 using WmuxDALIntefaces.Interfaces;
 using WmuxDALIntefaces.Services;
 using BraveRo.Dialogs.ViewModels;
-using WmuxDALIntefaces.Classes;
 
 
 namespace PelveTro.Dialogs.ViewModels.ServiceCategory
