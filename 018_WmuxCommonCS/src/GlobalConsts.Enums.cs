@@ -363,18 +363,11 @@ namespace WmuxCommonCS
             SERVICE_CHANGED_REMOTE_BTS, IpAddressStage, IP_ADDRESS = IpAddressStage, HISTORYEVENTS_TABLE, CookieStage,
             PRE_COMBO, DetectionStage, DETECTION = DetectionStage, e_Init_Sync, e_Init_BTS, e_Init_CPE,
             IpAddressInCpeStage, IP_ADDRESS_IN_CPE = IpAddressInCpeStage, CONFIG_MONITOR, ConfigMonitor = CONFIG_MONITOR, EQS_LinksConfig,
-            BackupRestoreFinishedOnProblem, GetBackupSetData, UlcSwuStatus, linuxGetCfgLogCmd, checkComparingPackage, checkReset, SwuStartImage,
-            SwuActivateImage, SwuSetImage, SwuFeatureInstall, SwuFeatureReset, SwuCapabilities, SwuProductAttributes, SHDR_S_GATHER_PROJECT,
-            SHDR_S_GET_HARDWARE_ATTRIBUTES, RadiusPreConnect, STAGE_UPGRADE_COMP_MULTIPLE_ATTR_GET, STAGE_GET_KPI_FILES,
-            STAGE_GET_PRODUCT_ATTRIBUTES, STAGE_COMBO_BAND_VALIDATION, STAGE_SET_RESPONSE, STAGE_UPGRADE_COMP_CHECK_COMMUNITY,
-            STAGE_GETTING_LINKS_CONFIGURATION, STAGE_GETTING_REMOTE_IP_ADDRESS, STAGE_GET_UP_TIME, STAGE_GET_EQUIP_BAND_COMBO,
-            STAGE_TC_CRC_SSH_SECURE_SUPPORT, STAGE_GET_VX_WORKS_2_LINUX_STATUS, STAGE_SW_UPGRADE, INDIRECT_LINKS, GENERAL_CONFIG_QUERY_2,
-            SwuRemoteIp, RadioControlSpecificData, Stage5Project, GC_QUERY_META_DATA, ULC_SW_STATUS, ULC_SW_ERROR, ULC_SW_METADATA,
-            REMOTE_MANAGEMENT, GC_QUERY_STAND_ALONE_STATE, QUERY_MANAGER_IP, ManagerIp = QUERY_MANAGER_IP, eUpdateAgentVersion,
-            UPDATE_AGENT_VERSION = eUpdateAgentVersion, eUpdateAttributesStage2, eUpdateCpeManagerIp, eUpdateInventoryForCPE, eUpdateLinkMp,
+            BackupRestoreFinishedOnProblem, GetBackupSetData, UlcSwuStatus, linuxGetCfgLogCmd, checkComparingPackage, checkReset, SwuActivateImage,
+            SwuSetImage, SwuFeatureInstall, SwuFeatureReset, RadiusPreConnect, STAGE_SET_RESPONSE, STAGE_SW_UPGRADE, RadioControlSpecificData,
+            Stage5Project, REMOTE_MANAGEMENT, GC_QUERY_STAND_ALONE_STATE, QUERY_MANAGER_IP, ManagerIp = QUERY_MANAGER_IP, eUpdateInventoryForCPE,
             eSwRevertRemoteIp, eUpdateVxWorksInventory, eUpdateCpeMacAddress, eUpdateCpeSoftwareVersion, eLlockateVxWorksInventory,
-            eUpdateCommonValuesFromMp, INVENTORY, LINKS_CONFIG, LinksConfig = LINKS_CONFIG, UPDATE_SWU_STATUS, UPDATE_SWU_ERROR, UPDATE_SWU_METADATA,
-            SWUPDATE_CONFIRM, SWUPADTE_QUERY_BUR, KPI, VXWORKS2LINUX, VALIDATION_RESTORE_BACKUP, EXIT_SECURED_SWU, ChangeChannelAdminState,
+            eUpdateCommonValuesFromMp, ChangeChannelAdminState,
             LicensesTable, UlcSwuMetadata, UlcSwuError, ServiceCategoryInitData, ServiceCategoryData, ComboChangeChannelAdminState, LicensesTablePre,
             BtsChangesCounterRemote, daQosCPE, daServiceCategoriesData, daPortConnectionTableInit, daLinkQualityDetectionHsuData,
             daLinkQualityDetectionData, daServiceCategoriesAdvancedData, daAtpcInitData, daUtilizationMonitorInit, daAtpcMonitor,
@@ -449,6 +442,9 @@ namespace WmuxCommonCS
             Stage99_Q, Stage102_Q, Stage100_Q, Stage101_Q, Stage114_Q, CpeRemoteStaticIp, eQueryStage2, eQueryStage5, eQueryStage7, eQueryStageIdle,
             eQueryStageBATCH_SET_DONE, eQueryStageBATCH_GET_DONE, eQueryStageGeneveRing, eQueryStageEX8, eQueryStageEX4, eQueryStage8,
             eQueryStageStatus, eChatMessageUpdate,
+            // The SNMP adapter's (012) own detection read, answered through its DetectionResponse
+            // event; a stage apart from the data layer's DetectionStage, whose answers go to the service.
+            Detection,
             // The agent version read that the point-to-point manager (019) calls "Connected".
             Connected = eQUERY_AGENT_VERSION,
             // The detection stages under the names 019's ProjectDetector gives them; the query catalogue
@@ -461,9 +457,23 @@ namespace WmuxCommonCS
             Connection = ConnectionTypeStage, BroadcastIp = IpAddressStage, OduSetMode = SetModeStage,
             // The detector's set of several attributes (019), answered as the UI set stage.
             UI_SET_MULTI = SetConfigParameters,
-            // The SNMP adapter's (012) own detection read, answered through its DetectionResponse
-            // event; a stage apart from the data layer's DetectionStage, whose answers go to the service.
-            Detection}
+            // The software upgrade's stages (008 SwuQueriesHelper builds each under the key that its
+            // query fills; the provider, the upgrade devices and 013 ask under their own names).
+            SHDR_S_GATHER_PROJECT = DetectionStage, SHDR_S_GET_HARDWARE_ATTRIBUTES = SwCapability,
+            STAGE_UPGRADE_COMP_MULTIPLE_ATTR_GET = Agent, SwuStartImage = Agent, GC_QUERY_META_DATA = Agent, eUpdateAgentVersion = Agent,
+            UPDATE_AGENT_VERSION = PostAgent, STAGE_UPGRADE_COMP_CHECK_COMMUNITY = PostAgent, SwuCapabilities = PostAgent,
+            eUpdateAttributesStage2 = PostAgent, GENERAL_CONFIG_QUERY_2 = PostAgent,
+            INVENTORY = EQS_Inventory, STAGE_GET_PRODUCT_ATTRIBUTES = EQS_Inventory, SwuProductAttributes = EQS_Inventory,
+            LINKS_CONFIG = EQS_LinksConfig, LinksConfig = EQS_LinksConfig, STAGE_GETTING_LINKS_CONFIGURATION = EQS_LinksConfig,
+            eUpdateLinkMp = EQS_LinksConfig, INDIRECT_LINKS = EQS_LinksConfig,
+            STAGE_GETTING_REMOTE_IP_ADDRESS = IpAddressStage, SwuRemoteIp = IpAddressStage,
+            SWUPADTE_QUERY_BUR = eQS_UPDATE_UPTIME_FOR_SWU_BACKUP_RESTORE, STAGE_GET_UP_TIME = eQS_UPDATE_UPTIME_FOR_SWU_BACKUP_RESTORE,
+            KPI = eQS_KPI_REPORT, STAGE_GET_KPI_FILES = eQS_KPI_REPORT, STAGE_GET_EQUIP_BAND_COMBO = PRE_COMBO,
+            VALIDATION_RESTORE_BACKUP = RestoreValidation, STAGE_COMBO_BAND_VALIDATION = RestoreValidation,
+            EXIT_SECURED_SWU = SecuredSwuOtp, STAGE_TC_CRC_SSH_SECURE_SUPPORT = SecuredSwuOtp,
+            VXWORKS2LINUX = SoftwareUpgrade_SwuVxWorks2Linux, STAGE_GET_VX_WORKS_2_LINUX_STATUS = SoftwareUpgrade_SwuVxWorks2Linux,
+            UPDATE_SWU_STATUS = UlcSwuStatus, ULC_SW_STATUS = UlcSwuStatus, UPDATE_SWU_ERROR = UlcSwuError, ULC_SW_ERROR = UlcSwuError,
+            UPDATE_SWU_METADATA = UlcSwuMetadata, ULC_SW_METADATA = UlcSwuMetadata, SWUPDATE_CONFIRM = ManagerIp, eUpdateCpeManagerIp = ManagerIp}
         public enum eRFPState { SUPPORTED, UNSUPPORTED, Unmonitored, eRFPSNotDefined, PPSCanNotBeSupported, NVOL, OFF, EDONotAvailable }
         public enum eRFPStateGSS { eNotDefined }
         // SNMP error-status codes (RFC 3416: 0 noError, 2 noSuchName, 3 badValue, 4 readOnly, 5 genErr); the manager's own statuses from 100 on
