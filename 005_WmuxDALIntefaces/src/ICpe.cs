@@ -9,6 +9,9 @@ namespace WmuxDALIntefaces
     /// </summary>
     public interface ICpe : IDevice, IHaveAntenna, IRestorable
     {
+        /// <summary>The application the unit runs (an HSU: UbrCpe).</summary>
+        eDeviceApplicationId ApplicationId { get; }
+
         /// <summary>
         /// Raised when loss of synchronization is detected.
         /// </summary>
@@ -74,4 +77,7 @@ namespace WmuxDALIntefaces
         /// </summary>
         int MgNumber { get; }
     }
+
+    /// <summary>The application a unit runs (ICpe.ApplicationId).</summary>
+    public enum eDeviceApplicationId { Unknown = 0, UbrBts = 1, UbrCpe = 2 }
 }

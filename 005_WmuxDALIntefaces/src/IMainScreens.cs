@@ -27,4 +27,9 @@ namespace WmuxDALIntefaces
     public interface IWFHostScreenViewModel
     {
     }
+
+    /// <summary>A dialog that the user works in (the service-categories dialogs that the BTS panel opens).</summary>
+    public interface IUserInterface
+    {
+    }
 }

@@ -37,6 +37,7 @@ namespace WmuxDALIntefaces
         /// TTL stay editable on the same entry.
         /// </summary>
         GlobalConsts.eQoSQueues QueueType { get; }
+        int Id { get; }
         bool IsEnabled { get; }
         string QueueName { get; set; }
 

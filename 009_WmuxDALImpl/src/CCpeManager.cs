@@ -24,6 +24,7 @@ namespace WmuxDALImpl
 	public abstract class CCpeManager : CMpDeviceBase, ICpe, IDisposable, IEquatable<CCpeManager>, ILinuxBackupRestore
 	{
 		#region ICpe Members
+		public eDeviceApplicationId ApplicationId { get { return eDeviceApplicationId.UbrCpe; } }
 
 		private CpeWorkingModes m_workingMode;
 		protected NumOfResources _numberOfResources;

@@ -20,9 +20,6 @@ namespace PelveTro
     /// <summary>Bridging flavour written with the bridging state of the Ethernet page.</summary>
     public enum eBridgingFlavors { CpeBridgingFlavor = 1, BtsBridgingFlavor = 2 }
 
-    /// <summary>The application a unit runs (ICpe.ApplicationId).</summary>
-    public enum eDeviceApplicationId { Unknown = 0, UbrBts = 1, UbrCpe = 2 }
-
     /// <summary>Commands of MibAttributes.AlignmentCmd (the alignment dialog).</summary>
     public enum AlignmentUserCommand { StartAlignment = 1, StartMeasuring = 2, FinishProcess = 3, AbortAlignmentNoWrite = 4 }
 

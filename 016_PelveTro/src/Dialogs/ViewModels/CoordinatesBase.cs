@@ -368,7 +368,7 @@ namespace PelveTro.Dialogs.ViewModels
         }
         public bool IsGpsEnabled { get; set; }
 
-        protected CoordinatesBase(IDevice device, bool isConfig, Action<string> returnValues)
+        protected CoordinatesBase(IDevice device, bool isConfig, Action<string> returnValues = null)
         {
             _device = device;
             _isConfig = isConfig;

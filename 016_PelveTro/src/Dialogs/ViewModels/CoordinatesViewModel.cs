@@ -13,7 +13,7 @@ namespace PelveTro.Dialogs.ViewModels
     internal class CoordinatesViewModel : CoordinatesBase
     {
         private IBts _bts;
-        public CoordinatesViewModel(IDevice device, bool isConfig, System.Action<string> returnValues)
+        public CoordinatesViewModel(IDevice device, bool isConfig, System.Action<string> returnValues = null)
             : base(device, isConfig, returnValues)
         {
             // The base station is looked up only for remote CPEs and base stations; _bts stays

@@ -20,7 +20,7 @@ namespace PelveTro.Dialogs.ViewModels
             IsAutoSelectSupported = isAutoSelectSupported;
         }
 
-        public event EventHandler AntennaModeChanged;
+        public event Action<GlobalConsts.eAntennaTxMode> AntennaModeChanged;
 
         public bool IsAutoSelectSupported { get; private set; }
 
@@ -35,7 +35,7 @@ namespace PelveTro.Dialogs.ViewModels
                 NotifyOfPropertyChange(() => AntennaMode);
                 var handler = AntennaModeChanged;
                 if (handler != null)
-                    handler(this, EventArgs.Empty);
+                    handler(value);
             }
         }
     }

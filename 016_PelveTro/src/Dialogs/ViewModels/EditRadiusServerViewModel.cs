@@ -611,7 +611,7 @@ namespace PelveTro.Dialogs.ViewModels
                 // item, so element 0 exists.
                 MessageBoxViewModel.Show(
                     string.Format(GlobalResource.SameRadiusServerTypeIpPort,
-                        BLMethods.GetTitleForServerType(itemsWithSameKey[0].ServerType)),
+                        BLMethods.GetTitleForServerType(itemsWithSameKey[0].ServerType, false)),
                     GlobalResource.RadiusServerConfigTitle);
 
                 return false;

@@ -1403,7 +1403,7 @@ namespace PelveTro.Dialogs.ViewModels
                     return true;
 
                 //SubnetMask wasn't validated that IP isn't COnfFiles.gwDefaultIP
-                if (!CValidateIPs.IsIpParamsValid(IpAddressView, string.Empty, SubnetMaskView, DefaultGatewayView, true, ref errorMsg, ref errCounter))
+                if (!CValidateIPs.IsIpParamsValid(IpAddressView, string.Empty, SubnetMaskView, DefaultGatewayView, true, ref errorMsg, ref errCounter, false))
                     return true;
 
                 if (!ValidatationIpSubnet(out errorMsg))
@@ -1496,7 +1496,7 @@ namespace PelveTro.Dialogs.ViewModels
 
             // IsTheSameSubnet returns true when the two addresses clash. Validation fails in that
             // case, and the message comes from errMessage.
-            if (CValidateIPs.IsTheSameSubnet(IpAddressView, SharedDataHelper.WifiIpAddress, SubnetMaskView, ref errMessage))
+            if (CValidateIPs.IsTheSameSubnet(IpAddressView, SharedDataHelper.WifiIpAddress, SubnetMaskView, out errMessage))
             {
                 return false;
             }
@@ -1601,7 +1601,7 @@ namespace PelveTro.Dialogs.ViewModels
                         }
 
                         //SubnetMask wasn't validated that IP isn't DefaultIP
-                        isError = CValidateIPs.IsIpParamsValid(IpAddressView, string.Empty, SubnetMaskView, DefaultGatewayView, true, ref outMsg, ref errCounter);
+                        isError = CValidateIPs.IsIpParamsValid(IpAddressView, string.Empty, SubnetMaskView, DefaultGatewayView, true, ref outMsg, ref errCounter, false);
                         //Only The IP is in error state
                         if (errCounter == 0)
                         {
@@ -1628,7 +1628,7 @@ namespace PelveTro.Dialogs.ViewModels
                             !CValidateIPs.IpAddressesInputValidation(DefaultGatewayView, ref outMsg))
                             return string.Empty;
 
-                        isError = CValidateIPs.IsIpParamsValid(IpAddressView, string.Empty, SubnetMaskView, DefaultGatewayView, true, ref outMsg, ref errCounter);
+                        isError = CValidateIPs.IsIpParamsValid(IpAddressView, string.Empty, SubnetMaskView, DefaultGatewayView, true, ref outMsg, ref errCounter, false);
                         //Only The Subnet is Error State
                         if (errCounter == 1)
                         {
@@ -1654,7 +1654,7 @@ namespace PelveTro.Dialogs.ViewModels
                             return string.Empty;
 
                         isError = CValidateIPs.IsIpParamsValid(IpAddressView, string.Empty, SubnetMaskView, DefaultGatewayView,
-                                                                     true, ref outMsg, ref errCounter);
+                                                                     true, ref outMsg, ref errCounter, false);
 
                         // Only The DefaultGateway is Error State
                         if (errCounter == 2)

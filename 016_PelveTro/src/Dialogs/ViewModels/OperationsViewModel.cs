@@ -516,7 +516,7 @@ namespace PelveTro.Dialogs.ViewModels
                     return false;
                 }
 
-                string str;
+                string str = null;
                 // With no Sector available, switching is disabled and str stays null.
                 var isSingleHsuEnabled = IoC.Get<IDataAccess>().Sector != null && IoC.Get<IDataAccess>().Sector.IsSingleHsuEnabled(out str);
                 SwitchingSingleHsuModeText = str;
@@ -537,7 +537,7 @@ namespace PelveTro.Dialogs.ViewModels
                     return false;
                 }
 
-                string str;
+                string str = null;
                 var isMultiHsuEnabled = IoC.Get<IDataAccess>().PtpDataLayer != null && IoC.Get<IDataAccess>().PtpDataLayer.IsMultiHsuEnabled(out str);
                 SwitchingSingleHsuModeText = str;
                 this.NotifyOfPropertyChange(() => SwitchingSingleHsuModeText);

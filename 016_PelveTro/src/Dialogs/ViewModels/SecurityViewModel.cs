@@ -1133,8 +1133,8 @@ namespace PelveTro.Dialogs.ViewModels
                 // Filtering counts as configured when any CPE that supports it has DHCP filtering
                 // that is not Disabled and not Enabled together with PPPoE. With no such CPEs, All
                 // is true, so filtering is not configured.
-                bool isFilteringConfigured = !networkCpes.Where(a => a.Support.PppoeAndDhcpFilteringSupported).All(a => a.Ethernet.DhcpFiltering == DhcpPpoeFiltering.Disabled ||
-                                    (a.Ethernet.DhcpFiltering == DhcpPpoeFiltering.Enabled && PpoeFiltering.Pppoe == a.Ethernet.PppoeFiltering));
+                bool isFilteringConfigured = !networkCpes.Where(a => a.Support.PppoeAndDhcpFilteringSupported).All(a => ((IEthernetCpe)a.Ethernet).DhcpFiltering == DhcpPpoeFiltering.Disabled ||
+                                    (((IEthernetCpe)a.Ethernet).DhcpFiltering == DhcpPpoeFiltering.Enabled && PpoeFiltering.Pppoe == ((IEthernetCpe)a.Ethernet).PppoeFiltering));
 
                 // Out_Band together with filtering is invalid. Off together with filtering is a
                 // conflict, which IsAthenticator8021xAllowed uses to block enabling 802.1X.

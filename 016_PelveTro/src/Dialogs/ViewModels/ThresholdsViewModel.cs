@@ -231,7 +231,7 @@ namespace PelveTro.Dialogs.ViewModels
 
             // The result of SetThresholds is not awaited or checked; the dialog closes right after
             // the request is issued.
-            Manager.SetThresholds(Thresholds); 
+            Manager.SetThresholds(Thresholds, null); 
             TryClose();
         }
 

@@ -10,6 +10,7 @@ using WmuxCommonCS;
 using WmuxDALIntefaces;
 using LogoFX.ViewModels;
 using BraveRo;
+using PelveTro.Converters;
 using System.Linq.Expressions;
 
 namespace PelveTro.Dialogs.ViewModels

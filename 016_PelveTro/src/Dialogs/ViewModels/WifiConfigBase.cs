@@ -270,7 +270,7 @@ namespace PelveTro.Dialogs.ViewModels
 
             // On Ulc products the Wi-Fi address must not be in the same subnet as the device's
             // shared IP and mask.
-            if (CValidateIPs.IsTheSameSubnet(IpAddress, SharedDataHelper.IpAddress, SharedDataHelper.SubnetMask, ref errMessage))
+            if (CValidateIPs.IsTheSameSubnet(IpAddress, SharedDataHelper.IpAddress, SharedDataHelper.SubnetMask, out errMessage))
             {
                 return false;
             }

@@ -16,6 +16,7 @@ using WmuxCommonCS;
 using WmuxDALIntefaces;
 using PelveTro.Dialogs.ViewModels;
 using BraveRo;
+using PelveTro.Converters;
 using BraveRo.Dialogs.ViewModels;
 
 namespace PelveTro.MainScreen.ViewModels

@@ -8,6 +8,7 @@ using Caliburn.Micro;
 using LogoFX.Data;
 using LogoFX.ViewModels;
 using BraveRo;
+using PelveTro.Converters;
 using WmuxDALIntefaces;
 using Telerik.Windows.Controls.Map;
 using WmuxDALCommon;

@@ -70,7 +70,7 @@ namespace PelveTro.MainScreen.ViewModels
                     // Removed units stop being watched. A Reset action falls through both cases,
                     // so any handler still attached stays on its model.
                     case NotifyCollectionChangedAction.Remove:
-                        e.OldItems.ForEach(cpeVm =>
+                        e.OldItems.Cast<object>().ForEach(cpeVm =>
                         {
                             if (cpeVm is CpeViewModel)
                             {

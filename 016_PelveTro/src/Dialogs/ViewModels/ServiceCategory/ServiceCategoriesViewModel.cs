@@ -23,7 +23,7 @@ namespace PelveTro.Dialogs.ViewModels.ServiceCategory
 	/// Dialog for editing per-category resources, MIR and PPPoE/DHCP filtering; every change is
 	/// queued as an attribute and sent in one HsuCategoriesSet request.
 	/// </summary>
-	public class ServiceCategoriesViewModel : Screen, IHaveHelpId
+	public class ServiceCategoriesViewModel : Screen, IHaveHelpId, IUserInterface
     {
         #region Fields
 
@@ -118,8 +118,8 @@ namespace PelveTro.Dialogs.ViewModels.ServiceCategory
             if (sharedDataHelper == null)
             {
                 sharedDataHelper = new PageDataHelper(Bts);
-                sharedDataHelper.IsAuthenticator8021X = Bts.Security.Authenticator8021X == BLConsts.Authenticator8021X.WirelessAssistIP;
-                sharedDataHelper.IsDhcpRelaySelected = Bts.Ethernet.DhcpRelayState;
+                sharedDataHelper.IsAuthenticator8021X = ((ISecurityBts)Bts.Security).Authenticator8021X == BLConsts.Authenticator8021X.WirelessAssistIP;
+                sharedDataHelper.IsDhcpRelaySelected = ((IEthernetBts)Bts.Ethernet).DhcpRelayState;
             }
 
             DhcpRelayConflictConfigurationMessage = sharedDataHelper.IsDhcpRelaySelected;
