@@ -1,0 +1,395 @@
+using System;
+using System.Collections.Generic;
+using System.IO;
+using System.Linq;
+using System.Net;
+using System.Reflection;
+using System.Runtime.Remoting;
+using System.Runtime.Remoting.Messaging;
+using System.Runtime.Remoting.Proxies;
+using System.Threading;
+using System.Xml.Linq;
+using System.Xml.Serialization;
+using Caliburn.Micro;
+using SnmpUnit;
+using VelmeVan.AntAlignment.ViewModels;
+using WmuxCommonCS;
+using WmuxDALImpl;
+using WmuxDALImpl.Fta;
+using WmuxDALImpl.Fta.Data;
+using WmuxDALImpl.Fta.Helpers;
+using WmuxDALIntefaces;
+using WmuxDALIntefaces.DebugTools;
+using WmuxDALIntefaces.Fta;
+using WmuxDALIntefaces.Fta.Data;
+using WmuxDALIntefaces.Interfaces;
+using WmuxDALIntefaces.Services;
+using WmuxSnmpMng;
+using WorkOrderServer;
+using Xunit;
+
+namespace UnitTests
+{
+    /// <summary>
+    /// The field tool's workflow below WPF (issue 19): 009's working-order exchange against the
+    /// working-order server stand-in (stubs/WorkOrderServer) and 022's alignment page against the SNMP
+    /// unit stand-in (stubs/SnmpUnit). Each runs in an application domain of its own, so that the
+    /// settings it reads are its own (the server's host and port: "ftaserverhost").
+    /// </summary>
+    public class FieldWorkflowTests : IDisposable
+    {
+        private const int Wait = 15000;
+        private const int ProjectId = 4711;
+        private readonly string _root = Path.Combine(Path.GetTempPath(), "fieldworkflow-" + Guid.NewGuid().ToString("N"));
+
+        public FieldWorkflowTests()
+        {
+            Directory.CreateDirectory(_root);
+        }
+
+        public void Dispose()
+        {
+            Directory.Delete(_root, true);
+        }
+
+        [Fact]
+        public void OrdersComeFromTheServerOfTheSettingsAndAResultFileGoesUp()
+        {
+            using (var server = new OrderServer(0, Path.Combine(_root, "server")))
+            {
+                server.Start();
+                var orders = new ProjectWorkingOrders { ProjectID = ProjectId, ProjectName = "North" };
+                orders.SiteWalkWorkingOrders.Add(new SiteWalkWorkingOrder { ID = 11, SmallCellName = "Pole 11" });
+                using (var file = File.Create(server.OrdersFile(ProjectId)))
+                    new XmlSerializer(typeof(ProjectWorkingOrders)).Serialize(file, orders);
+
+                string[] statuses = RunInDomain("127.0.0.1:" + server.Port, FieldClient.Exchange);
+
+                // The orders file as the server keeps it; an unknown project; the result file upload.
+                Assert.Equal(new[] { (int)WorkingOrderDownloadStatus.Sucess + "", (int)WorkingOrderDownloadStatus.IncorrectProjectIdFound + "", "uploaded" }, statuses);
+                Assert.Equal(File.ReadAllBytes(server.OrdersFile(ProjectId)),
+                    File.ReadAllBytes(Path.Combine(_root, "WorkingOrders", ProjectId + ".wo")));
+                Assert.Equal("result of order 11", File.ReadAllText(Path.Combine(server.ResultsFolder(ProjectId), FieldClient.ResultFile)));
+                Assert.False(File.Exists(Path.Combine(_root, "Results", FieldClient.ResultFile)));
+                Assert.StartsWith("GET /RsyncServer/api/WorkingOrders?workingOrderType=PropertyValidation&projectID=4711&lastUpdated=0&", server.Requests[0]);
+                Assert.StartsWith("POST /RsyncServer/api/WorkingOrders?workingOrderType=", server.Requests[2]);
+                Assert.Contains("&projectID=4711&workingOrderID=11&majorInterfaceVersion=1&minorInterfaceVersion=0&hostName=FIELDPC", server.Requests[2]);
+            }
+        }
+
+        [Fact]
+        public void AlignmentPageWritesTheChannelPickedOnItToTheUnit()
+        {
+            string[] results = RunInDomain(null, Alignment.Run);
+
+            // Detected as an HSU (012: TypeCPE), then the frequency and bandwidth picked on the page
+            // as the unit's operating channel and channel bandwidth.
+            Assert.Equal(new[] { ((int)GlobalConsts.eProjectType.TypeCPE).ToString(), "5745000", "40000" }, results);
+        }
+
+        // ---- the field tool's side, in its own domain ----
+
+        /// <summary>
+        /// Runs the action in a new domain whose settings are the tests' (018 App.config) with
+        /// ftaserverhost set, if given; the action leaves its results as the domain's data "results".
+        /// </summary>
+        private string[] RunInDomain(string serverHost, CrossAppDomainDelegate action)
+        {
+            XDocument config = XDocument.Load(AppDomain.CurrentDomain.SetupInformation.ConfigurationFile);
+            if (serverHost != null)
+                config.Root.Element("appSettings").Elements("add").Single(e => (string)e.Attribute("key") == "ftaserverhost")
+                    .SetAttributeValue("value", serverHost);
+            string configFile = Path.Combine(_root, "field.config");
+            config.Save(configFile);
+            AppDomain domain = AppDomain.CreateDomain("field tool", null, new AppDomainSetup
+            {
+                ApplicationBase = AppDomain.CurrentDomain.BaseDirectory,
+                ConfigurationFile = configFile
+            });
+            try
+            {
+                domain.SetData("root", _root);
+                domain.DoCallBack(action);
+                return (string[])domain.GetData("results");
+            }
+            finally
+            {
+                AppDomain.Unload(domain);
+            }
+        }
+
+        private static class FieldClient
+        {
+            /// <summary>WOID_PID_MAJOR_MINOR_HOST_TYPE_TIME, the name the upload's URL is made from (type 1: site walk).</summary>
+            public const string ResultFile = "11_4711_1_0_FIELDPC_1_20240131142500.jvts.gz";
+
+            public static void Exchange()
+            {
+                string root = (string)AppDomain.CurrentDomain.GetData("root");
+                var shared = new SharedData(root) { ProjectId = ProjectId };
+                IoC.GetInstance = (type, key) => type == typeof(IFtaSharedDataService) ? shared : null;
+                Directory.CreateDirectory(shared.WorkingOrdersPath);
+                Directory.CreateDirectory(shared.ResultsPath);
+                var statuses = new List<string>();
+                try
+                {
+                    var http = new HttpCommunicationHelper();
+                    statuses.Add(((int)Fetch(http)).ToString());
+                    shared.ProjectId = 4712;
+                    statuses.Add(((int)Fetch(http)).ToString());
+
+                    File.WriteAllText(Path.Combine(shared.ResultsPath, ResultFile), "result of order 11");
+                    http.CheckFilesToSend();
+                    DateTime end = DateTime.UtcNow.AddMilliseconds(Wait);
+                    while (File.Exists(Path.Combine(shared.ResultsPath, ResultFile)) && DateTime.UtcNow < end)
+                        Thread.Sleep(50);
+                    statuses.Add(File.Exists(Path.Combine(shared.ResultsPath, ResultFile)) ? "not uploaded" : "uploaded");
+                }
+                finally
+                {
+                    shared.CloseApplicationRequest(); // ends the HTTP log's writer thread
+                    AppDomain.CurrentDomain.SetData("results", statuses.ToArray());
+                }
+            }
+
+            private static WorkingOrderDownloadStatus Fetch(HttpCommunicationHelper http)
+            {
+                var done = new ManualResetEventSlim();
+                WorkingOrderDownloadStatus status = WorkingOrderDownloadStatus.Unknown;
+                http.SendHttpRequestToServer(s => { status = s; done.Set(); });
+                Assert.True(done.Wait(Wait), "the server's answer");
+                return status;
+            }
+        }
+
+        /// <summary>
+        /// 022's first alignment page on 009's HSU-direct data layer, wired as 019's CBLController does
+        /// at login (012's adapter, the detection read, then the layer it makes for an HSU, Asn:
+        /// CpeDataLayer.Init), against the SNMP unit stand-in. The runtime settings and the other services the layer fetches from IoC are
+        /// stand-ins of their 005 interfaces (004/019 register the real ones).
+        /// </summary>
+        private static class Alignment
+        {
+            /// <summary>
+            /// The settings and the data layer name WPF types, which Mono lacks: WpfTypesForMono
+            /// (DataLayerSnmpTests) offers them; its module initializer does not run in a new domain
+            /// under Mono, so this domain asks for them first.
+            /// </summary>
+            public static void Run()
+            {
+                WpfTypesForMono.Offer();
+                var results = new List<string>();
+                try
+                {
+                    Align(results);
+                }
+                finally
+                {
+                    AppDomain.CurrentDomain.SetData("results", results.ToArray());
+                }
+            }
+
+            private static void Align(List<string> results)
+            {
+                var services = new Dictionary<Type, object>();
+                IoC.GetInstance = (type, key) => services.TryGetValue(type, out var service) ? service : null;
+                using (var unit = new UnitAgent(new UnitOptions
+                {
+                    Port = 0,
+                    MibFile = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Files", "Mib.txt"),
+                    Product = "oduHSUIntegratedAntenna"
+                }))
+                {
+                    unit.Set("OperationChannel", "5800000");
+                    unit.Set("ChannelBW", "20000");
+                    unit.Start();
+
+                    ProductInfo();
+                    IRuntimeSettings settings = Stand.Of<IRuntimeSettings>();
+                    Dictionary<string, object> values = Stand.Get(settings).Values;
+                    values["IpAddress"] = "127.0.0.1";
+                    values["ReadOnlyCommunity"] = "public";
+                    values["ReadWriteCommunity"] = "private";
+                    values["SnmpWorkingMode"] = GlobalConsts.SnmpMode.V2;
+                    values["SubProjectType"] = GlobalConsts.SubProjectTypes.PMP_ProjectType;
+                    values["MonitorInterval"] = 1000;
+                    values["Timeout"] = 2000;
+                    values["SectorMonitorHeaders"] = new Dictionary<GlobalConsts.ColumnNames, IGridColumn>();
+                    values["LinkMonitorHeaders"] = new Dictionary<GlobalConsts.ColumnNames, IGridColumn>();
+                    services[typeof(IRuntimeSettings)] = settings;
+                    IOutFile outFile = Stand.Of<IOutFile>();
+                    Stand.Get(outFile).Values["GetFileWriter"] = (Func<object[], object>)(args => outFile);
+                    IDataAccess dataAccess = Stand.Of<IDataAccess>();
+                    Stand.Get(dataAccess).Values["OutFileWriter"] = outFile;
+                    Stand.Get(dataAccess).Values["MpTrapCatcherManager"] = Stand.Of<IMpTrapCollection>();
+                    services[typeof(IDataAccess)] = dataAccess;
+                    services[typeof(IServiceLocator)] = new Locator(Stand.Of<IAppAdministrationService>());
+                    services[typeof(IDebugHsuMultiplier)] = Stand.Of<IDebugHsuMultiplier>();
+                    services[typeof(IFtaSharedDataService)] = new FtaSharedDataService();
+
+                    Info info = GlobalConsts.m_Info;
+                    using (var adapter = new CBLCommunicationAdapter(new SBLControllerParams
+                    {
+                        ODUIPENDPoint = new IPEndPoint(IPAddress.Loopback, unit.Port),
+                        ReadOnlyCommunity = "public",
+                        ReadWriteCommunity = "private",
+                        Prefix = info.GetKey("GeneralMIBPrefix"),
+                        ObjectID = info.GetKey("ProductsMIBPrefix"),
+                        ObjectID2K = info.GetKey("RENRELOR2000ProductPrefix"),
+                        ObjectIDGSS = info.GetKey("GSUProductPrefix"),
+                        ObjectIdBts = info.GetKey("PMPBSProductPrefix"),
+                        ObjectIdCpe = info.GetKey("PMPSUProductPrefix"),
+                        ObjectIDISU = info.GetKey("SyncUnitPrefix") + ".2.1",
+                        ObjectIDGSU = info.GetKey("SyncUnitPrefix") + ".2.2",
+                        ShortInterval = 2000,
+                        BackgroundInterval = 1000,
+                        MaxNumberOfSNMPRetries = 3,
+                        NumberOfSimultaneousPackets = 4
+                    }))
+                    {
+                        SNMPVariables detected = null;
+                        adapter.GetData(new List<string> { "sysObjectID|0" }, GlobalConsts.eCommunityType.Local, GlobalConsts.eBusinessLogicTypes.Other, ref detected);
+                        GlobalConsts.eProjectType project = adapter.GetMyProjectType(detected[0].Value);
+                        results.Add(((int)project).ToString());
+                        values["ProjectType"] = project;
+                        adapter.ProjectType = project;
+
+                        using (var layer = new CpeDataLayer())
+                        {
+                            Stand.Get(dataAccess).Values["DataLayer"] = layer;
+                            Stand.Get(dataAccess).Values["CpeDataLayer"] = layer;
+                            layer.Init(adapter);
+                            Until(() => layer.CpeDirect.IsAccessible);
+
+                            // The page asks for the air data (its lists), then writes what is picked on it.
+                            var page = new InitialPageViewModel();
+                            page.RequestAirData();
+                            Until(() => page.CurrentCbw != null);
+                            page.CurrentCbw = "40";
+                            page.CurrentFrequency = "5745.000";
+                            page.PerformSetData(null);
+                            Until(() => unit.Get("ChannelBW") == "40000");
+                            results.Add(unit.Get("OperationChannel"));
+                            results.Add(unit.Get("ChannelBW"));
+                        }
+                    }
+                }
+            }
+
+            /// <summary>The product information (Files/info.dat) that CBLController.InitApplication loads.</summary>
+            private static void ProductInfo()
+            {
+                // Info reads Application.StartupPath\Files\info.dat; under the test host that is the host's folder.
+                string files = Path.Combine(System.Windows.Forms.Application.StartupPath, "Files");
+                Directory.CreateDirectory(files);
+                if (!File.Exists(Path.Combine(files, "info.dat")))
+                    File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Files", "info.dat"), Path.Combine(files, "info.dat"));
+                bool failed = true;
+                GlobalConsts.eErrorsNumbers error = GlobalConsts.eErrorsNumbers.eInfoNewFailure;
+                GlobalConsts.m_Info = new Info(GlobalConsts.WmuxCompanyInfoName.Split(' ')[0], ref failed, ref error);
+                Assert.False(failed, error.ToString());
+            }
+
+            private static void Until(Func<bool> condition)
+            {
+                DateTime end = DateTime.UtcNow.AddMilliseconds(Wait);
+                while (!condition() && DateTime.UtcNow < end)
+                    Thread.Sleep(50);
+            }
+        }
+
+        /// <summary>004's ServiceLocator for the one factory the data layer asks of it.</summary>
+        private sealed class Locator : IServiceLocator
+        {
+            private readonly IAppAdministrationService _administration;
+
+            public Locator(IAppAdministrationService administration)
+            {
+                _administration = administration;
+            }
+
+            public T ServiceFactory<T>() where T : class, IServiceFactory
+            {
+                return _administration as T;
+            }
+        }
+
+        /// <summary>
+        /// An object of an interface: properties return what Values holds (or what was set), methods
+        /// return Values[name] (a Func is called with the arguments), events keep their handlers.
+        /// </summary>
+        private sealed class Stand : RealProxy, IRemotingTypeInfo
+        {
+            private readonly Type _type;
+            public readonly Dictionary<string, object> Values = new Dictionary<string, object>();
+            private readonly Dictionary<string, Delegate> _events = new Dictionary<string, Delegate>();
+
+            private Stand(Type type) : base(type)
+            {
+                _type = type;
+            }
+
+            public static T Of<T>() where T : class
+            {
+                return (T)new Stand(typeof(T)).GetTransparentProxy();
+            }
+
+            public static Stand Get(object proxy)
+            {
+                return (Stand)RemotingServices.GetRealProxy(proxy);
+            }
+
+            public string TypeName { get; set; }
+
+            public bool CanCastTo(Type fromType, object o)
+            {
+                return fromType.IsAssignableFrom(_type);
+            }
+
+            public override IMessage Invoke(IMessage msg)
+            {
+                var call = (IMethodCallMessage)msg;
+                var method = (MethodInfo)call.MethodBase;
+                string name = method.Name;
+                object result = null;
+                lock (Values)
+                {
+                    if (name == "Equals") result = ReferenceEquals(GetTransparentProxy(), call.Args[0]);
+                    else if (name == "GetHashCode") result = GetHashCode();
+                    else if (name == "ToString") result = _type.Name;
+                    else if (name.StartsWith("set_") && call.ArgCount == 1) Values[name.Substring(4)] = call.Args[0];
+                    else if (name.StartsWith("get_") && call.ArgCount == 0) Values.TryGetValue(name.Substring(4), out result);
+                    else if (name.StartsWith("add_")) { _events.TryGetValue(name.Substring(4), out var d); _events[name.Substring(4)] = Delegate.Combine(d, (Delegate)call.Args[0]); }
+                    else if (name.StartsWith("remove_")) { _events.TryGetValue(name.Substring(7), out var d); _events[name.Substring(7)] = Delegate.Remove(d, (Delegate)call.Args[0]); }
+                    else
+                    {
+                        Values.TryGetValue(name, out result);
+                        if (result is Func<object[], object> function)
+                            result = function(call.Args);
+                    }
+                }
+                if (result == null && method.ReturnType.IsValueType && method.ReturnType != typeof(void))
+                    result = Activator.CreateInstance(method.ReturnType);
+                return new ReturnMessage(result, null, 0, call.LogicalCallContext, call);
+            }
+        }
+
+        /// <summary>009's shared data with its folders under the test's own folder in place of Documents\WINTouch.</summary>
+        private sealed class SharedData : FtaSharedDataService, IFtaSharedDataService
+        {
+            private readonly string _root;
+
+            public SharedData(string root)
+            {
+                _root = root;
+            }
+
+            public new string WorkingOrdersPath => Path.Combine(_root, "WorkingOrders");
+            public new string ResultsPath => Path.Combine(_root, "Results");
+            public new string HttpLogsPath => Path.Combine(_root, "HttpLogs");
+            string IFtaSharedDataService.WorkingOrdersPath => WorkingOrdersPath;
+            string IFtaSharedDataService.ResultsPath => ResultsPath;
+            string IFtaSharedDataService.HttpLogsPath => HttpLogsPath;
+        }
+    }
+}
