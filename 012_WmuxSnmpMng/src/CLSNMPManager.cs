@@ -1330,7 +1330,7 @@ namespace WmuxSnmpMng
                 // A request for this OID is sent and answered synchronously on this thread; the
                 // shared event is reset around it so the receive loop stays blocked and does not
                 // take this response from the socket.
-                if (requestEntry.SNMPRequestMessage.Variables.Count > 0 && requestEntry.SNMPRequestMessage.Variables[0].Id.Equals("1.3.6.1.2.1.1.2.0"))
+                if (!_mre.WaitOne(0) && requestEntry.SNMPRequestMessage.Variables.Count > 0 && (requestEntry.SNMPRequestMessage.Variables[0].Id.Equals("1.3.6.1.2.1.1.2.0") || requestEntry.SNMPRequestMessage.Variables[0].Id.Equals(this.m_CLMib.GetOID("SysObjectID") + ".0")))
                 {
                     _mre.Reset();
                     ResponseMessage response;

@@ -107,6 +107,16 @@ namespace WmuxCommonCS
             set { m_mode = value; Invalidate(); }
         }
 
+        private Border3DStyle m_borderStyle = Border3DStyle.Flat;
+
+        /// <summary>The 3D border drawn around the gradient (the designers set a Border3DStyle).</summary>
+        [DefaultValue(Border3DStyle.Flat)]
+        public new Border3DStyle BorderStyle
+        {
+            get { return m_borderStyle; }
+            set { m_borderStyle = value; Invalidate(); }
+        }
+
         protected override void OnPaintBackground(PaintEventArgs e)
         {
             if (Width <= 0 || Height <= 0)
@@ -118,6 +128,7 @@ namespace WmuxCommonCS
             {
                 e.Graphics.FillRectangle(brush, ClientRectangle);
             }
+            ControlPaint.DrawBorder3D(e.Graphics, ClientRectangle, m_borderStyle);
         }
     }
 

@@ -103,8 +103,10 @@ namespace WmuxCommonCS
             CBW10, CBW20, eCBWBlocked }
         public enum eChannelOperState { eEnabled, eDisabled }
         // designers set 101 as a site community (CType(101, eCommunityType))
-        public enum eCommunityType { CommunityNone, NONE = CommunityNone, eNone = CommunityNone, Extended2, BTS = Local, CPE = Remote, FAP_W_Multi = Extended2 + 3, ComDefault, eRead,
-            Read = eRead, eSessionIdRead, DEFAULT_DYNAMIC, Local, LOCAL = Local, LocalHsu = Local, LOCAL_SPA = Local, Local_Site = Local,
+        public enum eCommunityType { CommunityNone, NONE = CommunityNone, eNone = CommunityNone, Extended2, BTS = Local, CPE = Remote, FAP_W_Multi = Extended2 + 3, ComDefault,
+            // The upgrade's reads (008 SoftwareUpgradeProvider) go through the queue of the unit they read, or of the
+            // remote unit behind a base's session (the values after them are kept).
+            eRead = Local, Read = Local, eSessionIdRead = P2pRemoteWrite, DEFAULT_DYNAMIC = ComDefault + 3, Local, LOCAL = Local, LocalHsu = Local, LOCAL_SPA = Local, Local_Site = Local,
             LOCAL_SITE = Local, eLocal = Local, LCT_Local = Local, LOCAL_COMM = Local, LocalSite = Local, cLocal = Local, LocalComm = Local,
             evpLocalCommunity = Local, LOCAL_COMMUNITY = Local, ST_SNMP_WRITE_COMMUNITY_LOCAL_SITE = Local, ctSingleLocal = Local, LOC = Local,
             eLocalSiteCommunityType = Local, cmtyLocal = Local, et_LocalSite = Local, LOCAL_200 = Local, LocalCommunity = Local, ctrLocal = Local,
@@ -128,11 +130,13 @@ namespace WmuxCommonCS
             MASTER_COMMUNITY_TYPE = Master, SNMP_CONFIGURATION, CT_MODEM, CT_TRAFFIC_SWITCH, SMU, IDU_4E, ARA_SUPPLIER_POLICE, ARA_PIPELINE,
             eInvalidCommunity, INVALID = eInvalidCommunity, EthernetModem, NETMAN, TEST, ctManagedCommunity, ctProtectionCommunity, Transmitter,
             COMMUNITY_GLOBAL_NEW, COMMUNITY_GLOBAL_OLD, eMasterCom, eCommunityType_101, eCommunityType_102, eSlaveCom, eSNMP_COMMUNITY_NAME_SET,
-            eSNMP_COMMUNITY_NAME_SET2, eOtherCommunity, comOdu1, comOdu2, UNDEFINE, LocalInfo, RemoteInfo, PvtIrus, Write,
+            eSNMP_COMMUNITY_NAME_SET2, eOtherCommunity, comOdu1, comOdu2, UNDEFINE, PvtIrus = UNDEFINE + 3, Write,
             communityPrivate, PRIVATE = communityPrivate, COMM_MASTER, COMM_SLAVE, COMM_NA, wmPrivate, GENERAL, eCommunityTypeDevice, RemoteToSlave,
             // The detector's queries (019 ProjectDetector) go through the queue of the unit at the login
             // address, which a proxy may stand in front of.
-            WMUX_COMM_TYPE_PROXY = Local }
+            WMUX_COMM_TYPE_PROXY = Local ,
+            // The two sides of a link as the point-to-point manager (019) reads them.
+            LocalInfo = Local, RemoteInfo = P2pRemoteWrite}
         public enum eConnectionTypes { UART, Hyper, ctV3, CONNECTION_TYPE_INDIRECT, Indoors, serial, DIRECT_COMMUNITY, LOCAL_COMMUNITY,
             NETWORK_COMMUNITY, NetworkConnection, RemoteConnection, LocalConnection, CT_Transparent, CT_Irus, wmuxInDirectConnection }
         // CPUs from CPU_ID_2 on support the web interface (frmSoftwareUpgradeMain)
@@ -364,7 +368,7 @@ namespace WmuxCommonCS
             PRE_COMBO, DetectionStage, DETECTION = DetectionStage, e_Init_Sync, e_Init_BTS, e_Init_CPE,
             IpAddressInCpeStage, IP_ADDRESS_IN_CPE = IpAddressInCpeStage, CONFIG_MONITOR, ConfigMonitor = CONFIG_MONITOR, EQS_LinksConfig,
             BackupRestoreFinishedOnProblem, GetBackupSetData, UlcSwuStatus, linuxGetCfgLogCmd, checkComparingPackage, checkReset, SwuActivateImage,
-            SwuSetImage, SwuFeatureInstall, SwuFeatureReset, RadiusPreConnect, STAGE_SET_RESPONSE, STAGE_SW_UPGRADE, RadioControlSpecificData,
+            SwuSetImage, SwuFeatureInstall, SwuFeatureReset, RadiusPreConnect, STAGE_SW_UPGRADE, RadioControlSpecificData,
             Stage5Project, REMOTE_MANAGEMENT, GC_QUERY_STAND_ALONE_STATE, QUERY_MANAGER_IP, ManagerIp = QUERY_MANAGER_IP, eUpdateInventoryForCPE,
             eSwRevertRemoteIp, eUpdateVxWorksInventory, eUpdateCpeMacAddress, eUpdateCpeSoftwareVersion, eLlockateVxWorksInventory,
             eUpdateCommonValuesFromMp, ChangeChannelAdminState,
@@ -473,7 +477,9 @@ namespace WmuxCommonCS
             EXIT_SECURED_SWU = SecuredSwuOtp, STAGE_TC_CRC_SSH_SECURE_SUPPORT = SecuredSwuOtp,
             VXWORKS2LINUX = SoftwareUpgrade_SwuVxWorks2Linux, STAGE_GET_VX_WORKS_2_LINUX_STATUS = SoftwareUpgrade_SwuVxWorks2Linux,
             UPDATE_SWU_STATUS = UlcSwuStatus, ULC_SW_STATUS = UlcSwuStatus, UPDATE_SWU_ERROR = UlcSwuError, ULC_SW_ERROR = UlcSwuError,
-            UPDATE_SWU_METADATA = UlcSwuMetadata, ULC_SW_METADATA = UlcSwuMetadata, SWUPDATE_CONFIRM = ManagerIp, eUpdateCpeManagerIp = ManagerIp}
+            UPDATE_SWU_METADATA = UlcSwuMetadata, ULC_SW_METADATA = UlcSwuMetadata, SWUPDATE_CONFIRM = ManagerIp, eUpdateCpeManagerIp = ManagerIp,
+            // The upgrade devices' sets, answered as the UI set stage (008 SwuSnmpBasedDeviceBase.SetDataRequest).
+            STAGE_SET_RESPONSE = SetConfigParameters}
         public enum eRFPState { SUPPORTED, UNSUPPORTED, Unmonitored, eRFPSNotDefined, PPSCanNotBeSupported, NVOL, OFF, EDONotAvailable }
         public enum eRFPStateGSS { eNotDefined }
         // SNMP error-status codes (RFC 3416: 0 noError, 2 noSuchName, 3 badValue, 4 readOnly, 5 genErr); the manager's own statuses from 100 on

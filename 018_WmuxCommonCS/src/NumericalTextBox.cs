@@ -94,10 +94,12 @@ namespace WmuxCommonCS
 					PatternFull = _patternIntegerFull;
 					break;
 				case NumericalTypes.Natural:
-				case NumericalTypes.PositiveInteger:
 					PatternPartial = _patternNaturalPartial;
 					PatternFull = _patternNaturalFull;
 					break;
+				// The designers' PositiveInteger boxes (VLAN priority 0-7, VLAN ids) start at 0,
+				// so it admits 0 as the non-negative types do.
+				case NumericalTypes.PositiveInteger:
 				case NumericalTypes.IntegerNonNegative:
 				case NumericalTypes.UnsignedInt:
 				case NumericalTypes.UnsignedInteger:

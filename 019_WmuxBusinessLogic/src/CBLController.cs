@@ -1187,9 +1187,10 @@ namespace WmuxBusinessLogic
                 this.m_settings = IoC.Get<IRuntimeSettings>();
                 this.m_settings.PropertyChanged += this.OnSettingsPropertyChanged;
 
-                // Parses the process command line, not the args parameter; a null result means the
+                // Parses the command line the caller gives (the program's callers, 004 and 009's field
+                // tool, pass the process command line; null reads it here); a null result means the
                 // options could not be parsed and start-up stops with a command-line error.
-                NMSParams nmsParams = GlobalMethods.GetNMSParams(Environment.GetCommandLineArgs());
+                NMSParams nmsParams = GlobalMethods.GetNMSParams(args ?? Environment.GetCommandLineArgs());
                 if (nmsParams == null)
                 {
                     callback(new AsyncResponceEventArgs<IPreLoginResult>()

@@ -476,9 +476,11 @@ namespace WmuxBusinessLogic
             if (m_remoteAttributesValues == null) m_remoteAttributesValues = new Hashtable();
         }
 
-        /// <summary>Registers one key in both value tables (the responses only fill registered keys).</summary>
+        /// <summary>Registers one key in both value tables (the responses only fill registered keys);
+        /// a key without a value reads as empty text until its stage is answered.</summary>
         protected void AddAttrebuteValueBoth(string p_key, object p_value)
         {
+            p_value = p_value ?? string.Empty;
             if (!m_localAttributesValues.ContainsKey(p_key))
             {
                 m_localAttributesValues.Add(p_key, p_value);

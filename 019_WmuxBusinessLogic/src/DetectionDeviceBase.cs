@@ -44,8 +44,8 @@ namespace WmuxBusinessLogic
         #endregion Properties
 
         /// <summary>
-        /// Starts with SnmpRequestRequired true and no MIB device type; subclasses set their own
-        /// type after this runs.
+        /// Starts with SnmpRequestRequired true and the point-to-point detection kind; subclasses
+        /// set their own type after this runs.
         /// </summary>
         public DetectionDeviceBase(DetectionDataHolder dataHolder, string ipAddress)
         {
@@ -54,7 +54,9 @@ namespace WmuxBusinessLogic
             m_settings = IoC.Get<IRuntimeSettings>();
             SnmpRequestRequired = true;
             _queriesHelper = new DetectionQueriesHelper();
-            _mibDeviceType = MibDeviceTypes.None;
+            // The point-to-point units (the detector the older, non-5K products use); the 5K
+            // detectors set their own kind after this runs.
+            _mibDeviceType = MibDeviceTypes.DetectionOld;
 
             GlobalMethods.Log("detector created!!!", true);
         }

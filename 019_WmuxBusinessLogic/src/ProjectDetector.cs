@@ -74,6 +74,16 @@ namespace WmuxBusinessLogic
             m_service.ResultsRegistration(Results, IpParams.IPAddress, SessionId, DeviceDataUpdated);
         }
 
+        /// <summary>
+        /// The address a query names: none for the unit of the login, so that the SNMP service
+        /// sends it to the adapter's endpoint (the login's address and port); the proxy's or the
+        /// broadcast address otherwise, which the service reaches on the SNMP port.
+        /// </summary>
+        private string QueryAddress
+        {
+            get { return !m_settings.WithProxy && IpParams.IPAddress == m_settings.IpAddress ? null : IpParams.IPAddress; }
+        }
+
         /// <summary>Detection again on the same detector (CBLController's repeated login).</summary>
         public void DetectProject()
         {
@@ -337,7 +347,7 @@ namespace WmuxBusinessLogic
 
                     var query = new BLQueryMP(GlobalConsts.eQueryStages.UI_SET_MULTI, m_communityType, varBinds, SessionId,
                         GlobalConsts.eBusinessLogicTypes.BL_SET_REQUEST) { 
-                                                                             IPAddress = IpParams.IPAddress ,
+                                                                             IPAddress = QueryAddress,
                                                                              CommunityString = m_settings.ReadWriteCommunity
                     };
                     m_service.SetObjData(query);
@@ -470,7 +480,7 @@ namespace WmuxBusinessLogic
 
             if (varBinds.Count > 0)
             {
-                var query = new BLQueryMP(queryStage, communityType, varBinds, sessionId, type) {IPAddress = IpParams.IPAddress };
+                var query = new BLQueryMP(queryStage, communityType, varBinds, sessionId, type) {IPAddress = QueryAddress };
                 // Every query is queued through the proxy channel whatever community type it
                 // carries.
                 m_service.EnqueueQuery(query, GlobalConsts.eCommunityType.WMUX_COMM_TYPE_PROXY);

@@ -14,6 +14,8 @@ namespace SnmpUnit
     public class UnitAgent : IDisposable
     {
         private const string SysUpTime = "1.3.6.1.2.1.1.3.0";
+        private const string SysDescr = "1.3.6.1.2.1.1.1";
+        private const string SysObjectId = "1.3.6.1.2.1.1.2";
         private readonly UnitOptions _options;
         private readonly UnitTable _table;
         private readonly Agent _agent = new Agent();
@@ -273,6 +275,14 @@ namespace SnmpUnit
                 if (node == null || variable.Id == SysUpTime)
                 {
                     Fail(response, request, v1 ? ErrorStatus.NoSuchName : ErrorStatus.NotWritable, i + 1);
+                    return;
+                }
+                // The system group's description and object id are read-only (RFC 1213): the unit answers
+                // readOnly, which the manager takes as proof that the community may write (008 upgrade devices).
+                var target = (node.SameAs ?? node).Oid;
+                if (target == SysDescr || target == SysObjectId)
+                {
+                    Fail(response, request, v1 ? ErrorStatus.ReadOnly : ErrorStatus.NotWritable, i + 1);
                     return;
                 }
                 if (variable.Value == null || variable.Value is Null)

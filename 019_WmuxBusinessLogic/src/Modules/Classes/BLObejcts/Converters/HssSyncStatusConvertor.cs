@@ -1,14 +1,13 @@
 // Missing piece of the project, written from its caller (CHSSState.SynchronizationStatusDisplayValue):
-// the HSS synchronization status as display text, like 008's HssEthernetSyncStatesConvertor.
+// the HSS synchronization status as display text, like 008's HssEthernetSyncStatesConvertor. Only
+// its caller's Convert, without the WPF converter interface (no view binds it).
 using System;
 using System.Globalization;
-using System.Windows.Data;
 using WmuxCommonCS;
 
 namespace WmuxBusinessLogic
 {
-    [ValueConversion(typeof(GlobalConsts.eHSSSynchronizationStatus), typeof(String))]
-    public class HssSyncStatusConvertor : IValueConverter
+    public class HssSyncStatusConvertor
     {
         public object Convert(object value, Type targetType, object parameter, CultureInfo culture)
         {
@@ -23,11 +22,6 @@ namespace WmuxBusinessLogic
                 default:
                     return string.Empty;
             }
-        }
-
-        public object ConvertBack(object value, Type targetType, object parameter, CultureInfo culture)
-        {
-            throw new NotImplementedException();
         }
     }
 }

@@ -1,0 +1,264 @@
+using System;
+using System.Collections.Generic;
+using System.IO;
+using System.Linq;
+using System.Reflection;
+using System.Runtime.Remoting;
+using System.Runtime.Remoting.Messaging;
+using System.Runtime.Remoting.Proxies;
+using System.Threading;
+using Caliburn.Micro;
+using LogoFX.Async;
+using SnmpUnit;
+using WmuxBusinessLogic;
+using WmuxBusinessLogicCS.Utilites;
+using WmuxCommonCS;
+using WmuxDALIntefaces;
+using WmuxDALIntefaces.DebugTools;
+using Xunit;
+
+namespace UnitTests
+{
+    /// <summary>
+    /// 019 WmuxBusinessLogic against the SNMP unit stand-in (stubs/SnmpUnit, in-process on a free UDP port
+    /// of 127.0.0.1, a 2000-series point-to-point unit): the controller starts the application, logs in
+    /// and detects the product (jobs 1, 2); the Link singleton builds the ODU link manager, which reads
+    /// the basic data and the monitor values (jobs 3, 4); a site reflection writes the site name to the
+    /// unit and reads it back (job 6). One login for the class: Link and the detector's SNMP service are
+    /// process-wide. The runtime settings are a stand-in: RuntimeSettings holds WPF colours, which Mono
+    /// cannot load.
+    /// </summary>
+    [Collection("Caliburn IoC")]
+    public class BusinessLogicTests : IClassFixture<BusinessLogicTests.LoggedIn>
+    {
+        private readonly LoggedIn _session;
+
+        public BusinessLogicTests(LoggedIn session)
+        {
+            _session = session;
+            session.UseServices();
+        }
+
+        [Fact]
+        public void ControllerStartsTheApplicationLogsInAndDetectsTheProduct()
+        {
+            Assert.Null(_session.StartError);
+            Assert.NotNull(_session.PreLogin);
+            Assert.Null(_session.LoginError);
+            Assert.Equal(GlobalConsts.eProjectType.Type2K, _session.Settings.ProjectType);
+            Assert.True(_session.Controller.ProjectDetector.IsProjectDetected);
+            Assert.Same(Link.GetLink(), _session.Controller.DataLayer);
+        }
+
+        [Fact]
+        public void LinkReadsTheBasicDataAndTheMonitorValuesThroughTheOduLinkManager()
+        {
+            Assert.IsType<CODULinkManager2000>(Link.DeviceManager);
+            Assert.True(Eventually(() => Link.LocalDeviceReflector.Name == "Site A"), "site name read");
+            Assert.True(Eventually(() => Link.BasicDataObj.Details.LinkName == "Link 7"), "link name read");
+            Assert.True(Eventually(() => Link.LocalMonitor.MonitorDataObj != null && Link.LocalMonitor.MonitorDataObj.RXPower == -55), "RSS read");
+            // The unit's radio is active, so the manager's state machine has turned the link on (its
+            // state is LinkOn or one of LinkOn's service substates).
+            var manager = (CDeviceManagerBase)Link.DeviceManager;
+            var linkOn = new[] { CBLStateMachine.StateID.SIDLinkOn, CBLStateMachine.StateID.SIDNoServices, CBLStateMachine.StateID.SIDEthernetOn, CBLStateMachine.StateID.SIDTDMOn, CBLStateMachine.StateID.SIDInstallOn };
+            Assert.True(Eventually(() => linkOn.Contains((CBLStateMachine.StateID)manager.BLStateMachine.CurrentStateID)), "link on");
+        }
+
+        [Fact]
+        public void SiteNameSetOnTheReflectionIsWrittenToTheUnitAndReadBack()
+        {
+            Assert.True(Eventually(() => Link.LocalDeviceReflector.Name == "Site A"), "site name read");
+            Link.LocalDeviceReflector.SetLocationName("Roof B");
+            Assert.True(Link.LocalDeviceReflector.setObjData());
+            Assert.Equal("Roof B", _session.Unit.Get("sysLocation"));
+            Assert.True(Eventually(() => Link.LocalDeviceReflector.Name == "Roof B"), "site name read back");
+            Link.LocalDeviceReflector.SetLocationName("Site A");
+            Assert.True(Link.LocalDeviceReflector.setObjData());
+        }
+
+        private static bool Eventually(Func<bool> condition)
+        {
+            for (int i = 0; i < 100; i++)
+            {
+                try
+                {
+                    if (condition()) return true;
+                }
+                catch (NullReferenceException)
+                {
+                }
+                Thread.Sleep(200);
+            }
+            return false;
+        }
+
+        /// <summary>The unit, the services the program registers (as 004's bootstrapper does), and one login.</summary>
+        public sealed class LoggedIn : IDisposable
+        {
+            private readonly Dictionary<Type, object> _services = new Dictionary<Type, object>();
+            public readonly UnitAgent Unit;
+            public readonly IRuntimeSettings Settings = Fake.Of<IRuntimeSettings>();
+            public readonly CBLController Controller;
+            public IPreLoginResult PreLogin;
+            public string StartError;
+            public string LoginError;
+
+            public LoggedIn()
+            {
+                Unit = new UnitAgent(new UnitOptions
+                {
+                    Port = 0,
+                    MibFile = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Files", "Mib.txt"),
+                    Product = "odu2KIntegratedAntenna",
+                    Rows = 3,
+                    Verbose = Environment.GetEnvironmentVariable("UNIT_VERBOSE") != null
+                });
+                Unit.Set("winlink1000OduAdmSnmpAgentVersion", "20");
+                Unit.Set("winlink1000OduAdmSnmpAgentMinorVersion", "97");
+                Unit.Set("winlink1000OduAirSesState", ((int)GlobalConsts.eLinkStatus.eRadioActive).ToString());
+                Unit.Set("winlink1000OduAirRxPower", "-55");
+                Unit.Set("sysLocation", "Site A");
+                Unit.Set("winlink1000OduAdmLinkName", "Link 7");
+                Unit.Start();
+
+                var values = Fake.Get(Settings).Values;
+                values["RecentIpAddresses"] = new List<string> { "127.0.0.1" };
+                values["MonitorInterval"] = 2000;
+                values["Timeout"] = 2000;
+                values["LoginSnmpVersion"] = GlobalConsts.SnmpMode.V2;
+
+                // InitApplication reads the product information from Application.StartupPath\Files\info.dat;
+                // under the test host that folder is the host's own.
+                string files = Path.Combine(System.Windows.Forms.Application.StartupPath, "Files");
+                Directory.CreateDirectory(files);
+                if (!File.Exists(Path.Combine(files, "info.dat")))
+                {
+                    File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Files", "info.dat"), Path.Combine(files, "info.dat"));
+                }
+
+                Controller = new CBLController();
+                _services[typeof(IRuntimeSettings)] = Settings;
+                _services[typeof(ISwuSettings)] = Settings;
+                _services[typeof(IDataAccess)] = Controller;
+                _services[typeof(IServiceLocator)] = new ServiceLocator();
+                _services[typeof(IDebugHsuMultiplier)] = new DebugHsuMultiplier();
+                UseServices();
+
+                var started = new ManualResetEvent(false);
+                // The program's command line without options (the process's own is the test host's).
+                Controller.InitApplication(new[] { "RENRELORManager.exe" }, e =>
+                {
+                    StartError = e.Error == null ? null : e.Error.Description;
+                    PreLogin = e.Responce;
+                    started.Set();
+                });
+                started.WaitOne(10000);
+
+                var loggedIn = new ManualResetEvent(false);
+                Controller.Login(new LoginParams
+                {
+                    IpAddress = "127.0.0.1",
+                    OduEndPointPort = Unit.Port,
+                    ReadOnlyCommunity = "public",
+                    ReadWriteCommunity = "private",
+                    UserType = GlobalConsts.eUserType.OPERATOR,
+                    LoginSnmpVersion = GlobalConsts.SnmpMode.V2
+                }, true, e =>
+                {
+                    LoginError = e.Error == null ? null : e.Error.Description ?? "error";
+                    loggedIn.Set();
+                });
+                if (!loggedIn.WaitOne(30000))
+                {
+                    LoginError = "no login answer";
+                }
+                if (LoginError == null)
+                {
+                    Link.DeviceManager.StartWork();
+                }
+            }
+
+            public void UseServices()
+            {
+                IoC.GetInstance = (type, key) => _services.TryGetValue(type, out var service) ? service : null;
+            }
+
+            public void Dispose()
+            {
+                Controller.Logout();
+                Unit.Dispose();
+            }
+        }
+
+        /// <summary>The program's service locator (004's), for the one service the data layer asks of it.</summary>
+        private sealed class ServiceLocator : IServiceLocator
+        {
+            private readonly AppAdministrationService _administration = new AppAdministrationService();
+
+            public T ServiceFactory<T>() where T : class, IServiceFactory
+            {
+                return _administration as T;
+            }
+        }
+
+        /// <summary>Settings stand-in: properties keep what is set; unset ones read as their type's default.</summary>
+        private sealed class Fake : RealProxy, IRemotingTypeInfo
+        {
+            private readonly Type _type;
+            public readonly Dictionary<string, object> Values = new Dictionary<string, object>();
+            private readonly Dictionary<string, Delegate> _events = new Dictionary<string, Delegate>();
+
+            private Fake(Type type) : base(type)
+            {
+                _type = type;
+            }
+
+            public static T Of<T>() where T : class
+            {
+                return (T)new Fake(typeof(T)).GetTransparentProxy();
+            }
+
+            public static Fake Get(object proxy)
+            {
+                return (Fake)RemotingServices.GetRealProxy(proxy);
+            }
+
+            public string TypeName { get; set; }
+
+            public bool CanCastTo(Type fromType, object o)
+            {
+                return fromType.IsAssignableFrom(_type);
+            }
+
+            public override IMessage Invoke(IMessage msg)
+            {
+                var call = (IMethodCallMessage)msg;
+                var method = (MethodInfo)call.MethodBase;
+                var name = method.Name;
+                object result = null;
+                lock (Values)
+                {
+                    if (name == "Equals") result = ReferenceEquals(GetTransparentProxy(), call.Args[0]);
+                    else if (name == "GetHashCode") result = GetHashCode();
+                    else if (name.StartsWith("set_") && call.ArgCount == 1) Values[name.Substring(4)] = call.Args[0];
+                    else if (name.StartsWith("get_") && call.ArgCount == 0) Values.TryGetValue(name.Substring(4), out result);
+                    else if (name.StartsWith("add_"))
+                    {
+                        _events.TryGetValue(name.Substring(4), out var added);
+                        _events[name.Substring(4)] = Delegate.Combine(added, (Delegate)call.Args[0]);
+                    }
+                    else if (name.StartsWith("remove_"))
+                    {
+                        _events.TryGetValue(name.Substring(7), out var removed);
+                        _events[name.Substring(7)] = Delegate.Remove(removed, (Delegate)call.Args[0]);
+                    }
+                }
+                if (result == null && method.ReturnType.IsValueType && method.ReturnType != typeof(void))
+                {
+                    result = Activator.CreateInstance(method.ReturnType);
+                }
+                return new ReturnMessage(result, null, 0, call.LogicalCallContext, call);
+            }
+        }
+    }
+}
