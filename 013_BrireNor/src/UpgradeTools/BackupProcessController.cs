@@ -53,6 +53,9 @@ namespace BrireNor.UpgradeTools
 
             settings.UserType = GlobalConsts.eUserType.BackupTool;
 
+            // The downloads keep each unit's security open (017 CSWUHandler.AddIPForSecurityRelease); Dispose stops it.
+            SwuProcessHelper.StartSecurityTimer();
+
             var ftpLoggerService = IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>()
                  .Service<IFtpLoggerService>();
             ftpLoggerService.OpenLog();

@@ -774,7 +774,7 @@ namespace WmuxDALCommon.SoftwareUpgrade
                     this.m_service.UISetResponseArrived += setDataView;
                     // A null SessionId falls back to MAIN_DEVICE_ID so the query still carries a
                     // session key.
-                    var objQuery = new BLQueryMP(GlobalConsts.eQueryStages.STAGE_SET_RESPONSE, this.m_communityType, dataVals, SessionId ?? MAIN_DEVICE_ID, GlobalConsts.eBusinessLogicTypes.PERIODIC_ATTR_SET)
+                    var objQuery = new BLQueryMP(GlobalConsts.eQueryStages.STAGE_SET_RESPONSE, this.m_communityType, dataVals, SessionId ?? MAIN_DEVICE_ID, GlobalConsts.eBusinessLogicTypes.BL_SET_REQUEST)
                         {
                             CommunityString = this.m_community,
                             IPAddress = this.m_ipAddress,

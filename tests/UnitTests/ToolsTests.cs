@@ -1,0 +1,261 @@
+using System;
+using System.Collections.Generic;
+using System.IO;
+using System.Linq;
+using System.Net;
+using System.Net.Sockets;
+using System.Threading;
+using BraneRex;
+using BrireNor.WinForm;
+using Caliburn.Micro;
+using NmsToolsComm.Thrift;
+using RW_ToolsDALImpl;
+using RW_ToolsDALImpl.Services;
+using SnmpUnit;
+using Thrift.Protocol;
+using Thrift.Server;
+using Thrift.Transport;
+using WmuxCommonCS;
+using WmuxDALIntefaces;
+using WmuxDALIntefaces.RW_Tools;
+using Xunit;
+using ZalmeRio.Ftps;
+
+namespace UnitTests
+{
+    /// <summary>
+    /// The tools program below its WPF shell (015 with 010's back end): its Thrift server, and the
+    /// scheduled backup, KPI collection and periodic logging of the SNMP unit stand-in on
+    /// 127.0.0.1 (SNMP port 161; the unit's flash disk is 003's FTPS server on port 21, as the
+    /// units serve it). The units' job files are written as the web launch leaves them: DES with
+    /// the app setting mdapi.
+    /// </summary>
+    [Collection("Upgrade tools")]
+    public class ToolsTests : IDisposable
+    {
+        private const string Loopback = "127.0.0.1";
+        private readonly string _dir = Path.Combine(Path.GetTempPath(), "Tools_" + Guid.NewGuid().ToString("N"));
+        private readonly Func<Type, string, object> _previousIoC = IoC.GetInstance;
+        private readonly Dictionary<Type, object> _services = new Dictionary<Type, object>();
+        private readonly RuntimeSettingsSnmpc _settings = new RuntimeSettingsSnmpc();
+        private FtpsServerWrapper _ftps;
+        private UnitAgent _unit;
+
+        public ToolsTests()
+        {
+            Directory.CreateDirectory(_dir);
+            _settings.BulkBakupFolder = Path.Combine(_dir, "backups");
+            _settings.SwuBackupFolderPath = _settings.BulkBakupFolder;
+            _settings.SyslogSettings.EnableSyslogging = false;
+            _settings.PeriodicLoggingSettings.XmlOutputFolder = Path.Combine(_dir, "xml");
+            _settings.PeriodicLoggingSettings.BackupOutputFolder = Path.Combine(_dir, "periodic");
+            _settings.KpiSettings.PathOutputFolder = Path.Combine(_dir, "kpi");
+            _services[typeof(IRuntimeSettingsSnmpc)] = _settings;
+            _services[typeof(ISwuSettings)] = _settings;
+            _services[typeof(IServiceLocator)] = new ServiceLocatorTools();
+            IoC.GetInstance = (type, key) => _services.TryGetValue(type, out var service) ? service : null;
+            _services[typeof(IToolAccess)] = new ToolsAccessController();
+        }
+
+        public void Dispose()
+        {
+            if (_unit != null)
+                _unit.Dispose();
+            if (_ftps != null)
+                _ftps.StopServer();
+            IoC.GetInstance = _previousIoC;
+            foreach (string job in new[] { "inapi.json.kpi", "inapi.json.backup" })
+                File.Delete(GlobalConsts.NmsTempFolderRnmsPath + job);
+            Directory.Delete(_dir, true);
+        }
+
+        /// <summary>J: a second launch hands its request to the running instance: the server passes it on.</summary>
+        [Fact]
+        public void ThriftServerAnswersALaunchRequest()
+        {
+            int port = FreePort();
+            var handler = new LaunchRecorder();
+            TServer server = ToolsActServer.Start(handler, port);
+            try
+            {
+                var transport = new TSocket(Loopback, port);
+                var client = new ToolsActService.Client(new TBinaryProtocol(transport));
+                WaitFor(() => { try { transport.Open(); return true; } catch (TTransportException) { return false; } catch (SocketException) { return false; } });
+                client.ShowApplication(new StarterParams("v1", "backup")
+                {
+                    DevicesAccessList = new List<DevicesAccess> { new DevicesAccess("su", Loopback, 161, "snmpV1") { WriteCommunity = "private" } }
+                });
+                transport.Close();
+
+                Assert.True(handler.Received.WaitOne(10000));
+                Assert.Equal(GlobalConsts.eSNMPcFeatures.BACKUP_LOG, GlobalMethods.GetFeature(handler.Params.Feature));
+                Assert.Equal(Loopback, handler.Params.DevicesAccessList.Single().Ip);
+                Assert.Equal("private", handler.Params.DevicesAccessList.Single().WriteCommunity);
+            }
+            finally
+            {
+                server.Stop();
+            }
+        }
+
+        /// <summary>J: the scheduled backup reads its job file, finds the unit over SNMP and backs it up over FTP.</summary>
+        [Fact]
+        public void ScheduledBackupWritesTheUnitsBackup()
+        {
+            StartUnitAndFlashDisk();
+            WriteJob("inapi.json.backup", "backup");
+            var finished = new ManualResetEvent(false);
+            var manager = IoC.Get<IToolAccess>().ScheduledBackupManager;
+            manager.OnTaskFinished += () => finished.Set();
+
+            manager.StartProcess();
+
+            Assert.True(finished.WaitOne(TimeSpan.FromSeconds(60)), "backup finished");
+            manager.Cleanup();
+            Assert.Single(Directory.GetFiles(_settings.BulkBakupFolder, "127.0.0.1_*.backup"));
+        }
+
+        /// <summary>J: the KPI collection writes the unit's day file and the aggregate of all units.</summary>
+        [Fact]
+        public void KpiCollectionWritesTheKpiFiles()
+        {
+            StartUnitAndFlashDisk();
+            WriteJob("inapi.json.kpi", "kpi");
+            var manager = IoC.Get<IToolAccess>().KpiManager;
+
+            manager.StartKpiProcess();
+
+            string kpi = _settings.KpiSettings.PathOutputFolder;
+            string day = kpi + "\\" + Loopback + "\\" + Loopback + "_day.csv";
+            string aggregate = kpi + "\\aggregate\\aggregate_day.csv";
+            WaitFor(() => File.Exists(day) && File.Exists(aggregate), 60);
+            manager.Cleanup();
+            Assert.Equal(25, File.ReadAllLines(day).Length);
+            Assert.Contains("Availability", File.ReadAllLines(aggregate)[0]);
+        }
+
+        /// <summary>
+        /// J: the periodic run finds the unit over SNMP, reads its inventory and backs it up over FTP. Its
+        /// XML inventory goes through WPF value converters (PeriodicLoggingHelper.AddInventoryData), which
+        /// do not load here: the XML step is the next test.
+        /// </summary>
+        [Fact]
+        public void PeriodicLoggingBacksTheUnitUp()
+        {
+            StartUnitAndFlashDisk();
+            WriteJob("inapi.json.backup", "periodicBackup");
+            var finished = new ManualResetEvent(false);
+            var logger = IoC.Get<IToolAccess>().PeriodicLogger;
+            logger.OnTaskFinished += () => finished.Set();
+
+            logger.StartLoggingProcess();
+
+            Assert.True(finished.WaitOne(TimeSpan.FromSeconds(60)), "logging finished");
+            logger.Cleanup();
+            Assert.Single(Directory.GetFiles(_settings.PeriodicLoggingSettings.BackupOutputFolder, "127.0.0.1_*.backup"));
+        }
+
+        /// <summary>
+        /// J: a unit's periodic log: its configuration file is read against the preserved sections and
+        /// written with its inventory as XML (the step of each unit in PeriodicLoggingManager).
+        /// </summary>
+        [Fact]
+        public void PeriodicLogWritesTheUnitsXml()
+        {
+            string ini = Path.Combine(_dir, "device.ini");
+            File.WriteAllText(ini, "[WirelessParameters]\r\nWirelessParameters.AntennaGain=16|17;\r\nNotPreserved.Value=1;\r\n");
+            var helper = new RW_ToolsDALImpl.Helpers.PeriodicLoggingHelper();
+            var data = new WmuxDALCommon.PeriodicLoggingData { Ip = Loopback, Configuration = helper.ParseAgainstEcs(ini, out string error) };
+            data.SnmpInventory.Add("Ip", Loopback);
+            string xml = Path.Combine(_dir, "127.0.0.1.xml");
+
+            Assert.True(helper.WriteToFile(new List<IPeriodicLoggingData> { data }, xml));
+
+            var root = System.Xml.Linq.XDocument.Load(xml).Root;
+            Assert.Equal(Loopback, root.Element("Inventory").Element("Ip").Element("value").Value);
+            Assert.Equal(new[] { "16", "17" }, root.Element("Configuration").Element("WirelessParameters.AntennaGain").Elements("value").Select(v => v.Value));
+            Assert.Null(root.Element("Configuration").Element("NotPreserved.Value"));
+        }
+
+        /// <summary>
+        /// The unit: an HSU (its product id as the tools' detection reads it) on 127.0.0.1:161, with the
+        /// agent version and software release that a unit reports; its flash disk is the FTPS server's folder.
+        /// </summary>
+        private void StartUnitAndFlashDisk()
+        {
+            _unit = new UnitAgent(new UnitOptions { Port = 161, MibFile = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Files", "Mib.txt"), Product = "oduHSUIntegratedAntenna" });
+            _unit.Set("sysName", "unit-one");
+            _unit.Set("MajorAgentVersion", "31");
+            _unit.Set("MinorAgentversion", "90");
+            _unit.Set("SwRevision", "4.9.35_b100_Jan 01 2024");
+            _unit.Start();
+
+            _ftps = new FtpsServerWrapper();
+            _services[typeof(FtpsServerWrapper)] = _ftps;
+            bool started = false;
+            string error = "no callback";
+            _ftps.StartServer((ok, msg) => { started = ok; error = msg; }, CSWUHandler.FTP_USER_NAME, CSWUHandler.FTP_PASSWORD, 1, Loopback);
+            Assert.True(started, error);
+            string flashDisk = Path.Combine(DefaultSettings.Settings.SwuFolderPath, "flashDisk", "HighLink");
+            foreach (string file in new[] { "Bin/oduComp", "CFG/cfg.ini", "MNG/MibLnk.txt", "Config/Defaults/defaults.ini" })
+            {
+                string path = Path.Combine(flashDisk, file);
+                Directory.CreateDirectory(Path.GetDirectoryName(path));
+                File.WriteAllText(path, "unit " + file);
+            }
+            Directory.CreateDirectory(Path.Combine(flashDisk, "Config", "Odu"));
+            File.WriteAllText(Path.Combine(flashDisk, "Config", "Odu", "device.ini"),
+                "[WirelessParameters]\r\nWirelessParameters.AntennaGain=16|17;\r\nNotPreserved.Value=1;\r\n");
+        }
+
+        /// <summary>A job file with the unit, DES-encrypted as the web launch leaves it.</summary>
+        private static void WriteJob(string name, string feature)
+        {
+            string json = "{\"version\":\"v1\",\"feature\":\"" + feature + "\",\"devicesAccess\":[{\"deviceType\":\"su\",\"ip\":\"" + Loopback +
+                          "\",\"port\":\"161\",\"protocol\":\"snmpV1\",\"readCommunity\":\"public\",\"writeCommunity\":\"private\",\"authType\":\"MD5\",\"encryptType\":\"DES\"}]}";
+            Directory.CreateDirectory(GlobalConsts.NmsTempFolderRnmsPath);
+            string path = GlobalConsts.NmsTempFolderRnmsPath + name;
+            string key = GlobalMethods.GetAppSettingsKey("mdapi");
+            if (name.EndsWith(".backup"))
+            {
+                File.WriteAllText(path, DesCrypto.Encrypt(json, key));   // read as text (ScheduledBackupManager)
+                return;
+            }
+            File.WriteAllText(path + ".plain", json);
+            DesCrypto.EncryptFile(path + ".plain", path, key);   // read as a file (KpiManager)
+            File.Delete(path + ".plain");
+        }
+
+        private static int FreePort()
+        {
+            var listener = new TcpListener(IPAddress.Loopback, 0);
+            listener.Start();
+            int port = ((IPEndPoint)listener.LocalEndpoint).Port;
+            listener.Stop();
+            return port;
+        }
+
+        private static void WaitFor(Func<bool> condition, int seconds = 10)
+        {
+            DateTime end = DateTime.Now.AddSeconds(seconds);
+            while (!condition())
+            {
+                if (DateTime.Now > end)
+                    throw new TimeoutException("waited " + seconds + " s");
+                Thread.Sleep(200);
+            }
+        }
+
+        private sealed class LaunchRecorder : ToolsActService.Iface
+        {
+            public readonly AutoResetEvent Received = new AutoResetEvent(false);
+            public StarterParams Params;
+
+            public void ShowApplication(StarterParams starterParams)
+            {
+                Params = starterParams;
+                Received.Set();
+            }
+        }
+    }
+}
