@@ -56,7 +56,7 @@ Public Class CUIManager
 
 #Region "Main form"
 
-    Public Sub RunMainForm(ByVal firstTime As Boolean)
+    Public Sub RunMainForm(ByVal firstTime As Boolean) Implements WmuxDALIntefaces.IUIManager.RunMainForm
 
         Try
             If m_MainForm.FirstTime Then
@@ -217,7 +217,7 @@ Public Class CUIManager
         Dim linkMngEventID As CBLStateMachine.EventID = e.eventID
         Try
             Select Case linkMngEventID
-                Case CBLStateMachine.EventID.ConnectionOff
+                Case CBLStateMachine.EventID.EIDLinkOff
 
                     m_MainForm.HandleActiveAlarms()
 
@@ -236,7 +236,7 @@ Public Class CUIManager
 
                     GlobalMethods.Log("*************   CUIManager : The State changed to Link Off", False)
 
-                Case CBLStateMachine.EventID.ConnectionOn
+                Case CBLStateMachine.EventID.EIDLinkOn
 
                     m_MainForm.HandleActiveAlarms()
 
@@ -251,7 +251,7 @@ Public Class CUIManager
 
                     GlobalMethods.Log("*************   CUIManager : The State changed to Link On", False)
 
-                Case CBLStateMachine.EventID.ConnectionLost
+                Case CBLStateMachine.EventID.EIDConnectionOff
 
                     m_MainForm.HandleConnectionChange(False)
 
@@ -272,7 +272,7 @@ Public Class CUIManager
 
                     GlobalMethods.Log("*************   CUIManager : The State changed toConnection Off", False)
 
-                Case CBLStateMachine.EventID.TDMSync
+                Case CBLStateMachine.EventID.EIDTDMOn
 
                     m_MainForm.UpdatedTDMMenu()
 
@@ -288,7 +288,7 @@ Public Class CUIManager
 
                     GlobalMethods.Log("*************   CUIManager : The State changed to TDM On (Link On)", False)
 
-                Case CBLStateMachine.EventID.VersionMismatchChanged
+                Case CBLStateMachine.EventID.EIDVersionMismatchChanged
                     If LinkType = eProjectType.SDM OrElse LinkType = eProjectType.SRM Then
                         If LinkManager.LinkAvailable Then
                             m_MainForm.UpdateMenu(BasicDataObj.LinkStatus)
@@ -304,7 +304,7 @@ Public Class CUIManager
                     GlobalMethods.Log("*************   CUIManager : The State changed to Version Mismatch Changed", False)
 
 
-                Case CBLStateMachine.EventID.ProductIDChanged
+                Case CBLStateMachine.EventID.EIDProductIDChanged
                     ' The INI is read before CheckProduct, so the family name shown in status
                     ' panel 3 comes from the freshly loaded product data.
                     ReadIniFile(e.Community)
@@ -323,13 +323,13 @@ Public Class CUIManager
 
                     GlobalMethods.Log("*************   CUIManager : The State changed to Product Id Changed", False)
 
-                Case CBLStateMachine.EventID.AgentVersionChanged
+                Case CBLStateMachine.EventID.EIDAgentVersionChanged
                     Call m_MainForm.UpdateLimitedStateMessage(e.Community, m_isLimitedPopupNeeded)
                     AddLimitedStateTrap(e.Community)
 
                     GlobalMethods.Log("*************   CUIManager : The State changed to Agent Version Changed", False)
 
-                Case CBLStateMachine.EventID.EtherOn
+                Case CBLStateMachine.EventID.EIDEthernetOn
 
                     m_MainForm.CloseProgressBar()
 
@@ -341,7 +341,7 @@ Public Class CUIManager
 
                     GlobalMethods.Log("*************   CUIManager : The State changed to Ethernet On", False)
 
-                Case CBLStateMachine.EventID.ConnectionRestored
+                Case CBLStateMachine.EventID.EIDInstallOn
 
                     m_MainForm.HandleConnectionChange(True)
 
@@ -360,16 +360,16 @@ Public Class CUIManager
 
 
                     GlobalMethods.Log("*************   CUIManager : The State changed to Install On", False)
-                Case CBLStateMachine.EventID.NoServices
+                Case CBLStateMachine.EventID.EIDNoServices
                     m_MainForm.CloseProgressBar()
 
                     GlobalMethods.Log("*************   CUIManager : The State changed to No Services", False)
 
-                Case CBLStateMachine.EventID.OperationModeChanged
+                Case CBLStateMachine.EventID.EIDOperationModeChanged
 
                     GlobalMethods.Log("*************   CUIManager : The State changed to Operation Mode Changed", False)
 
-                Case CBLStateMachine.EventID.TDMChanged
+                Case CBLStateMachine.EventID.EIDTDMChanged
                     If LinkType = eProjectType.SDM OrElse LinkType = eProjectType.SRM Then
                         If LinkManager.LinkAvailable Then
                             m_MainForm.HandleDetailsMismatch()
@@ -377,7 +377,7 @@ Public Class CUIManager
                     End If
                     GlobalMethods.Log("*************   CUIManager : The State changed to TDM Changed", False)
 
-                Case CBLStateMachine.EventID.RemoteNotResponding
+                Case CBLStateMachine.EventID.EIDRemoteNotResponding
                     GlobalMethods.Log("*************   CUIManager : The State changed to RemoteNotResponding", False)
 
                     m_MainForm.HandleRemoteNotResponding()
@@ -388,7 +388,7 @@ Public Class CUIManager
                     m_MainForm.UpdateMenu(BasicDataObj.LinkStatus)
 
 
-                Case CBLStateMachine.EventID.ReadOnlyStateChanged
+                Case CBLStateMachine.EventID.EIDReadOnlyStateChanged
                     GlobalMethods.Log("*************   CUIManager : ReadOnlyStateChanged", False)
                     UpdateReadOnlyMode()
             End Select
@@ -397,7 +397,7 @@ Public Class CUIManager
             ErrorLogger.addToLog(ex.StackTrace, ex.Message)
             ' Even if handling ConnectionLost throws partway, the monitor is still cleared, the
             ' menu reset and IP detection re-armed, so the UI is not left looking connected.
-            If linkMngEventID = CBLStateMachine.EventID.ConnectionLost Then
+            If linkMngEventID = CBLStateMachine.EventID.EIDConnectionOff Then
                 ClearMonitor()
                 m_MainForm.UpdateMenu(-1)
                 ' Restart Core Parameters Detection
@@ -450,7 +450,7 @@ Public Class CUIManager
                     GlobalMethods.Log("*************   CUIManager : ReadOnlyStateChanged", False)
                     UpdateReadOnlyMode()
 
-                Case CGSSStateMachine.EventID.SetBit
+                Case CGSSStateMachine.EventID.LinkStatusChanged
                     m_MainForm.UpdateMenuGSS(BasicDataObj.LinkStatus)
                     GlobalMethods.Log("*************   CUIManager : Link status changed event", False)
             End Select
@@ -579,10 +579,10 @@ Public Class CUIManager
             Dim trapMessage As String = ""
             If LimitedStatesManager Is Nothing Then Exit Sub
 
-            If LimitedStatesManager.CheckLimitedState = CLimitedStatesManager.eApplicationStates.LimitedState Then
+            If LimitedStatesManager.CheckLimitedState = CLimitedStatesManager.eApplicationStates.eLimited Then
                 Select Case l_community
                     Case eCommunityType.Local
-                        trapMessage = LimitedStatesManager.GetLimitedStateMessage(CLimitedStatesManager.eActions.LoadLimited, eSites.LocalSite)
+                        trapMessage = LimitedStatesManager.GetLimitedStateMessage(CLimitedStatesManager.eActions.eOpenApplication, eSites.LocalSite)
                         ' Nothing is reported when the message or the local site name is empty.
                         ' The "{Local}" placeholder is replaced with the site name.
                         If Not trapMessage.Equals("") AndAlso Not LocalSiteReflector.Name.Equals("") Then
@@ -600,7 +600,7 @@ Public Class CUIManager
                         End If
 
                     Case eCommunityType.Remote
-                        trapMessage = LimitedStatesManager.GetLimitedStateMessage(CLimitedStatesManager.eActions.LoadLimited, eSites.RemoteSite)
+                        trapMessage = LimitedStatesManager.GetLimitedStateMessage(CLimitedStatesManager.eActions.eOpenApplication, eSites.RemoteSite)
                         ' Same rules as the local branch, using the "{Remote}" placeholder and the
                         ' remote site name.
                         If Not trapMessage.Equals("") AndAlso Not RemoteSiteReflector.Name.Equals("") Then
@@ -667,9 +667,9 @@ Public Class CUIManager
                     Select Case TDMBackupState.TDMBackupMode
                         ' Protecting and protected modes show the enabled icon, and initiating and
                         ' reinitiating show the disabled icon. Any other mode clears panel 4.
-                        Case eTDMBackupModes.TDMBackupInProtectingState, eTDMBackupModes.TDMBackupInProtectedState
+                        Case eTDMBackupModes.eUseAirLinkAsBackupLink, eTDMBackupModes.eUseExternalLinkAsBackupLink
                             m_MainForm.UpdateStatusBarPanels(4, TDMBackupState.TDMBackupModeDisplayValue, TDMBackupState.TDMBackupModeTooltip, m_MainForm.icoTDMBackupEnabled)
-                        Case eTDMBackupModes.TDMBackupInitiatingState, eTDMBackupModes.TDMBackupReinitiatingState
+                        Case eTDMBackupModes.eUseExternalLinkAsMainLink, eTDMBackupModes.eUseAirLinkAsMainLink
                             m_MainForm.UpdateStatusBarPanels(4, TDMBackupState.TDMBackupModeDisplayValue, TDMBackupState.TDMBackupModeTooltip, m_MainForm.icoTDMBackupDisabled)
                         Case Else
                             m_MainForm.UpdateStatusBarPanels(4, String.Empty, String.Empty, Nothing)
@@ -697,7 +697,7 @@ Public Class CUIManager
 
             ' A failed or closed ring shows only the ring icon and tooltip in panel 4, with no
             ' text.
-            If MasterSiteReflector.RingObj.LinkMode = eRingLinkMode.Failed OrElse MasterSiteReflector.RingObj.LinkMode = eRingLinkMode.Closed Then
+            If MasterSiteReflector.RingObj.LinkMode = eRingLinkMode.RPL OrElse MasterSiteReflector.RingObj.LinkMode = eRingLinkMode.NonRPL Then
 
                 m_MainForm.UpdateStatusBarPanels(4, String.Empty, RingIconTooltip, My.Resources.ring16x16)
 
@@ -834,7 +834,7 @@ Public Class CUIManager
         End If
     End Sub
 
-    Public Sub ClearMonitor()
+    Public Sub ClearMonitor() Implements WmuxDALIntefaces.IUIManager.ClearMonitor
 
         Try
 

@@ -637,7 +637,7 @@ Partial Public Class frmCnfgMilRT
             If OPOSupported Then
                 ' While the mode is still NotInitialized the control is not filled, and
                 ' m_needHotStandbyRefresh records that it still needs initialization.
-                If CInt(m_ODUReflectionObjRef.HotStandbyObj.Mode) = CInt(CHwParamRadioButton.eHwParamRadioButtonStates.NotInitialized) Then
+                If CInt(m_ODUReflectionObjRef.HotStandbyObj.Mode) = CInt(CHotStandby.eHotStandbyModes.none) Then
                     m_needHotStandbyRefresh = True
                 Else
                     Dim siteType As eSites = eSites.Master
@@ -670,7 +670,7 @@ Partial Public Class frmCnfgMilRT
 
             ' A dirty control still at NotInitialized is not written, and the method returns
             ' False.
-            If ctlHotStanby.HotStanbyMode <> CHwParamRadioButton.eHwParamRadioButtonStates.NotInitialized Then
+            If ctlHotStanby.HotStanbyMode <> CHotStandby.eHotStandbyModes.none Then
                 m_ODUReflectionObjRef.HotStandbyMode = ctlHotStanby.HotStanbyMode
                 success = m_ODUReflectionObjRef.setObjData()
             End If

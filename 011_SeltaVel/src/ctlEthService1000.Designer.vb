@@ -131,7 +131,7 @@ Partial Class ctlEthService1000
         Me.EthViewARA.CaptionColor3 = ""
         Me.EthViewARA.CaptionRelativePosition = False
         Me.EthViewARA.CaptionSub = "Estimated Throughput [Mbps]"
-        Me.EthViewARA.ExpectedValues = BraveRo.LinkQualityCtrl.eExpectedValues.SubLimit
+        Me.EthViewARA.ExpectedValues = BraveRo.LinkQualityCtrl.eExpectedValues.Positive0100
         Me.EthViewARA.Font = New System.Drawing.Font("Tahoma", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.EthViewARA.HeaderStyle = System.Windows.Forms.ColumnHeaderStyle.None
         Me.EthViewARA.ImageSize = New System.Drawing.Size(24, 24)
@@ -146,13 +146,13 @@ Partial Class ctlEthService1000
         Me.EthViewARA.SizeColor1 = "0.35"
         Me.EthViewARA.SizeColor2 = "0.5"
         Me.EthViewARA.SmallFont = New System.Drawing.Font("Tahoma", 6.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.EthViewARA.Style = BraveRo.LinkQualityCtrl.eStyle.None
+        Me.EthViewARA.Style = BraveRo.LinkQualityCtrl.eStyle.SingleColor
         Me.EthViewARA.SubLimit = 0
         Me.EthViewARA.TabIndex = 4
         Me.EthViewARA.Title = ""
         Me.EthViewARA.TittleLocal = ""
         Me.EthViewARA.TittleRemote = ""
-        Me.EthViewARA.Type = BraveRo.LinkQualityCtrl.eBar.Percentage_TwoColor
+        Me.EthViewARA.Type = BraveRo.LinkQualityCtrl.eBar.EthARA
         '
         'EthView
         '

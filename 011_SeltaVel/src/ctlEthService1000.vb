@@ -295,7 +295,7 @@ Public Class ctlEthService1000
             EthViewARA.SubLimit = 100
             EthViewARA.BarSize = 40.0
             EthViewARA.BarColor = Color.LightGreen
-            EthViewARA.Style = LinkQualityCtrl.eStyle.None
+            EthViewARA.Style = LinkQualityCtrl.eStyle.SingleColor
             EthViewARA.BlendColor1 = Color.LightGreen
             EthViewARA.BlendColor2 = Color.ForestGreen
             ' Labels are reapplied here as well, so calling Adjust after a culture change
@@ -522,7 +522,7 @@ Public Class ctlEthService1000
             If Link.MasterSiteReflector.RingObj.Supported AndAlso Link.SlaveSiteReflector.RingObj.Supported Then
                 ' Unblocked RPL on an Ethernet ring link shows the idle suffix with a flat
                 ' InactiveCaption background.
-                If Link.MasterSiteReflector.RingObj.RPLStatus = CRingDataObj.eRPLStatuses.Unblocked AndAlso Link.MasterSiteReflector.RingObj.LinkMode = CRingDataObj.eRingLinkMode.Ethernet Then
+                If Link.MasterSiteReflector.RingObj.RPLStatus = CRingDataObj.eRPLStatuses.UnBlocked AndAlso Link.MasterSiteReflector.RingObj.LinkMode = CRingDataObj.eRingLinkMode.RPL Then
                     If Not lblgEth.Text.Equals(GlobalResource.ctlEthService1000Txt_lblgEth + " " + GlobalResource.RingIdleMode) Then
                         lblgEth.Text = GlobalResource.ctlEthService1000Txt_lblgEth + " " + GlobalResource.RingIdleMode
                     End If
@@ -532,7 +532,7 @@ Public Class ctlEthService1000
 
                 ' Blocked RPL on an Ethernet ring link shows the active suffix with the normal
                 ' gradient.
-                If Link.MasterSiteReflector.RingObj.RPLStatus = CRingDataObj.eRPLStatuses.Blocked AndAlso Link.MasterSiteReflector.RingObj.LinkMode = CRingDataObj.eRingLinkMode.Ethernet Then
+                If Link.MasterSiteReflector.RingObj.RPLStatus = CRingDataObj.eRPLStatuses.Blocked AndAlso Link.MasterSiteReflector.RingObj.LinkMode = CRingDataObj.eRingLinkMode.RPL Then
                     If Not lblgEth.Text.Equals(GlobalResource.ctlEthService1000Txt_lblgEth + " " + GlobalResource.RingActiveMode) Then
                         lblgEth.Text = GlobalResource.ctlEthService1000Txt_lblgEth + " " + GlobalResource.RingActiveMode
                     End If
@@ -541,7 +541,7 @@ Public Class ctlEthService1000
                 End If
 
                 ' A non-Ethernet link mode or an Offline RPL restores the plain header text.
-                If Link.MasterSiteReflector.RingObj.LinkMode <> CRingDataObj.eRingLinkMode.Ethernet OrElse Link.MasterSiteReflector.RingObj.RPLStatus = CRingDataObj.eRPLStatuses.Offline Then
+                If Link.MasterSiteReflector.RingObj.LinkMode <> CRingDataObj.eRingLinkMode.RPL OrElse Link.MasterSiteReflector.RingObj.RPLStatus = CRingDataObj.eRPLStatuses.NotApplicable Then
                     If Not lblgEth.Text.Equals(GlobalResource.ctlEthService1000Txt_lblgEth) Then
                         lblgEth.Text = GlobalResource.ctlEthService1000Txt_lblgEth
                     End If

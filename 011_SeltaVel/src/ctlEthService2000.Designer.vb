@@ -152,7 +152,7 @@ Partial Class ctlEthService2000
         Me.EthViewARA.CaptionColor3 = ""
         Me.EthViewARA.CaptionRelativePosition = False
         Me.EthViewARA.CaptionSub = "Estimated Throughput [Mbps]"
-        Me.EthViewARA.ExpectedValues = BraveRo.LinkQualityCtrl.eExpectedValues.Wireless
+        Me.EthViewARA.ExpectedValues = BraveRo.LinkQualityCtrl.eExpectedValues.Positive0100
         Me.EthViewARA.Font = New System.Drawing.Font("Tahoma", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.EthViewARA.HeaderStyle = System.Windows.Forms.ColumnHeaderStyle.None
         Me.EthViewARA.ImageSize = New System.Drawing.Size(24, 24)
@@ -167,13 +167,13 @@ Partial Class ctlEthService2000
         Me.EthViewARA.SizeColor1 = "0.35"
         Me.EthViewARA.SizeColor2 = "0.5"
         Me.EthViewARA.SmallFont = New System.Drawing.Font("Tahoma", 6.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.EthViewARA.Style = BraveRo.LinkQualityCtrl.eStyle.Classic_Bar
+        Me.EthViewARA.Style = BraveRo.LinkQualityCtrl.eStyle.SingleColor
         Me.EthViewARA.SubLimit = 0
         Me.EthViewARA.TabIndex = 4
         Me.EthViewARA.Title = ""
         Me.EthViewARA.TittleLocal = ""
         Me.EthViewARA.TittleRemote = ""
-        Me.EthViewARA.Type = BraveRo.LinkQualityCtrl.eBar.Disabled
+        Me.EthViewARA.Type = BraveRo.LinkQualityCtrl.eBar.EthARA
         '
         'EthView
         '

@@ -41,7 +41,7 @@ Public Class ctlEthService2000
     ''' handled in order: frame-fill first, ring state last, so an idle ring's header colors win
     ''' over the frame-fill colors.
     ''' </summary>
-    Public Sub UpdateControl(ByVal p_isLocal As Boolean)
+    Public Sub UpdateControl(ByVal p_isLocal As Boolean) Implements IEthServiceControl.UpdateControl
         Try
             Static iLocalPreviousTotalFrames As UInt32 = 0
             Static iRemotePreviousTotalFrames As UInt32 = 0
@@ -71,8 +71,7 @@ Public Class ctlEthService2000
                         iLocalPreviousTotalFrames)
 
                     sItemText = CEthernetTraficCalculatorModel.TpPortInFrames( _
-                        .InFrames, _
-                        .ErrInFrames, _
+                        Link.LocalMonitor.MonitorDataObj, _
                         iLocalDeltaFrames, iLocalAbsoluteTotalFrames)
                     ' rbtKbps checked means bit rate is shown, otherwise frames. Only the matching
                     ' figure is written, and only when it differs, so unchanged cells are not
@@ -82,19 +81,18 @@ Public Class ctlEthService2000
                     End If
 
                     sItemText = CEthernetTraficCalculatorModel.TpPortInBytes( _
-                        .InByets, _
-                        .ErrInbyets, _
+                        Link.LocalMonitor.MonitorDataObj, _
                         iLocalDeltaFrames, iLocalAbsoluteTotalBytes)
                     If rbtKbps.Checked AndAlso Not EthView.Items(0).SubItems(iCurrentItemIndex).Text.Equals(sItemText) Then
                         EthView.Items(0).SubItems(iCurrentItemIndex).Text = sItemText
                     End If
 
-                    sItemText = CEthernetTraficCalculatorModel.TpPortOutFrames(.OutFrames, iLocalDeltaFrames, iLocalPreviousOutFrames)
+                    sItemText = CEthernetTraficCalculatorModel.TpPortOutFrames(Link.LocalMonitor.MonitorDataObj, iLocalDeltaFrames, iLocalPreviousOutFrames)
                     If Not rbtKbps.Checked AndAlso Not EthView.Items(1).SubItems(iCurrentItemIndex).Text.Equals(sItemText) Then
                         EthView.Items(1).SubItems(iCurrentItemIndex).Text = sItemText
                     End If
 
-                    sItemText = CEthernetTraficCalculatorModel.TpPortOutBytes(.OutBytes, iLocalDeltaFrames, iLocalPreviousOutBytes)
+                    sItemText = CEthernetTraficCalculatorModel.TpPortOutBytes(Link.LocalMonitor.MonitorDataObj, iLocalDeltaFrames, iLocalPreviousOutBytes)
                     If rbtKbps.Checked AndAlso Not EthView.Items(1).SubItems(iCurrentItemIndex).Text.Equals(sItemText) Then
                         EthView.Items(1).SubItems(iCurrentItemIndex).Text = sItemText
                     End If
@@ -108,27 +106,25 @@ Public Class ctlEthService2000
                         iRemotePreviousTotalFrames)
 
                     sItemText = CEthernetTraficCalculatorModel.TpPortInFrames( _
-                        .InFrames, _
-                        .ErrInFrames, _
+                        Link.RemoteMonitor.MonitorDataObj, _
                         iRemoteDeltaFrames, iRemoteAbsoluteTotalFrames)
                     If Not rbtKbps.Checked AndAlso Not EthView.Items(0).SubItems(iCurrentItemIndex).Text.Equals(sItemText) Then
                         EthView.Items(0).SubItems(iCurrentItemIndex).Text = sItemText
                     End If
 
                     sItemText = CEthernetTraficCalculatorModel.TpPortInBytes( _
-                        .InByets, _
-                        .ErrInbyets, _
+                        Link.RemoteMonitor.MonitorDataObj, _
                         iRemoteDeltaFrames, iRemoteAbsoluteTotalBytes)
                     If rbtKbps.Checked AndAlso Not EthView.Items(0).SubItems(iCurrentItemIndex).Text.Equals(sItemText) Then
                         EthView.Items(0).SubItems(iCurrentItemIndex).Text = sItemText
                     End If
 
-                    sItemText = CEthernetTraficCalculatorModel.TpPortOutFrames(.OutFrames, iRemoteDeltaFrames, iRemotePreviousOutFrames)
+                    sItemText = CEthernetTraficCalculatorModel.TpPortOutFrames(Link.RemoteMonitor.MonitorDataObj, iRemoteDeltaFrames, iRemotePreviousOutFrames)
                     If Not rbtKbps.Checked AndAlso Not EthView.Items(1).SubItems(iCurrentItemIndex).Text.Equals(sItemText) Then
                         EthView.Items(1).SubItems(iCurrentItemIndex).Text = sItemText
                     End If
 
-                    sItemText = CEthernetTraficCalculatorModel.TpPortOutBytes(.OutBytes, iRemoteDeltaFrames, iRemotePreviousOutBytes)
+                    sItemText = CEthernetTraficCalculatorModel.TpPortOutBytes(Link.RemoteMonitor.MonitorDataObj, iRemoteDeltaFrames, iRemotePreviousOutBytes)
                     If rbtKbps.Checked AndAlso Not EthView.Items(1).SubItems(iCurrentItemIndex).Text.Equals(sItemText) Then
                         EthView.Items(1).SubItems(iCurrentItemIndex).Text = sItemText
                     End If
@@ -151,7 +147,7 @@ Public Class ctlEthService2000
     ''' Empties both end columns and resets the header colors and notifier. The ring text in lblgEth
     ''' is left as it is.
     ''' </summary>
-    Public Sub Clear(ByVal p_isARASupported As Boolean)
+    Public Sub Clear(ByVal p_isARASupported As Boolean) Implements IEthServiceControl.Clear
         Try
             Dim i As Integer
             For i = 0 To EthView.Items.Count - 1 Step 1
@@ -180,7 +176,7 @@ Public Class ctlEthService2000
     ''' Clears only the remote column and bar cell. The frame-fill notifier is hidden too, because
     ''' it needs both ends in Full mode.
     ''' </summary>
-    Public Sub ClearRemoteMonitor(ByVal p_isARASupported As Boolean)
+    Public Sub ClearRemoteMonitor(ByVal p_isARASupported As Boolean) Implements IEthServiceControl.ClearRemoteMonitor
         Try
             Dim i As Integer
             For i = 0 To EthView.Items.Count - 1 Step 1
@@ -206,13 +202,13 @@ Public Class ctlEthService2000
     ''' Overrides the designer bar settings (BarSize 66.7 becomes 40, SubLimit 0 becomes 100), then
     ''' reapplies the texts.
     ''' </summary>
-    Public Sub Adjust()
+    Public Sub Adjust() Implements IEthServiceControl.Adjust
         Try
             EthViewARA.CaptionRelativePosition = False
             EthViewARA.SubLimit = 100
             EthViewARA.BarSize = 40.0
             EthViewARA.BarColor = Color.LightGreen
-            EthViewARA.Style = BraveRo.LinkQualityCtrl.eStyle.Classic_Bar
+            EthViewARA.Style = BraveRo.LinkQualityCtrl.eStyle.SingleColor
             EthViewARA.BlendColor1 = Color.LightGreen
             EthViewARA.BlendColor2 = Color.ForestGreen
 
@@ -228,7 +224,7 @@ Public Class ctlEthService2000
     ''' Other community types do nothing. The statics cache the last values pushed to the bar, and
     ''' the lists stay Nothing until the first change is copied in.
     ''' </summary>
-    Public Sub ARAEthTroughputUpdate(ByVal p_communityType As GlobalConsts.eCommunityType)
+    Public Sub ARAEthTroughputUpdate(ByVal p_communityType As GlobalConsts.eCommunityType) Implements IEthServiceControl.ARAEthTroughputUpdate
         Static m_fEthMinE1 As Double
         Static m_fEthMinE2 As Double
         Static m_fEthMaxE1 As Double
@@ -410,7 +406,7 @@ Public Class ctlEthService2000
                Link.SlaveSiteReflector.RingObj IsNot Nothing AndAlso _
                Link.MasterSiteReflector.RingObj.Supported AndAlso Link.SlaveSiteReflector.RingObj.Supported Then
 
-                If Link.MasterSiteReflector.RingObj.RPLStatus = CRingDataObj.eRPLStatuses.Idle AndAlso Link.MasterSiteReflector.RingObj.LinkMode = CRingDataObj.eRingLinkMode.Ring Then
+                If Link.MasterSiteReflector.RingObj.RPLStatus = CRingDataObj.eRPLStatuses.UnBlocked AndAlso Link.MasterSiteReflector.RingObj.LinkMode = CRingDataObj.eRingLinkMode.RPL Then
                     If Not lblgEth.Text.Equals(GlobalResource.ctlEthService1000Txt_lblgEth & " " & GlobalResource.RingIdleMode) Then
                         lblgEth.Text = GlobalResource.ctlEthService1000Txt_lblgEth & " " & GlobalResource.RingIdleMode
                     End If
@@ -419,7 +415,7 @@ Public Class ctlEthService2000
                 End If
 
 
-                If Link.MasterSiteReflector.RingObj.RPLStatus = CRingDataObj.eRPLStatuses.Active AndAlso Link.MasterSiteReflector.RingObj.LinkMode = CRingDataObj.eRingLinkMode.Ring Then
+                If Link.MasterSiteReflector.RingObj.RPLStatus = CRingDataObj.eRPLStatuses.Blocked AndAlso Link.MasterSiteReflector.RingObj.LinkMode = CRingDataObj.eRingLinkMode.RPL Then
                     If Not lblgEth.Text.Equals(GlobalResource.ctlEthService1000Txt_lblgEth & " " & GlobalResource.RingActiveMode) Then
                         lblgEth.Text = GlobalResource.ctlEthService1000Txt_lblgEth & " " & GlobalResource.RingActiveMode
                     End If
@@ -430,7 +426,7 @@ Public Class ctlEthService2000
                     End If
                 End If
 
-                If Link.MasterSiteReflector.RingObj.LinkMode <> CRingDataObj.eRingLinkMode.Ring OrElse Link.MasterSiteReflector.RingObj.RPLStatus = CRingDataObj.eRPLStatuses.NoRPL Then
+                If Link.MasterSiteReflector.RingObj.LinkMode <> CRingDataObj.eRingLinkMode.RPL OrElse Link.MasterSiteReflector.RingObj.RPLStatus = CRingDataObj.eRPLStatuses.NotApplicable Then
                     If Not lblgEth.Text.Equals(GlobalResource.ctlEthService1000Txt_lblgEth) Then
                         lblgEth.Text = GlobalResource.ctlEthService1000Txt_lblgEth
                     End If

@@ -134,19 +134,19 @@ Public Class ctlMonitor
                     Try
                         ' Values not listed keep the previous colours.
                         Select Case Link.RemoteProductId.ForwardsCompatibility
-                            Case CProductID.eMismatch.compatible
+                            Case CProductID.eMismatch.eMSMNormal
                                 StatusLbl.GradientColorOne = Color.LightGreen
                                 StatusLbl.GradientColorTwo = Color.ForestGreen
-                            Case CProductID.eMismatch.Minor, CProductID.eMismatch.CrossConfigMajor
+                            Case CProductID.eMismatch.eMSMFullCompatibilityRemoteUpgradeAvailable, CProductID.eMismatch.eMSMFullCompatibilityLocalUpgradeAvailable
                                 StatusLbl.GradientColorOne = Color.LightGreen
                                 StatusLbl.GradientColorTwo = Color.ForestGreen
-                            Case CProductID.eMismatch.Major, CProductID.eMismatch.CrossProjectMajor
+                            Case CProductID.eMismatch.eMSMRestrictedCompatibilityRemoteUpgradeRecomended, CProductID.eMismatch.eMSMRestrictedCompatibilityLocalUpgradeRecomended
                                 StatusLbl.GradientColorOne = Color.White
                                 StatusLbl.GradientColorTwo = Color.Magenta
-                            Case CProductID.eMismatch.Unprotected, CProductID.eMismatch.Transparent
+                            Case CProductID.eMismatch.eMSMSoftwareUpgradeRemoteUpgradeRequired, CProductID.eMismatch.eMSMSoftwareUpgradeLocalUpgradeRequired
                                 StatusLbl.GradientColorOne = Color.White
                                 StatusLbl.GradientColorTwo = Color.Maroon
-                            Case CProductID.eMismatch.Unreflected, CProductID.eMismatch.Unknown
+                            Case CProductID.eMismatch.eMSMVersionsIncompatibilityRemoteUpgradeRequired, CProductID.eMismatch.eMSMVersionsIncompatibilityLocalUpgradeRequired
                                 StatusLbl.GradientColorOne = Color.Red
                                 StatusLbl.GradientColorTwo = Color.MistyRose
                         End Select
@@ -313,7 +313,7 @@ Public Class ctlMonitor
     ''' Dispose
     ''' </summary>
     ''' <remarks></remarks>
-    Public Sub Dispose() Implements IMonitor.Dispose
+    Public Overloads Sub Dispose() Implements IMonitor.Dispose
         ' IMonitor.Dispose goes to the UserControl Dispose, which runs the override in the
         ' designer file.
         MyBase.Dispose()
@@ -463,7 +463,7 @@ Public Class ctlMonitor
     ''' </summary>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public Function CloseFile() As Boolean Implements IMonitor.CloseFile
+    Public Function CloseFile() As Boolean 
         Dim bResult As Boolean
         Try
 
@@ -483,7 +483,7 @@ Public Class ctlMonitor
     ''' <value></value>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public Property LogToFile() As Boolean Implements IMonitor.LogToFile
+    Public Property LogToFile() As Boolean 
         Get
             Return m_MonitorOutput.LogToFile
         End Get
@@ -506,7 +506,7 @@ Public Class ctlMonitor
         End Set
     End Property
 
-    Public ReadOnly Property FilePath() As String Implements IMonitor.FilePath
+    Public ReadOnly Property FilePath() As String 
         Get
             Return m_MonitorOutput.FilePath
         End Get
@@ -519,7 +519,7 @@ Public Class ctlMonitor
     ''' <param name="Caption">File caption</param>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public Function OpenFile(ByVal sFilePath As String, ByVal Caption As String) As Boolean Implements IMonitor.OpenFile
+    Public Function OpenFile(ByVal sFilePath As String, ByVal Caption As String) As Boolean 
         Return OpenFile(sFilePath, Caption, False)
     End Function
 
@@ -529,7 +529,7 @@ Public Class ctlMonitor
     ''' <param name="sFilePath"></param>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public Function OpenFile(ByVal sFilePath As String) As Boolean Implements IMonitor.OpenFile
+    Public Function OpenFile(ByVal sFilePath As String) As Boolean 
         Return OpenFile(sFilePath, "")
 
     End Function
@@ -542,7 +542,7 @@ Public Class ctlMonitor
     ''' <param name="bAppend">Whether there is a request to append to an existing file</param>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public Function OpenFile(ByVal sFilePath As String, ByVal Caption As String, ByVal bAppend As Boolean) As Boolean Implements IMonitor.OpenFile
+    Public Function OpenFile(ByVal sFilePath As String, ByVal Caption As String, ByVal bAppend As Boolean) As Boolean 
         Try
             ' The title row comes from the data collector, so the file header matches the rows
             ' SaveFile writes.
@@ -728,19 +728,19 @@ Public Class ctlMonitor
             End If
 
             Select Case e.EventID
-                Case CBLStateMachine.EventID.LinkOff
+                Case CBLStateMachine.EventID.EIDLinkOff
                     GlobalMethods.Log("*************   Monitor : The State changed to Link Off", False)
-                Case CBLStateMachine.EventID.LinkOn
+                Case CBLStateMachine.EventID.EIDLinkOn
                     GlobalMethods.Log("*************   Monitor : The State changed to Link On", False)
-                Case CBLStateMachine.EventID.MCOff
+                Case CBLStateMachine.EventID.EIDConnectionOff
                     GlobalMethods.Log("*************   Monitor : The State changed to Connection Off", False)
-                Case CBLStateMachine.EventID.TDMOn
+                Case CBLStateMachine.EventID.EIDTDMOn
                     GlobalMethods.Log("*************   Monitor : The State changed to TDM On", False)
                     serviceUpdated()
-                Case CBLStateMachine.EventID.ETHOn
+                Case CBLStateMachine.EventID.EIDEthernetOn
                     GlobalMethods.Log("*************   Monitor : The State changed to EIDEthernetOn", False)
                     serviceUpdated()
-                Case CBLStateMachine.EventID.AllServicesOff
+                Case CBLStateMachine.EventID.EIDNoServices
                     ' serviceUpdated can enable the monitors from ARASupported, so it runs first
                     ' and the monitors are switched off after it.
                     serviceUpdated()
@@ -759,17 +759,12 @@ Public Class ctlMonitor
                         m_ctlRadioInterface.TxRatioMonitorEnabled = False
                     End If
 
-                Case CBLStateMachine.EventID.NoServices
+                Case CBLStateMachine.EventID.EIDNoServices
                     GlobalMethods.Log("*************   Monitor : The State changed to No Services", False)
                     serviceUpdated()
-                Case CBLStateMachine.EventID.TDMChanged
+                Case CBLStateMachine.EventID.EIDTDMChanged
                     GlobalMethods.Log("*************   Monitor : The State changed to TDM Changed", False)
                     serviceUpdated()
-                ' These events are recognised but need no action here.
-                Case CBLStateMachine.EventID.EquipmentSwitchTransition
-                Case CBLStateMachine.EventID.RepeaterChanged
-                Case CBLStateMachine.EventID.IduChanged
-                Case CBLStateMachine.EventID.EthGrossChanged
             End Select
         Catch ex As Exception
             ErrorLogger.addToLog(ex.StackTrace, ex.Message)
@@ -1206,8 +1201,8 @@ Public Class ctlMonitor
             ' Rows are written only while logging is on. LogToFile starts and stops the timer that
             ' calls this method.
             If m_MonitorOutput.LogToFile Then
-                Dim m_MonitorDataLocal As CMonitorData = Link.LocalMonitor.MonitorDataObj
-                Dim m_MonitorDataRemote As CMonitorData = Link.RemoteMonitor.MonitorDataObj
+                Dim m_MonitorDataLocal As CMonitorDataObj = Link.LocalMonitor.MonitorDataObj
+                Dim m_MonitorDataRemote As CMonitorDataObj = Link.RemoteMonitor.MonitorDataObj
 
                 ' The log file is big enough to prevent from checking if data should be written
                 If m_lLogFileLines < 99998 Then
@@ -1275,7 +1270,7 @@ Public Class ctlMonitor
 
             ' TDM counters and line statuses are updated only while the state machine is not
             ' disconnected and at least one trunk is active.
-            If Link.LinkManager.BLStateMachine.CurrentStateID <> CBLStateMachine.StateID.LinkDisConnected AndAlso Not m_ctlTDMService Is Nothing AndAlso m_activeTDMTrunks > 0 Then
+            If Link.LinkManager.BLStateMachine.CurrentStateID <> CBLStateMachine.StateID.SIDConnectionOff AndAlso Not m_ctlTDMService Is Nothing AndAlso m_activeTDMTrunks > 0 Then
 
                 m_ctlTDMService.MonitorEnabled = True
 
@@ -1533,8 +1528,8 @@ Public Class ctlMonitor
 #Region "Monitor Properties"
     Private m_ctlTrapsViewer As BraveRo.Interfaces.ICtlTrapsViewer
     Private m_ctlRadioInterface As ctlRadioInterface
-    Private m_ctlEthService As BraveRo.Interfaces.ICtlServiceMonitor
-    Private m_ctlTDMService As BraveRo.Interfaces.ICtlServiceMonitor
+    Private m_ctlEthService As BraveRo.Interfaces.IEthServiceControl
+    Private m_ctlTDMService As BraveRo.Interfaces.ITDMServiceControl
     Private m_ctlGSSMonitor As BraveRo.ctlGSSMonitor
 #End Region
 
@@ -1597,8 +1592,8 @@ Public Class ctlMonitor
             ' This is true only during SPECTRUM_ANALYSIS with a Transparent or Unprotected remote.
             ' UpdateStatus shows those same cases in maroon.
             If Link.BasicDataObj.LinkStatus = eLinkStatus.SPECTRUM_ANALYSIS Then
-                If Link.RemoteProductId.ForwardsCompatibility = CProductID.eMismatch.Transparent OrElse _
-                    Link.RemoteProductId.ForwardsCompatibility = CProductID.eMismatch.Unprotected Then
+                If Link.RemoteProductId.ForwardsCompatibility = CProductID.eMismatch.eMSMSoftwareUpgradeLocalUpgradeRequired OrElse _
+                    Link.RemoteProductId.ForwardsCompatibility = CProductID.eMismatch.eMSMSoftwareUpgradeRemoteUpgradeRequired Then
                     Return True
                 End If
             End If

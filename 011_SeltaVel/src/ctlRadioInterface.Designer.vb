@@ -66,7 +66,7 @@ Partial Class ctlRadioInterface
         Me.RadioView.Size = New System.Drawing.Size(702, 48)
         Me.RadioView.StartBarColor = System.Drawing.Color.Transparent
         Me.RadioView.TabIndex = 2
-        Me.RadioView.Type = WmuxWizard.RadioViewCtrl.eType.SingleRSSwithATPC
+        Me.RadioView.Type = WmuxWizard.RadioViewCtrl.eType.Normal
         Me.RadioView.Wizard = False
         '
         'lblRemote

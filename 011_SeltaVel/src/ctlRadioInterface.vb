@@ -12,10 +12,10 @@ Public Class ctlRadioInterface
         Try
             If p_isAraSupported Then
                 Me.Visible = True
-                RadioView.Type = RadioViewCtrl.eType.SingleRSSwithATPC
+                RadioView.Type = RadioViewCtrl.eType.Normal
             Else
                 Me.Visible = False
-                RadioView.Type = RadioViewCtrl.eType.SingleRSS
+                RadioView.Type = RadioViewCtrl.eType.Minimal
             End If
             RadioView.UpdateItemsText()
             RadioView.StartBarColor = Color.LightGreen

@@ -176,7 +176,7 @@ Partial Class ctlTDMService1000
         Me.TDMViewARA.CaptionRelativePosition = False
         Me.TDMViewARA.CaptionSub = "     Estimated Time Between Errors"
         Me.TDMViewARA.Dock = System.Windows.Forms.DockStyle.Fill
-        Me.TDMViewARA.ExpectedValues = BraveRo.LinkQualityCtrl.eExpectedValues.None
+        Me.TDMViewARA.ExpectedValues = BraveRo.LinkQualityCtrl.eExpectedValues.Positive0100
         Me.TDMViewARA.Font = New System.Drawing.Font("Tahoma", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.TDMViewARA.HeaderStyle = System.Windows.Forms.ColumnHeaderStyle.None
         Me.TDMViewARA.ImageSize = New System.Drawing.Size(16, 16)
@@ -191,13 +191,13 @@ Partial Class ctlTDMService1000
         Me.TDMViewARA.SizeColor1 = "0.35"
         Me.TDMViewARA.SizeColor2 = "0.5"
         Me.TDMViewARA.SmallFont = New System.Drawing.Font("Tahoma", 6.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(204, Byte))
-        Me.TDMViewARA.Style = BraveRo.LinkQualityCtrl.eStyle.Short
+        Me.TDMViewARA.Style = BraveRo.LinkQualityCtrl.eStyle.MultipleColor
         Me.TDMViewARA.SubLimit = 0
         Me.TDMViewARA.TabIndex = 1
         Me.TDMViewARA.Title = ""
         Me.TDMViewARA.TittleLocal = "Local"
         Me.TDMViewARA.TittleRemote = "Remote"
-        Me.TDMViewARA.Type = BraveRo.LinkQualityCtrl.eBar.LeftBar
+        Me.TDMViewARA.Type = BraveRo.LinkQualityCtrl.eBar.TDMARA
         '
         'pnlTDM
         '

@@ -194,10 +194,10 @@ Public Class ctlTDMService1000
                         ' The external-equipment status is read from TDMLineStatus(1). It goes to
                         ' row 0 of TDMViewExternal and to status slot 1, which is free because
                         ' this runs only with exactly one trunk.
-                        StatusLine(monitorDataObj.TDMLineStatus(1), 1, TDMViewExternal, iLocal, 1)
+                        StatusLine(monitorDataObj.get_TDMLineStatus(1), 1, TDMViewExternal, iLocal, 1)
                         TDMBackupUpdate()
                     End If
-                    StatusLine(monitorDataObj.TDMLineStatus(iTrunk), iTrunk, TDMView, iLocal)
+                    StatusLine(monitorDataObj.get_TDMLineStatus(iTrunk), iTrunk, TDMView, iLocal)
 
                     'Clear backup views (Local, remote state and active configuration) in case
                     'that the backup is no longer supported
@@ -270,7 +270,7 @@ Public Class ctlTDMService1000
     ''' Does nothing unless p_isARASupported. Empties the local and remote cells of all three views
     ''' and hides the active-link label.
     ''' </summary>
-    Public Sub clear(ByVal p_isARASupported As Boolean)
+    Public Sub clear(ByVal p_isARASupported As Boolean) Implements BraveRo.Interfaces.ITDMServiceControl.clear
         Try
             If p_isARASupported Then
                 For i As Integer = 0 To TDMViewARA.Items.Count - 1
@@ -319,7 +319,7 @@ Public Class ctlTDMService1000
     ''' Empties only the remote columns but still resets every icon, since each icon combines both
     ''' ends.
     ''' </summary>
-    Public Sub ClearRemote(ByVal p_isARASupported As Boolean)
+    Public Sub ClearRemote(ByVal p_isARASupported As Boolean) Implements BraveRo.Interfaces.ITDMServiceControl.ClearRemote
         Try
             If p_isARASupported Then
                 For i As Integer = 0 To TDMViewARA.Items.Count - 1
@@ -358,7 +358,7 @@ Public Class ctlTDMService1000
         End Try
     End Sub
 
-    Public Sub araTdmQualityUpdate(ByVal p_clearCounters As Boolean, ByVal p_communityType As eCommunityType)
+    Public Sub araTdmQualityUpdate(ByVal p_clearCounters As Boolean, ByVal p_communityType As eCommunityType) Implements BraveRo.Interfaces.ITDMServiceControl.araTdmQualityUpdate
         ' Static locals keep their values between calls, one copy per control. Starting at -1
         ' makes the first CompareTDMValues report a change unless the quality itself is -1.
         Static CurrentTDMValue As Integer = -1
@@ -404,13 +404,13 @@ Public Class ctlTDMService1000
         End Try
     End Sub
 
-    Public Sub adjust()
+    Public Sub adjust() Implements BraveRo.Interfaces.ITDMServiceControl.adjust
         Try
             ' Overrides the designer's bar settings. SetTDMView calls this after every row-count
             ' change.
             TDMViewARA.BarSize = 90
             TDMViewARA.CaptionRelativePosition = True
-            TDMViewARA.Style = BraveRo.LinkQualityCtrl.eStyle.Short
+            TDMViewARA.Style = BraveRo.LinkQualityCtrl.eStyle.MultipleColor
             TDMViewARA.BlendColor1 = Color.LightGreen
             TDMViewARA.BlendColor2 = Color.ForestGreen
             TDMViewARA.LimitBorder = True
@@ -419,10 +419,10 @@ Public Class ctlTDMService1000
         End Try
     End Sub
 
-    Public Sub updateContextMenu()
+    Public Sub updateContextMenu() Implements BraveRo.Interfaces.ITDMServiceControl.updateContextMenu
     End Sub
 
-    Public Sub UpdatePorts()
+    Public Sub UpdatePorts() Implements BraveRo.Interfaces.ITDMServiceControl.UpdatePorts
     End Sub
 
     Public Property CountersCurrentMode As Boolean Implements BraveRo.Interfaces.ITDMServiceControl.CountersCurrentMode
@@ -902,7 +902,7 @@ Public Class ctlTDMService1000
                     End If
 
                     'Change Appearance
-                    If m_currentTDMActiveLink = CTDMBackupState.eTDMBackupCurrentActiveLinks.E1Link Then
+                    If m_currentTDMActiveLink = CTDMBackupState.eTDMBackupCurrentActiveLinks.eAirLinkIsActive Then
 
                         'Jump the BACKUP label to regular view
                         jumpTDMBackLabelFromExternalToRegular(True)
@@ -926,7 +926,7 @@ Public Class ctlTDMService1000
                         'Enable ARA control
                         TDMViewARA.Enabled = True
 
-                    ElseIf m_currentTDMActiveLink = CTDMBackupState.eTDMBackupCurrentActiveLinks.ExternalEquipment Then
+                    ElseIf m_currentTDMActiveLink = CTDMBackupState.eTDMBackupCurrentActiveLinks.eExternalLinkIsActive Then
 
                         jumpTDMBackLabelFromExternalToRegular(False)
 

@@ -299,7 +299,7 @@ Partial Class ctlTDMService1800
         Me.TDMViewARA.CaptionRelativePosition = False
         Me.TDMViewARA.CaptionSub = "     Estimated Time Between Errors"
         Me.TDMViewARA.Dock = System.Windows.Forms.DockStyle.Fill
-        Me.TDMViewARA.ExpectedValues = BraveRo.LinkQualityCtrl.eExpectedValues.from_55
+        Me.TDMViewARA.ExpectedValues = BraveRo.LinkQualityCtrl.eExpectedValues.Positive0100
         Me.TDMViewARA.Font = New System.Drawing.Font("Tahoma", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.TDMViewARA.HeaderStyle = System.Windows.Forms.ColumnHeaderStyle.None
         Me.TDMViewARA.ImageSize = New System.Drawing.Size(16, 16)
@@ -314,13 +314,13 @@ Partial Class ctlTDMService1800
         Me.TDMViewARA.SizeColor1 = "0.35"
         Me.TDMViewARA.SizeColor2 = "0.5"
         Me.TDMViewARA.SmallFont = New System.Drawing.Font("Microsoft Sans Serif", 6.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.TDMViewARA.Style = BraveRo.LinkQualityCtrl.eStyle.VerticalGradientMonView
+        Me.TDMViewARA.Style = BraveRo.LinkQualityCtrl.eStyle.MultipleColor
         Me.TDMViewARA.SubLimit = 0
         Me.TDMViewARA.TabIndex = 12
         Me.TDMViewARA.Title = "No Serv     Ethernet    Ethernet + TDM      "
         Me.TDMViewARA.TittleLocal = "Local"
         Me.TDMViewARA.TittleRemote = "Remote"
-        Me.TDMViewARA.Type = BraveRo.LinkQualityCtrl.eBar.Gradient
+        Me.TDMViewARA.Type = BraveRo.LinkQualityCtrl.eBar.TDMARA
         '
         'ctlTDMService1800
         '

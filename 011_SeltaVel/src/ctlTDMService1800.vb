@@ -197,7 +197,7 @@ Public Class ctlTDMService1800
     ''' Returns the panel to its disconnected state. The stored baselines are kept, so the next
     ''' counter read either keeps them or resets them by the rule in setTdmCurrentDrops.
     ''' </summary>
-    Public Sub clear(ByVal p_isARASupported As Boolean)
+    Public Sub clear(ByVal p_isARASupported As Boolean) Implements BraveRo.Interfaces.ITDMServiceControl.clear
         Try
             If p_isARASupported Then
                 For i As Integer = 0 To TDMViewARA.Items.Count() - 1
@@ -237,7 +237,7 @@ Public Class ctlTDMService1800
         End Try
     End Sub
 
-    Public Sub ClearRemote(ByVal p_isARASupported As Boolean)
+    Public Sub ClearRemote(ByVal p_isARASupported As Boolean) Implements BraveRo.Interfaces.ITDMServiceControl.ClearRemote
         Try
             If p_isARASupported Then
                 For i As Integer = 0 To TDMViewARA.Items.Count() - 1
@@ -263,7 +263,7 @@ Public Class ctlTDMService1800
     ''' a monitor that is Nothing, leaves m_str empty. In that case only a caption change triggers
     ''' TDMUpdatedData.
     ''' </summary>
-    Public Sub araTdmQualityUpdate(ByVal p_clearCounters As Boolean, ByVal p_communityType As GlobalConsts.eCommunityType)
+    Public Sub araTdmQualityUpdate(ByVal p_clearCounters As Boolean, ByVal p_communityType As GlobalConsts.eCommunityType) Implements BraveRo.Interfaces.ITDMServiceControl.araTdmQualityUpdate
         ' VB Static locals keep their value between calls for each instance. Starting at -1 makes
         ' the first compare report a change unless the quality is -1.
         Static previousLocalTDM As Int32 = -1
@@ -344,7 +344,7 @@ Public Class ctlTDMService1800
     ''' Overrides several designer values for the bar: bar size 66.7, second blend colour LawnGreen,
     ''' and the limit border and relative caption position that are off in the designer.
     ''' </summary>
-    Public Sub adjust()
+    Public Sub adjust() Implements BraveRo.Interfaces.ITDMServiceControl.adjust
         Try
             ' Sets the Bar Size
             TDMViewARA.BarSize = 90
@@ -353,7 +353,7 @@ Public Class ctlTDMService1800
             TDMViewARA.CaptionRelativePosition = True
 
             ' Sets the bars graphic style
-            TDMViewARA.Style = LinkQualityCtrl.eStyle.VerticalGradientMonView
+            TDMViewARA.Style = LinkQualityCtrl.eStyle.MultipleColor
 
             ' Colors used to paint the flat gradients
             TDMViewARA.BlendColor1 = Color.LightGreen
@@ -370,7 +370,7 @@ Public Class ctlTDMService1800
     ''' Loopbacks are offered only when trunks exist and the user is not VIP_User. This is not
     ''' re-evaluated automatically; the host must call it.
     ''' </summary>
-    Public Sub updateContextMenu()
+    Public Sub updateContextMenu() Implements BraveRo.Interfaces.ITDMServiceControl.updateContextMenu
         If Link.BasicDataObj.CurrentTrunksNbr > 0 AndAlso _
             UserType <> GlobalConsts.eUserType.VIP_User Then
             mnuItmLoopbacks.Enabled = True
@@ -379,7 +379,7 @@ Public Class ctlTDMService1800
         End If
     End Sub
 
-    Public Shadows Property Anchor() As AnchorStyles
+    Public Shadows Property Anchor() As AnchorStyles Implements BraveRo.Interfaces.ITDMServiceControl.Anchor
         Get
             Return MyBase.Anchor
         End Get
@@ -388,7 +388,7 @@ Public Class ctlTDMService1800
         End Set
     End Property
 
-    Public Sub UpdatePorts()
+    Public Sub UpdatePorts() Implements BraveRo.Interfaces.ITDMServiceControl.UpdatePorts
         Try
             TDMPortsLocal.Update(Link.LocalSiteReflector.IDUObj.MountedTrunksNbr, True)
             TDMPortsRemote.Update(Link.RemoteSiteReflector.IDUObj.MountedTrunksNbr, False)
@@ -599,7 +599,7 @@ Public Class ctlTDMService1800
             ' Rechecks the limited state and trunk count on click, because the menu's enabled
             ' state is set only when updateContextMenu runs.
             If Link.LimitedStatesManager IsNot Nothing AndAlso _
-               Link.LimitedStatesManager.CheckLimitedState() = CLimitedStatesManager.eApplicationStates.LIMITED_STATE Then
+               Link.LimitedStatesManager.CheckLimitedState() = CLimitedStatesManager.eApplicationStates.eLimited Then
                 MessageBox.Show(GlobalConsts.UNSUPPORTED_DUE_LIMITED, _
                                 GlobalConsts.SeltaVelName, _
                                 MessageBoxButtons.OK, _
@@ -661,11 +661,11 @@ Public Class ctlTDMService1800
                 lblHotStandbyActive.Text = HotStandby.HotStandbyDisplayValue
             End If
 
-            If HotStandby.Status = CHotStandby.eHotStandbyStatuses.Current_Active Then
+            If HotStandby.Status = CHotStandby.eHotStandbyStatuses.active Then
                 lblHotStandbyActive.ForeColor = SystemColors.HighlightText
                 lblHotStandbyActive.Visible = True
 
-                If HotStandby.Mode = CHotStandby.eHotStandbyModes.Type_2 Then
+                If HotStandby.Mode = CHotStandby.eHotStandbyModes.secondary Then
                     lblgTDM.BackColor = Color.Red
                     lblgTDM.BackColorDark = Color.Red
                     lblgTDM.BackColorLight = Color.Red
@@ -676,11 +676,11 @@ Public Class ctlTDMService1800
                 End If
 
 
-            ElseIf HotStandby.Status = CHotStandby.eHotStandbyStatuses.Not_Active Then
+            ElseIf HotStandby.Status = CHotStandby.eHotStandbyStatuses.notActive Then
                 lblHotStandbyActive.ForeColor = SystemColors.InactiveCaptionText
                 lblHotStandbyActive.Visible = True
 
-                If HotStandby.Mode = CHotStandby.eHotStandbyModes.Type_1 Then
+                If HotStandby.Mode = CHotStandby.eHotStandbyModes.primary Then
                     lblgTDM.BackColor = Color.Red
                     lblgTDM.BackColorDark = Color.Red
                     lblgTDM.BackColorLight = Color.Red

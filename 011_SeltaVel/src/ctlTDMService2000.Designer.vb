@@ -298,7 +298,7 @@ Partial Class ctlTDMService2000
         Me.TDMViewAMA.CaptionRelativePosition = False
         Me.TDMViewAMA.CaptionSub = "     TDM Block Failure Ratio"
         Me.TDMViewAMA.Dock = System.Windows.Forms.DockStyle.Fill
-        Me.TDMViewAMA.ExpectedValues = BraveRo.LinkQualityCtrl.eExpectedValues.eNormal
+        Me.TDMViewAMA.ExpectedValues = BraveRo.LinkQualityCtrl.eExpectedValues.Positive0100
         Me.TDMViewAMA.Font = New System.Drawing.Font("Tahoma", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.TDMViewAMA.HeaderStyle = System.Windows.Forms.ColumnHeaderStyle.None
         Me.TDMViewAMA.ImageSize = New System.Drawing.Size(24, 24)
@@ -313,13 +313,13 @@ Partial Class ctlTDMService2000
         Me.TDMViewAMA.SizeColor1 = "0.35"
         Me.TDMViewAMA.SizeColor2 = "0.5"
         Me.TDMViewAMA.SmallFont = New System.Drawing.Font("Microsoft Sans Serif", 6.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.TDMViewAMA.Style = BraveRo.LinkQualityCtrl.eStyle.eNormal
+        Me.TDMViewAMA.Style = BraveRo.LinkQualityCtrl.eStyle.MultipleColor
         Me.TDMViewAMA.SubLimit = 0
         Me.TDMViewAMA.TabIndex = 6
         Me.TDMViewAMA.Title = ""
         Me.TDMViewAMA.TittleLocal = ""
         Me.TDMViewAMA.TittleRemote = ""
-        Me.TDMViewAMA.Type = BraveRo.LinkQualityCtrl.eBar.eBlocks
+        Me.TDMViewAMA.Type = BraveRo.LinkQualityCtrl.eBar.TDMAMA
         '
         'ctlTDMService2000
         '

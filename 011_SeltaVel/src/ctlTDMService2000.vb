@@ -215,7 +215,7 @@ Public Class ctlTDMService2000
     ''' Returns the panel to its no-data state. The counter mode buttons stay disabled until
     ''' araTdmQualityUpdate next gets data.
     ''' </summary>
-    Public Sub clear(ByVal p_isARASupported As Boolean)
+    Public Sub clear(ByVal p_isARASupported As Boolean) Implements BraveRo.Interfaces.ITDMServiceControl.clear
 
         Try
 
@@ -261,7 +261,7 @@ Public Class ctlTDMService2000
     ''' <summary>
     ''' Clears only the remote column. The local ratio (SubItems(1)), counters and ports are kept.
     ''' </summary>
-    Public Sub ClearRemote(ByVal p_isARASupported As Boolean)
+    Public Sub ClearRemote(ByVal p_isARASupported As Boolean) Implements BraveRo.Interfaces.ITDMServiceControl.ClearRemote
 
         Try
             If p_isARASupported Then
@@ -290,7 +290,7 @@ Public Class ctlTDMService2000
     ''' Updates one site's block failure ratio. p_communityType selects the site; any type other
     ''' than the two handled below changes nothing.
     ''' </summary>
-    Public Sub araTdmQualityUpdate(ByVal p_clearCounters As Boolean, ByVal p_communityType As WmuxCommonCS.GlobalConsts.eCommunityType)
+    Public Sub araTdmQualityUpdate(ByVal p_clearCounters As Boolean, ByVal p_communityType As WmuxCommonCS.GlobalConsts.eCommunityType) Implements BraveRo.Interfaces.ITDMServiceControl.araTdmQualityUpdate
         ' Static locals keep, per instance, the last ratio text pushed for each site across calls.
         ' CompareTDMValues updates them through ByRef.
         Static tdmLocalModelBytes As String
@@ -431,11 +431,11 @@ Public Class ctlTDMService2000
     ''' Switches the ratio bar to the advanced style with a red, yellow and green blend. The size
     ''' thresholds are passed as strings.
     ''' </summary>
-    Public Sub adjust()
+    Public Sub adjust() Implements BraveRo.Interfaces.ITDMServiceControl.adjust
         Try
             TDMViewAMA.BarSize = 40
             TDMViewAMA.CaptionRelativePosition = False
-            TDMViewAMA.Style = BraveRo.LinkQualityCtrl.eStyle.eAdvanced
+            TDMViewAMA.Style = BraveRo.LinkQualityCtrl.eStyle.MultipleColor
             TDMViewAMA.BlendColor1 = Color.Red
             TDMViewAMA.BlendColor2 = Color.Yellow
             TDMViewAMA.BlendColor3 = Color.Green
@@ -451,7 +451,7 @@ Public Class ctlTDMService2000
     ''' Loopbacks are offered only when trunks exist and the user is not a Viewer. The click handler
     ''' checks the trunk count again.
     ''' </summary>
-    Public Sub updateContextMenu()
+    Public Sub updateContextMenu() Implements BraveRo.Interfaces.ITDMServiceControl.updateContextMenu
 
         If WmuxBusinessLogic.Link.BasicDataObj.CurrentTrunksNbr > 0 AndAlso UserType <> WmuxCommonCS.GlobalConsts.eUserType.Viewer Then
             mnuItmLoopbacks.Enabled = True
@@ -474,7 +474,7 @@ Public Class ctlTDMService2000
         End Set
     End Property
 
-    Public Sub UpdatePorts()
+    Public Sub UpdatePorts() Implements BraveRo.Interfaces.ITDMServiceControl.UpdatePorts
 
         Try
             TDMPortsLocal.Update(WmuxBusinessLogic.Link.LocalSiteReflector.IDUObj.MountedTrunksNbr, True)
@@ -786,12 +786,12 @@ Public Class ctlTDMService2000
 
             ' Red is used when all links are up but this link is the slave, or all are down while
             ' it is the master. The other cases use the default header colours.
-            If t_hotStandby.Status = WmuxBusinessLogic.CHotStandby.eHotStandbyStatuses.eAllUp Then
+            If t_hotStandby.Status = WmuxBusinessLogic.CHotStandby.eHotStandbyStatuses.active Then
 
                 lblHotStandbyActive.ForeColor = System.Drawing.SystemColors.HighlightText
                 lblHotStandbyActive.Visible = True
 
-                If t_hotStandby.Mode = WmuxBusinessLogic.CHotStandby.eHotStandbyModes.eSlave Then
+                If t_hotStandby.Mode = WmuxBusinessLogic.CHotStandby.eHotStandbyModes.secondary Then
                     lblgTDM.BackColor = Color.Red
                     lblgTDM.BackColorDark = Color.Red
                     lblgTDM.BackColorLight = Color.Red
@@ -802,11 +802,11 @@ Public Class ctlTDMService2000
                 End If
 
 
-            ElseIf t_hotStandby.Status = WmuxBusinessLogic.CHotStandby.eHotStandbyStatuses.eAllDown Then
+            ElseIf t_hotStandby.Status = WmuxBusinessLogic.CHotStandby.eHotStandbyStatuses.notActive Then
                 lblHotStandbyActive.ForeColor = System.Drawing.SystemColors.InactiveCaptionText
                 lblHotStandbyActive.Visible = True
 
-                If t_hotStandby.Mode = WmuxBusinessLogic.CHotStandby.eHotStandbyModes.eMaster Then
+                If t_hotStandby.Mode = WmuxBusinessLogic.CHotStandby.eHotStandbyModes.primary Then
                     lblgTDM.BackColor = Color.Red
                     lblgTDM.BackColorDark = Color.Red
                     lblgTDM.BackColorLight = Color.Red

@@ -1240,7 +1240,7 @@ Public Class frmActiveAlarms
 			' On disconnect the handlers are removed on the raising thread, before marshalling, so
 			' no further table or state events reach this form. The UI-thread pass repeats the
 			' removal.
-			If eventID = WmuxBusinessLogic.CBLStateMachine.EventID.DisconnectCompleted Then
+			If eventID = WmuxBusinessLogic.CBLStateMachine.EventID.EIDConnectionOff Then
 				removeHandlers()
 			End If
 
@@ -1253,7 +1253,7 @@ Public Class frmActiveAlarms
 			Select Case eventID
 				' After this event only the local site can be selected. Refresh is allowed only
 				' while the local site is checked.
-				Case WmuxBusinessLogic.CBLStateMachine.EventID.MonitoringConnectionEstablished
+				Case WmuxBusinessLogic.CBLStateMachine.EventID.EIDLinkOff
 					'Disable only remote site 
 					If mnuLocalSite.Checked Then
 						tbbRefresh.Enabled = True
@@ -1271,7 +1271,7 @@ Public Class frmActiveAlarms
 
 				' Both sites become selectable and their names are refreshed from the link's
 				' reflectors.
-				Case WmuxBusinessLogic.CBLStateMachine.EventID.GoToSelfDiscovery
+				Case WmuxBusinessLogic.CBLStateMachine.EventID.EIDLinkOn
 					tbbRefresh.Enabled = True
 					tbbLocations.Enabled = True
 					mnuRefresh.Enabled = True
@@ -1284,7 +1284,7 @@ Public Class frmActiveAlarms
 					'set site names
 					setSitesNames(Link.LocalSiteReflector.Name, Link.RemoteSiteReflector.Name)
 
-				Case WmuxBusinessLogic.CBLStateMachine.EventID.DisconnectCompleted
+				Case WmuxBusinessLogic.CBLStateMachine.EventID.EIDConnectionOff
 					'Disable all 
 					tbbRefresh.Enabled = False
 					tbbLocations.Enabled = False
@@ -1309,7 +1309,7 @@ Public Class frmActiveAlarms
 			Dim eventID As WmuxBusinessLogic.CGSSStateMachine.EventID
 			eventID = CType(e.EventID, WmuxBusinessLogic.CGSSStateMachine.EventID)
 
-			If eventID = WmuxBusinessLogic.CGSSStateMachine.EventID.DisconnectCompleted Then
+			If eventID = WmuxBusinessLogic.CGSSStateMachine.EventID.ConnectionOff Then
 				removeHandlers()
 			End If
 
@@ -1321,7 +1321,7 @@ Public Class frmActiveAlarms
 			End If
 
 			'this callback happens only in 'Disconnect'
-			If eventID = WmuxBusinessLogic.CGSSStateMachine.EventID.DisconnectCompleted Then
+			If eventID = WmuxBusinessLogic.CGSSStateMachine.EventID.ConnectionOff Then
 				' No other GSS event in this form re-enables these controls.
 				tbbRefresh.Enabled = False
 				tbbLocations.Enabled = False

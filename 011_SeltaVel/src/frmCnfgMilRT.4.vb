@@ -98,29 +98,29 @@ Partial Public Class frmCnfgMilRT
             tmpNodeEnum = CType([Enum].Parse(GetType(eNodesNames), tmpNode.Tag.ToString()), eNodesNames)
             ' A member with no Case here keeps its designer text.
             Select Case tmpNodeEnum
-                Case eNodesNames.Operations
+                Case eNodesNames.eOperations
                     tmpNode.Text = GlobalResource.frmCnfgMilRTTxt_tpAdvOperations 'Bridge VLAN Protection
-                Case eNodesNames.Ethernet
+                Case eNodesNames.eEthernet
                     tmpNode.Text = GlobalResource.frmCnfgMilRTTxt_tpAdvEthernet 'Ethernet
-                Case eNodesNames.Extern_Alarms
+                Case eNodesNames.eExtAlarms
                     tmpNode.Text = GlobalResource.frmCnfgMilRTTxt_tpAdvExtAlarms 'External Alarms
-                Case eNodesNames.AdvancedSystem
+                Case eNodesNames.eAdvanced
                     tmpNode.Text = GlobalResource.frmOptionsTxt_TP2 'Advanced System 
-                Case eNodesNames.System
+                Case eNodesNames.eSystem
                     tmpNode.Text = GlobalResource.LinkWizTxt_wpSystemHeading 'System Name
-                Case eNodesNames.Managment
+                Case eNodesNames.eManagement
                     tmpNode.Text = GlobalResource.frmCnfgMilRTTxt_tpManagement 'Management
-                Case eNodesNames.Air_Interface
+                Case eNodesNames.eAirInterface
                     tmpNode.Text = GlobalResource.frmPMDialogTxt_grpAir 'Air Interface
-                Case eNodesNames.Date_Time
+                Case eNodesNames.eDateTime
                     tmpNode.Text = GlobalResource.genDateTime ' Date/Time
-                Case eNodesNames.Inventory
+                Case eNodesNames.eInventory
                     tmpNode.Text = GlobalResource.frmCnfgMilRTTxt_tpInventory 'Inventory
-                Case eNodesNames.Security
+                Case eNodesNames.eSecurity
                     tmpNode.Text = GlobalResource.frmCnfgMilRTTxt_tpSecurity 'Security
-                Case eNodesNames.HubSiteSync
+                Case eNodesNames.eHss
                     tmpNode.Text = GlobalResource.frmCnfgMilRTMsg_HSSHeading ' Hub Site Syncronization
-                Case eNodesNames.Services
+                Case eNodesNames.eServices
                     tmpNode.Text = GlobalResource.frmCnfgMilRTTxt_tpAdvServices 'Services
             End Select
 
@@ -177,7 +177,7 @@ Partial Public Class frmCnfgMilRT
                 'In case Aging value is from calculation based only on VLAN, value can be negative
 
                 If (m_ODUReflectionObjRef.SiteConfig.AgingTime < 0) OrElse (m_ODUReflectionObjRef.SiteConfig.AgingTime > AgingMax) Then
-                    Me.txtAging.NumberType = NumericalTextBox.NumericalTypes.NA
+                    Me.txtAging.NumberType = NumericalTextBox.NumericalTypes.Other
                     txtAging.Text = "--"
                 Else
                     Me.txtAging.NumberType = NumericalTextBox.NumericalTypes.Integer
@@ -186,7 +186,7 @@ Partial Public Class frmCnfgMilRT
 
             Else
 
-                Me.txtAging.NumberType = NumericalTextBox.NumericalTypes.NA
+                Me.txtAging.NumberType = NumericalTextBox.NumericalTypes.Other
                 txtAging.Text = "--"
             End If
             ' Records whatever was shown, number or "--", as the initial value in every branch.
@@ -461,8 +461,8 @@ Partial Public Class frmCnfgMilRT
                 ' Leaving hub mode while the ring link mode is BaseLink or BaseProtected is
                 ' rejected.
                 If optODUModeHub.IsDirty AndAlso Not optODUModeHub.Checked Then
-                    If MasterSiteReflector.RingObj.LinkMode = CRingDataObj.eRingLinkMode.BaseLink OrElse _
-                        MasterSiteReflector.RingObj.LinkMode = CRingDataObj.eRingLinkMode.BaseProtected Then
+                    If MasterSiteReflector.RingObj.LinkMode = CRingDataObj.eRingLinkMode.RPL OrElse _
+                        MasterSiteReflector.RingObj.LinkMode = CRingDataObj.eRingLinkMode.NonRPL Then
 
                         p_errMessage = GlobalResource.RingBridgeAndRingValidationFailure
 
@@ -650,7 +650,7 @@ Partial Public Class frmCnfgMilRT
             Dim tempSumBandWidth As Double = curCBWConfig / 2
 
             If newChannelValue + tempSumBandWidth > 5600 AndAlso newChannelValue - tempSumBandWidth < 5650 Then
-                Call BraveRo.AlertsManager.AddAlert(AlertsManager.eSenders.CnfgMilRT, GlobalConsts.eAlertIds.ChannelBandWidthAroundFreqCentralChannelNotAllowedInEtsiCntry)
+                Call BraveRo.AlertsManager.AddAlert(AlertsManager.eSenders.eConfigSiteApply, GlobalConsts.eAlertIds.ChannelBandWidthAroundFreqCentralChannelNotAllowedInEtsiCntry)
             End If
         Catch ex As Exception
             ErrorLogger.addToLog(ex.StackTrace, ex.Message)

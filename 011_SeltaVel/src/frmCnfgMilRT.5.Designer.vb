@@ -20,47 +20,47 @@ Partial Class frmCnfgMilRT
         Me.lblNumberOfTimeSlots = New System.Windows.Forms.Label()
         Me.TimerAfterReset = New System.Windows.Forms.Timer(Me.components)
         Me.tpSystem = New System.Windows.Forms.TabPage()
-        Me.pnlSystemSite = New LanmeraCommonCS.PanelEx()
+        Me.pnlSystemSite = New WmuxCommonCS.PanelEx()
         Me.lblSysName = New System.Windows.Forms.Label()
-        Me.txtSysName = New LanmeraCommonCS.CTextBox(Me.components)
+        Me.txtSysName = New WmuxCommonCS.CTextBox(Me.components)
         Me.lblSysDescription = New System.Windows.Forms.Label()
         Me.lblDescription = New System.Windows.Forms.Label()
         Me.lblObjectID = New System.Windows.Forms.Label()
         Me.lblSysObjectID = New System.Windows.Forms.Label()
         Me.lblSysContact = New System.Windows.Forms.Label()
-        Me.txtSysContact = New LanmeraCommonCS.CTextBox(Me.components)
+        Me.txtSysContact = New WmuxCommonCS.CTextBox(Me.components)
         Me.lblUpTime = New System.Windows.Forms.Label()
         Me.lblSysUpTime = New System.Windows.Forms.Label()
         Me.lblSysLocation = New System.Windows.Forms.Label()
-        Me.txtSysLocation = New LanmeraCommonCS.CTextBox(Me.components)
+        Me.txtSysLocation = New WmuxCommonCS.CTextBox(Me.components)
         Me.tpManagement = New System.Windows.Forms.TabPage()
         Me.TabControlManagement = New System.Windows.Forms.TabControl()
         Me.tpNetworkParams = New System.Windows.Forms.TabPage()
-        Me.pnlIpSite = New LanmeraCommonCS.PanelEx()
+        Me.pnlIpSite = New WmuxCommonCS.PanelEx()
         Me.lblSubnetMask = New System.Windows.Forms.Label()
         Me.lblIPAddress = New System.Windows.Forms.Label()
-        Me.txtFirstIp = New LanmeraCommonCS.ctlIPAddress()
-        Me.txtFirstGateway = New LanmeraCommonCS.ctlIPAddress()
-        Me.txtFirstSubnetMask = New LanmeraCommonCS.ctlIPAddress()
+        Me.txtFirstIp = New WmuxCommonCS.ctlIPAddress()
+        Me.txtFirstGateway = New WmuxCommonCS.ctlIPAddress()
+        Me.txtFirstSubnetMask = New WmuxCommonCS.ctlIPAddress()
         Me.lblDefaultGateway = New System.Windows.Forms.Label()
         Me.grpTrapDestination = New System.Windows.Forms.GroupBox()
         Me.btnRemove = New System.Windows.Forms.Button()
         Me.btnEdit = New System.Windows.Forms.Button()
-        Me.pnlTrapDestination = New LanmeraCommonCS.PanelEx()
-        Me.lvwListeners = New LanmeraSnmpMng.ListViewSNMP(Me.components)
+        Me.pnlTrapDestination = New WmuxCommonCS.PanelEx()
+        Me.lvwListeners = New WmuxSnmpMng.ListViewSNMP(Me.components)
         Me.ColumnHeader3 = New System.Windows.Forms.ColumnHeader()
         Me.ColumnHeader4 = New System.Windows.Forms.ColumnHeader()
         Me.tpVLAN = New System.Windows.Forms.TabPage()
-        Me.pnlVlanSite = New LanmeraCommonCS.PanelEx()
+        Me.pnlVlanSite = New WmuxCommonCS.PanelEx()
         Me.grpVLAN = New System.Windows.Forms.GroupBox()
-        Me.m_VLANEnabled = New LanmeraCommonCS.CCheckBox(Me.components)
-        Me.m_VLANPriority = New LanmeraCommonCS.NumericalTextBox()
+        Me.m_VLANEnabled = New WmuxCommonCS.CCheckBox(Me.components)
+        Me.m_VLANPriority = New WmuxCommonCS.NumericalTextBox()
         Me.lblVLANPriority = New System.Windows.Forms.Label()
-        Me.m_VLANId = New LanmeraCommonCS.NumericalTextBox()
+        Me.m_VLANId = New WmuxCommonCS.NumericalTextBox()
         Me.lblVLANId = New System.Windows.Forms.Label()
         Me.tpProtocol = New System.Windows.Forms.TabPage()
-        Me.pnlProtocolSite = New LanmeraCommonCS.PanelEx()
-        Me.chkTelnetProtocol = New LanmeraCommonCS.CCheckBox(Me.components)
+        Me.pnlProtocolSite = New WmuxCommonCS.PanelEx()
+        Me.chkTelnetProtocol = New WmuxCommonCS.CCheckBox(Me.components)
         Me.chkSnmpProtocol = New System.Windows.Forms.CheckBox()
         Me.tpInventory = New System.Windows.Forms.TabPage()
         Me.pnlInventory = New System.Windows.Forms.Panel()
@@ -68,43 +68,43 @@ Partial Class frmCnfgMilRT
         Me.ColumnHeader2 = New System.Windows.Forms.ColumnHeader()
         Me.tabsSite = New System.Windows.Forms.TabControl()
         Me.tpAdvEthernet = New System.Windows.Forms.TabPage()
-        Me.pnlMIR = New LanmeraCommonCS.PanelEx()
+        Me.pnlMIR = New WmuxCommonCS.PanelEx()
         Me.grpMIR = New System.Windows.Forms.GroupBox()
         Me.udSpecificMIR = New System.Windows.Forms.NumericUpDown()
-        Me.cbxMIR = New LanmeraCommonCS.CComboBox(Me.components)
+        Me.cbxMIR = New WmuxCommonCS.CComboBox(Me.components)
         Me.lblMIRTitle = New System.Windows.Forms.Label()
-        Me.pnlConnections = New LanmeraCommonCS.PanelEx()
+        Me.pnlConnections = New WmuxCommonCS.PanelEx()
         Me.grpConnections = New System.Windows.Forms.GroupBox()
         Me.btnVLANConfiguration = New System.Windows.Forms.Button()
         Me.lblRthPL1 = New System.Windows.Forms.Label()
         Me.lblPort1 = New System.Windows.Forms.Label()
         Me.lblPort2 = New System.Windows.Forms.Label()
-        Me.cbxDesiredPort1 = New LanmeraCommonCS.CComboBox(Me.components)
-        Me.cbxDesiredPort2 = New LanmeraCommonCS.CComboBox(Me.components)
+        Me.cbxDesiredPort1 = New WmuxCommonCS.CComboBox(Me.components)
+        Me.cbxDesiredPort2 = New WmuxCommonCS.CComboBox(Me.components)
         Me.lblOperatingPort1 = New System.Windows.Forms.Label()
         Me.lblOperatingPort2 = New System.Windows.Forms.Label()
-        Me.cbxFMPort3 = New LanmeraCommonCS.CComboBox(Me.components)
+        Me.cbxFMPort3 = New WmuxCommonCS.CComboBox(Me.components)
         Me.lblPort3 = New System.Windows.Forms.Label()
-        Me.cbxDesiredPort3 = New LanmeraCommonCS.CComboBox(Me.components)
+        Me.cbxDesiredPort3 = New WmuxCommonCS.CComboBox(Me.components)
         Me.lblOperatingPort3 = New System.Windows.Forms.Label()
         Me.lblRthPL4 = New System.Windows.Forms.Label()
-        Me.cbxFMPort1 = New LanmeraCommonCS.CComboBox(Me.components)
-        Me.cbxFMPort2 = New LanmeraCommonCS.CComboBox(Me.components)
+        Me.cbxFMPort1 = New WmuxCommonCS.CComboBox(Me.components)
+        Me.cbxFMPort2 = New WmuxCommonCS.CComboBox(Me.components)
         Me.lblRthPL2 = New System.Windows.Forms.Label()
         Me.lblRthPL3 = New System.Windows.Forms.Label()
-        Me.pnlODUMode = New LanmeraCommonCS.PanelEx()
+        Me.pnlODUMode = New WmuxCommonCS.PanelEx()
         Me.grpBridge = New System.Windows.Forms.GroupBox()
-        Me.txtAging = New LanmeraCommonCS.NumericalTextBox()
-        Me.optODUModeHub = New LanmeraCommonCS.CRadioButton(Me.components)
+        Me.txtAging = New WmuxCommonCS.NumericalTextBox()
+        Me.optODUModeHub = New WmuxCommonCS.CRadioButton(Me.components)
         Me.lblOduHubMode = New System.Windows.Forms.Label()
         Me.lblAgingTime = New System.Windows.Forms.Label()
-        Me.optODUModeBridge = New LanmeraCommonCS.CRadioButton(Me.components)
+        Me.optODUModeBridge = New WmuxCommonCS.CRadioButton(Me.components)
         Me.tpHubSiteSync = New System.Windows.Forms.TabPage()
-        Me.lblHSSNotify = New LanmeraCommonCS.CLabelNotify(Me.components)
+        Me.lblHSSNotify = New WmuxCommonCS.CLabelNotify(Me.components)
         Me.grpHSSStates = New System.Windows.Forms.GroupBox()
         Me.pnlHssStates = New System.Windows.Forms.Panel()
         Me.pnlConfigOperStates = New System.Windows.Forms.Panel()
-        Me.cbxHSSOperStates = New LanmeraCommonCS.CComboBox(Me.components)
+        Me.cbxHSSOperStates = New WmuxCommonCS.CComboBox(Me.components)
         Me.lblSiteOperState = New System.Windows.Forms.Label()
         Me.lblOperState = New System.Windows.Forms.Label()
         Me.chkHSSEnabled = New System.Windows.Forms.CheckBox()
@@ -113,23 +113,23 @@ Partial Class frmCnfgMilRT
         Me.HSSRFPStatus = New BraveRo.ctlHSSRFPStatus()
         Me.lblHSSChannelBandwidth = New System.Windows.Forms.Label()
         Me.tpAdvExtAlarms = New System.Windows.Forms.TabPage()
-        Me.pnlEAI = New LanmeraCommonCS.PanelEx()
+        Me.pnlEAI = New WmuxCommonCS.PanelEx()
         Me.grpEAI = New System.Windows.Forms.GroupBox()
-        Me.cmbEAIInput3Mode = New LanmeraCommonCS.CComboBox(Me.components)
-        Me.cmbEAIInput4Mode = New LanmeraCommonCS.CComboBox(Me.components)
+        Me.cmbEAIInput3Mode = New WmuxCommonCS.CComboBox(Me.components)
+        Me.cmbEAIInput4Mode = New WmuxCommonCS.CComboBox(Me.components)
         Me.lblEAI3CurrentStatus = New System.Windows.Forms.Label()
         Me.lblEAI4CurrentStatus = New System.Windows.Forms.Label()
-        Me.txtEAIInput4Text = New LanmeraCommonCS.CTextBox(Me.components)
-        Me.txtEAIInput3Text = New LanmeraCommonCS.CTextBox(Me.components)
+        Me.txtEAIInput4Text = New WmuxCommonCS.CTextBox(Me.components)
+        Me.txtEAIInput3Text = New WmuxCommonCS.CTextBox(Me.components)
         Me.lblEAIInput3 = New System.Windows.Forms.Label()
         Me.lblEAIInput4 = New System.Windows.Forms.Label()
-        Me.cmbEAIInput1Mode = New LanmeraCommonCS.CComboBox(Me.components)
-        Me.cmbEAIInput2Mode = New LanmeraCommonCS.CComboBox(Me.components)
+        Me.cmbEAIInput1Mode = New WmuxCommonCS.CComboBox(Me.components)
+        Me.cmbEAIInput2Mode = New WmuxCommonCS.CComboBox(Me.components)
         Me.lblEAICurrentState = New System.Windows.Forms.Label()
         Me.lblEAI1CurrentStatus = New System.Windows.Forms.Label()
         Me.lblEAI2CurrentStatus = New System.Windows.Forms.Label()
-        Me.txtEAIInput2Text = New LanmeraCommonCS.CTextBox(Me.components)
-        Me.txtEAIInput1Text = New LanmeraCommonCS.CTextBox(Me.components)
+        Me.txtEAIInput2Text = New WmuxCommonCS.CTextBox(Me.components)
+        Me.txtEAIInput1Text = New WmuxCommonCS.CTextBox(Me.components)
         Me.lblEAIText = New System.Windows.Forms.Label()
         Me.lblEAIPorts = New System.Windows.Forms.Label()
         Me.lblEAIMode = New System.Windows.Forms.Label()
@@ -137,20 +137,20 @@ Partial Class frmCnfgMilRT
         Me.lblEAIInput2 = New System.Windows.Forms.Label()
         Me.Label2 = New System.Windows.Forms.Label()
         Me.tpAirInterface = New System.Windows.Forms.TabPage()
-        Me.pnlAir = New LanmeraCommonCS.PanelEx()
+        Me.pnlAir = New WmuxCommonCS.PanelEx()
         Me.grpFrequency = New System.Windows.Forms.GroupBox()
         Me.pnlInstallParams = New System.Windows.Forms.Panel()
         Me.lblChannel = New System.Windows.Forms.Label()
         Me.lblCBWName = New System.Windows.Forms.Label()
-        Me.cbxChannel = New LanmeraCommonCS.CComboBox(Me.components)
-        Me.cmbCBWValues = New LanmeraCommonCS.CComboBox(Me.components)
-        Me.udSpecific = New LanmeraCommonCS.CNumericUpDown(Me.components)
+        Me.cbxChannel = New WmuxCommonCS.CComboBox(Me.components)
+        Me.cmbCBWValues = New WmuxCommonCS.CComboBox(Me.components)
+        Me.udSpecific = New WmuxCommonCS.CNumericUpDown(Me.components)
         Me.lblCBWValue = New System.Windows.Forms.Label()
-        Me.lblActivateNotification = New LanmeraCommonCS.CLabelNotify(Me.components)
+        Me.lblActivateNotification = New WmuxCommonCS.CLabelNotify(Me.components)
         Me.pnlOpMode = New System.Windows.Forms.Panel()
         Me.pnlOpModeHelper = New System.Windows.Forms.Panel()
-        Me.rbtnSlave = New LanmeraCommonCS.CRadioButton(Me.components)
-        Me.rbtnMaster = New LanmeraCommonCS.CRadioButton(Me.components)
+        Me.rbtnSlave = New WmuxCommonCS.CRadioButton(Me.components)
+        Me.rbtnMaster = New WmuxCommonCS.CRadioButton(Me.components)
         Me.lblOpMode = New System.Windows.Forms.Label()
         Me.btnAvailableChannelsConfig = New System.Windows.Forms.Button()
         Me.lblAvailableChannels = New System.Windows.Forms.Label()
@@ -159,17 +159,17 @@ Partial Class frmCnfgMilRT
         Me.btnAntennaGain = New System.Windows.Forms.Button()
         Me.lblCurTxPowerVal = New System.Windows.Forms.Label()
         Me.lblCurTxPower = New System.Windows.Forms.Label()
-        Me.udTxPower = New LanmeraCommonCS.CNumericUpDown(Me.components)
+        Me.udTxPower = New WmuxCommonCS.CNumericUpDown(Me.components)
         Me.lblTxPower = New System.Windows.Forms.Label()
         Me.grpGeneral = New System.Windows.Forms.GroupBox()
-        Me.txtSSId = New LanmeraCommonCS.CTextBox(Me.components)
+        Me.txtSSId = New WmuxCommonCS.CTextBox(Me.components)
         Me.lblSSID = New System.Windows.Forms.Label()
         Me.pnlSep2 = New System.Windows.Forms.Panel()
         Me.pnlSep1 = New System.Windows.Forms.Panel()
         Me.tpDTClock = New System.Windows.Forms.TabPage()
-        Me.pnlDateTimeSite = New LanmeraCommonCS.PanelEx()
-        Me.Line2 = New LanmeraCommonCS.Line()
-        Me.lblDateTime = New LanmeraSnmpMng.LabelSNMP()
+        Me.pnlDateTimeSite = New WmuxCommonCS.PanelEx()
+        Me.Line2 = New WmuxCommonCS.Line()
+        Me.lblDateTime = New WmuxSnmpMng.LabelSNMP()
         Me.lblDT = New System.Windows.Forms.Label()
         Me.btnChangeDateTimeClock = New System.Windows.Forms.Button()
         Me.lblOffsetHM = New System.Windows.Forms.Label()
@@ -177,33 +177,33 @@ Partial Class frmCnfgMilRT
         Me.lblHm = New System.Windows.Forms.Label()
         Me.lblNTPAddress = New System.Windows.Forms.Label()
         Me.btnClearNTP = New System.Windows.Forms.Button()
-        Me.udDTOffset = New LanmeraCommonCS.CNumericUpDown(Me.components)
-        Me.Line1 = New LanmeraCommonCS.Line()
-        Me.txtDTNTP = New LanmeraCommonCS.ctlIPAddress()
+        Me.udDTOffset = New WmuxCommonCS.CNumericUpDown(Me.components)
+        Me.Line1 = New WmuxCommonCS.Line()
+        Me.txtDTNTP = New WmuxCommonCS.ctlIPAddress()
         Me.tpSecurity = New System.Windows.Forms.TabPage()
-        Me.pnlLinkLockSite = New LanmeraCommonCS.PanelEx()
+        Me.pnlLinkLockSite = New WmuxCommonCS.PanelEx()
         Me.grpLinkLock = New System.Windows.Forms.GroupBox()
         Me.pbxLinkLockIcon = New System.Windows.Forms.PictureBox()
-        Me.chkLinkLock = New LanmeraCommonCS.CCheckBox(Me.components)
-        Me.pnlLinkPasswordSite = New LanmeraCommonCS.PanelEx()
+        Me.chkLinkLock = New WmuxCommonCS.CCheckBox(Me.components)
+        Me.pnlLinkPasswordSite = New WmuxCommonCS.PanelEx()
         Me.grpLinkPassword = New System.Windows.Forms.GroupBox()
         Me.btnChangeLinkPassword = New System.Windows.Forms.Button()
         Me.lblLinkPassValue = New System.Windows.Forms.Label()
-        Me.pnlCommunitySite = New LanmeraCommonCS.PanelEx()
+        Me.pnlCommunitySite = New WmuxCommonCS.PanelEx()
         Me.grpCommunity = New System.Windows.Forms.GroupBox()
         Me.btnChangeCommunity = New System.Windows.Forms.Button()
         Me.lblSnmpCommunities = New System.Windows.Forms.Label()
         Me.tpAdvanced = New System.Windows.Forms.TabPage()
         Me.lblAdvanced = New System.Windows.Forms.Label()
         Me.tpAdvOperations = New System.Windows.Forms.TabPage()
-        Me.pnlLicenseKey = New LanmeraCommonCS.PanelEx()
+        Me.pnlLicenseKey = New WmuxCommonCS.PanelEx()
         Me.grpLicenseKey = New System.Windows.Forms.GroupBox()
         Me.btnActivate = New System.Windows.Forms.Button()
         Me.txtLicenseKey = New System.Windows.Forms.TextBox()
-        Me.pnlIDUDetectionMode = New LanmeraCommonCS.PanelEx()
+        Me.pnlIDUDetectionMode = New WmuxCommonCS.PanelEx()
         Me.grpIDUDetectionMode = New System.Windows.Forms.GroupBox()
-        Me.chbIDUDetectionEnabled = New LanmeraCommonCS.CCheckBox(Me.components)
-        Me.pnlAdvancedOperations = New LanmeraCommonCS.PanelEx()
+        Me.chbIDUDetectionEnabled = New WmuxCommonCS.CCheckBox(Me.components)
+        Me.pnlAdvancedOperations = New WmuxCommonCS.PanelEx()
         Me.grpAdvancedOperations = New System.Windows.Forms.GroupBox()
         Me.txtFactorySettings = New System.Windows.Forms.Label()
         Me.btnBackToFactory = New System.Windows.Forms.Button()
@@ -216,7 +216,7 @@ Partial Class frmCnfgMilRT
         Me.epCfg = New System.Windows.Forms.ErrorProvider(Me.components)
         Me.tvwNavigation = New System.Windows.Forms.TreeView()
         Me.ilNavegation = New System.Windows.Forms.ImageList(Me.components)
-        Me.lblNavigation = New LanmeraCommonCS.LabelGradient()
+        Me.lblNavigation = New WmuxCommonCS.LabelGradient()
         Me.CommonDialog = New System.Windows.Forms.OpenFileDialog()
         Me.sfdSave = New System.Windows.Forms.SaveFileDialog()
         Me.Information = New System.Windows.Forms.ToolTip(Me.components)
@@ -225,14 +225,14 @@ Partial Class frmCnfgMilRT
         Me.tbbtnBackup = New System.Windows.Forms.ToolBarButton()
         Me.tbbtnRestore = New System.Windows.Forms.ToolBarButton()
         Me.ctxRestore = New System.Windows.Forms.ContextMenu()
-        Me.cmnuRestoreFull = New LanmeraCommonCS.CMenuItem(Me.components)
-        Me.cmnuRestoreConfig = New LanmeraCommonCS.CMenuItem(Me.components)
+        Me.cmnuRestoreFull = New WmuxCommonCS.CMenuItem(Me.components)
+        Me.cmnuRestoreConfig = New WmuxCommonCS.CMenuItem(Me.components)
         Me.tbbtnRefresh = New System.Windows.Forms.ToolBarButton()
         Me.tbbSep2 = New System.Windows.Forms.ToolBarButton()
         Me.tbbtnBuzzer = New System.Windows.Forms.ToolBarButton()
         Me.ctxBuzzer = New System.Windows.Forms.ContextMenu()
-        Me.mnuBtnBuzzerAuto = New LanmeraCommonCS.CMenuItem(Me.components)
-        Me.mnuBtnBuzzerOn = New LanmeraCommonCS.CMenuItem(Me.components)
+        Me.mnuBtnBuzzerAuto = New WmuxCommonCS.CMenuItem(Me.components)
+        Me.mnuBtnBuzzerOn = New WmuxCommonCS.CMenuItem(Me.components)
         Me.mnuBtnBuzzerOff = New System.Windows.Forms.MenuItem()
         Me.tbbtnSep1 = New System.Windows.Forms.ToolBarButton()
         Me.tbbtnInstallationMode = New System.Windows.Forms.ToolBarButton()
@@ -240,7 +240,7 @@ Partial Class frmCnfgMilRT
         Me.pnlBottom = New System.Windows.Forms.Panel()
         Me.lblpbRetrievingData = New System.Windows.Forms.Label()
         Me.pbRetrievingData = New System.Windows.Forms.ProgressBar()
-        Me.Line3 = New LanmeraCommonCS.Line()
+        Me.Line3 = New WmuxCommonCS.Line()
         Me.cmdApply = New System.Windows.Forms.Button()
         Me.cmdClose = New System.Windows.Forms.Button()
         Me.cmdOK = New System.Windows.Forms.Button()
@@ -269,11 +269,11 @@ Partial Class frmCnfgMilRT
         Me.mnuHelp = New System.Windows.Forms.MenuItem()
         Me.mnuAppHelp = New System.Windows.Forms.MenuItem()
         Me.ilAnimation = New System.Windows.Forms.ImageList(Me.components)
-        Me.lineTab = New LanmeraCommonCS.Line()
+        Me.lineTab = New WmuxCommonCS.Line()
         Me.lblPortSfp = New System.Windows.Forms.Label()
-        Me.cbxDesiredPortSFP = New LanmeraCommonCS.CComboBox(Me.components)
+        Me.cbxDesiredPortSFP = New WmuxCommonCS.CComboBox(Me.components)
         Me.lblOperatingPortSFP = New System.Windows.Forms.Label()
-        Me.cbxFMPortSFP = New LanmeraCommonCS.CComboBox(Me.components)
+        Me.cbxFMPortSFP = New WmuxCommonCS.CComboBox(Me.components)
         Me.tpSystem.SuspendLayout()
         Me.pnlSystemSite.SuspendLayout()
         Me.tpManagement.SuspendLayout()
@@ -747,7 +747,7 @@ Partial Class frmCnfgMilRT
         Me.lvwListeners.HideSelection = False
         Me.lvwListeners.IsDirty = False
         Me.lvwListeners.LabelWrap = False
-        Me.lvwListeners.Locate = LanmeraCommonCS.GlobalConsts.eCommunityType.eReadWrite
+        Me.lvwListeners.Locate = WmuxCommonCS.GlobalConsts.eCommunityType.eReadWrite
         Me.lvwListeners.Location = New System.Drawing.Point(0, 0)
         Me.lvwListeners.MultiSelect = False
         Me.lvwListeners.Name = "lvwListeners"
@@ -822,7 +822,7 @@ Partial Class frmCnfgMilRT
         Me.m_VLANPriority.Location = New System.Drawing.Point(99, 56)
         Me.m_VLANPriority.MaxLength = 1
         Me.m_VLANPriority.Name = "m_VLANPriority"
-        Me.m_VLANPriority.NumberType = LanmeraCommonCS.NumericalTextBox.NumericalTypes.PositiveInteger
+        Me.m_VLANPriority.NumberType = WmuxCommonCS.NumericalTextBox.NumericalTypes.PositiveInteger
         Me.m_VLANPriority.Size = New System.Drawing.Size(64, 20)
         Me.m_VLANPriority.TabIndex = 8
         Me.m_VLANPriority.Text = "0"
@@ -846,7 +846,7 @@ Partial Class frmCnfgMilRT
         Me.m_VLANId.Location = New System.Drawing.Point(99, 32)
         Me.m_VLANId.MaxLength = 4
         Me.m_VLANId.Name = "m_VLANId"
-        Me.m_VLANId.NumberType = LanmeraCommonCS.NumericalTextBox.NumericalTypes.PositiveInteger
+        Me.m_VLANId.NumberType = WmuxCommonCS.NumericalTextBox.NumericalTypes.PositiveInteger
         Me.m_VLANId.Size = New System.Drawing.Size(64, 20)
         Me.m_VLANId.TabIndex = 6
         Me.m_VLANId.Text = "0"
@@ -1534,7 +1534,7 @@ Partial Class frmCnfgMilRT
         Me.HSSRFPStatus.Location = New System.Drawing.Point(4, 35)
         Me.HSSRFPStatus.Margin = New System.Windows.Forms.Padding(0)
         Me.HSSRFPStatus.Name = "HSSRFPStatus"
-        Me.HSSRFPStatus.RFPStatus = LanmeraCommonCS.GlobalConsts.eHSSExtPulseTypes.eHSSGenerating
+        Me.HSSRFPStatus.RFPStatus = WmuxCommonCS.GlobalConsts.eHSSExtPulseTypes.eHSSGenerating
         Me.HSSRFPStatus.Size = New System.Drawing.Size(424, 138)
         Me.HSSRFPStatus.TabIndex = 73
         Me.HSSRFPStatus.VisibleRFPStatus = False
@@ -2272,7 +2272,7 @@ Partial Class frmCnfgMilRT
         Me.lblDateTime.BorderStyle = System.Windows.Forms.BorderStyle.Fixed3D
         Me.lblDateTime.ForeColor = System.Drawing.SystemColors.ControlText
         Me.lblDateTime.IsDirty = False
-        Me.lblDateTime.Locate = LanmeraCommonCS.GlobalConsts.eCommunityType.eReadWrite
+        Me.lblDateTime.Locate = WmuxCommonCS.GlobalConsts.eCommunityType.eReadWrite
         Me.lblDateTime.Location = New System.Drawing.Point(148, 239)
         Me.lblDateTime.Name = "lblDateTime"
         Me.lblDateTime.Size = New System.Drawing.Size(172, 21)
@@ -2784,7 +2784,7 @@ Partial Class frmCnfgMilRT
         '
         'epCfg
         '
-        Me.epCfg.BlinkRate = 0
+        Me.epCfg.BlinkRate = 250 ' (never blinks; Mono needs a rate above 0 to show an error)
         Me.epCfg.BlinkStyle = System.Windows.Forms.ErrorBlinkStyle.NeverBlink
         Me.epCfg.ContainerControl = Me
         '
@@ -3508,59 +3508,59 @@ Partial Class frmCnfgMilRT
 
     Private WithEvents TimerAfterReset As System.Windows.Forms.Timer
 
-    Private WithEvents pnlSystemSite As LanmeraCommonCS.PanelEx
+    Private WithEvents pnlSystemSite As WmuxCommonCS.PanelEx
 
-    Private WithEvents pnlIpSite As LanmeraCommonCS.PanelEx
+    Private WithEvents pnlIpSite As WmuxCommonCS.PanelEx
     Friend WithEvents grpTrapDestination As System.Windows.Forms.GroupBox
     Private WithEvents btnRemove As System.Windows.Forms.Button
     Private WithEvents btnEdit As System.Windows.Forms.Button
-    Private WithEvents pnlTrapDestination As LanmeraCommonCS.PanelEx
+    Private WithEvents pnlTrapDestination As WmuxCommonCS.PanelEx
     Public WithEvents lblVLANPriority As System.Windows.Forms.Label
-    Public WithEvents m_VLANId As LanmeraCommonCS.NumericalTextBox
+    Public WithEvents m_VLANId As WmuxCommonCS.NumericalTextBox
     Public WithEvents lblVLANId As System.Windows.Forms.Label
     Friend WithEvents tpProtocol As System.Windows.Forms.TabPage
-    Private WithEvents pnlProtocolSite As LanmeraCommonCS.PanelEx
-    Friend WithEvents chkTelnetProtocol As LanmeraCommonCS.CCheckBox
+    Private WithEvents pnlProtocolSite As WmuxCommonCS.PanelEx
+    Friend WithEvents chkTelnetProtocol As WmuxCommonCS.CCheckBox
     Friend WithEvents chkSnmpProtocol As System.Windows.Forms.CheckBox
 
     Private WithEvents pnlInventory As System.Windows.Forms.Panel
-    Private WithEvents pnlMIR As LanmeraCommonCS.PanelEx
+    Private WithEvents pnlMIR As WmuxCommonCS.PanelEx
     Private WithEvents grpMIR As System.Windows.Forms.GroupBox
     Private WithEvents udSpecificMIR As System.Windows.Forms.NumericUpDown
-    Private WithEvents cbxMIR As LanmeraCommonCS.CComboBox
+    Private WithEvents cbxMIR As WmuxCommonCS.CComboBox
     Private WithEvents lblMIRTitle As System.Windows.Forms.Label
-    Private WithEvents pnlConnections As LanmeraCommonCS.PanelEx
+    Private WithEvents pnlConnections As WmuxCommonCS.PanelEx
     Private WithEvents grpConnections As System.Windows.Forms.GroupBox
     Private WithEvents btnVLANConfiguration As System.Windows.Forms.Button
     Private WithEvents lblRthPL1 As System.Windows.Forms.Label
     Private WithEvents lblPort1 As System.Windows.Forms.Label
     Private WithEvents lblPort2 As System.Windows.Forms.Label
-    Private WithEvents cbxDesiredPort1 As LanmeraCommonCS.CComboBox
-    Private WithEvents cbxDesiredPort2 As LanmeraCommonCS.CComboBox
+    Private WithEvents cbxDesiredPort1 As WmuxCommonCS.CComboBox
+    Private WithEvents cbxDesiredPort2 As WmuxCommonCS.CComboBox
     Private WithEvents lblOperatingPort1 As System.Windows.Forms.Label
     Private WithEvents lblOperatingPort2 As System.Windows.Forms.Label
-    Private WithEvents cbxFMPort3 As LanmeraCommonCS.CComboBox
+    Private WithEvents cbxFMPort3 As WmuxCommonCS.CComboBox
     Private WithEvents lblPort3 As System.Windows.Forms.Label
-    Private WithEvents cbxDesiredPort3 As LanmeraCommonCS.CComboBox
+    Private WithEvents cbxDesiredPort3 As WmuxCommonCS.CComboBox
     Private WithEvents lblOperatingPort3 As System.Windows.Forms.Label
     Private WithEvents lblRthPL4 As System.Windows.Forms.Label
-    Private WithEvents cbxFMPort1 As LanmeraCommonCS.CComboBox
-    Private WithEvents cbxFMPort2 As LanmeraCommonCS.CComboBox
+    Private WithEvents cbxFMPort1 As WmuxCommonCS.CComboBox
+    Private WithEvents cbxFMPort2 As WmuxCommonCS.CComboBox
     Private WithEvents lblRthPL2 As System.Windows.Forms.Label
     Private WithEvents lblRthPL3 As System.Windows.Forms.Label
-    Private WithEvents pnlODUMode As LanmeraCommonCS.PanelEx
+    Private WithEvents pnlODUMode As WmuxCommonCS.PanelEx
     Private WithEvents grpBridge As System.Windows.Forms.GroupBox
-    Private WithEvents txtAging As LanmeraCommonCS.NumericalTextBox
-    Private WithEvents optODUModeHub As LanmeraCommonCS.CRadioButton
+    Private WithEvents txtAging As WmuxCommonCS.NumericalTextBox
+    Private WithEvents optODUModeHub As WmuxCommonCS.CRadioButton
     Private WithEvents lblOduHubMode As System.Windows.Forms.Label
     Private WithEvents lblAgingTime As System.Windows.Forms.Label
-    Private WithEvents optODUModeBridge As LanmeraCommonCS.CRadioButton
+    Private WithEvents optODUModeBridge As WmuxCommonCS.CRadioButton
     Friend WithEvents tpHubSiteSync As System.Windows.Forms.TabPage
-    Private WithEvents lblHSSNotify As LanmeraCommonCS.CLabelNotify
+    Private WithEvents lblHSSNotify As WmuxCommonCS.CLabelNotify
     Private WithEvents grpHSSStates As System.Windows.Forms.GroupBox
     Private WithEvents pnlHssStates As System.Windows.Forms.Panel
     Private WithEvents pnlConfigOperStates As System.Windows.Forms.Panel
-    Private WithEvents cbxHSSOperStates As LanmeraCommonCS.CComboBox
+    Private WithEvents cbxHSSOperStates As WmuxCommonCS.CComboBox
     Private WithEvents lblSiteOperState As System.Windows.Forms.Label
     Private WithEvents lblOperState As System.Windows.Forms.Label
     Private WithEvents chkHSSEnabled As System.Windows.Forms.CheckBox
@@ -3570,43 +3570,43 @@ Partial Class frmCnfgMilRT
     Private WithEvents lblHSSChannelBandwidth As System.Windows.Forms.Label
 
     Friend WithEvents tpAdvExtAlarms As System.Windows.Forms.TabPage
-    Private WithEvents pnlEAI As LanmeraCommonCS.PanelEx
+    Private WithEvents pnlEAI As WmuxCommonCS.PanelEx
     Private WithEvents grpEAI As System.Windows.Forms.GroupBox
-    Private WithEvents cmbEAIInput3Mode As LanmeraCommonCS.CComboBox
-    Private WithEvents cmbEAIInput4Mode As LanmeraCommonCS.CComboBox
+    Private WithEvents cmbEAIInput3Mode As WmuxCommonCS.CComboBox
+    Private WithEvents cmbEAIInput4Mode As WmuxCommonCS.CComboBox
     Private WithEvents lblEAI3CurrentStatus As System.Windows.Forms.Label
     Private WithEvents lblEAI4CurrentStatus As System.Windows.Forms.Label
-    Private WithEvents txtEAIInput4Text As LanmeraCommonCS.CTextBox
-    Private WithEvents txtEAIInput3Text As LanmeraCommonCS.CTextBox
+    Private WithEvents txtEAIInput4Text As WmuxCommonCS.CTextBox
+    Private WithEvents txtEAIInput3Text As WmuxCommonCS.CTextBox
     Private WithEvents lblEAIInput3 As System.Windows.Forms.Label
     Private WithEvents lblEAIInput4 As System.Windows.Forms.Label
-    Private WithEvents cmbEAIInput1Mode As LanmeraCommonCS.CComboBox
-    Private WithEvents cmbEAIInput2Mode As LanmeraCommonCS.CComboBox
+    Private WithEvents cmbEAIInput1Mode As WmuxCommonCS.CComboBox
+    Private WithEvents cmbEAIInput2Mode As WmuxCommonCS.CComboBox
     Private WithEvents lblEAICurrentState As System.Windows.Forms.Label
     Private WithEvents lblEAI1CurrentStatus As System.Windows.Forms.Label
     Private WithEvents lblEAI2CurrentStatus As System.Windows.Forms.Label
-    Private WithEvents txtEAIInput2Text As LanmeraCommonCS.CTextBox
-    Private WithEvents txtEAIInput1Text As LanmeraCommonCS.CTextBox
+    Private WithEvents txtEAIInput2Text As WmuxCommonCS.CTextBox
+    Private WithEvents txtEAIInput1Text As WmuxCommonCS.CTextBox
     Private WithEvents lblEAIText As System.Windows.Forms.Label
     Private WithEvents lblEAIPorts As System.Windows.Forms.Label
     Private WithEvents lblEAIMode As System.Windows.Forms.Label
     Private WithEvents lblEAIInput1 As System.Windows.Forms.Label
     Private WithEvents lblEAIInput2 As System.Windows.Forms.Label
 
-    Private WithEvents pnlAir As LanmeraCommonCS.PanelEx
+    Private WithEvents pnlAir As WmuxCommonCS.PanelEx
     Private WithEvents grpFrequency As System.Windows.Forms.GroupBox
     Private WithEvents pnlInstallParams As System.Windows.Forms.Panel
     Private WithEvents lblChannel As System.Windows.Forms.Label
     Private WithEvents lblCBWName As System.Windows.Forms.Label
-    Private WithEvents cbxChannel As LanmeraCommonCS.CComboBox
-    Private WithEvents cmbCBWValues As LanmeraCommonCS.CComboBox
-    Private WithEvents udSpecific As LanmeraCommonCS.CNumericUpDown
+    Private WithEvents cbxChannel As WmuxCommonCS.CComboBox
+    Private WithEvents cmbCBWValues As WmuxCommonCS.CComboBox
+    Private WithEvents udSpecific As WmuxCommonCS.CNumericUpDown
     Private WithEvents lblCBWValue As System.Windows.Forms.Label
-    Private WithEvents lblActivateNotification As LanmeraCommonCS.CLabelNotify
+    Private WithEvents lblActivateNotification As WmuxCommonCS.CLabelNotify
     Private WithEvents pnlOpMode As System.Windows.Forms.Panel
     Private WithEvents pnlOpModeHelper As System.Windows.Forms.Panel
-    Private WithEvents rbtnSlave As LanmeraCommonCS.CRadioButton
-    Private WithEvents rbtnMaster As LanmeraCommonCS.CRadioButton
+    Private WithEvents rbtnSlave As WmuxCommonCS.CRadioButton
+    Private WithEvents rbtnMaster As WmuxCommonCS.CRadioButton
     Private WithEvents lblOpMode As System.Windows.Forms.Label
     Private WithEvents btnAvailableChannelsConfig As System.Windows.Forms.Button
     Private WithEvents lblAvailableChannels As System.Windows.Forms.Label
@@ -3615,17 +3615,17 @@ Partial Class frmCnfgMilRT
     Private WithEvents btnAntennaGain As System.Windows.Forms.Button
     Private WithEvents lblCurTxPowerVal As System.Windows.Forms.Label
     Private WithEvents lblCurTxPower As System.Windows.Forms.Label
-    Private WithEvents udTxPower As LanmeraCommonCS.CNumericUpDown
+    Private WithEvents udTxPower As WmuxCommonCS.CNumericUpDown
     Private WithEvents lblTxPower As System.Windows.Forms.Label
     Private WithEvents grpGeneral As System.Windows.Forms.GroupBox
-    Private WithEvents txtSSId As LanmeraCommonCS.CTextBox
+    Private WithEvents txtSSId As WmuxCommonCS.CTextBox
     Private WithEvents lblSSID As System.Windows.Forms.Label
     Private WithEvents pnlSep2 As System.Windows.Forms.Panel
     Private WithEvents pnlSep1 As System.Windows.Forms.Panel
 
-    Private WithEvents pnlDateTimeSite As LanmeraCommonCS.PanelEx
-    Private WithEvents Line2 As LanmeraCommonCS.Line
-    Private WithEvents lblDateTime As LanmeraSnmpMng.LabelSNMP
+    Private WithEvents pnlDateTimeSite As WmuxCommonCS.PanelEx
+    Private WithEvents Line2 As WmuxCommonCS.Line
+    Private WithEvents lblDateTime As WmuxSnmpMng.LabelSNMP
     Private WithEvents lblDT As System.Windows.Forms.Label
     Private WithEvents btnChangeDateTimeClock As System.Windows.Forms.Button
     Private WithEvents lblOffsetHM As System.Windows.Forms.Label
@@ -3633,20 +3633,20 @@ Partial Class frmCnfgMilRT
     Private WithEvents lblHm As System.Windows.Forms.Label
     Private WithEvents lblNTPAddress As System.Windows.Forms.Label
     Private WithEvents btnClearNTP As System.Windows.Forms.Button
-    Private WithEvents udDTOffset As LanmeraCommonCS.CNumericUpDown
-    Private WithEvents Line1 As LanmeraCommonCS.Line
-    Private WithEvents txtDTNTP As LanmeraCommonCS.ctlIPAddress
+    Private WithEvents udDTOffset As WmuxCommonCS.CNumericUpDown
+    Private WithEvents Line1 As WmuxCommonCS.Line
+    Private WithEvents txtDTNTP As WmuxCommonCS.ctlIPAddress
 
     Friend WithEvents tpSecurity As System.Windows.Forms.TabPage
-    Private WithEvents pnlLinkLockSite As LanmeraCommonCS.PanelEx
+    Private WithEvents pnlLinkLockSite As WmuxCommonCS.PanelEx
     Private WithEvents grpLinkLock As System.Windows.Forms.GroupBox
     Private WithEvents pbxLinkLockIcon As System.Windows.Forms.PictureBox
-    Private WithEvents chkLinkLock As LanmeraCommonCS.CCheckBox
-    Private WithEvents pnlLinkPasswordSite As LanmeraCommonCS.PanelEx
+    Private WithEvents chkLinkLock As WmuxCommonCS.CCheckBox
+    Private WithEvents pnlLinkPasswordSite As WmuxCommonCS.PanelEx
     Private WithEvents grpLinkPassword As System.Windows.Forms.GroupBox
     Private WithEvents btnChangeLinkPassword As System.Windows.Forms.Button
     Private WithEvents lblLinkPassValue As System.Windows.Forms.Label
-    Private WithEvents pnlCommunitySite As LanmeraCommonCS.PanelEx
+    Private WithEvents pnlCommunitySite As WmuxCommonCS.PanelEx
     Private WithEvents grpCommunity As System.Windows.Forms.GroupBox
     Private WithEvents btnChangeCommunity As System.Windows.Forms.Button
     Private WithEvents lblSnmpCommunities As System.Windows.Forms.Label
@@ -3655,13 +3655,13 @@ Partial Class frmCnfgMilRT
     Private WithEvents lblAdvanced As System.Windows.Forms.Label
 
     Friend WithEvents tpAdvOperations As System.Windows.Forms.TabPage
-    Private WithEvents pnlLicenseKey As LanmeraCommonCS.PanelEx
+    Private WithEvents pnlLicenseKey As WmuxCommonCS.PanelEx
     Private WithEvents grpLicenseKey As System.Windows.Forms.GroupBox
     Private WithEvents btnActivate As System.Windows.Forms.Button
     Private WithEvents txtLicenseKey As System.Windows.Forms.TextBox
-    Private WithEvents pnlIDUDetectionMode As LanmeraCommonCS.PanelEx
+    Private WithEvents pnlIDUDetectionMode As WmuxCommonCS.PanelEx
     Private WithEvents grpIDUDetectionMode As System.Windows.Forms.GroupBox
-    Private WithEvents pnlAdvancedOperations As LanmeraCommonCS.PanelEx
+    Private WithEvents pnlAdvancedOperations As WmuxCommonCS.PanelEx
     Private WithEvents grpAdvancedOperations As System.Windows.Forms.GroupBox
     Private WithEvents txtFactorySettings As System.Windows.Forms.Label
     Private WithEvents btnBackToFactory As System.Windows.Forms.Button
@@ -3675,7 +3675,7 @@ Partial Class frmCnfgMilRT
     Friend WithEvents epCfg As System.Windows.Forms.ErrorProvider
     Friend WithEvents tvwNavigation As System.Windows.Forms.TreeView
     Friend WithEvents ilNavegation As System.Windows.Forms.ImageList
-    Private WithEvents lblNavigation As LanmeraCommonCS.LabelGradient
+    Private WithEvents lblNavigation As WmuxCommonCS.LabelGradient
     Friend WithEvents CommonDialog As System.Windows.Forms.OpenFileDialog
     Friend WithEvents sfdSave As System.Windows.Forms.SaveFileDialog
     Private WithEvents Information As System.Windows.Forms.ToolTip
@@ -3683,14 +3683,14 @@ Partial Class frmCnfgMilRT
     Private WithEvents tbbtnBackup As System.Windows.Forms.ToolBarButton
     Private WithEvents tbbtnRestore As System.Windows.Forms.ToolBarButton
     Private WithEvents ctxRestore As System.Windows.Forms.ContextMenu
-    Private WithEvents cmnuRestoreFull As LanmeraCommonCS.CMenuItem
-    Private WithEvents cmnuRestoreConfig As LanmeraCommonCS.CMenuItem
+    Private WithEvents cmnuRestoreFull As WmuxCommonCS.CMenuItem
+    Private WithEvents cmnuRestoreConfig As WmuxCommonCS.CMenuItem
     Private WithEvents tbbtnRefresh As System.Windows.Forms.ToolBarButton
     Private WithEvents tbbSep2 As System.Windows.Forms.ToolBarButton
     Private WithEvents tbbtnBuzzer As System.Windows.Forms.ToolBarButton
     Private WithEvents ctxBuzzer As System.Windows.Forms.ContextMenu
-    Private WithEvents mnuBtnBuzzerAuto As LanmeraCommonCS.CMenuItem
-    Private WithEvents mnuBtnBuzzerOn As LanmeraCommonCS.CMenuItem
+    Private WithEvents mnuBtnBuzzerAuto As WmuxCommonCS.CMenuItem
+    Private WithEvents mnuBtnBuzzerOn As WmuxCommonCS.CMenuItem
     Private WithEvents mnuBtnBuzzerOff As System.Windows.Forms.MenuItem
     Private WithEvents tbbtnSep1 As System.Windows.Forms.ToolBarButton
     Private WithEvents tbbtnInstallationMode As System.Windows.Forms.ToolBarButton
@@ -3700,7 +3700,7 @@ Partial Class frmCnfgMilRT
     Friend WithEvents pnlBottom As System.Windows.Forms.Panel
     Private WithEvents lblpbRetrievingData As System.Windows.Forms.Label
     Private WithEvents pbRetrievingData As System.Windows.Forms.ProgressBar
-    Private WithEvents Line3 As LanmeraCommonCS.Line
+    Private WithEvents Line3 As WmuxCommonCS.Line
     Private WithEvents cmdApply As System.Windows.Forms.Button
     Private WithEvents cmdClose As System.Windows.Forms.Button
     Private WithEvents cmdOK As System.Windows.Forms.Button
@@ -3731,9 +3731,9 @@ Partial Class frmCnfgMilRT
     Private WithEvents mnuActionsInstallationMode As System.Windows.Forms.MenuItem
 
     Friend WithEvents ilAnimation As System.Windows.Forms.ImageList
-    Private WithEvents lineTab As LanmeraCommonCS.Line
+    Private WithEvents lineTab As WmuxCommonCS.Line
     Private WithEvents lblPortSfp As System.Windows.Forms.Label
-    Private WithEvents cbxDesiredPortSFP As LanmeraCommonCS.CComboBox
+    Private WithEvents cbxDesiredPortSFP As WmuxCommonCS.CComboBox
     Private WithEvents lblOperatingPortSFP As System.Windows.Forms.Label
-    Private WithEvents cbxFMPortSFP As LanmeraCommonCS.CComboBox
+    Private WithEvents cbxFMPortSFP As WmuxCommonCS.CComboBox
 End Class

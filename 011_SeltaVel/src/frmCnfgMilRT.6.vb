@@ -1,15 +1,15 @@
-Imports LanmeraCommonCS
-Imports LanmeraBusinessLogic.Link
-Imports LanmeraBusinessLogic
+Imports WmuxCommonCS
+Imports WmuxBusinessLogic.Link
+Imports WmuxBusinessLogic
 Imports System.Windows.Forms
 Imports System.Resources
-Imports LanmeraWizard
+Imports WmuxWizard
 Imports BraveRo.WinForm
 Imports Microsoft.VisualBasic.ControlChars
-Imports LanmeraCommonCS.GlobalDelegates
-Imports LanmeraCommonCS.GlobalMethods
-Imports LanmeraCommonCS.LogFiles
-Imports LanmeraSnmpMng.IpAddress
+Imports WmuxCommonCS.GlobalDelegates
+Imports WmuxCommonCS.GlobalMethods
+Imports WmuxCommonCS.LogFiles
+Imports WmuxSnmpMng.IpAddress
 Imports WmuxDALIntefaces
 
 
@@ -291,11 +291,11 @@ Partial Public Class frmCnfgMilRT
     Private Sub FillDateTimeAttr()
         Try
             Information.SetToolTip(udDTOffset, GlobalResource.frmCnfgMilRTMsg_DTRange)
-            lblDateTime.VarName = ATTR_AGN_REAL_DATETIME
+            lblDateTime.set_VarName(ATTR_AGN_REAL_DATETIME)
             ' A new list replaces any earlier one and holds a single "name|index" entry for the
             ' real date/time variable.
             arrDTCList = New List(Of String)
-            arrDTCList.Add(lblDateTime.VarName & "|" & lblDateTime.VarIndex)
+            arrDTCList.Add(lblDateTime.get_VarName() & "|" & lblDateTime.get_VarIndex())
             updateDTCOffsetDisplayedValue()
         Catch ex As Exception
             ErrorLogger.addToLog(ex.StackTrace, ex.Message)
@@ -305,7 +305,7 @@ Partial Public Class frmCnfgMilRT
     ''' Initialization of all CEM attributes
     ''' </summary>
     ''' <remarks></remarks>
-    Private Sub FillCEMAttr(ByVal gbeState As LanmeraCommonCS.GlobalMethods.CombinedGbeState)
+    Private Sub FillCEMAttr(ByVal gbeState As WmuxCommonCS.GlobalMethods.CombinedGbeState)
         Try
             'Get allowed desired port states
             Dim arrDesiredLanPortStates() As String = Nothing
@@ -328,7 +328,7 @@ Partial Public Class frmCnfgMilRT
             cbxDesiredPort2.Items.Add(GlobalConsts.LanmeraLANDisabled)
 
             'User only sees list of available port states
-            arrDesiredLanPortStates = LanmeraCommonCS.GlobalMethods.GetDesiredLanPortStates(gbeState)
+            arrDesiredLanPortStates = WmuxCommonCS.GlobalMethods.GetDesiredLanPortStates(gbeState)
             cbxDesiredPort3.Items.Clear()
             cbxDesiredPort3.Items.AddRange(arrDesiredLanPortStates)
 

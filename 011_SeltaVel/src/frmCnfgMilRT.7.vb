@@ -1,10 +1,10 @@
 Option Compare Text
 
-Imports LanmeraCommonCS.GlobalConsts
-Imports LanmeraCommonCS
-Imports LanmeraBusinessLogic
+Imports WmuxCommonCS.GlobalConsts
+Imports WmuxCommonCS
+Imports WmuxBusinessLogic
 Imports BraveRo
-Imports LanmeraWizard
+Imports WmuxWizard
 Imports WmuxDALIntefaces
 Imports Caliburn.Micro
 
@@ -61,7 +61,7 @@ Partial Public Class frmCnfgMilRT
                 Menu = Nothing
             End If
         Catch ex As Exception
-            LanmeraCommonCS.ErrorLogger.addToLog(ex.StackTrace, ex.Message)
+            WmuxCommonCS.ErrorLogger.addToLog(ex.StackTrace, ex.Message)
         End Try
     End Sub
     ''' <summary>
@@ -345,7 +345,7 @@ Partial Public Class frmCnfgMilRT
             '        has already been received from the module)
 
             If Not m_productID Is Nothing AndAlso m_productID.DisabledFrequenciesSupported = True Then
-                If Not Link.FrequencyManager Is Nothing AndAlso Link.FrequencyManager.NumOfEnabledChannels(m_community) > 0 Then
+                If Not Link.FrequencyManager Is Nothing AndAlso Link.FrequencyManager.get_NumOfEnabledChannels(m_community) > 0 Then
                     If Not p_frequencies Is Nothing AndAlso p_frequencies.Length > 0 Then
                         ReDim resultFrequencies(p_frequencies.GetUpperBound(0))
                         For i = 0 To p_frequencies.GetUpperBound(0)
@@ -408,7 +408,7 @@ Partial Public Class frmCnfgMilRT
                 If CentralFrequencySupported = True Then
                     enabledChannels = Link.FrequencyManager.Get_NumOfEnabledChannels(m_community, GetCBWIndex(cmbCBWValues.Text))
                 Else
-                    enabledChannels = Link.FrequencyManager.NumOfEnabledChannels(m_community)
+                    enabledChannels = Link.FrequencyManager.get_NumOfEnabledChannels(m_community)
                 End If
 
                 If enabledChannels > 0 Then
@@ -630,8 +630,8 @@ Partial Public Class frmCnfgMilRT
         Try
             If Not Link.LimitedStatesManager Is Nothing Then
                 Dim currentLimitedState As CLimitedStatesManager.eApplicationStates = Link.LimitedStatesManager.CheckLimitedState()
-                If currentLimitedState = CLimitedStatesManager.eApplicationStates.Limited Then
-                    Dim messageId As String = Link.LimitedStatesManager.GetLimitedStateMessage(CLimitedStatesManager.eActions.Configure, _
+                If currentLimitedState = CLimitedStatesManager.eApplicationStates.eLimited Then
+                    Dim messageId As String = Link.LimitedStatesManager.GetLimitedStateMessage(CLimitedStatesManager.eActions.eOpenConfigSite, _
                                                                                                eSites.Both)
                     ' A Nothing message equals "" under VB string comparison, so no box is shown
                     ' for it.
@@ -762,7 +762,7 @@ Partial Public Class frmCnfgMilRT
             ' With no link manager, HSS is treated as active.
             If Link.LinkManager Is Nothing Then Return True
             Dim isHSSAvailable As Boolean = False
-            If Not Me.m_ODUReflectionObjRef Is Nothing AndAlso Not Me.m_ODUReflectionObjRef.HSSState Is Nothing AndAlso Me.m_ODUReflectionObjRef.HSSState.CurrentOperatingState <> LanmeraCommonCS.GlobalConsts.eHSSOperatingStates.NOT_AVAILABLE Then
+            If Not Me.m_ODUReflectionObjRef Is Nothing AndAlso Not Me.m_ODUReflectionObjRef.HSSState Is Nothing AndAlso Me.m_ODUReflectionObjRef.HSSState.CurrentOperatingState <> WmuxCommonCS.GlobalConsts.eHSSOperatingStates.NOT_AVAILABLE Then
                 isHSSAvailable = True
             End If
 
@@ -806,7 +806,7 @@ Partial Public Class frmCnfgMilRT
                     ' AndAlso binds tighter than OrElse. The result is true if the RFP table is
                     ' dirty, or if all of the following hold: the unit is not currently in RFP,
                     ' RFP is enabled in the table, and HSSDirty holds.
-                    Return HSSRFPStatus.IsDirty OrElse Not (Me.m_ODUReflectionObjRef.HSSState.CurrentOperatingState = LanmeraCommonCS.GlobalConsts.eHSSOperatingStates.RFP) AndAlso HSSRFPStatus.IsRFPCurrentEnabled AndAlso HSSDirty
+                    Return HSSRFPStatus.IsDirty OrElse Not (Me.m_ODUReflectionObjRef.HSSState.CurrentOperatingState = WmuxCommonCS.GlobalConsts.eHSSOperatingStates.RFP) AndAlso HSSRFPStatus.IsRFPCurrentEnabled AndAlso HSSDirty
 
                 End If
 

@@ -24,10 +24,10 @@ Partial Public Class frmCnfgMilRT
                 End If
 
                 Select Case Me.Community
-                    Case GlobalConsts.eCommunityType.IDU1COMMunity
-                        hssStatus.InitHSSStatusList(GlobalConsts.eSites.IDU1, GetOperStateSupported)
-                    Case GlobalConsts.eCommunityType.IDU2COMMunity
-                        hssStatus.InitHSSStatusList(GlobalConsts.eSites.IDU2, GetOperStateSupported)
+                    Case GlobalConsts.eCommunityType.local
+                        hssStatus.InitHSSStatusList(GlobalConsts.eSites.Local, GetOperStateSupported)
+                    Case GlobalConsts.eCommunityType.remote
+                        hssStatus.InitHSSStatusList(GlobalConsts.eSites.Remote, GetOperStateSupported)
                 End Select
 
                 ' Clearing first keeps repeated loads from stacking several status lists in the
@@ -150,11 +150,11 @@ Partial Public Class frmCnfgMilRT
     Private Function HSS2Initiate() As Boolean
         Try
             Dim site As GlobalConsts.eSites
-            ' Any community other than IDU1 maps to IDU2.
-            If Me.Community = GlobalConsts.eCommunityType.IDU1COMMunity Then
-                site = GlobalConsts.eSites.IDU1
+            ' Any community other than the local one maps to the remote site.
+            If Me.Community = GlobalConsts.eCommunityType.local Then
+                site = GlobalConsts.eSites.Local
             Else
-                site = GlobalConsts.eSites.IDU2
+                site = GlobalConsts.eSites.Remote
             End If
             ' A failed RFP init shows a message and returns False; callers continue loading the
             ' rest of the screen.
@@ -249,14 +249,14 @@ Partial Public Class frmCnfgMilRT
     Private Function GetOperStateSupported() As GlobalConsts.eSites
         Try
             ' -1 marks no supported site: returned when HSS is inactive or the community is
-            ' neither IDU1 nor IDU2.
+            ' neither the local nor the remote one.
             Dim opepModeSupportedSite As GlobalConsts.eSites = -1
             If HSSActive Then
                 Select Case Me.Community
-                    Case GlobalConsts.eCommunityType.IDU1COMMunity
-                        opepModeSupportedSite = GlobalConsts.eSites.IDU1
-                    Case GlobalConsts.eCommunityType.IDU2COMMunity
-                        opepModeSupportedSite = GlobalConsts.eSites.IDU2
+                    Case GlobalConsts.eCommunityType.local
+                        opepModeSupportedSite = GlobalConsts.eSites.Local
+                    Case GlobalConsts.eCommunityType.remote
+                        opepModeSupportedSite = GlobalConsts.eSites.Remote
                 End Select
 
             End If
@@ -451,8 +451,8 @@ Partial Public Class frmCnfgMilRT
             If Not lstAlerts Is Nothing AndAlso lstAlerts.Count > 0 Then
                 ' The ACTION alert is added just ahead of the list, and only when at least one
                 ' alert exists.
-                AlertsManager.AddAlert(AlertsManager.eSenders.WIZARD, GlobalConsts.eAlertIds.ACTION)
-                AlertsManager.AddAlerts(AlertsManager.eSenders.WIZARD, lstAlerts)
+                AlertsManager.AddAlert(AlertsManager.eSenders.eConfigSiteApply, GlobalConsts.eAlertIds.ACTION)
+                AlertsManager.AddAlerts(AlertsManager.eSenders.eConfigSiteApply, lstAlerts)
             End If
 
         Catch ex As Exception
@@ -478,7 +478,7 @@ Partial Public Class frmCnfgMilRT
 
             ' Every check after getInstallModeButtonStatus can only turn the button off, never
             ' back on.
-            If Not LimitedStatesManager Is Nothing AndAlso LimitedStatesManager.CheckLimitedState() = CLimitedStatesManager.eApplicationStates.Archive Then
+            If Not LimitedStatesManager Is Nothing AndAlso LimitedStatesManager.CheckLimitedState() = CLimitedStatesManager.eApplicationStates.eLimited Then
                 'Archive mode case
                 enabled = False
             End If
@@ -492,8 +492,8 @@ Partial Public Class frmCnfgMilRT
                 ' The fast-reset mismatch check applies only while the link is active.
                 If BasicDataObj.LinkStatus = GlobalConsts.eLinkStatus.ACTIVE Then
                     'in APM the idu is in 2ed fast reset and somp option do not supported.
-                    If m_productID.ForwardsCompatibility = CProductID.eMismatch.FastReset2IduMismatch OrElse
-                        m_productID.ForwardsCompatibility = CProductID.eMismatch.FastResetIduMismatch Then
+                    If m_productID.ForwardsCompatibility = CProductID.eMismatch.eMSMRestrictedCompatibilityRemoteUpgradeRecomended OrElse
+                        m_productID.ForwardsCompatibility = CProductID.eMismatch.eMSMRestrictedCompatibilityLocalUpgradeRecomended Then
                         enabled = False
                     End If
                 End If

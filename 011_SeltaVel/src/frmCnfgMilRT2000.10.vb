@@ -280,7 +280,7 @@ Partial Public Class frmCnfgMilRT2000
             If (Not m_productID Is Nothing) AndAlso m_productID.DisabledFrequenciesSupported Then
                 ' When no channel is enabled at all, the list is returned unfiltered, so the
                 ' control is never left with only the non-numeric entries.
-                If (Not Link.FrequencyManager Is Nothing) AndAlso Link.FrequencyManager.NumOfEnabledChannels(m_community) > 0 Then
+                If (Not Link.FrequencyManager Is Nothing) AndAlso Link.FrequencyManager.get_NumOfEnabledChannels(m_community) > 0 Then
                     If Not p_frequencies Is Nothing AndAlso p_frequencies.Length > 0 Then
                         ReDim retFrequencyList(p_frequencies.GetUpperBound(0))
                         For freqIndex = 0 To p_frequencies.GetUpperBound(0)
@@ -342,9 +342,9 @@ Partial Public Class frmCnfgMilRT2000
                     If Me.CentralFrequencySupported Then
                         ' With central frequency support, enabled channels are counted and checked
                         ' for the bandwidth chosen in cmbCBWValues.
-                        config = Link.FrequencyManager.NumOfEnabledChannels(m_community, GetCBWIndex(cmbCBWValues.Text))
+                        config = Link.FrequencyManager.get_NumOfEnabledChannels(m_community, GetCBWIndex(cmbCBWValues.Text))
                     Else
-                        config = Link.FrequencyManager.NumOfEnabledChannels(m_community)
+                        config = Link.FrequencyManager.get_NumOfEnabledChannels(m_community)
                     End If
 
                     If config > 0 Then

@@ -537,9 +537,9 @@ Partial Public Class frmCnfgMilRT2000
 
             If OpModeIsDirty Then
                 If Me.rbtnMaster.Checked Then
-                    m_ODUReflectionObjRef.OperationMode = CDeviceReflection.eOperationMode.MASTER
+                    m_ODUReflectionObjRef.OperationMode = GlobalConsts.eUnitOperationStates.MASTER
                 ElseIf Me.rbtnSlave.Checked Then
-                    m_ODUReflectionObjRef.OperationMode = CDeviceReflection.eOperationMode.SLAVE
+                    m_ODUReflectionObjRef.OperationMode = GlobalConsts.eUnitOperationStates.SLAVE
                 End If
 
                 ' Changing mode outside link initialization also resets the desired trunks and
@@ -567,7 +567,7 @@ Partial Public Class frmCnfgMilRT2000
                     Select Case hssSiteTabItemControl.GetHSSDesiredValue()
                         Case GlobalConsts.eHSSOperatingStates.LOCKED_ON, GlobalConsts.eHSSOperatingStates.LOSS_OF_LOCK, GlobalConsts.eHSSOperatingStates.INITIAL_SWEEP
                             hssChanged = True
-                            m_ODUReflectionObjRef.OperationMode = CDeviceReflection.eOperationMode.MASTER
+                            m_ODUReflectionObjRef.OperationMode = GlobalConsts.eUnitOperationStates.MASTER
                         Case Else
 
                     End Select

@@ -728,7 +728,7 @@ Partial Public Class frmCnfgMilRT2000
 
       ' A dirty control whose mode is NoneHSB writes nothing and returns False, so the control
       ' stays dirty.
-      If ctlHotStanby.HotStanbyMode <> THotStandbyMode.NoneHSB Then
+      If ctlHotStanby.HotStanbyMode <> CHotStandby.eHotStandbyModes.none Then
         m_ODUReflectionObjRef.HotStandbyMode = ctlHotStanby.HotStanbyMode
         setStatus = m_ODUReflectionObjRef.setObjData()
       End If

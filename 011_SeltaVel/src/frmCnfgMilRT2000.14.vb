@@ -300,14 +300,14 @@ Partial Public Class frmCnfgMilRT2000
             End If
 
             ' Nothing is locked unless the application is in the limited state.
-            If Link.LimitedStatesManager.CheckLimitedState() <> CLimitedStatesManager.eApplicationStates.eLimitedState Then
+            If Link.LimitedStatesManager.CheckLimitedState() <> CLimitedStatesManager.eApplicationStates.eLimited Then
                 Return
             End If
 
             ' The message is fetched for the eUpgradeSw action on the local site. Its {Local} and
             ' {Remote} placeholders are replaced with the site names, and an empty message shows
             ' no dialog.
-            Dim sLimitedMessage As String = Link.LimitedStatesManager.GetLimitedStateMessage(CLimitedStatesManager.eActions.eUpgradeSw, eSites.eLocal)
+            Dim sLimitedMessage As String = Link.LimitedStatesManager.GetLimitedStateMessage(CLimitedStatesManager.eActions.eOpenConfigSite, eSites.eLocal)
 
             If sLimitedMessage <> "" AndAlso sLimitedMessage IsNot Nothing Then
                 sLimitedMessage = sLimitedMessage.Replace("{Local}", Link.LocalSiteReflector.Name)
@@ -494,7 +494,7 @@ Partial Public Class frmCnfgMilRT2000
             msg = "VLAN Configurations was disabled successfully."
             ' The local IDU VLAN mode is marked disabled only after the device accepted the
             ' command, so a failed write leaves the local state unchanged.
-            CType(m_ODUReflectionObjRef, CODUSiteReflection2000).UpdateIduVlanMode(WmuxBusinessLogic.eIduVlanMode.eDisabled)
+            CType(m_ODUReflectionObjRef, CODUSiteReflection2000).UpdateIduVlanMode(WmuxBusinessLogic.eIduVlanMode.Undefined)
         Else
             msg = "VLAN Configurations could not be disabled."
         End If

@@ -56,43 +56,43 @@ Partial Public Class frmCnfgMilRT2000
             ' throws here, and with no Try in this method the exception reaches the caller.
             enuNode = CType([Enum].Parse(GetType(UIConsts.eNodesNames), treeNode.Tag.ToString()), UIConsts.eNodesNames)
             Select Case enuNode
-                Case UIConsts.eNodesNames.ADVANCED_NAPT
+                Case UIConsts.eNodesNames.eOperations
                     treeNode.Text = GlobalResource.frmCnfgMilRTTxt_tpAdvOperations
 
-                Case UIConsts.eNodesNames.ADVANCED_ETH
+                Case UIConsts.eNodesNames.eEthernet
                     treeNode.Text = GlobalResource.frmCnfgMilRTTxt_tpAdvEthernet
 
-                Case UIConsts.eNodesNames.ADVANCED_EXTALARMS
+                Case UIConsts.eNodesNames.eExtAlarms
                     treeNode.Text = GlobalResource.frmCnfgMilRTTxt_tpAdvExtAlarms
 
-                Case UIConsts.eNodesNames.ADVANCED_MAIN
+                Case UIConsts.eNodesNames.eAdvanced
                     treeNode.Text = GlobalResource.frmOptionsTxt_TP2
 
-                Case UIConsts.eNodesNames.SYSTEM_MAIN
+                Case UIConsts.eNodesNames.eSystem
                     treeNode.Text = GlobalResource.LinkWizTxt_wpSystemHeading
 
-                Case UIConsts.eNodesNames.SYSTEM_MANAGEMENT
+                Case UIConsts.eNodesNames.eManagement
                     treeNode.Text = GlobalResource.frmCnfgMilRTTxt_tpManagement
 
-                Case UIConsts.eNodesNames.SYSTEM_Air
+                Case UIConsts.eNodesNames.eAirInterface
                     treeNode.Text = GlobalResource.frmPMDialogTxt_grpAir
 
-                Case UIConsts.eNodesNames.SYSTEM_DTCLOCK
+                Case UIConsts.eNodesNames.eDateTime
                     treeNode.Text = GlobalResource.genDateTime
 
-                Case UIConsts.eNodesNames.SYSTEM_INVENTORY
+                Case UIConsts.eNodesNames.eInventory
                     treeNode.Text = GlobalResource.frmCnfgMilRTTxt_tpInventory
 
-                Case UIConsts.eNodesNames.SYSTEM_SECURITY
+                Case UIConsts.eNodesNames.eSecurity
                     treeNode.Text = GlobalResource.frmCnfgMilRTTxt_tpSecurity
 
-                Case UIConsts.eNodesNames.SYSTEM_HSS
+                Case UIConsts.eNodesNames.eHss
                     treeNode.Text = GlobalResource.frmCnfgMilRTMsg_HSSHeading
 
-                Case UIConsts.eNodesNames.SYSTEM_POWER
+                Case UIConsts.eNodesNames.eTxPower
                     treeNode.Text = GlobalResource.frmCnfgMilRT2000Msg_tpTxPower
 
-                Case UIConsts.eNodesNames.ADVANCED_Services
+                Case UIConsts.eNodesNames.eServices
                     treeNode.Text = GlobalResource.frmCnfgMilRTTxt_tpAdvServices
 
             End Select
@@ -144,17 +144,17 @@ Partial Public Class frmCnfgMilRT2000
             If Me.m_ODUReflectionObjRef.SiteConfig Is Nothing Then
                 ' The type is switched to NonNumeric before writing "--", because the placeholder
                 ' is not a number.
-                Me.txtAging.NumberType = NumericalTextBox.NumericalTypes.NonNumeric
+                Me.txtAging.NumberType = NumericalTextBox.NumericalTypes.Other
                 Me.txtAging.Text = "--"
             Else
                 ' Valid aging times are 0 through AgingMax inclusive. Anything outside that range
                 ' is shown as "--", the same as when no configuration was read.
                 If Me.m_ODUReflectionObjRef.SiteConfig.AgingTime < 0 OrElse Me.m_ODUReflectionObjRef.SiteConfig.AgingTime > Me.AgingMax Then
                     'If (AgingTime is not in the range) OR (not able to read parameters from the ODU):
-                    Me.txtAging.NumberType = NumericalTextBox.NumericalTypes.NonNumeric
+                    Me.txtAging.NumberType = NumericalTextBox.NumericalTypes.Other
                     Me.txtAging.Text = "--"
                 Else ' if it has a number within the range
-                    Me.txtAging.NumberType = NumericalTextBox.NumericalTypes.NoneNegative
+                    Me.txtAging.NumberType = NumericalTextBox.NumericalTypes.IntegerNonNegative
                     Me.txtAging.Value = Me.m_ODUReflectionObjRef.SiteConfig.AgingTime
                 End If
             End If

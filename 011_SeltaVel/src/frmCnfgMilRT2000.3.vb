@@ -134,7 +134,7 @@ Partial Public Class frmCnfgMilRT2000
             ' This check runs even when the aging check already failed, and its message and
             ' control then replace the aging ones.
             If (optODUModeHub.IsDirty AndAlso Not optODUModeHub.Checked) Then
-                If (Link.MasterSiteReflector.RingObj.LinkMode = CRingDataObj.eRingLinkMode.Slave OrElse Link.MasterSiteReflector.RingObj.LinkMode = CRingDataObj.eRingLinkMode.Master) Then
+                If (Link.MasterSiteReflector.RingObj.LinkMode = CRingDataObj.eRingLinkMode.NonRPL OrElse Link.MasterSiteReflector.RingObj.LinkMode = CRingDataObj.eRingLinkMode.RPL) Then
                     p_errMessage = GlobalResource.RingBridgeAndRingValidationFailure
                     p_selectedControl = optODUModeBridge
                     v_retVal = False

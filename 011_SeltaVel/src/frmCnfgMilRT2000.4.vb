@@ -378,13 +378,13 @@ Partial Public Class frmCnfgMilRT2000
         Try
             Information.SetToolTip(udDTOffset, GlobalResource.frmCnfgMilRTMsg_DTRange)
 
-            lblDateTime.VarName = ATTR_AGN_REAL_DATETIME
+            lblDateTime.set_VarName(ATTR_AGN_REAL_DATETIME)
             arrDTCList = New List(Of String)
 
             'Now we add to the DTC List the variable that shows the Real Date Time in seconds
             'This variable is needed to calculate the Date & Time later.
-            arrDTCList.Add(lblDateTime.VarName & "|" & _
-                           lblDateTime.VarIndex)
+            arrDTCList.Add(lblDateTime.get_VarName() & "|" & _
+                           lblDateTime.get_VarIndex())
             updateDTCOffsetDisplayedValue()
 
         Catch ex As Exception

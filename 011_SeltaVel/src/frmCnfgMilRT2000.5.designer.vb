@@ -3027,7 +3027,7 @@ Partial Public Class frmCnfgMilRT2000
         '
         'epCfg
         '
-        Me.epCfg.BlinkRate = 0
+        Me.epCfg.BlinkRate = 250 ' (never blinks; Mono needs a rate above 0 to show an error)
         Me.epCfg.BlinkStyle = System.Windows.Forms.ErrorBlinkStyle.NeverBlink
         Me.epCfg.ContainerControl = Me
         '

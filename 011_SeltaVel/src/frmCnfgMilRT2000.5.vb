@@ -379,7 +379,7 @@ Partial Public Class frmCnfgMilRT2000
                                     cBWModificationMessage = GlobalConsts.eAlertIds.ChannelBandWidthForFiveMhzAfterChannel2StopedMsgForHssDirtyMsg
                             End Select
                         End If
-                        UICommonAlerts.AddAlert(UICommonAlerts.eSenders.FrmCnfgMilRT, cBWModificationMessage)
+                        UICommonAlerts.AddAlert(UICommonAlerts.eSenders.eConfigSiteApply, cBWModificationMessage)
                         Resync = True
                     End If
                     ' Check the channel frequency parameter
@@ -395,7 +395,7 @@ Partial Public Class frmCnfgMilRT2000
                             ' If HSS is change we need a different message
                             cBWModificationMessage = hssSiteTabItemControl.ProvideCbwModificationMessageForHSS(cmbCBWValues.Text)
                         End If
-                        UICommonAlerts.AddAlert(UICommonAlerts.eSenders.FrmCnfgMilRT, cBWModificationMessage)
+                        UICommonAlerts.AddAlert(UICommonAlerts.eSenders.eConfigSiteApply, cBWModificationMessage)
                         Resync = True
                     End If
                     ' Check the channel frequency parameter
@@ -406,13 +406,13 @@ Partial Public Class frmCnfgMilRT2000
             End If
             ' Check for antenna type and feederloss
             If ctlTxPowerAntenna.IsDirtyAntennaType OrElse ctlTxPowerAntenna.IsDirtyAntennaConnectionType Then
-                UICommonAlerts.AddAlert(UICommonAlerts.eSenders.FrmCnfgMilRT, GlobalConsts.eAlertIds.ModificatedAntennaTypeHasBeenSelectedDirtyMsg)
+                UICommonAlerts.AddAlert(UICommonAlerts.eSenders.eConfigSiteApply, GlobalConsts.eAlertIds.ModificatedAntennaTypeHasBeenSelectedDirtyMsg)
                 Resync = True
             End If
             ' Check for antenna gain or feederloss change 
             If ctlTxPowerAntenna.IsDirtyAntennaGain OrElse _
                ctlTxPowerAntenna.IsDirtyFeederLoss Then
-                UICommonAlerts.AddAlert(UICommonAlerts.eSenders.FrmCnfgMilRT, GlobalConsts.eAlertIds.ModificatedAntennaGainHasBeenSelectedDirtyMsg)
+                UICommonAlerts.AddAlert(UICommonAlerts.eSenders.eConfigSiteApply, GlobalConsts.eAlertIds.ModificatedAntennaGainHasBeenSelectedDirtyMsg)
             End If
             If m_productID.IsFCCDFSProduct Then
                 ' Check the unit reset
@@ -440,9 +440,9 @@ Partial Public Class frmCnfgMilRT2000
                 ' The same network change gives a different alert depending on the community
                 ' logged in. This matches the logoff decision in ApplyValues.
                 If m_community = GlobalConsts.eCommunityType.Administrator Then
-                    AddAlert(eSenders.FrmCnfgMilRT, GlobalConsts.eAlertIds.AdministratorParametersModifiedDirtyMsg)
+                    AddAlert(eSenders.eConfigSiteApply, GlobalConsts.eAlertIds.AdministratorParametersModifiedDirtyMsg)
                 Else
-                    AddAlert(eSenders.FrmCnfgMilRT, GlobalConsts.eAlertIds.NetworkSettingsModifiedDirtyMsg)
+                    AddAlert(eSenders.eConfigSiteApply, GlobalConsts.eAlertIds.NetworkSettingsModifiedDirtyMsg)
                 End If
             End If
             ' Only one message
@@ -453,21 +453,21 @@ Partial Public Class frmCnfgMilRT2000
             If m_productID.VLANSupported Then
                 If m_VLANEnabled.IsDirty Then
                     If CType(m_VLANEnabled, CheckBox).Checked Then
-                        UICommonAlerts.AddAlert(UICommonAlerts.eSenders.FrmCnfgMilRT, GlobalConsts.eAlertIds.VLANEnableDirtyMsg)
+                        UICommonAlerts.AddAlert(UICommonAlerts.eSenders.eConfigSiteApply, GlobalConsts.eAlertIds.VLANEnableDirtyMsg)
                     Else
-                        UICommonAlerts.AddAlert(UICommonAlerts.eSenders.FrmCnfgMilRT, GlobalConsts.eAlertIds.VLANDisableDirtyMsg)
+                        UICommonAlerts.AddAlert(UICommonAlerts.eSenders.eConfigSiteApply, GlobalConsts.eAlertIds.VLANDisableDirtyMsg)
                     End If
                 ElseIf m_VLANId.IsDirty AndAlso DirectCast(m_VLANEnabled, CheckBox).Checked AndAlso Not DirectCast(m_VLANId, TextBox).Text.Equals(String.Empty) Then
-                    UICommonAlerts.AddAlert(UICommonAlerts.eSenders.FrmCnfgMilRT, GlobalConsts.eAlertIds.VLANIDDirtyMsg)
+                    UICommonAlerts.AddAlert(UICommonAlerts.eSenders.eConfigSiteApply, GlobalConsts.eAlertIds.VLANIDDirtyMsg)
                 End If
             End If
             ' Check that the Link Lock parameter doesn't need a reset
             If m_productID.LinkLockSupported Then
                 If chkLinkLock.IsDirty Then
                     If CType(chkLinkLock, CheckBox).Checked Then
-                        UICommonAlerts.AddAlert(UICommonAlerts.eSenders.FrmCnfgMilRT, GlobalConsts.eAlertIds.LinkLockDirtyMsg)
+                        UICommonAlerts.AddAlert(UICommonAlerts.eSenders.eConfigSiteApply, GlobalConsts.eAlertIds.LinkLockDirtyMsg)
                     Else
-                        UICommonAlerts.AddAlert(UICommonAlerts.eSenders.FrmCnfgMilRT, GlobalConsts.eAlertIds.LinkUnLockDirtyMsg)
+                        UICommonAlerts.AddAlert(UICommonAlerts.eSenders.eConfigSiteApply, GlobalConsts.eAlertIds.LinkUnLockDirtyMsg)
                     End If
                 End If
             End If
@@ -475,9 +475,9 @@ Partial Public Class frmCnfgMilRT2000
             If m_productID.IDUDetectionModeSupported AndAlso chbIDUDetectionEnabled.IsDirty Then
                 m_Reset = True
                 If CType(chbIDUDetectionEnabled, CheckBox).Checked Then
-                    UICommonAlerts.AddAlert(UICommonAlerts.eSenders.FrmCnfgMilRT, GlobalConsts.eAlertIds.EnableIDUDetectionDirtyMsg)
+                    UICommonAlerts.AddAlert(UICommonAlerts.eSenders.eConfigSiteApply, GlobalConsts.eAlertIds.EnableIDUDetectionDirtyMsg)
                 Else
-                    UICommonAlerts.AddAlert(UICommonAlerts.eSenders.FrmCnfgMilRT, GlobalConsts.eAlertIds.DisableIDUDetectionDirtyMsg)
+                    UICommonAlerts.AddAlert(UICommonAlerts.eSenders.eConfigSiteApply, GlobalConsts.eAlertIds.DisableIDUDetectionDirtyMsg)
                 End If
             End If
             ' Check the Mode a reset is needed
@@ -493,12 +493,12 @@ Partial Public Class frmCnfgMilRT2000
             ' power alone.
             If m_Reset Then
                 'Update Text and tooltip 
-                UICommonAlerts.AddAlert(UICommonAlerts.eSenders.FrmCnfgMilRT, GlobalConsts.eAlertIds.ResetDirtyMsg)
+                UICommonAlerts.AddAlert(UICommonAlerts.eSenders.eConfigSiteApply, GlobalConsts.eAlertIds.ResetDirtyMsg)
             ElseIf Resync Then
-                UICommonAlerts.AddAlert(UICommonAlerts.eSenders.FrmCnfgMilRT, GlobalConsts.eAlertIds.ResyncDirtyMsg)
+                UICommonAlerts.AddAlert(UICommonAlerts.eSenders.eConfigSiteApply, GlobalConsts.eAlertIds.ResyncDirtyMsg)
             ElseIf ctlTxPowerAntenna.IsDirtyTxPower Then
                 'In case of only tx power change there is no reset , but also no resync
-                UICommonAlerts.AddAlert(UICommonAlerts.eSenders.FrmCnfgMilRT, GlobalConsts.eAlertIds.TxPowerDirtyMsg)
+                UICommonAlerts.AddAlert(UICommonAlerts.eSenders.eConfigSiteApply, GlobalConsts.eAlertIds.TxPowerDirtyMsg)
             End If
             If cbxDesiredPort1.IsDirty OrElse _
                cbxDesiredPort2.IsDirty OrElse _
@@ -506,10 +506,10 @@ Partial Public Class frmCnfgMilRT2000
                cbxFMPort1.IsDirty OrElse _
                cbxFMPort2.IsDirty OrElse _
                cbxFMPort3.IsDirty Then
-                UICommonAlerts.AddAlert(UICommonAlerts.eSenders.FrmCnfgMilRT, GlobalConsts.eAlertIds.FecPortOperatingModeDirtyMsg)
+                UICommonAlerts.AddAlert(UICommonAlerts.eSenders.eConfigSiteApply, GlobalConsts.eAlertIds.FecPortOperatingModeDirtyMsg)
             End If
             ' end of alarms
-            If PromptAlerts(UICommonAlerts.eSenders.FrmCnfgMilRT, Me) = False Then
+            If PromptAlerts(UICommonAlerts.eSenders.eConfigSiteApply, Me) = False Then
                 Return False
             Else
                 Return True

@@ -1,12 +1,12 @@
 Option Compare Text
 #Region " Imports "
-Imports LanmeraCommonCS
+Imports WmuxCommonCS
 Imports BraveRo.WinForm
-Imports LanmeraCommonCS.GlobalConsts
-Imports LanmeraBusinessLogic
-Imports LanmeraBusinessLogic.Link
-Imports LanmeraCommonCS.GlobalMethods
-Imports LanmeraCommonCS.GlobalResource
+Imports WmuxCommonCS.GlobalConsts
+Imports WmuxBusinessLogic
+Imports WmuxBusinessLogic.Link
+Imports WmuxCommonCS.GlobalMethods
+Imports WmuxCommonCS.GlobalResource
 Imports System.Drawing
 Imports SeltaVel.AppUtils
 Imports BraveRo
@@ -214,7 +214,7 @@ Partial Public Class frmCnfgMilRT2000
 
             Select Case CType(e.EventID, CBLStateMachine.EventID)
 
-                Case CBLStateMachine.EventID.LinkDisconnected
+                Case CBLStateMachine.EventID.EIDLinkOff
 
                     ' A read-only community treats a disconnection like an unreachable link: it
                     ' disables the VLAN and port buttons and skips the common refresh at the end.
@@ -233,7 +233,7 @@ Partial Public Class frmCnfgMilRT2000
                     enableLinkStatusUIChanges(True)
                     enableLinkPasswordUIChanges(True)
 
-                Case CBLStateMachine.EventID.LinkShutdown, CBLStateMachine.EventID.LinkConnected
+                Case CBLStateMachine.EventID.EIDLinkOn, CBLStateMachine.EventID.EIDLinkOn
 
                     ' The install mode flag is reset before the reconnection is applied to the
                     ' controls.
@@ -250,7 +250,7 @@ Partial Public Class frmCnfgMilRT2000
                     enableLinkStatusUIChanges(False)
                     enableLinkPasswordUIChanges(False)
 
-                Case CBLStateMachine.EventID.LinkUnReachable
+                Case CBLStateMachine.EventID.EIDConnectionOff
                     applyDeviceUnreachable()
                     closeDTCDialog()
                     bUpdateGui = False
@@ -259,14 +259,14 @@ Partial Public Class frmCnfgMilRT2000
                     btnOduVLANConfiguration.Enabled = False
                     btnDisableVlan.Enabled = False
 
-                Case CBLStateMachine.EventID.ServiceUpdateSucessfullCompleted
+                Case CBLStateMachine.EventID.EIDTDMOn
                     ServiceUpdated()
 
-                Case CBLStateMachine.EventID.SimpleMultipleServicePartialFinished
+                Case CBLStateMachine.EventID.EIDEthernetOn
                     'The current service was succesfully updated. 
                     ServiceUpdated()
 
-                Case CBLStateMachine.EventID.InstanceDefusionReleased
+                Case CBLStateMachine.EventID.EIDOperationModeChanged
 
                     ' Only an event for this form's own community changes the operating mode and
                     ' the role-based visibility.
@@ -276,7 +276,7 @@ Partial Public Class frmCnfgMilRT2000
                         ApplyUserTypeRoles()
                     End If
 
-                Case CBLStateMachine.EventID.LightWaveSingleReadFinished
+                Case CBLStateMachine.EventID.EIDNoServices
                     'The current service was succesfully read. 
                     ServiceUpdated()
                 Case Else
@@ -310,11 +310,11 @@ Partial Public Class frmCnfgMilRT2000
             End If
 
             'To Focus the Value inside
-            If txtAging.NumberType = NumericalTextBox.NumericalTypes.Aging Then
+            If txtAging.NumberType = NumericalTextBox.NumericalTypes.IntegerNonNegative Then
                 txtAging.SelectionStart = 0
                 txtAging.SelectionLength = 2
                 Application.DoEvents()
-                txtAging.NumberType = NumericalTextBox.NumericalTypes.Disabled
+                txtAging.NumberType = NumericalTextBox.NumericalTypes.Other
             End If
 
         Catch ex As Exception
@@ -332,7 +332,7 @@ Partial Public Class frmCnfgMilRT2000
 
             ' The Aging type is restored only if the text is still "--" when focus leaves.
             If txtAging.Text = "--" Then
-                txtAging.NumberType = NumericalTextBox.NumericalTypes.Aging
+                txtAging.NumberType = NumericalTextBox.NumericalTypes.IntegerNonNegative
             End If
 
         Catch ex As Exception
@@ -511,36 +511,36 @@ Partial Public Class frmCnfgMilRT2000
             ' A node Tag that is not an eNodesNames name makes Enum.Parse throw. The Finally still
             ' returns focus to the tree.
             Select Case CType(System.Enum.Parse(GetType(UIConsts.eNodesNames), e.Node.Tag.ToString), UIConsts.eNodesNames)
-                Case UIConsts.eNodesNames.ADV_OPERATIONS
+                Case UIConsts.eNodesNames.eOperations
                     tabsSite.SelectedTab = tpAdvOperations
 
-                Case UIConsts.eNodesNames.ADV_ETHERNET
+                Case UIConsts.eNodesNames.eEthernet
                     tabsSite.SelectedTab = tpAdvEthernet
 
-                Case UIConsts.eNodesNames.ADV_ALARMS
+                Case UIConsts.eNodesNames.eExtAlarms
                     tabsSite.SelectedTab = tpAdvExtAlarms
 
-                Case UIConsts.eNodesNames.ADV_ADV
+                Case UIConsts.eNodesNames.eAdvanced
                     tabsSite.SelectedTab = tpAdvanced
-                Case UIConsts.eNodesNames.ADV_SYSTEM
+                Case UIConsts.eNodesNames.eSystem
                     tabsSite.SelectedTab = tpSystem
 
-                Case UIConsts.eNodesNames.NM_MGMT
+                Case UIConsts.eNodesNames.eManagement
                     tabsSite.SelectedTab = tpManagement
 
-                Case UIConsts.eNodesNames.RF_RF
+                Case UIConsts.eNodesNames.eAirInterface
                     tabsSite.SelectedTab = tpAirInterface
 
-                Case UIConsts.eNodesNames.ADV_DTC
+                Case UIConsts.eNodesNames.eDateTime
                     tabsSite.SelectedTab = tpDTClock
 
-                Case UIConsts.eNodesNames.NM_INV
+                Case UIConsts.eNodesNames.eInventory
                     tabsSite.SelectedTab = tpInventory
 
-                Case UIConsts.eNodesNames.NM_SECURITY
+                Case UIConsts.eNodesNames.eSecurity
                     tabsSite.SelectedTab = tpSecurity
 
-                Case UIConsts.eNodesNames.HUB_HSS
+                Case UIConsts.eNodesNames.eHss
                     ' While m_blockApply is set, the last HSS page chosen is shown again.
                     ' Availability is not re-checked.
                     If m_blockApply Then
@@ -555,14 +555,14 @@ Partial Public Class frmCnfgMilRT2000
                         End If
                     End If
 
-                Case UIConsts.eNodesNames.RF_ANTENNA
+                Case UIConsts.eNodesNames.eTxPower
                     tabsSite.SelectedTab = tpTxPowerAntenna
                     lblNavigation.Text = " " & frmAntenna2000Title
 
-                Case UIConsts.eNodesNames.ADV_SERVICES
+                Case UIConsts.eNodesNames.eServices
                     tabsSite.SelectedTab = tpAdvServices
 
-                Case UIConsts.eNodesNames.ADV_RADAR
+                Case UIConsts.eNodesNames.eRadar
                     tabsSite.SelectedTab = tpAdvRadar
                     lblNavigation.Text = " " & FalseRadarTitle
             End Select
@@ -710,7 +710,7 @@ Partial Public Class frmCnfgMilRT2000
                 encryptedMacAddress = ""
             End If
 
-            Me.m_frmLinkPassword = New LanmeraWizard.frmLinkPassword(Link.BLCLAdapter, m_community, site, adminCapable, encryptedMacAddress)
+            Me.m_frmLinkPassword = New WmuxWizard.frmLinkPassword(Link.BLCLAdapter, m_community, site, adminCapable, encryptedMacAddress)
 
             m_frmLinkPassword.ShowDialog()
 

@@ -463,7 +463,7 @@ Partial Public Class frmCnfgMilRT2000
             If eRes = Windows.Forms.DialogResult.OK Then
                 Dim oSNMPComm As SSNMPCommunication = New SSNMPCommunication
                 oSNMPComm.Variables = New List(Of String)
-                oSNMPComm.Variables.Add(Me.lblDateTime.VarName & "|" & CInt(lblDateTime.VarIndex))
+                oSNMPComm.Variables.Add(Me.lblDateTime.get_VarName() & "|" & CInt(lblDateTime.get_VarIndex()))
                 oSNMPComm.HexBytes = Global.WmuxCommonCS.GlobalMethods.ConvertDateToOctet(Convert.ToDateTime(m_ClockFrm.DT))
                 oSNMPComm.CommunityType = m_community
                 oSNMPComm.QueryStage = GlobalConsts.eQueryStages.None

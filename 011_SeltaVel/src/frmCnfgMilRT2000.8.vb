@@ -324,13 +324,15 @@ Partial Public Class frmCnfgMilRT2000
     End Function
     Private Sub CleanErrors()
         Try
+            ' The walk runs over copies and skips ErrorProvider's icons: under Mono, SetError adds an
+            ' icon control beside the control it is given.
             For Each tab As TabPage In tabsSite.TabPages
-                For Each ctrl As Control In tab.Controls
+                For Each ctrl As Control In tab.Controls.Cast(Of Control)().ToArray()
                     ' Containers are walked instead of cleared; only controls without children
                     ' have their error text reset.
                     If ctrl.Controls.Count > 0 Then
                         CleanInnerControlsErrors(ctrl)
-                    Else
+                    ElseIf ctrl.GetType().DeclaringType IsNot GetType(ErrorProvider) Then
                         epCfg.SetError(ctrl, "")
                     End If
 
@@ -346,10 +348,10 @@ Partial Public Class frmCnfgMilRT2000
 
     End Sub
     Private Sub CleanInnerControlsErrors(ByRef p_control As Control)
-        For Each ctrl As Control In p_control.Controls
+        For Each ctrl As Control In p_control.Controls.Cast(Of Control)().ToArray()
             If ctrl.Controls.Count > 0 Then
                 CleanInnerControlsErrors(ctrl)
-            Else
+            ElseIf ctrl.GetType().DeclaringType IsNot GetType(ErrorProvider) Then
                 epCfg.SetError(ctrl, "")
             End If
 

@@ -573,15 +573,18 @@ Partial Public Class frmCnfgMilRT2000
                     hssSiteTabItemControl.HandleInstallModeVisibility(tbbtnInstallationMode, mnuActionsInstallationMode)
                     ApplyUserTypeRoles()
                     FillBuzzerAttr()
-                Case eQueryStages.gotAPModes2
+                Case eQueryStages.gotAPModes2, eQueryStages.MonitorQuery
+                    ' 019's link manager reads the whole configuration at login and keeps it; the
+                    ' first monitor answer after the dialog opens is its data-retrieved signal.
                     ' object is created only in case the user was logged into manager, otherwise the object is empty
 
                     If (m_needToRefreshData = True) Then
                         RefreshODUReflectionData()
 
-                        If (pbRetrievingData.Visible = True) Then
+                        If (pbRetrievingData.Visible = True) AndAlso pbRetrievingData.Value < pbRetrievingData.Maximum - 3 Then
                             ' Leaves the bar three steps short of Maximum for the stages still
-                            ' pending. For example, Maximum 20 gives 17.
+                            ' pending. For example, Maximum 20 gives 17. (Later monitor answers
+                            ' do not move it back.)
                             pbRetrievingData.Value = pbRetrievingData.Maximum - 3
                         End If
                     End If

@@ -40,21 +40,21 @@ Partial Public Class frmCnfgMilRTGSS
             ' Enum.Parse throws, and nothing in this method catches it.
             Dim nodeName As eNodesNames = CType([Enum].Parse(GetType(eNodesNames), node.Tag.ToString), eNodesNames)
             Select Case nodeName
-                Case eNodesNames.TviAdvOperations
+                Case eNodesNames.eOperations
                     node.Text = GlobalResource.frmCnfgMilRTTxt_tpAdvOperations
-                Case eNodesNames.TviAdvanced
+                Case eNodesNames.eAdvanced
                     node.Text = GlobalResource.frmOptionsTxt_TP2
-                Case eNodesNames.TviSystem
+                Case eNodesNames.eSystem
                     node.Text = GlobalResource.LinkWizTxt_wpSystemHeading
-                Case eNodesNames.TviManagement
+                Case eNodesNames.eManagement
                     node.Text = GlobalResource.frmCnfgMilRTTxt_tpManagement
-                Case eNodesNames.TviDTTime
+                Case eNodesNames.eDateTime
                     node.Text = GlobalResource.genDateTime
-                Case eNodesNames.TviInventory
+                Case eNodesNames.eInventory
                     node.Text = GlobalResource.frmCnfgMilRTTxt_tpInventory
-                Case eNodesNames.TviSecurity
+                Case eNodesNames.eSecurity
                     node.Text = GlobalResource.frmCnfgMilRTTxt_tpSecurity
-                Case eNodesNames.TviGSS
+                Case eNodesNames.eGSS
                     node.Text = GlobalResource.frmCnfgMilRTMsg_GSSHeading
             End Select
 

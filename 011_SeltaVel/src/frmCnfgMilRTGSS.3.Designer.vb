@@ -672,7 +672,7 @@ Partial Class frmCnfgMilRTGSS
         Me.m_VLANPriority.Location = New System.Drawing.Point(101, 56)
         Me.m_VLANPriority.MaxLength = 1
         Me.m_VLANPriority.Name = "m_VLANPriority"
-        Me.m_VLANPriority.NumberType = WmuxCommonCS.NumericalTextBox.NumericalTypes.CheckValueRange
+        Me.m_VLANPriority.NumberType = WmuxCommonCS.NumericalTextBox.NumericalTypes.Integer
         Me.m_VLANPriority.Size = New System.Drawing.Size(64, 20)
         Me.m_VLANPriority.TabIndex = 8
         Me.m_VLANPriority.Text = "0"
@@ -696,7 +696,7 @@ Partial Class frmCnfgMilRTGSS
         Me.m_VLANId.Location = New System.Drawing.Point(101, 32)
         Me.m_VLANId.MaxLength = 4
         Me.m_VLANId.Name = "m_VLANId"
-        Me.m_VLANId.NumberType = WmuxCommonCS.NumericalTextBox.NumericalTypes.CheckValueRange
+        Me.m_VLANId.NumberType = WmuxCommonCS.NumericalTextBox.NumericalTypes.Integer
         Me.m_VLANId.Size = New System.Drawing.Size(64, 20)
         Me.m_VLANId.TabIndex = 6
         Me.m_VLANId.Text = "0"
@@ -1219,7 +1219,7 @@ Partial Class frmCnfgMilRTGSS
         '
         'epCfg
         '
-        Me.epCfg.BlinkRate = 0
+        Me.epCfg.BlinkRate = 250 ' (never blinks; Mono needs a rate above 0 to show an error)
         Me.epCfg.BlinkStyle = System.Windows.Forms.ErrorBlinkStyle.NeverBlink
         Me.epCfg.ContainerControl = Me
         '

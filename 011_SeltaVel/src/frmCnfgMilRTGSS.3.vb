@@ -1,8 +1,8 @@
 Option Compare Text
 #Region " Imports "
 #Region " Imports "
-Imports LanmeraCommonCS
-Imports LanmeraBusinessLogic
+Imports WmuxCommonCS
+Imports WmuxBusinessLogic
 Imports BraveRo
 Imports BraveRo.UIConsts
 Imports System.Resources
@@ -83,11 +83,11 @@ Partial Public Class frmCnfgMilRTGSS
         Try
             Information.SetToolTip(udDTOffset, GlobalResource.frmCnfgMilRTMsg_DTRange)
 
-            lblDateTime.VarName = ATTR_AGN_REAL_DATETIME
+            lblDateTime.set_VarName(ATTR_AGN_REAL_DATETIME)
 
             arrDTCList = New List(Of String)
             ' Entries are keyed as "VarName|VarIndex".
-            arrDTCList.Add(lblDateTime.VarName + "|" + lblDateTime.VarIndex)
+            arrDTCList.Add(lblDateTime.get_VarName() + "|" + lblDateTime.get_VarIndex())
 
 
             updateDTCOffsetDisplayedValue()
@@ -261,7 +261,7 @@ Partial Public Class frmCnfgMilRTGSS
                 txtFirstGateway.IsDirty OrElse _
                 txtFirstSubnetMask.IsDirty Then
                 BraveRo.AlertsManager.AddAlert( _
-                    BraveRo.AlertsManager.eSenders.CnfgMilRT, _
+                    BraveRo.AlertsManager.eSenders.eConfigSiteApply, _
                     GlobalConsts.eAlertIds.AleCnfgMilRTIP)
 
             End If
@@ -269,7 +269,7 @@ Partial Public Class frmCnfgMilRTGSS
 
             ' The -1 placeholder never reaches checkForHSSAlerts, because both checks below test
             ' the same HSSRFPDirty flag.
-            Dim seletedStaVal As GlobalConsts.eHSSExtPulseTypes = CType(-1, LanmeraCommonCS.GlobalConsts.eHSSExtPulseTypes)
+            Dim seletedStaVal As GlobalConsts.eHSSExtPulseTypes = CType(-1, WmuxCommonCS.GlobalConsts.eHSSExtPulseTypes)
             If HSSRFPDirty Then
                 seletedStaVal = HSSRFPStatus.RFPStatus
             End If
@@ -283,23 +283,23 @@ Partial Public Class frmCnfgMilRTGSS
 
                 If m_VLANEnabled.Checked Then
                     BraveRo.AlertsManager.AddAlert( _
-                        BraveRo.AlertsManager.eSenders.CnfgMilRT, _
+                        BraveRo.AlertsManager.eSenders.eConfigSiteApply, _
                         GlobalConsts.eAlertIds.AleCnfgMilRTVlanEnabled)
                 Else
                     BraveRo.AlertsManager.AddAlert( _
-                        BraveRo.AlertsManager.eSenders.CnfgMilRT, _
+                        BraveRo.AlertsManager.eSenders.eConfigSiteApply, _
                         GlobalConsts.eAlertIds.AleCnfgMilRTVlanDisabled)
                 End If
             ElseIf m_VLANId.IsDirty AndAlso _
                 m_VLANEnabled.Checked AndAlso Not m_VLANId.Text.Equals(String.Empty) Then
                 BraveRo.AlertsManager.AddAlert( _
-                    BraveRo.AlertsManager.eSenders.CnfgMilRT, _
+                    BraveRo.AlertsManager.eSenders.eConfigSiteApply, _
                     GlobalConsts.eAlertIds.AleCnfgMilRTVlanId)
             End If
 
             ' If the user declines the queued alerts, nothing is written to the device.
             If Not BraveRo.AlertsManager.PromptAlerts( _
-                BraveRo.AlertsManager.eSenders.CnfgMilRT, _
+                BraveRo.AlertsManager.eSenders.eConfigSiteApply, _
                 Me) Then
                 Return False
             End If
@@ -479,7 +479,7 @@ Partial Public Class frmCnfgMilRTGSS
         End Try
     End Sub
 
-    Private Sub TransitionCompleted(ByVal sender As System.Object, ByVal e As LanmeraCommonCS.TransitionCompletedEventArgs)
+    Private Sub TransitionCompleted(ByVal sender As System.Object, ByVal e As WmuxCommonCS.TransitionCompletedEventArgs)
         Try
             ' Transition events can arrive off the UI thread. BeginInvoke re-posts them to the UI
             ' thread without waiting.
@@ -487,7 +487,7 @@ Partial Public Class frmCnfgMilRTGSS
                 Me.BeginInvoke(New BraveRo.TransitionCompletedHandler(AddressOf TransitionCompleted), New Object() {sender, e})
             Else
                 Select Case CType(e.EventID, CGSSStateMachine.EventID)
-                    Case CGSSStateMachine.EventID.DeviceUnreachable
+                    Case CGSSStateMachine.EventID.ConnectionOff
                         applyDeviceUnreachable()
                         closeDTCDialog()
 
@@ -585,22 +585,22 @@ Partial Public Class frmCnfgMilRTGSS
             ' Enum.Parse throws if a node Tag is not an eNodesNames member name. The error is
             ' logged, and Finally still returns focus to the tree.
             Select Case CType([Enum].Parse(GetType(eNodesNames), e.Node.Tag.ToString), eNodesNames)
-                Case eNodesNames.const_SubNodeOpr_AdvancedOperations
+                Case eNodesNames.eOperations
                     tabsSite.SelectedTab = tpAdvOperations
-                Case eNodesNames.const_SubNodeOprAdvanced
+                Case eNodesNames.eAdvanced
                     tabsSite.SelectedTab = tpAdvanced
 
-                Case eNodesNames.const_SubNodeSys
+                Case eNodesNames.eSystem
                     tabsSite.SelectedTab = tpSystem
-                Case eNodesNames.const_SubNodeMng
+                Case eNodesNames.eManagement
                     tabsSite.SelectedTab = tpManagement
-                Case eNodesNames.const_SubNodeDateTime
+                Case eNodesNames.eDateTime
                     tabsSite.SelectedTab = tpDTClock
-                Case eNodesNames.const_SubNodeInventory
+                Case eNodesNames.eInventory
                     tabsSite.SelectedTab = tpInventory
-                Case eNodesNames.const_SubNodeSecurity
+                Case eNodesNames.eSecurity
                     tabsSite.SelectedTab = tpSecurity
-                Case eNodesNames.const_SubNodeHubSiteSync
+                Case eNodesNames.eGSS
                     tabsSite.SelectedTab = tpHubSiteSync
 
             End Select
@@ -749,7 +749,7 @@ Partial Public Class frmCnfgMilRTGSS
             m_blockApply = True
             cmdApply.Enabled = False
             removeHandlers()
-            MessageBox.Show(LanmeraCommonCS.GlobalConsts.LanmeraLinkUnreachable, Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Warning)
+            MessageBox.Show(WmuxCommonCS.GlobalConsts.LanmeraLinkUnreachable, Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Warning)
         Catch ex As Exception
             ErrorLogger.addToLog(ex.StackTrace, ex.Message)
         End Try

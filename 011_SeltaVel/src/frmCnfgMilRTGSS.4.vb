@@ -250,7 +250,7 @@ Partial Public Class frmCnfgMilRTGSS
                 Data2Set.Variables = New List(Of String)
                 ' The variable is addressed as name "." index, and the value travels as raw octets
                 ' in HexBytes.
-                Data2Set.Variables.Add(Me.lblDateTime.VarName & "." & CInt(Me.lblDateTime.VarIndex))
+                Data2Set.Variables.Add(Me.lblDateTime.get_VarName() & "." & CInt(Me.lblDateTime.get_VarIndex()))
                 OctetDate = ConvertDateToOctet(Convert.ToDateTime(m_ClockFrm.DT))
                 Data2Set.HexBytes = OctetDate
                 Data2Set.CommunityType = eCommunityType.Configuration

@@ -15,13 +15,15 @@ Partial Public Class frmCnfgMilRTGSS
     Private Sub CleanErrors()
         Try
             ' reset all errors
+            ' The walk runs over copies and skips ErrorProvider's icons: under Mono, SetError adds an
+            ' icon control beside the control it is given.
             For Each tp As TabPage In tabsSite.TabPages
-                For Each ctl As Control In tp.Controls
+                For Each ctl As Control In tp.Controls.Cast(Of Control)().ToArray()
                     ' Containers are recursed into and only leaf controls have their error
                     ' cleared. A container with children keeps any error set on it directly.
                     If ctl.Controls.Count > 0 Then
                         CleanInnerControlsErrors(ctl)
-                    Else
+                    ElseIf ctl.GetType().DeclaringType IsNot GetType(ErrorProvider) Then
                         epCfg.SetError(ctl, "")
                     End If
                 Next ctl
@@ -32,10 +34,10 @@ Partial Public Class frmCnfgMilRTGSS
     End Sub
 
     Private Sub CleanInnerControlsErrors(ByRef p_control As Control)
-        For Each ctl As Control In p_control.Controls
+        For Each ctl As Control In p_control.Controls.Cast(Of Control)().ToArray()
             If ctl.Controls.Count > 0 Then
                 CleanInnerControlsErrors(ctl)
-            Else
+            ElseIf ctl.GetType().DeclaringType IsNot GetType(ErrorProvider) Then
                 epCfg.SetError(ctl, "")
             End If
         Next

@@ -43,8 +43,8 @@ Partial Public Class frmCnfgMilRTGSS
       ' The general timing-constraints alert is added first, then the detailed alerts. Nothing is
       ' added when there is no reflection object or the list is empty.
       If alertsList IsNot Nothing AndAlso alertsList.Count > 0 Then
-        AddAlert(AlertsManager.eSenders.SeltaVel, eAlertIds.HSSTimingConstraints)
-        AddAlerts(AlertsManager.eSenders.SeltaVel, alertsList)
+        AlertsManager.AddAlert(AlertsManager.eSenders.eConfigSiteApply, eAlertIds.HSSTimingConstraints)
+        AlertsManager.AddAlerts(AlertsManager.eSenders.eConfigSiteApply, alertsList)
       End If
     Catch ex As Exception
       ErrorLogger.addToLog(ex.StackTrace, ex.Message)
@@ -144,7 +144,7 @@ Partial Public Class frmCnfgMilRTGSS
     Try
       ' Backup and restore are refused while the SWU window is open.
       If m_isSWUOpen Then
-        MessageBox.Show(GlobalResource.frmMDIMsg_CloseSWUwindow, m_Info.m_Manager, MessageBoxButtons.OK)
+        MessageBox.Show(GlobalResource.frmMDIMsg_CloseSWUwindow, GlobalConsts.SeltaVelName, MessageBoxButtons.OK)
         Return
       End If
 
@@ -158,19 +158,19 @@ Partial Public Class frmCnfgMilRTGSS
 
           'validate file
           If dictSettings Is Nothing Then
-            MessageBox.Show(GlobalResource.frmCnfgMilRTMsg_RestoreFileCorrupted, m_Info.m_Manager, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            MessageBox.Show(GlobalResource.frmCnfgMilRTMsg_RestoreFileCorrupted, GlobalConsts.SeltaVelName, MessageBoxButtons.OK, MessageBoxIcon.Error)
             ClearSWUFiles()
             Return
           ElseIf Not dictSettings("swu_type").Equals("backup") Then
-            MessageBox.Show(GlobalResource.frmCnfgMilRTMsg_RestoreFileCorrupted, m_Info.m_Manager, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            MessageBox.Show(GlobalResource.frmCnfgMilRTMsg_RestoreFileCorrupted, GlobalConsts.SeltaVelName, MessageBoxButtons.OK, MessageBoxIcon.Error)
             ClearSWUFiles()
             Return
           ElseIf (Not dictSettings("mac_address").Equals(m_GSSReflectionObjRef.ODUObj.ODUMacAddress)) OrElse (Not dictSettings("project_type").Equals(Link.LinkType.ToString)) Then
-            MessageBox.Show(GlobalResource.frmCnfgMilRTMsg_RestoreFileNotBelong, m_Info.m_Manager, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            MessageBox.Show(GlobalResource.frmCnfgMilRTMsg_RestoreFileNotBelong, GlobalConsts.SeltaVelName, MessageBoxButtons.OK, MessageBoxIcon.Error)
             ClearSWUFiles()
             Return
           ElseIf Not p_full AndAlso Not dictSettings("release").Equals(m_GSSReflectionObjRef.ODUObj.ODUSWRevision) Then
-            MessageBox.Show(GlobalConsts.InvalidRestoreRelease, m_Info.m_Manager, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            MessageBox.Show(GlobalConsts.InvalidRestoreRelease, GlobalConsts.SeltaVelName, MessageBoxButtons.OK, MessageBoxIcon.Error)
             ClearSWUFiles()
             Return
           End If
@@ -182,7 +182,7 @@ Partial Public Class frmCnfgMilRTGSS
           End If
 
           'verify from user
-          If MessageBox.Show(String.Format(GlobalResource.frmCnfgMilRTMsg_IfRestore, dictSettings("release")), m_Info.m_Manager, MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
+          If MessageBox.Show(String.Format(GlobalResource.frmCnfgMilRTMsg_IfRestore, dictSettings("release")), GlobalConsts.SeltaVelName, MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
             ' Cleared so that a result left from an earlier backup or restore cannot be shown for
             ' this run.
             m_BackupRestoreStatus = String.Empty
@@ -201,9 +201,9 @@ Partial Public Class frmCnfgMilRTGSS
             ' worker threw, or got an operation name it does not know, the status stays empty and
             ' is reported as a timeout.
             If m_BackupRestoreStatus.Equals(String.Empty) Then
-              MessageBox.Show(GlobalResource.frmCnfgMilRTMsg_RestoreTimeout, m_Info.m_Manager, MessageBoxButtons.OK, MessageBoxIcon.Error)
+              MessageBox.Show(GlobalResource.frmCnfgMilRTMsg_RestoreTimeout, GlobalConsts.SeltaVelName, MessageBoxButtons.OK, MessageBoxIcon.Error)
             Else
-              MessageBox.Show(m_BackupRestoreStatus, m_Info.m_Manager, MessageBoxButtons.OK, m_BackupRestoreIcon)
+              MessageBox.Show(m_BackupRestoreStatus, GlobalConsts.SeltaVelName, MessageBoxButtons.OK, m_BackupRestoreIcon)
             End If
           Else
             ' On No the worker never runs, so the unpacked files are removed here. After Yes,
@@ -219,7 +219,7 @@ Partial Public Class frmCnfgMilRTGSS
       End If
     Catch ex As Exception
       ErrorLogger.addToLog(ex.StackTrace, ex.Message)
-      MessageBox.Show(GlobalResource.frmCnfgMilRTMsg_RestoreFailed, m_Info.m_Manager)
+      MessageBox.Show(GlobalResource.frmCnfgMilRTMsg_RestoreFailed, GlobalConsts.SeltaVelName)
     End Try
   End Sub
 

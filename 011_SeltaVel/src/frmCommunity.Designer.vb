@@ -65,7 +65,7 @@ Partial Class frmCommunity
         '
         'errProvider
         '
-        Me.errProvider.BlinkRate = 0
+        Me.errProvider.BlinkRate = 250 ' (never blinks; Mono needs a rate above 0 to show an error)
         Me.errProvider.BlinkStyle = System.Windows.Forms.ErrorBlinkStyle.NeverBlink
         Me.errProvider.ContainerControl = Me
         '

@@ -1269,7 +1269,7 @@ Public Class frmCommunity
 
             Dim currentEvent As EventID = CType(e.EventID, EventID)
             Select Case currentEvent
-                Case EventID.eEventRDToOff ' eEventRDToOff , device was disconnected
+                Case EventID.EIDConnectionOff ' eEventRDToOff , device was disconnected
                     ' the device was active and connection was interrupted
 
                     m_successfull = False

@@ -76,7 +76,7 @@ Partial Class frmHostIP
         Me.txtPort.Location = New System.Drawing.Point(120, 43)
         Me.txtPort.MaxLength = 5
         Me.txtPort.Name = "txtPort"
-        Me.txtPort.NumberType = WmuxCommonCS.NumericalTextBox.NumericalTypes.SignedInteger
+        Me.txtPort.NumberType = WmuxCommonCS.NumericalTextBox.NumericalTypes.Integer
         Me.txtPort.Size = New System.Drawing.Size(129, 21)
         Me.txtPort.TabIndex = 1
         Me.txtPort.Text = "0"
@@ -120,7 +120,7 @@ Partial Class frmHostIP
         '
         'epHostIP
         '
-        Me.epHostIP.BlinkRate = 0
+        Me.epHostIP.BlinkRate = 250 ' (never blinks; Mono needs a rate above 0 to show an error)
         Me.epHostIP.BlinkStyle = System.Windows.Forms.ErrorBlinkStyle.NeverBlink
         Me.epHostIP.ContainerControl = Me
         '

@@ -160,18 +160,18 @@ Partial Class frmLoopbackMil
         'lbRTrunk1
         '
         Me.lbRTrunk1.Location = New System.Drawing.Point(264, 4)
-        Me.lbRTrunk1.Loopback = WmuxCommonCS.WmLoopbackSelect.eLoopback.Regular
+        Me.lbRTrunk1.Loopback = WmuxCommonCS.WmLoopbackSelect.eLoopback.eLBNone
         Me.lbRTrunk1.Name = "lbRTrunk1"
-        Me.lbRTrunk1.Side = WmuxCommonCS.WmLoopbackSelect.eSide.Remote
+        Me.lbRTrunk1.Side = WmuxCommonCS.WmLoopbackSelect.eSide.sidRT
         Me.lbRTrunk1.Size = New System.Drawing.Size(139, 25)
         Me.lbRTrunk1.TabIndex = 1
         '
         'lbLTrunk1
         '
         Me.lbLTrunk1.Location = New System.Drawing.Point(104, 4)
-        Me.lbLTrunk1.Loopback = WmuxCommonCS.WmLoopbackSelect.eLoopback.Regular
+        Me.lbLTrunk1.Loopback = WmuxCommonCS.WmLoopbackSelect.eLoopback.eLBNone
         Me.lbLTrunk1.Name = "lbLTrunk1"
-        Me.lbLTrunk1.Side = WmuxCommonCS.WmLoopbackSelect.eSide.Local
+        Me.lbLTrunk1.Side = WmuxCommonCS.WmLoopbackSelect.eSide.sidBSU
         Me.lbLTrunk1.Size = New System.Drawing.Size(139, 25)
         Me.lbLTrunk1.TabIndex = 0
         '
@@ -200,18 +200,18 @@ Partial Class frmLoopbackMil
         'lbRTrunk2
         '
         Me.lbRTrunk2.Location = New System.Drawing.Point(264, 5)
-        Me.lbRTrunk2.Loopback = WmuxCommonCS.WmLoopbackSelect.eLoopback.Regular
+        Me.lbRTrunk2.Loopback = WmuxCommonCS.WmLoopbackSelect.eLoopback.eLBNone
         Me.lbRTrunk2.Name = "lbRTrunk2"
-        Me.lbRTrunk2.Side = WmuxCommonCS.WmLoopbackSelect.eSide.Remote
+        Me.lbRTrunk2.Side = WmuxCommonCS.WmLoopbackSelect.eSide.sidRT
         Me.lbRTrunk2.Size = New System.Drawing.Size(139, 25)
         Me.lbRTrunk2.TabIndex = 1
         '
         'lbLTrunk2
         '
         Me.lbLTrunk2.Location = New System.Drawing.Point(104, 5)
-        Me.lbLTrunk2.Loopback = WmuxCommonCS.WmLoopbackSelect.eLoopback.Regular
+        Me.lbLTrunk2.Loopback = WmuxCommonCS.WmLoopbackSelect.eLoopback.eLBNone
         Me.lbLTrunk2.Name = "lbLTrunk2"
-        Me.lbLTrunk2.Side = WmuxCommonCS.WmLoopbackSelect.eSide.Local
+        Me.lbLTrunk2.Side = WmuxCommonCS.WmLoopbackSelect.eSide.sidBSU
         Me.lbLTrunk2.Size = New System.Drawing.Size(139, 25)
         Me.lbLTrunk2.TabIndex = 0
         '
@@ -252,18 +252,18 @@ Partial Class frmLoopbackMil
         'lbRTrunk4
         '
         Me.lbRTrunk4.Location = New System.Drawing.Point(264, 5)
-        Me.lbRTrunk4.Loopback = WmuxCommonCS.WmLoopbackSelect.eLoopback.Regular
+        Me.lbRTrunk4.Loopback = WmuxCommonCS.WmLoopbackSelect.eLoopback.eLBNone
         Me.lbRTrunk4.Name = "lbRTrunk4"
-        Me.lbRTrunk4.Side = WmuxCommonCS.WmLoopbackSelect.eSide.Remote
+        Me.lbRTrunk4.Side = WmuxCommonCS.WmLoopbackSelect.eSide.sidRT
         Me.lbRTrunk4.Size = New System.Drawing.Size(139, 25)
         Me.lbRTrunk4.TabIndex = 1
         '
         'lbLTrunk4
         '
         Me.lbLTrunk4.Location = New System.Drawing.Point(104, 5)
-        Me.lbLTrunk4.Loopback = WmuxCommonCS.WmLoopbackSelect.eLoopback.Regular
+        Me.lbLTrunk4.Loopback = WmuxCommonCS.WmLoopbackSelect.eLoopback.eLBNone
         Me.lbLTrunk4.Name = "lbLTrunk4"
-        Me.lbLTrunk4.Side = WmuxCommonCS.WmLoopbackSelect.eSide.Local
+        Me.lbLTrunk4.Side = WmuxCommonCS.WmLoopbackSelect.eSide.sidBSU
         Me.lbLTrunk4.Size = New System.Drawing.Size(139, 25)
         Me.lbLTrunk4.TabIndex = 0
         '
@@ -292,18 +292,18 @@ Partial Class frmLoopbackMil
         'lbRTrunk3
         '
         Me.lbRTrunk3.Location = New System.Drawing.Point(264, 4)
-        Me.lbRTrunk3.Loopback = WmuxCommonCS.WmLoopbackSelect.eLoopback.Regular
+        Me.lbRTrunk3.Loopback = WmuxCommonCS.WmLoopbackSelect.eLoopback.eLBNone
         Me.lbRTrunk3.Name = "lbRTrunk3"
-        Me.lbRTrunk3.Side = WmuxCommonCS.WmLoopbackSelect.eSide.Remote
+        Me.lbRTrunk3.Side = WmuxCommonCS.WmLoopbackSelect.eSide.sidRT
         Me.lbRTrunk3.Size = New System.Drawing.Size(139, 25)
         Me.lbRTrunk3.TabIndex = 1
         '
         'lbLTrunk3
         '
         Me.lbLTrunk3.Location = New System.Drawing.Point(104, 4)
-        Me.lbLTrunk3.Loopback = WmuxCommonCS.WmLoopbackSelect.eLoopback.Regular
+        Me.lbLTrunk3.Loopback = WmuxCommonCS.WmLoopbackSelect.eLoopback.eLBNone
         Me.lbLTrunk3.Name = "lbLTrunk3"
-        Me.lbLTrunk3.Side = WmuxCommonCS.WmLoopbackSelect.eSide.Local
+        Me.lbLTrunk3.Side = WmuxCommonCS.WmLoopbackSelect.eSide.sidBSU
         Me.lbLTrunk3.Size = New System.Drawing.Size(139, 25)
         Me.lbLTrunk3.TabIndex = 0
         '

@@ -91,15 +91,15 @@ Public Class frmLoopbackMil
                     ' locked. With the local community as master, side B locks the local side and
                     ' anything else locks the remote side. With the remote community as master,
                     ' this is reversed. Other trunks are never locked.
-                    If Link.LocalMonitor.TDMBackupState(1).TDMBackupLinkMode <> CTDMBackupState.eTDMBackupLinks.BACKUP_LINK_ENABLED Then
+                    If Link.LocalMonitor.TDMBackupState(1).TDMBackupLinkMode <> CTDMBackupState.eTDMBackupLinks.eIndependent Then
                         If (Link.LocalSiteReflector.MasterCommunityType = GlobalConsts.eCommunityType.LOCAL_COMMUNITY) Then
-                            If (Link.LocalMonitor.TDMBackupState(1).TDMBackupLinkMode = CTDMBackupState.eTDMBackupLinks.BACKUP_LINK_SIDE_B) Then
+                            If (Link.LocalMonitor.TDMBackupState(1).TDMBackupLinkMode = CTDMBackupState.eTDMBackupLinks.eLine) Then
                                 Me.lbLTrunk1.Enabled = False
                             Else
                                 Me.lbRTrunk1.Enabled = False
                             End If
                         Else
-                            If (Link.LocalMonitor.TDMBackupState(1).TDMBackupLinkMode = CTDMBackupState.eTDMBackupLinks.BACKUP_LINK_SIDE_B) Then
+                            If (Link.LocalMonitor.TDMBackupState(1).TDMBackupLinkMode = CTDMBackupState.eTDMBackupLinks.eLine) Then
                                 Me.lbRTrunk1.Enabled = False
                             Else
                                 Me.lbLTrunk1.Enabled = False
@@ -238,11 +238,11 @@ Public Class frmLoopbackMil
         Try
             Select Case value
                 Case 1
-                    Return WmLoopbackSelect.eLoopback.Regular
+                    Return WmLoopbackSelect.eLoopback.eLBNone
                 Case 3
-                    Return WmLoopbackSelect.eLoopback.Remote
+                    Return WmLoopbackSelect.eLoopback.eLBInt
                 Case 4
-                    Return WmLoopbackSelect.eLoopback.Local
+                    Return WmLoopbackSelect.eLoopback.eLBExt
             End Select
 
         Catch ex As Exception
@@ -260,11 +260,11 @@ Public Class frmLoopbackMil
 
         Try
             Select Case value
-                Case WmLoopbackSelect.eLoopback.Regular
+                Case WmLoopbackSelect.eLoopback.eLBNone
                     Return 1
-                Case WmLoopbackSelect.eLoopback.Remote
+                Case WmLoopbackSelect.eLoopback.eLBInt
                     Return 3
-                Case WmLoopbackSelect.eLoopback.Local
+                Case WmLoopbackSelect.eLoopback.eLBExt
                     Return 4
 
             End Select
@@ -317,30 +317,30 @@ Public Class frmLoopbackMil
 
             Select Case Trunk
                 Case 1
-                    If ((lbLTrunk1.Loopback = WmLoopbackSelect.eLoopback.Remote) And (lbRTrunk1.Loopback = WmLoopbackSelect.eLoopback.Remote)) Then
+                    If ((lbLTrunk1.Loopback = WmLoopbackSelect.eLoopback.eLBInt) And (lbRTrunk1.Loopback = WmLoopbackSelect.eLoopback.eLBInt)) Then
                         Return True
-                    ElseIf (lbLTrunk1.Loopback = WmLoopbackSelect.eLoopback.Regular) Or (lbRTrunk1.Loopback = WmLoopbackSelect.eLoopback.Regular) Then
+                    ElseIf (lbLTrunk1.Loopback = WmLoopbackSelect.eLoopback.eLBNone) Or (lbRTrunk1.Loopback = WmLoopbackSelect.eLoopback.eLBNone) Then
                         Return True
                     End If
 
                 Case 2
-                    If ((lbLTrunk2.Loopback = WmLoopbackSelect.eLoopback.Remote) And (lbRTrunk2.Loopback = WmLoopbackSelect.eLoopback.Remote)) Then
+                    If ((lbLTrunk2.Loopback = WmLoopbackSelect.eLoopback.eLBInt) And (lbRTrunk2.Loopback = WmLoopbackSelect.eLoopback.eLBInt)) Then
                         Return True
-                    ElseIf (lbLTrunk2.Loopback = WmLoopbackSelect.eLoopback.Regular) Or (lbRTrunk2.Loopback = WmLoopbackSelect.eLoopback.Regular) Then
+                    ElseIf (lbLTrunk2.Loopback = WmLoopbackSelect.eLoopback.eLBNone) Or (lbRTrunk2.Loopback = WmLoopbackSelect.eLoopback.eLBNone) Then
                         Return True
                     End If
 
                 Case 3
-                    If ((lbLTrunk3.Loopback = WmLoopbackSelect.eLoopback.Remote) And (lbRTrunk3.Loopback = WmLoopbackSelect.eLoopback.Remote)) Then
+                    If ((lbLTrunk3.Loopback = WmLoopbackSelect.eLoopback.eLBInt) And (lbRTrunk3.Loopback = WmLoopbackSelect.eLoopback.eLBInt)) Then
                         Return True
-                    ElseIf (lbLTrunk3.Loopback = WmLoopbackSelect.eLoopback.Regular) Or (lbRTrunk3.Loopback = WmLoopbackSelect.eLoopback.Regular) Then
+                    ElseIf (lbLTrunk3.Loopback = WmLoopbackSelect.eLoopback.eLBNone) Or (lbRTrunk3.Loopback = WmLoopbackSelect.eLoopback.eLBNone) Then
                         Return True
                     End If
 
                 Case 4
-                    If ((lbLTrunk4.Loopback = WmLoopbackSelect.eLoopback.Remote) And (lbRTrunk4.Loopback = WmLoopbackSelect.eLoopback.Remote)) Then
+                    If ((lbLTrunk4.Loopback = WmLoopbackSelect.eLoopback.eLBInt) And (lbRTrunk4.Loopback = WmLoopbackSelect.eLoopback.eLBInt)) Then
                         Return True
-                    ElseIf (lbLTrunk4.Loopback = WmLoopbackSelect.eLoopback.Regular) Or (lbRTrunk4.Loopback = WmLoopbackSelect.eLoopback.Regular) Then
+                    ElseIf (lbLTrunk4.Loopback = WmLoopbackSelect.eLoopback.eLBNone) Or (lbRTrunk4.Loopback = WmLoopbackSelect.eLoopback.eLBNone) Then
                         Return True
                     End If
             End Select

@@ -334,7 +334,7 @@ Partial Public Class frmMDI
 
 #Region "Public Properties"
 
-    Public ReadOnly Property LocalIpAddress() As String Implements WmuxDALIntefaces.IfrmMDI.LocalIpAddress
+    Public ReadOnly Property LocalIpAddress() As String
         Get
             ' An empty address is treated like a missing one. Callers get Nothing rather than an
             ' empty string.
@@ -349,7 +349,7 @@ Partial Public Class frmMDI
         End Get
     End Property
 
-    Public ReadOnly Property RemoteIpAddress() As String Implements WmuxDALIntefaces.IfrmMDI.RemoteIpAddress
+    Public ReadOnly Property RemoteIpAddress() As String
         Get
             ' Same rule as LocalIpAddress: a missing or empty address yields Nothing.
             If Not Link.RemoteDeviceReflector Is Nothing AndAlso (Not Link.RemoteDeviceReflector.IPParamsObj Is Nothing) AndAlso _
@@ -362,7 +362,7 @@ Partial Public Class frmMDI
         End Get
     End Property
 
-    Public ReadOnly Property IsBroadcast() As Boolean Implements WmuxDALIntefaces.IfrmMDI.IsBroadcast
+    Public ReadOnly Property IsBroadcast() As Boolean
         Get
             ' This compares the adapter address as text with the limited broadcast address,
             ' 255.255.255.255.
@@ -370,10 +370,10 @@ Partial Public Class frmMDI
         End Get
     End Property
 
-    Public ReadOnly Property IsLimitedFunctionality() As Boolean Implements WmuxDALIntefaces.IfrmMDI.IsLimitedFunctionality
+    Public ReadOnly Property IsLimitedFunctionality() As Boolean
         Get
             ' With no states manager, the application is treated as fully functional.
-            If (Not Link.LimitedStatesManager Is Nothing) AndAlso Link.LimitedStatesManager.CheckLimitedState() = CLimitedStatesManager.eApplicationStates.OFFLINE_LIMITED_FUNCTIONALITY Then
+            If (Not Link.LimitedStatesManager Is Nothing) AndAlso Link.LimitedStatesManager.CheckLimitedState() = CLimitedStatesManager.eApplicationStates.eLimited Then
                 Return True
             Else
                 Return False
@@ -381,7 +381,7 @@ Partial Public Class frmMDI
         End Get
     End Property
 
-    Public ReadOnly Property IsSwuActive() As Boolean Implements WmuxDALIntefaces.IfrmMDI.IsSwuActive
+    Public ReadOnly Property IsSwuActive() As Boolean
         Get
             ' The upgrade counts as active exactly while a manager instance exists.
             ' SoftwareUpgradeMain_FormClosed clears it.
@@ -558,11 +558,11 @@ Partial Public Class frmMDI
                 If (SpectrumFeature.Spectrum = True) Then
                     ' Both sides started hides the view entirely. Exactly one side started still
                     ' opens it, but with Start disabled.
-                    If (Link.LocalSiteReflector.SpectrumAnalysis.SpecOperState = CSpectrumAnalysis.eSpectrumOperStates.OPER_STATE_STARTED) AndAlso _
-                        (Link.RemoteSiteReflector.SpectrumAnalysis.SpecOperState = CSpectrumAnalysis.eSpectrumOperStates.OPER_STATE_STARTED) Then
+                    If (Link.LocalSiteReflector.SpectrumAnalysis.SpecOperState = CSpectrumAnalysis.eSpectrumOperStates.eStart) AndAlso _
+                        (Link.RemoteSiteReflector.SpectrumAnalysis.SpecOperState = CSpectrumAnalysis.eSpectrumOperStates.eStart) Then
                         showView = False
-                    ElseIf Link.LocalSiteReflector.SpectrumAnalysis.SpecOperState = CSpectrumAnalysis.eSpectrumOperStates.OPER_STATE_STARTED OrElse _
-                        Link.RemoteSiteReflector.SpectrumAnalysis.SpecOperState = CSpectrumAnalysis.eSpectrumOperStates.OPER_STATE_STARTED Then
+                    ElseIf Link.LocalSiteReflector.SpectrumAnalysis.SpecOperState = CSpectrumAnalysis.eSpectrumOperStates.eStart OrElse _
+                        Link.RemoteSiteReflector.SpectrumAnalysis.SpecOperState = CSpectrumAnalysis.eSpectrumOperStates.eStart Then
                         StartEnable = False
                     End If
 
@@ -585,8 +585,8 @@ Partial Public Class frmMDI
                     ' Without common features, either side supporting spectrum is enough, but
                     ' Start is always disabled.
                     If (Link.LocalProductId.SpectrumSupported) OrElse (Link.RemoteProductId.SpectrumSupported) Then   'Not-Configured link
-                        If Link.LocalSiteReflector.SpectrumAnalysis.SpecOperState = CSpectrumAnalysis.eSpectrumOperStates.OPER_STATE_STARTED AndAlso _
-                           Link.RemoteSiteReflector.SpectrumAnalysis.SpecOperState = CSpectrumAnalysis.eSpectrumOperStates.OPER_STATE_STARTED Then
+                        If Link.LocalSiteReflector.SpectrumAnalysis.SpecOperState = CSpectrumAnalysis.eSpectrumOperStates.eStart AndAlso _
+                           Link.RemoteSiteReflector.SpectrumAnalysis.SpecOperState = CSpectrumAnalysis.eSpectrumOperStates.eStart Then
                             showView = False
                         End If
 
@@ -600,7 +600,7 @@ Partial Public Class frmMDI
                 End If
 
             ElseIf (Not Link.LinkManager.LinkAvailable) AndAlso (Link.LocalProductId.SpectrumSupported) AndAlso _
-            (Link.LocalSiteReflector.SpectrumAnalysis.SpecOperState <> CSpectrumAnalysis.eSpectrumOperStates.OPER_STATE_STARTED) Then
+            (Link.LocalSiteReflector.SpectrumAnalysis.SpecOperState <> CSpectrumAnalysis.eSpectrumOperStates.eStart) Then
                 If m_readOnlyMode Then
                     StartEnable = False
                 End If

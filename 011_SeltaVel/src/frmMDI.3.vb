@@ -37,7 +37,7 @@ Partial Public Class frmMDI
             Else
                 ' The state is read when the queued call runs, not when the event fired. A
                 ' mismatch that clears in between adds no line.
-                If Link.FrequencyManager.State = CFrequencyManager.eStates.DFSConfMisMatch Then
+                If Link.FrequencyManager.State = CFrequencyManager.eStates.Mismatch Then
                     m_ctlTrapsViewer.AddLine(GlobalResource.frmMDIMsg_LinkConfigurationMismatch, eTrapType.STATUS_TRAP)
                 End If
             End If
@@ -554,7 +554,7 @@ Partial Public Class frmMDI
                     l_caption &= MINUS_SPACED_STR & p_IPAddress
                 End If
                 l_messageBox.Caption = l_caption
-                l_messageBox.Icon = UIConsts.MessageBoxExIcon.frmInformation_Information_High
+                l_messageBox.Icon = UIConsts.MessageBoxExIcon.Information
                 l_messageBox.SaveResponseText = GlobalConsts.MSG_BOX_RESPONSE_TEXT
                 l_messageBox.Text = GlobalConsts.WmuxInDirectDisconnectionAlert
 

@@ -1,22 +1,21 @@
 Option Compare Text
 
 Imports BraveRo.Events
-Imports LanmeraCommonCS.GlobalConsts
-Imports LanmeraCommonCS.BLConsts
-Imports LanmeraCommonCS.GlobalMethods
+Imports WmuxCommonCS.GlobalConsts
+Imports WmuxCommonCS.BLConsts
+Imports WmuxCommonCS.GlobalMethods
 Imports BraveRo
 Imports System.Runtime.InteropServices
-Imports LanmeraBusinessLogic
-Imports LanmeraSnmpMng.Win32
-Imports LanmeraWizard
+Imports WmuxBusinessLogic
+Imports WmuxSnmpMng.Win32
+Imports WmuxWizard
 Imports WmuxDALIntefaces
-Imports LanmeraCommonCS
+Imports WmuxCommonCS
 
 Partial Public Class frmMDI
-    Inherits LanmeraCommonCS.UserControlEx
+    Inherits WmuxCommonCS.UserControlEx
     Implements WmuxDALIntefaces.IfrmMDI
 
-    Private Delegate Sub DFSDelegate()
     Private Delegate Sub DelegateTableResponse(ByVal p_table As Dictionary(Of Integer, SNMPVariables), ByVal p_communityType As eCommunityType, ByVal p_queryStage As eQueryStages)
 
     Private Enum eIconColors As Integer
@@ -252,7 +251,7 @@ Partial Public Class frmMDI
         End Try
     End Sub
 
-    Public Sub WaitProcessStart() Implements IfrmMDI.WaitProcessStart
+    Public Sub WaitProcessStart()
         Try
             ' Guards against a second progress dialog. m_progress is set only while the modal
             ' ShowDialog call is blocking, and it is reset when that call returns.
@@ -269,7 +268,7 @@ Partial Public Class frmMDI
         End Try
     End Sub
 
-    Public Sub CloseProgressBar() Implements IfrmMDI.CloseProgressBar
+    Public Sub CloseProgressBar()
         ' Does nothing unless the progress dialog from WaitProcessStart is currently showing.
         If Not m_progress Is Nothing Then m_progress.convergeProgress(1)
     End Sub
@@ -374,9 +373,9 @@ Partial Public Class frmMDI
                                     GlobalConsts.SeltaVelName, MessageBoxButtons.OK)
                     Return
                 End If
-                Dim objNext As Object = Marshal.PtrToStructure(m.LParam, GetType(LanmeraSnmpMng.Win32.CopyDataStruct))
+                Dim objNext As Object = Marshal.PtrToStructure(m.LParam, GetType(WmuxSnmpMng.Win32.CopyDataStruct))
 
-                Dim cs As LanmeraSnmpMng.Win32.CopyDataStruct = If(objNext Is Nothing, New LanmeraSnmpMng.Win32.CopyDataStruct(), DirectCast(objNext, LanmeraSnmpMng.Win32.CopyDataStruct))
+                Dim cs As WmuxSnmpMng.Win32.CopyDataStruct = If(objNext Is Nothing, New WmuxSnmpMng.Win32.CopyDataStruct(), DirectCast(objNext, WmuxSnmpMng.Win32.CopyDataStruct))
                 ' The copied data is read as a Unicode string and split on single spaces. Two
                 ' spaces in a row produce an empty argument.
                 Dim input As NMSParams = GetNMSParams(Marshal.PtrToStringUni(cs.lpData).Split(New Char() {" "c}))
@@ -474,7 +473,7 @@ Partial Public Class frmMDI
         End Get
     End Property
 
-    Public ReadOnly Property TrapViewer() As BraveRo.Interfaces.ICtlTrapsViewer Implements IfrmMDI.TrapViewer
+    Public ReadOnly Property TrapViewer() As BraveRo.Interfaces.ICtlTrapsViewer
         Get
             Return Me.m_ctlTrapsViewer
         End Get
@@ -546,7 +545,7 @@ Partial Public Class frmMDI
         End Get
     End Property
 
-    Public Property FirstTime() As Boolean Implements WmuxDALIntefaces.IfrmMDI.FirstTime
+    Public Property FirstTime() As Boolean
 
     Public Sub OpenChangeCommunityDialog(ByVal community As String) Implements WmuxDALIntefaces.IfrmMDI.OpenChangeCommunityDialog
         Try

@@ -49,7 +49,7 @@ Partial Public Class frmMDI
     ''' The field has the same name as its type, so inside this class the bare name means the field.
     ''' The type has to be written fully qualified, as here.
     ''' </summary>
-    Friend WithEvents ctlMonitor As BraveRo.Components.LedAndCounters.ctlMonitor
+    Friend WithEvents ctlMonitor As Global.SeltaVel.ctlMonitor
 
     Friend WithEvents XpUpdates As XPExplorerBar.Expando
 

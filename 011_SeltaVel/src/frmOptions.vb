@@ -1289,7 +1289,7 @@ Partial Friend Class frmOptions
                 Dim errMsg As String = ""
                 Dim status As Boolean = MultiServiceStarter.ServiceStarter.WinSnmpHelper.UpdateTrapService(m_settings.TrapUser, m_settings.TrapPassword, m_settings.GetAuthProtocol(m_settings.AuthenticationMode), errMsg, "-1", -1)
 
-                ErrorLogger.addToLog(errMsg, String.Empty, If(status, LogLevel.eInfo, LogLevel.eError))
+                ErrorLogger.addToLog(errMsg, String.Empty, If(status, LogLevel.Info, LogLevel.eError))
             End If
 
         Catch ex As Exception

@@ -66,10 +66,10 @@ Public Class frmPerformanceMonitor1000
 #Region "Performance Monitor Manager"
 
     Private Delegate Sub SynchUpdatedLink(ByVal LinkStatus As GlobalConsts.eLinkStatus, ByVal p_forceUpdate As Boolean)
-    Private Sub PMManager_UpdatedInterfacesTable(ByRef LinkStatus As GlobalConsts.eLinkStatus) Handles m_PMManager.UpdatedInterfacesTableEvent
+    Private Sub PMManager_UpdatedInterfacesTable(ByRef LinkStatus As GlobalConsts.eLinkStatus)
         PMManager_UpdatedInterfacesTable(LinkStatus, False)
     End Sub
-    Private Sub PMManager_UpdatedInterfacesTable(ByVal LinkStatus As GlobalConsts.eLinkStatus, ByVal p_forceUpdate As Boolean)
+    Private Sub PMManager_UpdatedInterfacesTable(ByVal LinkStatus As GlobalConsts.eLinkStatus, ByVal p_forceUpdate As Boolean) Handles m_PMManager.UpdatedInterfacesTableEvent
         Try
             Dim sLocalSite As String = Link.LocalSiteReflector.Name
             Dim sRemoteSite As String = Link.RemoteSiteReflector.Name
@@ -484,7 +484,7 @@ Public Class frmPerformanceMonitor1000
                     ' thread until a second has passed since the last one. The Static start time
                     ' is first set when this line is first reached, so the first real-time query
                     ' also waits about a second.
-                    If myCriteria.Interval = CPMModelBase.eIntervalType.ActiveRealTime Then
+                    If myCriteria.Interval = CPMModelBase.eIntervalType.itCurrent Then
                         Static sw As DateTime = Date.Now
                         Do
                             Dim tEnd As DateTime = Date.Now
@@ -636,38 +636,38 @@ Public Class frmPerformanceMonitor1000
         Try
             ' Product Type
             Select Case myCriteria.Services
-                Case CPMModelBase.eService.Air
+                Case CPMModelBase.eService.SrvAir
                     cCaption.Append(frmPerformanceMonitorMsg_AirPM)
-                Case CPMModelBase.eService.Ethernet
+                Case CPMModelBase.eService.SrvEthernet
                     cCaption.Append(frmPerformanceMonitorMsg_EthPM)
                     Select Case myCriteria.EthPort
-                        Case CPMModelBase.eEthPorts.Odu
+                        Case CPMModelBase.eEthPorts.thpOdu
                             cCaption.Append(" - " & frmCnfgMilRTTxt_ColumnHeader4 & " " & frmCnfgMilRTTxt_lblPort3)
-                        Case CPMModelBase.eEthPorts.PortOne
+                        Case CPMModelBase.eEthPorts.thpFirst
                             cCaption.Append(" - " & frmPerformanceMonitorMsg_Port1)
-                        Case CPMModelBase.eEthPorts.PortTwo
+                        Case CPMModelBase.eEthPorts.thpSecond
                             cCaption.Append(" - " & frmPerformanceMonitorMsg_Port2)
-                        Case CPMModelBase.eEthPorts.SFP
+                        Case CPMModelBase.eEthPorts.thpSfp
                             cCaption.Append(" - " & frmCnfgMilRTTxt_ColumnHeader4 & " " & frmPerformanceMonitorMsg_SFP)
                     End Select
-                Case CPMModelBase.eService.TDM
+                Case CPMModelBase.eService.SrvTDM
                     cCaption.Append(frmPerformanceMonitorMsg_TdmPM)
                     Select Case myCriteria.Trunks
-                        Case CPerformanceMonitorModel1000.eTrunks.One
+                        Case CPerformanceMonitorModel1000.eTrunks.tdmFirst
                             cCaption.Append(" - " & frmPerformanceMonitorMsg_1Trunk)
-                        Case CPerformanceMonitorModel1000.eTrunks.Two
+                        Case CPerformanceMonitorModel1000.eTrunks.tdmSecond
                             cCaption.Append(" - " & frmPerformanceMonitorMsg_2Trunk)
-                        Case CPerformanceMonitorModel1000.eTrunks.Three
+                        Case CPerformanceMonitorModel1000.eTrunks.tdmThird
                             cCaption.Append(" - " & frmPerformanceMonitorMsg_3Trunk)
-                        Case CPerformanceMonitorModel1000.eTrunks.Four
+                        Case CPerformanceMonitorModel1000.eTrunks.tdmFourth
                             cCaption.Append(" - " & frmPerformanceMonitorMsg_4Trunk)
-                        Case CPerformanceMonitorModel1000.eTrunks.Five
+                        Case CPerformanceMonitorModel1000.eTrunks.tdmFifth
                             cCaption.Append(" - " & frmPerformanceMonitorMsg_5Trunk)
-                        Case CPerformanceMonitorModel1000.eTrunks.Six
+                        Case CPerformanceMonitorModel1000.eTrunks.tdmSixth
                             cCaption.Append(" - " & frmPerformanceMonitorMsg_6Trunk)
-                        Case CPerformanceMonitorModel1000.eTrunks.Seven
+                        Case CPerformanceMonitorModel1000.eTrunks.tdmSeventh
                             cCaption.Append(" - " & frmPerformanceMonitorMsg_7Trunk)
-                        Case CPerformanceMonitorModel1000.eTrunks.Eight
+                        Case CPerformanceMonitorModel1000.eTrunks.tdmEighth
                             cCaption.Append(" - " & frmPerformanceMonitorMsg_8Trunk)
                     End Select
             End Select
@@ -761,9 +761,9 @@ Public Class frmPerformanceMonitor1000
                 tvwInterface.Nodes.Clear()
                 With SupportedCriteria
                     Community = .Community
-                    Dim bAir As Boolean = BitCompare(CInt(.Services), CPMModelBase.eService.Air)
-                    Dim bEthernet As Boolean = BitCompare(CInt(.Services), CPMModelBase.eService.Ethernet)
-                    Dim bTdm As Boolean = BitCompare(CInt(.Services), CPMModelBase.eService.Tdm)
+                    Dim bAir As Boolean = BitCompare(CInt(.Services), CPMModelBase.eService.SrvAir)
+                    Dim bEthernet As Boolean = BitCompare(CInt(.Services), CPMModelBase.eService.SrvEthernet)
+                    Dim bTdm As Boolean = BitCompare(CInt(.Services), CPMModelBase.eService.SrvTDM)
                     Dim bEthPortOne As Boolean
                     Dim bEthPortTwo As Boolean
                     Dim bSFP As Boolean
@@ -774,10 +774,10 @@ Public Class frmPerformanceMonitor1000
                         End If
                     End If
                     If bEthernet Then
-                        bEthPortOne = BitCompare(CInt(.EthPort), CPMModelBase.eEthPorts.PortOne)
-                        bEthPortTwo = BitCompare(CInt(.EthPort), CPMModelBase.eEthPorts.PortTwo)
-                        bSFP = BitCompare(CInt(.EthPort), CPMModelBase.eEthPorts.SFP)
-                        bODU = BitCompare(CInt(.EthPort), CPMModelBase.eEthPorts.Odu)
+                        bEthPortOne = BitCompare(CInt(.EthPort), CPMModelBase.eEthPorts.thpFirst)
+                        bEthPortTwo = BitCompare(CInt(.EthPort), CPMModelBase.eEthPorts.thpSecond)
+                        bSFP = BitCompare(CInt(.EthPort), CPMModelBase.eEthPorts.thpSfp)
+                        bODU = BitCompare(CInt(.EthPort), CPMModelBase.eEthPorts.thpOdu)
                         If bUI Then
                             With tvwInterface.Nodes.Add(ETHERNET, frmCnfgMilRTTxt_tpAdvEthernet)
                                 If bODU Then
@@ -796,14 +796,14 @@ Public Class frmPerformanceMonitor1000
                         End If
                     End If
                     If bTdm Then
-                        Dim bOne As Boolean = BitCompare(CInt(CType(SupportedCriteria, PMCriteria1000).Trunks), CPerformanceMonitorModel1000.eTrunks.One)
-                        Dim bTwo As Boolean = BitCompare(CInt(CType(SupportedCriteria, PMCriteria1000).Trunks), CPerformanceMonitorModel1000.eTrunks.Two)
-                        Dim bThree As Boolean = BitCompare(CInt(CType(SupportedCriteria, PMCriteria1000).Trunks), CPerformanceMonitorModel1000.eTrunks.Three)
-                        Dim bFour As Boolean = BitCompare(CInt(CType(SupportedCriteria, PMCriteria1000).Trunks), CPerformanceMonitorModel1000.eTrunks.Four)
-                        Dim bFive As Boolean = BitCompare(CInt(CType(SupportedCriteria, PMCriteria1000).Trunks), CPerformanceMonitorModel1000.eTrunks.Five)
-                        Dim bSix As Boolean = BitCompare(CInt(CType(SupportedCriteria, PMCriteria1000).Trunks), CPerformanceMonitorModel1000.eTrunks.Six)
-                        Dim bSeven As Boolean = BitCompare(CInt(CType(SupportedCriteria, PMCriteria1000).Trunks), CPerformanceMonitorModel1000.eTrunks.Seven)
-                        Dim bEight As Boolean = BitCompare(CInt(CType(SupportedCriteria, PMCriteria1000).Trunks), CPerformanceMonitorModel1000.eTrunks.Eight)
+                        Dim bOne As Boolean = BitCompare(CInt(CType(SupportedCriteria, PMCriteria1000).Trunks), CPerformanceMonitorModel1000.eTrunks.tdmFirst)
+                        Dim bTwo As Boolean = BitCompare(CInt(CType(SupportedCriteria, PMCriteria1000).Trunks), CPerformanceMonitorModel1000.eTrunks.tdmSecond)
+                        Dim bThree As Boolean = BitCompare(CInt(CType(SupportedCriteria, PMCriteria1000).Trunks), CPerformanceMonitorModel1000.eTrunks.tdmThird)
+                        Dim bFour As Boolean = BitCompare(CInt(CType(SupportedCriteria, PMCriteria1000).Trunks), CPerformanceMonitorModel1000.eTrunks.tdmFourth)
+                        Dim bFive As Boolean = BitCompare(CInt(CType(SupportedCriteria, PMCriteria1000).Trunks), CPerformanceMonitorModel1000.eTrunks.tdmFifth)
+                        Dim bSix As Boolean = BitCompare(CInt(CType(SupportedCriteria, PMCriteria1000).Trunks), CPerformanceMonitorModel1000.eTrunks.tdmSixth)
+                        Dim bSeven As Boolean = BitCompare(CInt(CType(SupportedCriteria, PMCriteria1000).Trunks), CPerformanceMonitorModel1000.eTrunks.tdmSeventh)
+                        Dim bEight As Boolean = BitCompare(CInt(CType(SupportedCriteria, PMCriteria1000).Trunks), CPerformanceMonitorModel1000.eTrunks.tdmEighth)
                         If bUI Then
                             With tvwInterface.Nodes.Add(TDM, frmPerformanceMonitorMsg_TDM)
                                 If bOne Then
@@ -869,11 +869,11 @@ Public Class frmPerformanceMonitor1000
                 .Community = GlobalConsts.eCommunityType.Remote
                 If rbtSiteLocal.Checked Then .Community = GlobalConsts.eCommunityType.Local
                 If rbtInterval15.Checked Then
-                    Query2Criteria = True : .Interval = CPMModelBase.eIntervalType.Interval15Min
+                    Query2Criteria = True : .Interval = CPMModelBase.eIntervalType.it15Minutes
                 ElseIf rbtIntervalCurr.Checked Then
-                    Query2Criteria = True : .Interval = CPMModelBase.eIntervalType.ActiveRealTime
+                    Query2Criteria = True : .Interval = CPMModelBase.eIntervalType.itCurrent
                 ElseIf rbtIntervalDay.Checked Then
-                    Query2Criteria = True : .Interval = CPMModelBase.eIntervalType.ActiveDaily
+                    Query2Criteria = True : .Interval = CPMModelBase.eIntervalType.itDay
                 End If
             End With
         Catch ex As Exception
@@ -1060,39 +1060,39 @@ Public Class frmPerformanceMonitor1000
                     e.Node.Parent.Checked = True
                     Select Case e.Node.Parent.Name
                         Case AIR
-                            myCriteria.Services = CPMModelBase.eService.Air
+                            myCriteria.Services = CPMModelBase.eService.SrvAir
                         Case ETHERNET
-                            myCriteria.Services = CPMModelBase.eService.Ethernet
+                            myCriteria.Services = CPMModelBase.eService.SrvEthernet
                         Case TDM
-                            myCriteria.Services = CPMModelBase.eService.Tdm
+                            myCriteria.Services = CPMModelBase.eService.SrvTDM
                     End Select
                     e.Node.Checked = True
                     Select Case e.Node.Name
                         Case ODU_PORT
-                            myCriteria.EthPort = CPMModelBase.eEthPorts.Odu
+                            myCriteria.EthPort = CPMModelBase.eEthPorts.thpOdu
                         Case ETH_PORT_ONE
-                            myCriteria.EthPort = CPMModelBase.eEthPorts.PortOne
+                            myCriteria.EthPort = CPMModelBase.eEthPorts.thpFirst
                         Case ETH_PORT_TWO
-                            myCriteria.EthPort = CPMModelBase.eEthPorts.PortTwo
+                            myCriteria.EthPort = CPMModelBase.eEthPorts.thpSecond
                         Case SFP_PORT
-                            myCriteria.EthPort = CPMModelBase.eEthPorts.SFP
+                            myCriteria.EthPort = CPMModelBase.eEthPorts.thpSfp
 
                         Case TDM_ONE
-                            CType(myCriteria, PMCriteria1000).Trunks = CPerformanceMonitorModel1000.eTrunks.One
+                            CType(myCriteria, PMCriteria1000).Trunks = CPerformanceMonitorModel1000.eTrunks.tdmFirst
                         Case TDM_TWO
-                            CType(myCriteria, PMCriteria1000).Trunks = CPerformanceMonitorModel1000.eTrunks.Two
+                            CType(myCriteria, PMCriteria1000).Trunks = CPerformanceMonitorModel1000.eTrunks.tdmSecond
                         Case TDM_THREE
-                            CType(myCriteria, PMCriteria1000).Trunks = CPerformanceMonitorModel1000.eTrunks.Three
+                            CType(myCriteria, PMCriteria1000).Trunks = CPerformanceMonitorModel1000.eTrunks.tdmThird
                         Case TDM_FOUR
-                            CType(myCriteria, PMCriteria1000).Trunks = CPerformanceMonitorModel1000.eTrunks.Four
+                            CType(myCriteria, PMCriteria1000).Trunks = CPerformanceMonitorModel1000.eTrunks.tdmFourth
                         Case TDM_FIVE
-                            CType(myCriteria, PMCriteria1000).Trunks = CPerformanceMonitorModel1000.eTrunks.Five
+                            CType(myCriteria, PMCriteria1000).Trunks = CPerformanceMonitorModel1000.eTrunks.tdmFifth
                         Case TDM_SIX
-                            CType(myCriteria, PMCriteria1000).Trunks = CPerformanceMonitorModel1000.eTrunks.Six
+                            CType(myCriteria, PMCriteria1000).Trunks = CPerformanceMonitorModel1000.eTrunks.tdmSixth
                         Case TDM_SEVEN
-                            CType(myCriteria, PMCriteria1000).Trunks = CPerformanceMonitorModel1000.eTrunks.Seven
+                            CType(myCriteria, PMCriteria1000).Trunks = CPerformanceMonitorModel1000.eTrunks.tdmSeventh
                         Case TDM_EIGHT
-                            CType(myCriteria, PMCriteria1000).Trunks = CPerformanceMonitorModel1000.eTrunks.Eight
+                            CType(myCriteria, PMCriteria1000).Trunks = CPerformanceMonitorModel1000.eTrunks.tdmEighth
                     End Select
                 Else
                     e.Node.Checked = True
@@ -1102,17 +1102,17 @@ Public Class frmPerformanceMonitor1000
                     If e.Node.GetNodeCount(True) > 0 Then e.Node.Nodes(0).Checked = True
                     Select Case e.Node.Name
                         Case AIR
-                            myCriteria.Services = CPMModelBase.eService.Air
+                            myCriteria.Services = CPMModelBase.eService.SrvAir
                         Case ETHERNET
-                            myCriteria.Services = CPMModelBase.eService.Ethernet
+                            myCriteria.Services = CPMModelBase.eService.SrvEthernet
                             If m_PMManager.IsOduPortSupported(Me.SupportedCriteria.Community) Then
-                                myCriteria.EthPort = CPMModelBase.eEthPorts.Odu
+                                myCriteria.EthPort = CPMModelBase.eEthPorts.thpOdu
                             Else
-                                myCriteria.EthPort = CPMModelBase.eEthPorts.PortOne
+                                myCriteria.EthPort = CPMModelBase.eEthPorts.thpFirst
                             End If
                         Case TDM
-                            myCriteria.Services = CPMModelBase.eService.TDM
-                            CType(myCriteria, PMCriteria1000).Trunks = CPerformanceMonitorModel1000.eTrunks.One
+                            myCriteria.Services = CPMModelBase.eService.SrvTDM
+                            CType(myCriteria, PMCriteria1000).Trunks = CPerformanceMonitorModel1000.eTrunks.tdmFirst
                     End Select
                 End If
             End If

@@ -124,21 +124,21 @@ Public Class frmPerformanceMonitor2000
             '  Handle Services
             '----------------
             Select Case myCriteria.Services
-                Case WmuxBusinessLogic.CPMModelBase.eService.Air
+                Case WmuxBusinessLogic.CPMModelBase.eService.SrvAir
                     Caption.Append(GlobalResource.frmPerformanceMonitorMsg_AirPM)
-                Case WmuxBusinessLogic.CPMModelBase.eService.Ethernet
+                Case WmuxBusinessLogic.CPMModelBase.eService.SrvEthernet
                     Caption.Append(GlobalResource.frmPerformanceMonitorMsg_EthPM)
                     Select Case myCriteria.EthPort
-                        Case WmuxBusinessLogic.CPMModelBase.eEthPorts.ODU_PORT
+                        Case WmuxBusinessLogic.CPMModelBase.eEthPorts.thpOdu
                             Caption.Append(" - " & GlobalResource.frmCnfgMilRTTxt_ColumnHeader4 & ODU_PORT)
-                        Case WmuxBusinessLogic.CPMModelBase.eEthPorts.IDU_PORT_1
+                        Case WmuxBusinessLogic.CPMModelBase.eEthPorts.thpFirst
                             Caption.Append(" - " & GlobalResource.frmCnfgMilRTTxt_ColumnHeader4 & ETH_PORT_ONE)
-                        Case WmuxBusinessLogic.CPMModelBase.eEthPorts.IDU_PORT_2
+                        Case WmuxBusinessLogic.CPMModelBase.eEthPorts.thpSecond
                             Caption.Append(" - " & GlobalResource.frmCnfgMilRTTxt_ColumnHeader4 & ETH_PORT_TWO)
-                        Case WmuxBusinessLogic.CPMModelBase.eEthPorts.SFP_PORT
+                        Case WmuxBusinessLogic.CPMModelBase.eEthPorts.thpSfp
                             Caption.Append(" - " & GlobalResource.frmCnfgMilRTTxt_ColumnHeader4 & SFP_PORT)
                     End Select
-                Case WmuxBusinessLogic.CPMModelBase.eService.TDM
+                Case WmuxBusinessLogic.CPMModelBase.eService.SrvTDM
                     Caption.Append(GlobalResource.frmPerformanceMonitorMsg_TdmPM)
                     ' Trunks holds the TrunkIndex2000 value stored by RefreshCriteria. The PMTrunk
                     ' built here gets that value plus 200 (Trunks = 3 gives 203) only to produce
@@ -240,28 +240,28 @@ Public Class frmPerformanceMonitor2000
             ' False, from whatever SupportedCriteria then holds. With bUI False, unsupported
             ' interfaces are only hidden, never shown.
             If m_PMManager.SupportedCriteria(SupportedCriteria, m_trunksList, Community) OrElse bUI Then
-                Dim bAirSupported As Boolean = WmuxCommonCS.GlobalMethods.BitCompare(CInt(SupportedCriteria.Services), WmuxBusinessLogic.CPMModelBase.eService.Air)
-                Dim bEthSupported As Boolean = WmuxCommonCS.GlobalMethods.BitCompare(CInt(SupportedCriteria.Services), WmuxBusinessLogic.CPMModelBase.eService.Ethernet)
-                Dim bTdmSupported As Boolean = WmuxCommonCS.GlobalMethods.BitCompare(CInt(SupportedCriteria.Services), WmuxBusinessLogic.CPMModelBase.eService.TDM)
+                Dim bAirSupported As Boolean = WmuxCommonCS.GlobalMethods.BitCompare(CInt(SupportedCriteria.Services), WmuxBusinessLogic.CPMModelBase.eService.SrvAir)
+                Dim bEthSupported As Boolean = WmuxCommonCS.GlobalMethods.BitCompare(CInt(SupportedCriteria.Services), WmuxBusinessLogic.CPMModelBase.eService.SrvEthernet)
+                Dim bTdmSupported As Boolean = WmuxCommonCS.GlobalMethods.BitCompare(CInt(SupportedCriteria.Services), WmuxBusinessLogic.CPMModelBase.eService.SrvTDM)
 
                 If bAirSupported Then
                     If bUI Then
-                        ShowInterface(WmuxBusinessLogic.CPMModelBase.eService.Air, True)
+                        ShowInterface(WmuxBusinessLogic.CPMModelBase.eService.SrvAir, True)
                         ' Each UI refresh with Air supported resets the interface choice to Air.
                         rbtnAir.Checked = True
                     End If
                 Else
-                    ShowInterface(WmuxBusinessLogic.CPMModelBase.eService.Air, False)
+                    ShowInterface(WmuxBusinessLogic.CPMModelBase.eService.SrvAir, False)
                 End If
 
                 If bEthSupported Then
-                    Dim bEthOduSupported As Boolean = WmuxCommonCS.GlobalMethods.BitCompare(CInt(SupportedCriteria.EthPort), WmuxBusinessLogic.CPMModelBase.eEthPorts.IDU_PORT_1)
-                    Dim bEthIduSupported As Boolean = WmuxCommonCS.GlobalMethods.BitCompare(CInt(SupportedCriteria.EthPort), WmuxBusinessLogic.CPMModelBase.eEthPorts.IDU_PORT_2)
-                    Dim bSFPSupported As Boolean = WmuxCommonCS.GlobalMethods.BitCompare(CInt(SupportedCriteria.EthPort), WmuxBusinessLogic.CPMModelBase.eEthPorts.SFP_PORT)
-                    Dim bODUSupported As Boolean = WmuxCommonCS.GlobalMethods.BitCompare(CInt(SupportedCriteria.EthPort), WmuxBusinessLogic.CPMModelBase.eEthPorts.ODU_PORT)
+                    Dim bEthOduSupported As Boolean = WmuxCommonCS.GlobalMethods.BitCompare(CInt(SupportedCriteria.EthPort), WmuxBusinessLogic.CPMModelBase.eEthPorts.thpFirst)
+                    Dim bEthIduSupported As Boolean = WmuxCommonCS.GlobalMethods.BitCompare(CInt(SupportedCriteria.EthPort), WmuxBusinessLogic.CPMModelBase.eEthPorts.thpSecond)
+                    Dim bSFPSupported As Boolean = WmuxCommonCS.GlobalMethods.BitCompare(CInt(SupportedCriteria.EthPort), WmuxBusinessLogic.CPMModelBase.eEthPorts.thpSfp)
+                    Dim bODUSupported As Boolean = WmuxCommonCS.GlobalMethods.BitCompare(CInt(SupportedCriteria.EthPort), WmuxBusinessLogic.CPMModelBase.eEthPorts.thpOdu)
 
                     If bUI Then
-                        ShowInterface(WmuxBusinessLogic.CPMModelBase.eService.Ethernet, True)
+                        ShowInterface(WmuxBusinessLogic.CPMModelBase.eService.SrvEthernet, True)
                         ' Item order decides which port is selected by default: ODU, then #1, #2,
                         ' SFP. Setting SelectedIndex raises SelectedIndexChanged, which runs
                         ' RefreshCriteria.
@@ -281,12 +281,12 @@ Public Class frmPerformanceMonitor2000
                         If cbxEthernet.Items.Count > 0 Then cbxEthernet.SelectedIndex = 0
                     End If
                 Else
-                    ShowInterface(WmuxBusinessLogic.CPMModelBase.eService.Ethernet, False)
+                    ShowInterface(WmuxBusinessLogic.CPMModelBase.eService.SrvEthernet, False)
                 End If
 
                 If bTdmSupported Then
                     If bUI Then
-                        ShowInterface(WmuxBusinessLogic.CPMModelBase.eService.TDM, True)
+                        ShowInterface(WmuxBusinessLogic.CPMModelBase.eService.SrvTDM, True)
                         cbxTDM.DisplayMember = "DisplayValue"
                         ' These member names must match the PMTrunk property names exactly as
                         ' spelled. Binding and setting SelectedIndex raise SelectedIndexChanged,
@@ -296,7 +296,7 @@ Public Class frmPerformanceMonitor2000
                         If cbxTDM.Items.Count > 0 Then cbxTDM.SelectedIndex = 0
                     End If
                 Else
-                    ShowInterface(WmuxBusinessLogic.CPMModelBase.eService.TDM, False)
+                    ShowInterface(WmuxBusinessLogic.CPMModelBase.eService.SrvTDM, False)
                 End If
                 ' Runs last so myCriteria reflects the rebuilt lists and the Air reset above.
                 If bUI Then RefreshCriteria()
@@ -322,13 +322,13 @@ Public Class frmPerformanceMonitor2000
                 End If
                 If rbtInterval15.Checked Then
                     bValidCriteria = True
-                    .Interval = WmuxBusinessLogic.CPMModelBase.eIntervalType.FifteenMinutes
+                    .Interval = WmuxBusinessLogic.CPMModelBase.eIntervalType.it15Minutes
                 ElseIf rbtIntervalCurr.Checked Then
                     bValidCriteria = True
-                    .Interval = WmuxBusinessLogic.CPMModelBase.eIntervalType.Current
+                    .Interval = WmuxBusinessLogic.CPMModelBase.eIntervalType.itCurrent
                 ElseIf rbtIntervalDay.Checked Then
                     bValidCriteria = True
-                    .Interval = WmuxBusinessLogic.CPMModelBase.eIntervalType.OneDay
+                    .Interval = WmuxBusinessLogic.CPMModelBase.eIntervalType.itDay
                 End If
             End With
             Return bValidCriteria
@@ -401,22 +401,22 @@ Public Class frmPerformanceMonitor2000
         Try
             myCriteria.CopyTo(lastCriteria)
             If rbtnAir.Checked Then
-                myCriteria.Services = WmuxBusinessLogic.CPMModelBase.eService.Air
+                myCriteria.Services = WmuxBusinessLogic.CPMModelBase.eService.SrvAir
             ElseIf rbtnEthernet.Checked Then
-                myCriteria.Services = WmuxBusinessLogic.CPMModelBase.eService.Ethernet
+                myCriteria.Services = WmuxBusinessLogic.CPMModelBase.eService.SrvEthernet
                 ' Text that matches none of the ports leaves EthPort unchanged.
                 Select Case cbxEthernet.Text
                     Case ODU_PORT
-                        myCriteria.EthPort = WmuxBusinessLogic.CPMModelBase.eEthPorts.ODU_PORT
+                        myCriteria.EthPort = WmuxBusinessLogic.CPMModelBase.eEthPorts.thpOdu
                     Case ETH_PORT_ONE
-                        myCriteria.EthPort = WmuxBusinessLogic.CPMModelBase.eEthPorts.IDU_PORT_1
+                        myCriteria.EthPort = WmuxBusinessLogic.CPMModelBase.eEthPorts.thpFirst
                     Case ETH_PORT_TWO
-                        myCriteria.EthPort = WmuxBusinessLogic.CPMModelBase.eEthPorts.IDU_PORT_2
+                        myCriteria.EthPort = WmuxBusinessLogic.CPMModelBase.eEthPorts.thpSecond
                     Case SFP_PORT
-                        myCriteria.EthPort = WmuxBusinessLogic.CPMModelBase.eEthPorts.SFP_PORT
+                        myCriteria.EthPort = WmuxBusinessLogic.CPMModelBase.eEthPorts.thpSfp
                 End Select
             ElseIf rbtnTDM.Checked Then
-                myCriteria.Services = WmuxBusinessLogic.CPMModelBase.eService.TDM
+                myCriteria.Services = WmuxBusinessLogic.CPMModelBase.eService.SrvTDM
                 ' If cbxTDM has no selection, SelectedItem is Nothing and reading TrunkIndex2000
                 ' throws. The Catch logs it, leaving Services as TDM, Trunks unchanged and IsDirty
                 ' not set.
@@ -440,12 +440,12 @@ Public Class frmPerformanceMonitor2000
     Private Sub ShowInterface(ByVal p_interface As WmuxBusinessLogic.CPMModelBase.eService, ByVal p_show As Boolean)
         Try
             Select Case p_interface
-                Case WmuxBusinessLogic.CPMModelBase.eService.Air
+                Case WmuxBusinessLogic.CPMModelBase.eService.SrvAir
                     rbtnAir.Visible = p_show
-                Case WmuxBusinessLogic.CPMModelBase.eService.Ethernet
+                Case WmuxBusinessLogic.CPMModelBase.eService.SrvEthernet
                     rbtnEthernet.Visible = p_show
                     cbxEthernet.Visible = p_show
-                Case WmuxBusinessLogic.CPMModelBase.eService.TDM
+                Case WmuxBusinessLogic.CPMModelBase.eService.SrvTDM
                     rbtnTDM.Visible = p_show
                     cbxTDM.Visible = p_show
             End Select
@@ -490,11 +490,11 @@ Public Class frmPerformanceMonitor2000
     ''' The event passes LinkStatus ByRef. It is forwarded to the ByVal overload with no forced
     ''' update.
     ''' </summary>
-    Private Sub PMManager_UpdatedInterfacesTable(ByRef LinkStatus As WmuxCommonCS.GlobalConsts.eLinkStatus) Handles m_PMManager.UpdatedInterfacesTableEvent
+    Private Sub PMManager_UpdatedInterfacesTable(ByRef LinkStatus As WmuxCommonCS.GlobalConsts.eLinkStatus)
         PMManager_UpdatedInterfacesTable(LinkStatus, False)
     End Sub
 
-    Private Sub PMManager_UpdatedInterfacesTable(ByVal LinkStatus As WmuxCommonCS.GlobalConsts.eLinkStatus, ByVal p_forceUpdate As Boolean)
+    Private Sub PMManager_UpdatedInterfacesTable(ByVal LinkStatus As WmuxCommonCS.GlobalConsts.eLinkStatus, ByVal p_forceUpdate As Boolean) Handles m_PMManager.UpdatedInterfacesTableEvent
         Try
             Dim l_LocalName As String = WmuxBusinessLogic.Link.LocalSiteReflector.Name
             Dim l_RemoteName As String = WmuxBusinessLogic.Link.RemoteSiteReflector.Name
@@ -854,7 +854,7 @@ Public Class frmPerformanceMonitor2000
                 Try
                     EnableForm(False)
                     Dim tmpCriteriaBase As WmuxBusinessLogic.PMCriteriaBase
-                    If myCriteria.Interval = WmuxBusinessLogic.CPMModelBase.eIntervalType.Current Then
+                    If myCriteria.Interval = WmuxBusinessLogic.CPMModelBase.eIntervalType.itCurrent Then
                         ' Static keeps sStartTime per form instance across clicks. The loop spins
                         ' on the UI thread until at least one second has passed since the last
                         ' Current request, so back-to-back Current fetches are at least one second

@@ -175,7 +175,7 @@ Public Class frmThresholds1000
         Dim sntx As Text.StringBuilder = Nothing
 
         Try
-            ThresholdCtrl.VarName = Var
+            ThresholdCtrl.set_VarName(Var)
             sntx = New Text.StringBuilder(Link.BLCLAdapter.Mib.SyntaxByOID(Link.BLCLAdapter.Mib.GetOID(Var)))
             ' Turns the MIB syntax text into the range kept in Tag, e.g. "Integer (-90..-20)"
             ' becomes "-90 to -20". Validation splits Tag on " to ", so both bounds must remain
@@ -195,9 +195,9 @@ Public Class frmThresholds1000
                 ThresholdCtrl.Tag = sntx.ToString
 
                 If ValidationSpecifics(0).IndexOf("-") <> -1 OrElse ValidationSpecifics(1).IndexOf("-") <> -1 Then
-                    ThresholdCtrl.NumberType = NumericalTextBox.NumericalTypes.Decimal_Number
+                    ThresholdCtrl.NumberType = NumericalTextBox.NumericalTypes.FloatingPoint
                 Else
-                    ThresholdCtrl.NumberType = NumericalTextBox.NumericalTypes.Double_Positive
+                    ThresholdCtrl.NumberType = NumericalTextBox.NumericalTypes.FloatingPointNonNegative
                 End If
 
                 ' The two extra characters leave room for the decimal point and one digit after
@@ -212,13 +212,13 @@ Public Class frmThresholds1000
                 sntx.Remove(0, sntx.Length)
                 sntx.Append(ValidationSpecifics(0)).Append(SNTX_SEPARATOR2).Append(ValidationSpecifics(1))
                 ThresholdCtrl.Tag = sntx.ToString
-                ThresholdCtrl.NumberType = NumericalTextBox.NumericalTypes.Double_Positive
+                ThresholdCtrl.NumberType = NumericalTextBox.NumericalTypes.FloatingPointNonNegative
                 ThresholdCtrl.MaxLength = Math.Max(ValidationSpecifics(0).Length, ValidationSpecifics(1).Length) + 2
             Else
                 If ValidationSpecifics(0).IndexOf("-") <> -1 OrElse ValidationSpecifics(1).IndexOf("-") <> -1 Then
-                    ThresholdCtrl.NumberType = NumericalTextBox.NumericalTypes.Integer_Negative
+                    ThresholdCtrl.NumberType = NumericalTextBox.NumericalTypes.Integer
                 Else
-                    ThresholdCtrl.NumberType = NumericalTextBox.NumericalTypes.Integer_Positive
+                    ThresholdCtrl.NumberType = NumericalTextBox.NumericalTypes.Natural
                 End If
                 ' Integer fields get no extra room; a leading minus sign is already counted in the
                 ' bound text.
@@ -264,12 +264,12 @@ Public Class frmThresholds1000
                         ' With Option Compare Text the names match case-insensitively. Variables
                         ' with no matching control are skipped.
                         Select Case thrVariable.Name
-                            Case udTxThreshold1.VarName : control = udTxThreshold1
-                            Case udRxThreshold1.VarName : control = udRxThreshold1
-                            Case udRxThreshold2.VarName : control = udRxThreshold2
-                            Case udBBERThreshold1.VarName : control = udBBERThreshold1
-                            Case txtUnderThroughput.VarName : control = txtUnderThroughput
-                            Case txtAboveTraffic.VarName : control = txtAboveTraffic
+                            Case udTxThreshold1.get_VarName() : control = udTxThreshold1
+                            Case udRxThreshold1.get_VarName() : control = udRxThreshold1
+                            Case udRxThreshold2.get_VarName() : control = udRxThreshold2
+                            Case udBBERThreshold1.get_VarName() : control = udBBERThreshold1
+                            Case txtUnderThroughput.get_VarName() : control = txtUnderThroughput
+                            Case txtAboveTraffic.get_VarName() : control = txtAboveTraffic
                             Case Else : control = Nothing
                         End Select
                     Catch ex As Exception
@@ -280,14 +280,14 @@ Public Class frmThresholds1000
                         If CType(control, Control).Name = "udBBERThreshold1" Then
                             ' Raw tenths are shown as percent, e.g. 25 shows as "2.5". VarsToSet
                             ' divides by 0.1 to undo this.
-                            control.VarValue = (CInt(thrVariable.Value) * 0.1).ToString
+                            control.set_VarValue((CInt(thrVariable.Value) * 0.1).ToString)
 
                         ElseIf CType(control, Control).Name = "txtUnderThroughput" OrElse CType(control, Control).Name = "txtAboveTraffic" Then
                             ' Kbps are shown as Mbps to one decimal, e.g. 12345 shows as "12.3".
                             ' VarsToSet multiplies by 1000 on the way back.
-                            control.VarValue = CStr(Math.Round(CDbl(thrVariable.Value) / 1000, 1))
+                            control.set_VarValue(CStr(Math.Round(CDbl(thrVariable.Value) / 1000, 1)))
                         Else
-                            control.VarValue = CInt(thrVariable.Value).ToString
+                            control.set_VarValue(CInt(thrVariable.Value).ToString)
                         End If
                         control.IsDirty = False
                     End If
@@ -311,23 +311,23 @@ Public Class frmThresholds1000
             If udBBERThreshold1.IsDirty Then
                 ' Each entry is "name|0|value". Only edited fields are added, so untouched
                 ' thresholds are not written.
-                Variables.Add(udBBERThreshold1.VarName & "|0|" & CType(CType(udBBERThreshold1.Value, Double) / 0.1, String))
+                Variables.Add(udBBERThreshold1.get_VarName() & "|0|" & CType(CType(udBBERThreshold1.Value, Double) / 0.1, String))
             End If
             If udRxThreshold1.IsDirty Then
-                Variables.Add(udRxThreshold1.VarName & "|0|" & CType(udRxThreshold1.Value, String))
+                Variables.Add(udRxThreshold1.get_VarName() & "|0|" & CType(udRxThreshold1.Value, String))
             End If
             If udRxThreshold2.IsDirty Then
-                Variables.Add(udRxThreshold2.VarName & "|0|" & CType(udRxThreshold2.Value, String))
+                Variables.Add(udRxThreshold2.get_VarName() & "|0|" & CType(udRxThreshold2.Value, String))
             End If
             If udTxThreshold1.IsDirty Then
-                Variables.Add(udTxThreshold1.VarName & "|0|" & CType(udTxThreshold1.Value, String))
+                Variables.Add(udTxThreshold1.get_VarName() & "|0|" & CType(udTxThreshold1.Value, String))
             End If
             If txtUnderThroughput.IsDirty Then
                 ' Mbps back to Kbps, e.g. 12.5 is sent as 12500.
-                Variables.Add(txtUnderThroughput.VarName & "|0|" & CType(CType(txtUnderThroughput.Value, Double) * 1000, String))
+                Variables.Add(txtUnderThroughput.get_VarName() & "|0|" & CType(CType(txtUnderThroughput.Value, Double) * 1000, String))
             End If
             If txtAboveTraffic.IsDirty Then
-                Variables.Add(txtAboveTraffic.VarName & "|0|" & CType(CType(txtAboveTraffic.Value, Double) * 1000, String))
+                Variables.Add(txtAboveTraffic.get_VarName() & "|0|" & CType(CType(txtAboveTraffic.Value, Double) * 1000, String))
             End If
         Catch ex As Exception
             ErrorLogger.addToLog(ex.StackTrace, ex.Message)

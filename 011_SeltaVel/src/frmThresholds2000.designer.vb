@@ -60,7 +60,7 @@ Partial Class frmThresholds2000
         '
         'epThreshold
         '
-        Me.epThreshold.BlinkRate = 0
+        Me.epThreshold.BlinkRate = 250 ' (never blinks; Mono needs a rate above 0 to show an error)
         Me.epThreshold.BlinkStyle = System.Windows.Forms.ErrorBlinkStyle.NeverBlink
         Me.epThreshold.ContainerControl = Me
         '

@@ -182,7 +182,7 @@ Public Class frmThresholds2000
         Try
             With ThresholdCtrl
                 '#### Set to threshold control existing var name
-                .VarName = Var
+                .set_VarName(Var)
 
                 '#### Get var syntax (range)
                 sb = New StringBuilder(BLCLAdapter.Mib.SyntaxByOID(BLCLAdapter.Mib.GetOID(Var)))
@@ -210,9 +210,9 @@ Public Class frmThresholds2000
                     ' A minus sign in either bound allows signed input.
                     If Validations(0).IndexOf("-") <> -1 OrElse _
                             Validations(1).IndexOf("-") <> -1 Then
-                        .NumberType = NumericalTextBox.NumericalTypes.nmSignedFloating
+                        .NumberType = NumericalTextBox.NumericalTypes.FloatingPoint
                     Else
-                        .NumberType = NumericalTextBox.NumericalTypes.nmFloating
+                        .NumberType = NumericalTextBox.NumericalTypes.FloatingPointNonNegative
                     End If
                     ' Allows two characters beyond the longer bound, so "100.0" permits 7.
                     .MaxLength = Math.Max(Validations(0).Length, Validations(1).Length) + 2
@@ -225,14 +225,14 @@ Public Class frmThresholds2000
                     sb.Remove(0, sb.Length)
                     sb.Append(Validations(0)).Append(SNTX_SEPARATOR2).Append(Validations(1))
                     ThresholdCtrl.Tag = sb.ToString
-                    ThresholdCtrl.NumberType = NumericalTextBox.NumericalTypes.nmFloating
+                    ThresholdCtrl.NumberType = NumericalTextBox.NumericalTypes.FloatingPointNonNegative
                     ThresholdCtrl.MaxLength = Math.Max(Validations(0).Length, Validations(1).Length) + 2
                 Else
                     If Validations(0).IndexOf("-") <> -1 OrElse _
                             Validations(1).IndexOf("-") <> -1 Then
-                        .NumberType = NumericalTextBox.NumericalTypes.nmSignedInteger
+                        .NumberType = NumericalTextBox.NumericalTypes.Integer
                     Else
-                        .NumberType = NumericalTextBox.NumericalTypes.nmUnsignedInteger
+                        .NumberType = NumericalTextBox.NumericalTypes.IntegerNonNegative
                     End If
                     '#### Set MaxLength to MaxValue length in string
                     .MaxLength = Math.Max(Validations(0).Length, Validations(1).Length)
@@ -279,17 +279,17 @@ Public Class frmThresholds2000
                         Select Case var.Name
                             ' Option Compare Text makes this match case-insensitive against the
                             ' names set in InitThresholdControl.
-                            Case udTxThreshold1.VarName
+                            Case udTxThreshold1.get_VarName()
                                 ctrlThreshold = udTxThreshold1
-                            Case udRxThreshold1.VarName
+                            Case udRxThreshold1.get_VarName()
                                 ctrlThreshold = udRxThreshold1
-                            Case udRxThreshold2.VarName
+                            Case udRxThreshold2.get_VarName()
                                 ctrlThreshold = udRxThreshold2
-                            Case udBBERThreshold1.VarName
+                            Case udBBERThreshold1.get_VarName()
                                 ctrlThreshold = udBBERThreshold1
-                            Case txtUnderThroughput.VarName
+                            Case txtUnderThroughput.get_VarName()
                                 ctrlThreshold = txtUnderThroughput
-                            Case txtAboveTraffic.VarName
+                            Case txtAboveTraffic.get_VarName()
                                 ctrlThreshold = txtAboveTraffic
                             Case Else
                                 ctrlThreshold = Nothing
@@ -302,15 +302,15 @@ Public Class frmThresholds2000
                         If CType(ctrlThreshold, Control).Name = "udBBERThreshold1" Then
                             ' BBER arrives as an integer and is shown scaled by 0.1, so 25 shows
                             ' as 2.5. VarsToSet divides by 0.1 when sending.
-                            ctrlThreshold.VarValue = (CInt(var.Value) * 0.1).ToString
+                            ctrlThreshold.set_VarValue((CInt(var.Value) * 0.1).ToString)
                         ElseIf CType(ctrlThreshold, Control).Name = "txtUnderThroughput" OrElse _
                                CType(ctrlThreshold, Control).Name = "txtAboveTraffic" Then
                             ' Capacity and traffic arrive in Kbps and are shown in Mbps to one
                             ' decimal, so 12345 shows as 12.3. VarsToSet multiplies by 1000, so
                             ' 12.3 is sent as 12300.
-                            ctrlThreshold.VarValue = CStr(Math.Round(CDbl(var.Value) / 1000, 1))
+                            ctrlThreshold.set_VarValue(CStr(Math.Round(CDbl(var.Value) / 1000, 1)))
                         Else
-                            ctrlThreshold.VarValue = CInt(var.Value).ToString
+                            ctrlThreshold.set_VarValue(CInt(var.Value).ToString)
                         End If
                         ctrlThreshold.IsDirty = False
                     End If
@@ -338,23 +338,23 @@ Public Class frmThresholds2000
             If udBBERThreshold1.IsDirty Then
                 ' Only controls edited since the last load are sent, each as "name|0|value".
                 ' Dividing by 0.1 reverses the scaling in UpdateView.
-                Variables.Add(udBBERThreshold1.VarName & "|0|" & CStr(udBBERThreshold1.Value / 0.1))
+                Variables.Add(udBBERThreshold1.get_VarName() & "|0|" & CStr(udBBERThreshold1.Value / 0.1))
             End If
             If udRxThreshold1.IsDirty Then
-                Variables.Add(udRxThreshold1.VarName & "|0|" & CStr(udRxThreshold1.Value))
+                Variables.Add(udRxThreshold1.get_VarName() & "|0|" & CStr(udRxThreshold1.Value))
             End If
             If udRxThreshold2.IsDirty Then
-                Variables.Add(udRxThreshold2.VarName & "|0|" & CStr(udRxThreshold2.Value))
+                Variables.Add(udRxThreshold2.get_VarName() & "|0|" & CStr(udRxThreshold2.Value))
             End If
             If udTxThreshold1.IsDirty Then
-                Variables.Add(udTxThreshold1.VarName & "|0|" & CStr(udTxThreshold1.Value))
+                Variables.Add(udTxThreshold1.get_VarName() & "|0|" & CStr(udTxThreshold1.Value))
             End If
             If txtUnderThroughput.IsDirty Then
                 ' Mbps back to Kbps, the inverse of the division by 1000 in UpdateView.
-                Variables.Add(txtUnderThroughput.VarName & "|0|" & CStr(txtUnderThroughput.Value * 1000))
+                Variables.Add(txtUnderThroughput.get_VarName() & "|0|" & CStr(txtUnderThroughput.Value * 1000))
             End If
             If txtAboveTraffic.IsDirty Then
-                Variables.Add(txtAboveTraffic.VarName & "|0|" & CStr(txtAboveTraffic.Value * 1000))
+                Variables.Add(txtAboveTraffic.get_VarName() & "|0|" & CStr(txtAboveTraffic.Value * 1000))
             End If
 
         Catch ex As Exception

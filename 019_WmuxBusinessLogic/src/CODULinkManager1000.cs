@@ -14,6 +14,12 @@ namespace WmuxBusinessLogic
         {
         }
 
+        // The 1000 series has no TDM parameters, trunk backup states or capacity direction in
+        // this model: the site reflection reads them as none and undefined (the 2000 base throws).
+        internal override BLConsts.STdmParameters1000 TdmParamsData { get { return new BLConsts.STdmParameters1000(); } }
+        internal override int get_CapacityDirection(bool p_isLocal) { return (int)BLConsts.eCapacityDirection.eUndefined; }
+        internal override System.Collections.Generic.Dictionary<int, CTDMBackupState> TDMBackupStates { get { return new System.Collections.Generic.Dictionary<int, CTDMBackupState>(); } }
+
         /// <summary>The side's release mask comes from the 1000-series release table.</summary>
         protected override bool UpdateSupportedFeaturesObj(GlobalConsts.eCommunityType p_communityType)
         {

@@ -292,6 +292,13 @@ namespace WmuxBusinessLogic
                     siteCfg = m_remoteSiteConfig;
                 }
 
+                // The system group and the time server of the side, as the configuration dialogs show them.
+                siteCfg.SysName = Convert.ToString(local_HT[ATTR_SYS_NAME]);
+                siteCfg.SysContact = Convert.ToString(local_HT[ATTR_SYS_CONTACT]);
+                siteCfg.SysDescription = Convert.ToString(local_HT[ATTR_SYS_DESCR]);
+                siteCfg.NtpServerDt = Convert.ToString(local_HT[ATTR_NTP_SERVER_IP]);
+                siteCfg.OffsetDt = Convert.ToString(local_HT[ATTR_NTP_OFFSET]);
+
                 int agingTime;
                 // A value that does not parse leaves the previous setting in place rather than
                 // resetting it.

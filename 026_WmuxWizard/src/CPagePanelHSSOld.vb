@@ -306,9 +306,9 @@ Partial Public Class CPagePanelHSSOld
     Friend Function checkForHSSAlerts(ByRef p_owner As Object) As Boolean
         Try
 
-            Dim _localHSSAlertList As List(Of WmuxCommonCS.CAlertObj)
-            Dim _remoteHSSAlertList As List(Of WmuxCommonCS.CAlertObj)
-            Dim allHSSAlerts As List(Of WmuxCommonCS.CAlertObj)
+            Dim _localHSSAlertList As List(Of WmuxBusinessLogic.CAlertObj)
+            Dim _remoteHSSAlertList As List(Of WmuxBusinessLogic.CAlertObj)
+            Dim allHSSAlerts As List(Of WmuxBusinessLogic.CAlertObj)
             Dim _HSSChangeSuccessful As Boolean
             _localHSSAlertList = Nothing
             _remoteHSSAlertList = Nothing
@@ -338,8 +338,8 @@ Partial Public Class CPagePanelHSSOld
             If (allHSSAlerts IsNot Nothing) AndAlso (allHSSAlerts.Count > 0) Then
                 ' Alerts are registered under the HSS sender before prompting, and the prompt is
                 ' shown only for that sender.
-                AlertsManager.AddAlerts(AlertsManager.eSenders.HSS, allHSSAlerts)
-                _HSSChangeSuccessful = AlertsManager.PromptAlerts(AlertsManager.eSenders.HSS, p_owner)
+                AlertsManager.AddAlerts(AlertsManager.eSenders.eWizardHSS, allHSSAlerts)
+                _HSSChangeSuccessful = AlertsManager.PromptAlerts(AlertsManager.eSenders.eWizardHSS, p_owner)
             End If
             Return _HSSChangeSuccessful
         Catch ex As Exception
@@ -370,7 +370,7 @@ Partial Public Class CPagePanelHSSOld
             ' With a MASTER community, only the remote desired state is examined. With a SLAVE
             ' community, only the local one is. In both cases any of STANDBY, SLAVE or MASTER asks
             ' for a switch. Any other community type never asks for one.
-            If _masterCommunityType = WmuxCommonCS.GlobalConsts.eCommunityType.MASTER Then
+            If _masterCommunityType = WmuxCommonCS.GlobalConsts.eCommunityType.eLocalSiteCommunityType Then
                 ' We are checking Remote App. Desired State=MASTER, then it is a case where need Manual Community switch
                 Select Case p_remoteDesiredHSSOperState
                     Case WmuxCommonCS.GlobalConsts.eHSSOperatingStates.STANDBY, _
@@ -381,7 +381,7 @@ Partial Public Class CPagePanelHSSOld
                         _isMasterSwitchNeeded = False
                 End Select
 
-            ElseIf _masterCommunityType = WmuxCommonCS.GlobalConsts.eCommunityType.SLAVE Then
+            ElseIf _masterCommunityType = WmuxCommonCS.GlobalConsts.eCommunityType.eRemoteSiteCommunityType Then
                 ' We are checking Local App. Desired State=MASTER, then it is a case where need Manual Community switch
                 Select Case p_localDesiredHSSOperState
                     Case WmuxCommonCS.GlobalConsts.eHSSOperatingStates.STANDBY, _
@@ -709,13 +709,13 @@ Partial Public Class CPagePanelHSSOld
             ' A MASTER community uses the local product's P2 flag, and a SLAVE community uses the
             ' remote one. Any other community type reaches the end of the getter and returns the
             ' default False.
-            If WmuxBusinessLogic.Link.LocalSiteReflector.MasterCommunityType = WmuxCommonCS.GlobalConsts.eCommunityType.MASTER Then
+            If WmuxBusinessLogic.Link.LocalSiteReflector.MasterCommunityType = WmuxCommonCS.GlobalConsts.eCommunityType.eLocalSiteCommunityType Then
                 If Not (WmuxBusinessLogic.Link.LocalProductId Is Nothing) AndAlso WmuxBusinessLogic.Link.LocalProductId.HSSP2Supported Then
                     Return True
                 Else
                     Return False
                 End If
-            ElseIf WmuxBusinessLogic.Link.LocalSiteReflector.MasterCommunityType = WmuxCommonCS.GlobalConsts.eCommunityType.SLAVE Then
+            ElseIf WmuxBusinessLogic.Link.LocalSiteReflector.MasterCommunityType = WmuxCommonCS.GlobalConsts.eCommunityType.eRemoteSiteCommunityType Then
                 If Not (WmuxBusinessLogic.Link.RemoteProductId Is Nothing) AndAlso WmuxBusinessLogic.Link.RemoteProductId.HSSP2Supported Then
                     Return True
                 Else

@@ -8,6 +8,7 @@ Partial Public Class CPagePanelOld
 
     Protected m_isDirty As Boolean = False
     Protected m_disposed As Boolean = False
+    Protected m_pSubWizardMgr As CSubWizardMgr   ' the page's wizard manager, as SubWizardMgr returns it
     Const PAGE_WIDTH As Integer = 456
     Const PAGE_HEIGTH As Integer = 230
     Const PAGE_DOCK_PADING As Integer = 8

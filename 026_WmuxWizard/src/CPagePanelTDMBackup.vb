@@ -23,7 +23,7 @@ Partial Public Class CPagePanelTDMBackup
         m_disposed = False
     End Sub
 
-    Public Overrides Function InitPageData() As Boolean
+    Public Overrides Function InitPageData() As Boolean Implements BraveRo.Interfaces.ITdmBackupPanel.InitPageData
         Try
             MyBase.InitPageData()
 
@@ -97,7 +97,7 @@ Partial Public Class CPagePanelTDMBackup
         End Try
     End Function
 
-    Public Overrides Function ValidatePageData() As Boolean
+    Public Overrides Function ValidatePageData() As Boolean Implements BraveRo.Interfaces.ITdmBackupPanel.ValidatePageData
         Try
             ' UNKNOWN means no main link is selected, which fails validation whatever the checkbox
             ' says.
@@ -162,7 +162,7 @@ Partial Public Class CPagePanelTDMBackup
     ''' Maps the controls back to a mode. For example, enabled with Air selected gives
     ''' BACKUP_LINK_AIR_EXTERNAL_ENABLED, and no radio selected gives UNKNOWN.
     ''' </summary>
-    Friend ReadOnly Property TDMBackupMode() As WmuxBusinessLogic.CTDMBackupState.eTDMBackupModes
+    Friend ReadOnly Property TDMBackupMode() As WmuxBusinessLogic.CTDMBackupState.eTDMBackupModes Implements BraveRo.Interfaces.ITdmBackupPanel.TDMBackupMode
         Get
             Dim currentTDMBackupMode As WmuxBusinessLogic.CTDMBackupState.eTDMBackupModes = CTDMBackupState.eTDMBackupModes.UNKNOWN
 
@@ -184,19 +184,19 @@ Partial Public Class CPagePanelTDMBackup
         End Get
     End Property
 
-    Friend ReadOnly Property TDMBackupLinkLocal() As WmuxBusinessLogic.CTDMBackupState.eTDMBackupLinks
+    Friend ReadOnly Property TDMBackupLinkLocal() As WmuxBusinessLogic.CTDMBackupState.eTDMBackupLinks Implements BraveRo.Interfaces.ITdmBackupPanel.TDMBackupLinkLocal
         Get
             Return CTDMBackupState.eTDMBackupLinks.UNKNOWN
         End Get
     End Property
 
-    Friend ReadOnly Property TDMBackupLinkRemote() As WmuxBusinessLogic.CTDMBackupState.eTDMBackupLinks
+    Friend ReadOnly Property TDMBackupLinkRemote() As WmuxBusinessLogic.CTDMBackupState.eTDMBackupLinks Implements BraveRo.Interfaces.ITdmBackupPanel.TDMBackupLinkRemote
         Get
             Return CTDMBackupState.eTDMBackupLinks.UNKNOWN
         End Get
     End Property
 
-    Friend Property Supported() As Boolean
+    Friend Property Supported() As Boolean Implements BraveRo.Interfaces.ITdmBackupPanel.Supported
         Get
             Return m_isSupported
         End Get
@@ -205,13 +205,13 @@ Partial Public Class CPagePanelTDMBackup
         End Set
     End Property
 
-    Public Overrides ReadOnly Property IsDirty() As Boolean
+    Public Overrides ReadOnly Property IsDirty() As Boolean Implements BraveRo.Interfaces.ITdmBackupPanel.IsDirty
         Get
             Return m_isDirty
         End Get
     End Property
 
-    Friend ReadOnly Property IsMulti() As Boolean
+    Friend ReadOnly Property IsMulti() As Boolean Implements BraveRo.Interfaces.ITdmBackupPanel.IsMulti
         Get
             Return False
         End Get
@@ -220,13 +220,13 @@ Partial Public Class CPagePanelTDMBackup
     ''' <summary>
     ''' Unlike IsDirty, this is recomputed from the controls on every read.
     ''' </summary>
-    Friend ReadOnly Property IsTdmBackupModeDirty() As Boolean
+    Friend ReadOnly Property IsTdmBackupModeDirty() As Boolean Implements BraveRo.Interfaces.ITdmBackupPanel.IsTdmBackupModeDirty
         Get
             Return IsTDMBackupChanged()
         End Get
     End Property
 
-    Friend ReadOnly Property IsTdmBackupLinkDirty() As Boolean
+    Friend ReadOnly Property IsTdmBackupLinkDirty() As Boolean Implements BraveRo.Interfaces.ITdmBackupPanel.IsTdmBackupLinkDirty
         Get
             Return False
         End Get

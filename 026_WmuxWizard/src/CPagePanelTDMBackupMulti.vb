@@ -40,7 +40,7 @@ Public Class CPagePanelTDMBackupMulti
     End Sub
 
 #Region "Page Methods"
-    Public Overrides Function InitPageData() As Boolean
+    Public Overrides Function InitPageData() As Boolean Implements BraveRo.Interfaces.ITdmBackupPanel.InitPageData
 
         Dim localMode As WmuxBusinessLogic.CTDMBackupState.eTDMBackupModes
         Dim localLink As WmuxBusinessLogic.CTDMBackupState.eTDMBackupLinks
@@ -153,7 +153,7 @@ Public Class CPagePanelTDMBackupMulti
         End Try
     End Function
 
-    Public Overrides Function ValidatePageData() As Boolean
+    Public Overrides Function ValidatePageData() As Boolean Implements BraveRo.Interfaces.ITdmBackupPanel.ValidatePageData
         If TDMBackupMode = WmuxBusinessLogic.CTDMBackupState.eTDMBackupModes.Unknown OrElse _
             TDMBackupLinkLocal = WmuxBusinessLogic.CTDMBackupState.eTDMBackupLinks.Unknown Then
             Return False
@@ -402,7 +402,7 @@ Public Class CPagePanelTDMBackupMulti
     ''' <summary>
     ''' Stays Unknown only when neither main-link radio is checked.
     ''' </summary>
-    Friend ReadOnly Property TDMBackupMode() As WmuxBusinessLogic.CTDMBackupState.eTDMBackupModes
+    Friend ReadOnly Property TDMBackupMode() As WmuxBusinessLogic.CTDMBackupState.eTDMBackupModes Implements BraveRo.Interfaces.ITdmBackupPanel.TDMBackupMode
         Get
             Dim mode As WmuxBusinessLogic.CTDMBackupState.eTDMBackupModes = WmuxBusinessLogic.CTDMBackupState.eTDMBackupModes.Unknown
             If Me.chkEnabled.Checked Then
@@ -423,7 +423,7 @@ Public Class CPagePanelTDMBackupMulti
         End Get
     End Property
 
-    Friend ReadOnly Property TDMBackupLinkLocal() As WmuxBusinessLogic.CTDMBackupState.eTDMBackupLinks
+    Friend ReadOnly Property TDMBackupLinkLocal() As WmuxBusinessLogic.CTDMBackupState.eTDMBackupLinks Implements BraveRo.Interfaces.ITdmBackupPanel.TDMBackupLinkLocal
         Get
             Dim link As WmuxBusinessLogic.CTDMBackupState.eTDMBackupLinks = WmuxBusinessLogic.CTDMBackupState.eTDMBackupLinks.Unknown
             If Me.chkCascaded.Checked Then
@@ -440,7 +440,7 @@ Public Class CPagePanelTDMBackupMulti
     ''' Mirror of the local end. For example, a local AsLineToRepeater gives AsRepeaterToLine. Every
     ''' other cascaded case, including no row chosen, gives AsLineToRepeater.
     ''' </summary>
-    Friend ReadOnly Property TDMBackupLinkRemote() As WmuxBusinessLogic.CTDMBackupState.eTDMBackupLinks
+    Friend ReadOnly Property TDMBackupLinkRemote() As WmuxBusinessLogic.CTDMBackupState.eTDMBackupLinks Implements BraveRo.Interfaces.ITdmBackupPanel.TDMBackupLinkRemote
         Get
             Dim link As WmuxBusinessLogic.CTDMBackupState.eTDMBackupLinks = WmuxBusinessLogic.CTDMBackupState.eTDMBackupLinks.Unknown
             If Me.chkCascaded.Checked Then
@@ -457,7 +457,7 @@ Public Class CPagePanelTDMBackupMulti
             Return link
         End Get
     End Property
-    Friend Property Supported() As Boolean
+    Friend Property Supported() As Boolean Implements BraveRo.Interfaces.ITdmBackupPanel.Supported
         Get
             Return m_isSupported
         End Get
@@ -465,7 +465,7 @@ Public Class CPagePanelTDMBackupMulti
             m_isSupported = Value
         End Set
     End Property
-    Public Overrides ReadOnly Property IsDirty() As Boolean
+    Public Overrides ReadOnly Property IsDirty() As Boolean Implements BraveRo.Interfaces.ITdmBackupPanel.IsDirty
         Get
             Return m_isDirty
         End Get
@@ -474,12 +474,12 @@ Public Class CPagePanelTDMBackupMulti
     ''' <summary>
     ''' Always True for this panel.
     ''' </summary>
-    Friend ReadOnly Property IsMulti() As Boolean
+    Friend ReadOnly Property IsMulti() As Boolean Implements BraveRo.Interfaces.ITdmBackupPanel.IsMulti
         Get
             Return True
         End Get
     End Property
-    Friend ReadOnly Property IsTdmBackupModeDirty() As Boolean
+    Friend ReadOnly Property IsTdmBackupModeDirty() As Boolean Implements BraveRo.Interfaces.ITdmBackupPanel.IsTdmBackupModeDirty
         Get
             If Me.rbtnUseAir.IsDirty OrElse Me.rbtnUseExternal.IsDirty OrElse _
                 Me.chkEnabled.IsDirty Then
@@ -492,7 +492,7 @@ Public Class CPagePanelTDMBackupMulti
     ''' A change to chkCascaded counts only when it ends unchecked. Checking it without picking a
     ''' row is not a change.
     ''' </summary>
-    Friend ReadOnly Property IsTdmBackupLinkDirty() As Boolean
+    Friend ReadOnly Property IsTdmBackupLinkDirty() As Boolean Implements BraveRo.Interfaces.ITdmBackupPanel.IsTdmBackupLinkDirty
         Get
             If Me.lstCascaded.IsDirty OrElse (Not Me.chkCascaded.Checked AndAlso Me.chkCascaded.IsDirty) Then
                 Return True

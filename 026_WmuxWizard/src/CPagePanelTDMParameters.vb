@@ -2,7 +2,6 @@ Imports WmuxCommonCS
 Imports WmuxBusinessLogic
 Imports BraveRo
 Imports WmuxCommonCS.ErrorLogger
-Imports WmuxCommonCS.IContextHelp
 
 Public Class CPagePanelTDMParameters
 

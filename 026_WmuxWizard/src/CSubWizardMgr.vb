@@ -39,6 +39,13 @@ Partial Public MustInherit Class CSubWizardMgr
     Private m_readOnlyMode As Boolean
     ''Holds the wizard possible pages as subroutines
     Protected m_wizardPages As Hashtable
+    ''' <summary>
+    ''' The one timer that both wizard managers run the HSS and BRS resyncs on (each creates it in
+    ''' its InitResyncTimer), and the resync settings they share.
+    ''' </summary>
+    Protected m_resyncTimer As System.Windows.Forms.Timer
+    Protected Const HSS_RESYNC_PROGRESS_BAR_MAX As Integer = 15
+    Protected Const BRS_RESYNC_TIMER_INTERVAL As Integer = 1000
 
 #End Region
 
@@ -80,19 +87,19 @@ Partial Public MustInherit Class CSubWizardMgr
         Try
 
             Dim isOk As Boolean = False
-            Dim opCommunityType As GlobalConsts.eCommunityType = GlobalConsts.eCommunityType.eCTSlave
+            Dim opCommunityType As GlobalConsts.eCommunityType = GlobalConsts.eCommunityType.eRemote
             opCommunityType = CType(Link.LocalSiteReflector, CReflectionObj).getOppositeCommunityType(Link.LocalSiteReflector.MasterCommunityType)
 
             ' In this branch the local site is committed first; in the other branch the remote
             ' site is. If neither type matches, nothing is written and False is returned.
-            If (opCommunityType = GlobalConsts.eCommunityType.eCTMaster) Then
+            If (opCommunityType = GlobalConsts.eCommunityType.eLocal) Then
                 Link.LocalSiteReflector.TdmJitterBufferSize = CType(ServicesPanel.DesiredLocalJBValue * 10, Integer)
                 Link.RemoteSiteReflector.TdmJitterBufferSize = CType(ServicesPanel.DesiredRemoteJBValue * 10, Integer)
                 isOk = CType(Link.LocalSiteReflector, CReflectionObj).setObjData()
                 isOk = isOk And CType(Link.RemoteSiteReflector, CReflectionObj).setObjData()
 
                 'Local Site Master
-            ElseIf (opCommunityType = GlobalConsts.eCommunityType.eCTSlave) Then
+            ElseIf (opCommunityType = GlobalConsts.eCommunityType.eRemote) Then
                 Link.RemoteSiteReflector.TdmJitterBufferSize = CType(ServicesPanel.DesiredRemoteJBValue * 10, Integer)
                 Link.LocalSiteReflector.TdmJitterBufferSize = CType(ServicesPanel.DesiredLocalJBValue * 10, Integer)
                 isOk = CType(Link.RemoteSiteReflector, CReflectionObj).setObjData()
@@ -120,7 +127,7 @@ Partial Public MustInherit Class CSubWizardMgr
             Dim isOk As Boolean = False
 
             If (Not MasterODUReflector Is Nothing) Then
-                If (MasterODUReflector.MasterCommunityType = GlobalConsts.eCommunityType.eCTMaster) Then
+                If (MasterODUReflector.MasterCommunityType = GlobalConsts.eCommunityType.eLocal) Then
                     For Each trunkIndex As GlobalConsts.eTrunkIndices In TDMParamsPanel.DesiredTxClockTable.Keys
                         MasterODUReflector.setTxClockValue(trunkIndex, TDMParamsPanel.DesiredTxClockTable(trunkIndex))
                     Next
@@ -234,10 +241,10 @@ Partial Public MustInherit Class CSubWizardMgr
             Dim masterReflector As CODUReflectionObj = Nothing
             Try
                 'Local Site Command
-                If (Not Link.LocalSiteReflector Is Nothing AndAlso Link.LocalSiteReflector.MasterCommunityType = GlobalConsts.eCommunityType.eCTMaster) Then
+                If (Not Link.LocalSiteReflector Is Nothing AndAlso Link.LocalSiteReflector.MasterCommunityType = GlobalConsts.eCommunityType.eLocal) Then
                     masterReflector = Link.LocalSiteReflector
                     'Remote Site Command
-                ElseIf (Not Link.RemoteSiteReflector Is Nothing AndAlso Link.RemoteSiteReflector.MasterCommunityType = GlobalConsts.eCommunityType.eCTSlave) Then
+                ElseIf (Not Link.RemoteSiteReflector Is Nothing AndAlso Link.RemoteSiteReflector.MasterCommunityType = GlobalConsts.eCommunityType.eRemote) Then
                     masterReflector = CType(Link.RemoteSiteReflector, CODUReflectionObj)
                 End If
 
@@ -251,11 +258,21 @@ Partial Public MustInherit Class CSubWizardMgr
         End Get
     End Property
 
-    Friend ReadOnly Property ReadOnlyMode() As Boolean
+    Friend ReadOnly Property ReadOnlyMode() As Boolean Implements ISubWizardMgr.ReadOnlyMode
         Get
             Return m_readOnlyMode
         End Get
     End Property
+#End Region
+
+#Region "ISubWizardMgr, by the wizard managers"
+    ''' <summary>
+    ''' The rest of ISubWizardMgr, which each wizard manager (CWizardMgr, CWizardMgr2000) overrides
+    ''' for its own wizard.
+    ''' </summary>
+    Public MustOverride Sub UpdateWizardButtons(ByVal sender As Object, ByVal p_backEnabledState As Boolean, ByVal p_nextEnabledState As Boolean, ByVal p_cancelEnabledState As Boolean) Implements ISubWizardMgr.UpdateWizardButtons
+    Public MustOverride Sub BarConditions(Optional ByVal bEvaluated As Boolean = False, Optional ByVal bForced As Boolean = False) Implements ISubWizardMgr.BarConditions
+    Public MustOverride Sub HSSConfigurationChanged(ByVal p_localDesiredHSSOperatingState As GlobalConsts.eHSSOperatingStates, ByVal p_remoteDesiredHSSOperatingState As GlobalConsts.eHSSOperatingStates, ByVal p_desiredRFPValue As GlobalConsts.eHSSExtPulseTypes) Implements ISubWizardMgr.HSSConfigurationChanged
 #End Region
 
 #Region "Sub Classes Members"

@@ -987,7 +987,7 @@ Partial Public Class CWizardMgr
             m_wizard.closeLinkPasswordDialog()
 
             If (Not HSSPanel Is Nothing) Then
-                AlertsManager.CloseAlert(AlertsManager.eSenders.eWizard_HSS)
+                AlertsManager.CloseAlert(AlertsManager.eSenders.eWizardHSS)
                 HSSPanel.CloseHssConfigurationDialog()
             End If
 
@@ -1820,8 +1820,8 @@ Partial Public Class CWizardMgr
                 CheckLoopbackConfiguration()
                 If TDMBackupPanel.IsTdmBackupModeDirty AndAlso TDMBackupPanel.TDMBackupMode <> CTDMBackupState.eTDMBackupModes.Disable Then
                     ' Here we need to set mode first. (it will return busy message if link is down)
-                    Link.LocalMonitor.TDMBackupMode(1) = TDMBackupPanel.TDMBackupMode
-                    Link.RemoteMonitor.TDMBackupMode(1) = TDMBackupPanel.TDMBackupMode
+                    Link.LocalMonitor.set_TDMBackupMode(1, TDMBackupPanel.TDMBackupMode)
+                    Link.RemoteMonitor.set_TDMBackupMode(1, TDMBackupPanel.TDMBackupMode)
                     SetTDMBackupMode = SetSlaveMasterToMonitor()
                     If (TDMBackupPanel.IsTdmBackupLinkDirty) Then
                         Link.LocalMonitor.SetTDMBackupLinkMode = TDMBackupPanel.TDMBackupLinkLocal
@@ -1835,8 +1835,8 @@ Partial Public Class CWizardMgr
                         Link.RemoteMonitor.SetTDMBackupLinkMode = TDMBackupPanel.TDMBackupLinkRemote
                         SetTDMBackupMode = SetSlaveMasterToMonitor()
                     End If
-                    Link.LocalMonitor.TDMBackupMode(1) = TDMBackupPanel.TDMBackupMode
-                    Link.RemoteMonitor.TDMBackupMode(1) = TDMBackupPanel.TDMBackupMode
+                    Link.LocalMonitor.set_TDMBackupMode(1, TDMBackupPanel.TDMBackupMode)
+                    Link.RemoteMonitor.set_TDMBackupMode(1, TDMBackupPanel.TDMBackupMode)
                     SetTDMBackupMode = SetTDMBackupMode And SetSlaveMasterToMonitor()
                     Return SetTDMBackupMode
                 ElseIf TDMBackupPanel.IsTdmBackupLinkDirty Then
@@ -1845,8 +1845,8 @@ Partial Public Class CWizardMgr
                     SetTDMBackupMode = SetSlaveMasterToMonitor()
                 End If
             Else
-                Link.LocalMonitor.TDMBackupMode(1) = TDMBackupPanel.TDMBackupMode
-                Link.RemoteMonitor.TDMBackupMode(1) = TDMBackupPanel.TDMBackupMode
+                Link.LocalMonitor.set_TDMBackupMode(1, TDMBackupPanel.TDMBackupMode)
+                Link.RemoteMonitor.set_TDMBackupMode(1, TDMBackupPanel.TDMBackupMode)
                 SetTDMBackupMode = SetSlaveMasterToMonitor()
             End If
         Catch exc As Exception

@@ -537,7 +537,7 @@ Partial Public Class CWizardMgr2000
 
 			If Not HSSPanel Is Nothing Then
 				' The HSS alert is closed together with the HSS dialog.
-				AlertsManager.CloseAlert(AlertsManager.eSenders.eHSS)
+				AlertsManager.CloseAlert(AlertsManager.eSenders.eWizardHSS)
 				HSSPanel.CloseHssConfigurationDialog()
 			End If
 

@@ -494,7 +494,7 @@ Partial Public Class LinkWiz
 
             ' in master-slave systems, in local site
             ' we need to reverse the actual state of the TTC.
-            If LocalSiteReflector.MasterCommunityType = eCommunityType.eSlaveCom Then
+            If LocalSiteReflector.MasterCommunityType = eCommunityType.eRemoteSiteCommunityType Then
                 ' Reading swaps the state on a slave site, and getMappedTxClockState swaps again
                 ' when writing with the slave community. Both swaps are their own inverse, so when
                 ' the two community checks agree an unchanged row writes back what the device
@@ -525,7 +525,7 @@ Partial Public Class LinkWiz
 
             ' in master-slave systems, in local site
             ' we need to reverse the desired state of the TTC.
-            If LocalSiteReflector.MasterCommunityType = eCommunityType.eSlaveCom Then
+            If LocalSiteReflector.MasterCommunityType = eCommunityType.eRemoteSiteCommunityType Then
                 tempValue = getOppositeTTCDesiredState(tempValue)
 
             End If

@@ -300,7 +300,7 @@ Partial Public Class LinkWiz
             frequencies = p_frequencies
             ' Filtering only runs when the product supports disabled frequencies and at least one
             ' channel is enabled. Otherwise the input array itself is returned.
-            If Not LocalProductId Is Nothing AndAlso LocalProductId.DisabledFrequenciesSupported AndAlso FrequencyManager IsNot Nothing AndAlso FrequencyManager.NumOfEnabledChannels(Community) > 0 Then
+            If Not LocalProductId Is Nothing AndAlso LocalProductId.DisabledFrequenciesSupported AndAlso FrequencyManager IsNot Nothing AndAlso FrequencyManager.get_NumOfEnabledChannels(Community) > 0 Then
                 If Not p_frequencies Is Nothing AndAlso p_frequencies.Length > 0 Then
                     ReDim frequencies(p_frequencies.GetUpperBound(0))
                     For counter = 0 To p_frequencies.GetUpperBound(0)
@@ -351,7 +351,7 @@ Partial Public Class LinkWiz
                     ' bandwidth chosen in cmbCBWValues.
                     freqCount = FrequencyManager.Get_NumOfEnabledChannels(Community, GetCBWIndex(cmbCBWValues.Text))
                 Else
-                    freqCount = FrequencyManager.NumOfEnabledChannels(Community)
+                    freqCount = FrequencyManager.get_NumOfEnabledChannels(Community)
                 End If
                 If freqCount > 0 Then
                     valuleMin = udDFSSpecific.Minimum.ToString

@@ -69,9 +69,9 @@ Partial Public Class LinkWiz
                         listStartedInvoking = False
                         ' AndAlso binds tighter than OrElse, so this reads as (HSS and local
                         ' HSSP2) or (LSS and remote HSSP2).
-                        If (Link.MasterSiteReflector.MasterCommunityType = GlobalConsts.eCommunityType.HSS) _
+                        If (Link.MasterSiteReflector.MasterCommunityType = GlobalConsts.eCommunityType.eLocalSiteCommunityType) _
                           AndAlso Link.LocalProductId.HSSP2Supported _
-                          OrElse (Link.MasterSiteReflector.MasterCommunityType = GlobalConsts.eCommunityType.LSS) _
+                          OrElse (Link.MasterSiteReflector.MasterCommunityType = GlobalConsts.eCommunityType.eRemoteSiteCommunityType) _
                           AndAlso Link.RemoteProductId.HSSP2Supported Then
                             'remove info icon 
                             removeServicesInformationIcon()
@@ -709,9 +709,9 @@ Partial Public Class LinkWiz
 
         ' set the UdDFSpecific according to Operation: Bug 18296, 4/2/09
         If m_Operation = GlobalConsts.eOperation.Install Then
-            udDFSSpecific.VarName = ATTR_INSTALL_CHANNEL
+            udDFSSpecific.set_VarName(ATTR_INSTALL_CHANNEL)
         Else
-            udDFSSpecific.VarName = ATTR_OPERATING_CHANNEL
+            udDFSSpecific.set_VarName(ATTR_OPERATING_CHANNEL)
         End If
 
     End Sub

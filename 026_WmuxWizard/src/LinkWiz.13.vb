@@ -404,14 +404,14 @@ Partial Public Class LinkWiz
                 ' The master community comes from the local reflector. Any value other than the
                 ' two modem types leaves the stored master monitor, product id and Community
                 ' unchanged.
-                If Link.LocalSiteReflector.MasterCommunityType = eCommunityType.EthernetModem Then
+                If Link.LocalSiteReflector.MasterCommunityType = eCommunityType.eLocalSiteCommunityType Then
                     m_pMasterEthTDM = Link.LocalMonitor
                     m_pProductID = Link.LocalProductId
-                    Me.Community = eCommunityType.EthernetModem
-                ElseIf Link.LocalSiteReflector.MasterCommunityType = eCommunityType.RemoteEthernetModem Then
+                    Me.Community = eCommunityType.eLocalSiteCommunityType
+                ElseIf Link.LocalSiteReflector.MasterCommunityType = eCommunityType.eRemoteSiteCommunityType Then
                     m_pMasterEthTDM = Link.RemoteMonitor
                     m_pProductID = Link.RemoteProductId
-                    Me.Community = eCommunityType.RemoteEthernetModem
+                    Me.Community = eCommunityType.eRemoteSiteCommunityType
                 End If
             End If
         Catch ex As Exception

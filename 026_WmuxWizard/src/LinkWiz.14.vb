@@ -42,7 +42,7 @@ Partial Public Class LinkWiz
             Dim lMsg As String = ""
             Dim lContinue As Boolean = False
 
-            Dim hssMismatchAlert As New WmuxCommonCS.CAlertObj(WmuxCommonCS.GlobalConsts.eAlertIds.HSSServicesMismatch, _
+            Dim hssMismatchAlert As New WmuxBusinessLogic.CAlertObj(WmuxCommonCS.GlobalConsts.eAlertIds.HSSServicesMismatch, _
                                                               WmuxCommonCS.GlobalConsts.eNodeNames.DEVICE, WmuxCommonCS.GlobalConsts.eSeverities.error)
             lMsg = hssMismatchAlert.AlertStr
             If Not lMsg Is Nothing AndAlso Not lMsg.Equals("") Then

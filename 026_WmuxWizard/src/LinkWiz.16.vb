@@ -123,7 +123,7 @@ Partial Public Class LinkWiz
             ' link's basic-data frequency.
             If Link.LocalProductId.CBWSupported Then
                 If Not Link.LocalSiteReflector.CurrentAirFrequency.Equals(Link.RemoteSiteReflector.CurrentAirFrequency) Then
-                    cbxDFSChannels.VarValue = Link.BasicDataObj.Details.Freq
+                    cbxDFSChannels.set_VarValue(Link.BasicDataObj.Details.Freq)
                 End If
             End If
         Catch ex As System.Exception
@@ -265,8 +265,8 @@ Partial Public Class LinkWiz
 
             ' The combo is bound to the install-channel attribute during install and to the
             ' operating-channel attribute otherwise; the spinner gets no attribute name.
-            cbxDFSChannels.VarName = strAttrName
-            udDFSSpecific.VarName = ""
+            cbxDFSChannels.set_VarName(strAttrName)
+            udDFSSpecific.set_VarName("")
 
             ' The list is filled only once, so entries removed earlier, such as the manual
             ' option, are not added back.
@@ -274,12 +274,12 @@ Partial Public Class LinkWiz
                 cbxDFSChannels.Items.AddRange(strFreqValues)
             End If
 
-            m_initChannel = Link.BasicDataObj.Details.Freq()
+            m_initChannel = Link.BasicDataObj.Details.Freq
 
             ' Both controls start from the link's current frequency, and both dirty flags are
             ' reset after it is set.
-            cbxDFSChannels.VarValue = m_initChannel
-            udDFSSpecific.VarValue = m_initChannel
+            cbxDFSChannels.set_VarValue(m_initChannel)
+            udDFSSpecific.set_VarValue(m_initChannel)
             udDFSSpecific.IsDirty = False
             cbxDFSChannels.IsDirty = False
 
@@ -453,11 +453,11 @@ Partial Public Class LinkWiz
 
     Friend Property IsLoaded() As Boolean
         Get
-            Return Loaded()
+            Return Loaded
         End Get
 
         Set(ByVal Value As Boolean)
-            Loaded() = Value
+            Loaded = Value
         End Set
 
     End Property

@@ -37,6 +37,17 @@ Partial Public Class LinkWiz
         eIncompatibleInstallCBW = 9
         'RAS-4242 (v6.4.4)
         eETSIWarning = 10
+        ' The names reSelectChannel handles the same results by (LinkWiz.7.vb).
+        DFSCHANNELS_INCOMPATIBLE_CBW = eIncompatibleInstallCBW
+        VALID_DFSCHANNELS = eCBWDirty
+        VALID_DFSCHANNELS_AUTOMODE = eValidNoChange
+        DFSCHANNELS_LIST_NOT_CHANGED = eValid
+        OP_CHANNEL_UNCHECKED_INSTALL = eInstallationChannelUnChecked
+        OP_CHANNEL_UNCHECKED_CONFIG = eOperatingChannelUnChecked
+        GENERAL_FAILURE = eGeneralError
+        ONE_CHANNEL_AVAILABLE = eUnValidNumberOfChannels
+        VALID_MANUAL_MODE = eManualValidity
+        NOT_VALID_DFSCHANNELS = eChannelOutOfRange
     End Enum
 
 End Class

@@ -1458,7 +1458,7 @@ Partial Public Class LinkWiz
         Me.TDMViewARA.CaptionColor3 = ""
         Me.TDMViewARA.CaptionRelativePosition = True
         Me.TDMViewARA.CaptionSub = "    ETBE"
-        Me.TDMViewARA.ExpectedValues = BraveRo.LinkQualityCtrl.eExpectedValues.NotConfigured
+        Me.TDMViewARA.ExpectedValues = BraveRo.LinkQualityCtrl.eExpectedValues.Positive0100
         Me.TDMViewARA.Font = New System.Drawing.Font(TTC_FONT_NAME, 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.TDMViewARA.HeaderStyle = System.Windows.Forms.ColumnHeaderStyle.None
         Me.TDMViewARA.ImageSize = New System.Drawing.Size(16, 16)
@@ -1473,13 +1473,13 @@ Partial Public Class LinkWiz
         Me.TDMViewARA.SizeColor1 = "0.35"
         Me.TDMViewARA.SizeColor2 = "0.5"
         Me.TDMViewARA.SmallFont = New System.Drawing.Font(TTC_FONT_NAME, 6.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(204, Byte))
-        Me.TDMViewARA.Style = BraveRo.LinkQualityCtrl.eStyle.Bar
+        Me.TDMViewARA.Style = BraveRo.LinkQualityCtrl.eStyle.SingleColor
         Me.TDMViewARA.SubLimit = 0
         Me.TDMViewARA.TabIndex = 50
         Me.TDMViewARA.Title = ""
         Me.TDMViewARA.TittleLocal = ""
         Me.TDMViewARA.TittleRemote = ""
-        Me.TDMViewARA.Type = BraveRo.LinkQualityCtrl.eBar.stBarH
+        Me.TDMViewARA.Type = BraveRo.LinkQualityCtrl.eBar.TDMARA
         '
         'RadioView
         '

@@ -163,7 +163,7 @@ Partial Public Class LinkWiz
     ''' The exception we got after a poll by a WMUX DB task.Exception object
     ''' </summary>
     ''' <remarks>To avoid duplicates using events.</remarks>
-    Private m_lastPollFromNodeDBError As wmuxCommonDAL.DBNodeException
+    Private m_lastPollFromNodeDBError As Exception  ' the DB node exception type is declared in no part
 
 #End Region
 
@@ -259,7 +259,7 @@ Partial Public Class LinkWiz
     ''' <summary>
     ''' Seven indices, 2 through 8 inclusive; 0 and 1 are not part of the list.
     ''' </summary>
-    Private ReadOnly POSSIBLE_SERVICES_NEW_INDICES() As Integer = {2, 3, 4, 5, 6, 7, 8}
+    Private POSSIBLE_SERVICES_NEW_INDICES() As Integer = {2, 3, 4, 5, 6, 7, 8}
 
 #End Region
 
@@ -323,12 +323,12 @@ Partial Public Class LinkWiz
 
     Private ReadOnly TTL_LINK_INSTALLATION As String = GlobalResource.frmMDITxt_Install + " " + GlobalResource.LinkWzdMsg_Wizard
 
-    Private ReadOnly ST_TRANSMITTING As String = GlobalResource.LinkWzdMsg_Transmitting              '"Waiting for transmitting"
-    Private ReadOnly ST_PROBING As String = GlobalResource.LinkWzdMsg_Probing                        '"Waiting for probing"
-    Private ReadOnly ST_SCANNING As String = GlobalResource.LinkWzdMsg_Scanning                      '"Waiting for scanning"
-    Private ReadOnly ST_RESYNCH As String = GlobalResource.LinkWzdMsg_Resynchronizing                '"Waiting for resynchronizing"
-    Private ReadOnly ST_LINKDOWN As String = GlobalResource.LinkWzdMsg_LinkDown
-    Private ReadOnly ST_LINKACTIVE As String = GlobalResource.LinkWzdMsg_LinkActive
+    Friend ReadOnly ST_TRANSMITTING As String = GlobalResource.LinkWzdMsg_Transmitting              '"Waiting for transmitting"
+    Friend ReadOnly ST_PROBING As String = GlobalResource.LinkWzdMsg_Probing                        '"Waiting for probing"
+    Friend ReadOnly ST_SCANNING As String = GlobalResource.LinkWzdMsg_Scanning                      '"Waiting for scanning"
+    Friend ReadOnly ST_RESYNCH As String = GlobalResource.LinkWzdMsg_Resynchronizing                '"Waiting for resynchronizing"
+    Friend ReadOnly ST_LINKDOWN As String = GlobalResource.LinkWzdMsg_LinkDown
+    Friend ReadOnly ST_LINKACTIVE As String = GlobalResource.LinkWzdMsg_LinkActive
 
     ''' <summary>
     ''' The unit text always ends with "...", so callers should not add their own ellipsis.

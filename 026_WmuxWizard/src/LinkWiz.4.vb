@@ -486,7 +486,7 @@ Partial Public Class LinkWiz
             'CQ000186804
             InitSystemData()
             setMasterReflectionObjRef()
-            Me.cbxDFSChannels.VarCommunity = Community
+            Me.cbxDFSChannels.set_VarCommunity(Community)
             ' The link password is always masked when the page is shown.
             Me.txtLinkPassword.PasswordChar = ES_PASSWORD
             Me.loadODUReflectionData()
@@ -862,7 +862,7 @@ Partial Public Class LinkWiz
             loadARAServicesPage()
             ' The ring-detected interrupt is raised after the services page is loaded and before
             ' the ring control is initialised.
-            Link.LinkManager.RaiseBLInterrupt(GlobalConsts.eBLInterruptTypes.RING_DETECTED, Nothing)
+            Link.LinkManager.RaiseBLInterrupt(GlobalConsts.eBLInterruptTypes.RING_DETECTED, Nothing, GlobalConsts.eCommunityType.eNone)
 
 
             'Ring Indicator processing

@@ -7,10 +7,6 @@ Imports BraveRo
 Partial Public Class LinkWiz
     Inherits System.Windows.Forms.Form
 
-    ''' <summary>
-    ''' Sleep blocks the calling thread, here the UI thread, for the whole delay.
-    ''' </summary>
-    Private Declare Sub Sleep Lib "kernel32" (ByVal dwMilliseconds As Int32)
 
     Private Function getWizardPageIndex(ByRef p_wizardPageToQuery As WizardPage, ByVal p_bringLastPage As Boolean) As Integer
         Try
@@ -149,7 +145,7 @@ Partial Public Class LinkWiz
                 If remoteOK OrElse localOK Then bRet = True
             End If
 
-            If Not bRet Then ErrorLogger.addToLog("Failed move to mode", "", LogLevel.INFORMATION)
+            If Not bRet Then ErrorLogger.addToLog("Failed move to mode", "", LogLevel.LL_INFO)
 
             '/////////////////////////////////////////////////////////////////////////
             Return bRet
@@ -197,36 +193,36 @@ Partial Public Class LinkWiz
                             ' The dirty flag is cleared as soon as the value is taken, so each
                             ' change is collected only once.
                             .IsDirty = False
-                            If Not .VarName = "" Then
+                            If Not .get_VarName() = "" Then
                                 Select Case CType(snmp, Control).Name
                                     Case "cbxDFSChannels"
                                         ' The DFS channel is sent only when no channel was picked
                                         ' by the user. Values below 1000 are scaled up: 5.8
                                         ' becomes 5800, while 5800 is sent as it is.
                                         If Me.m_userSelectedChannel = 0 Then
-                                            If CType(.VarValue, Double) < 1000 Then
-                                                .VarValue = (CType(.VarValue, Double) * 1000).ToString
+                                            If CType(.get_VarValue(), Double) < 1000 Then
+                                                .set_VarValue((CType(.get_VarValue(), Double) * 1000).ToString)
                                             End If
-                                            l_operationList.Add(.VarName & "|" & .VarIndex & "|" & .VarValue)
-                                            l_testOperationList.Add(.VarName & "|" & .VarIndex & "|" & .VarValue)
+                                            l_operationList.Add(.get_VarName() & "|" & .get_VarIndex() & "|" & .get_VarValue())
+                                            l_testOperationList.Add(.get_VarName() & "|" & .get_VarIndex() & "|" & .get_VarValue())
                                         End If
                                     ' The specific DFS value is always sent, scaled the same way,
                                     ' and like the DFS list it goes to both communities.
                                     Case "udDFSSpecific"
-                                        If Convert.ToDouble(.VarValue) < 1000 Then
-                                            str = (Convert.ToDouble(.VarValue) * 1000).ToString
+                                        If Convert.ToDouble(.get_VarValue()) < 1000 Then
+                                            str = (Convert.ToDouble(.get_VarValue()) * 1000).ToString
                                         Else
-                                            str = .VarValue
+                                            str = .get_VarValue()
                                         End If
-                                        l_operationList.Add(.VarName & "|" & .VarIndex & "|" & str)
-                                        l_testOperationList.Add(.VarName & "|" & .VarIndex & "|" & str)
+                                        l_operationList.Add(.get_VarName() & "|" & .get_VarIndex() & "|" & str)
+                                        l_testOperationList.Add(.get_VarName() & "|" & .get_VarIndex() & "|" & str)
                                     Case Else
                                         ' Other controls go only to the community they are bound
                                         ' to.
-                                        If .VarCommunity = GlobalConsts.eCommunityType.NETMAN Then
-                                            l_operationList.Add(.VarName & "|" & .VarIndex & "|" & .VarValue)
+                                        If .get_VarCommunity() = GlobalConsts.eCommunityType.NETMAN Then
+                                            l_operationList.Add(.get_VarName() & "|" & .get_VarIndex() & "|" & .get_VarValue())
                                         Else
-                                            l_testOperationList.Add(.VarName & "|" & .VarIndex & "|" & .VarValue)
+                                            l_testOperationList.Add(.get_VarName() & "|" & .get_VarIndex() & "|" & .get_VarValue())
                                         End If
                                 End Select
                             End If
@@ -338,8 +334,8 @@ Partial Public Class LinkWiz
             Dim index As String
 
             If l_isDirty Then
-                variable = Me.rbtLineCode1.VarName
-                index = Me.rbtLineCode1.VarIndex
+                variable = Me.rbtLineCode1.get_VarName()
+                index = Me.rbtLineCode1.get_VarIndex()
                 If valueRadiobutton Then
                     Check = "2" ' AMI
                 Else
@@ -379,11 +375,11 @@ Partial Public Class LinkWiz
                     Dim snmpctr As ISNMPControl = CType(ctr, ISNMPControl)
                     If ctr.Visible Then
                         ' An empty value or empty text both count as an unfilled field.
-                        If snmpctr.VarValue = "" OrElse ctr.Text = "" Then
+                        If snmpctr.get_VarValue() = "" OrElse ctr.Text = "" Then
                             InvalidControl = snmpctr
                             Msg = GlobalConsts.WmuxFillField
                             Return False
-                        ElseIf Not snmpctr.VarValue.IndexOf(";") = -1 Then
+                        ElseIf Not snmpctr.get_VarValue().IndexOf(";") = -1 Then
                             InvalidControl = snmpctr
                             Msg = GlobalConsts.WmuxBadChar + """;"""
                             Return False
@@ -571,10 +567,10 @@ Partial Public Class LinkWiz
             If IsNum Then
                 Me.udSpecific.Focus()
                 ' Same scaling and clamping as cbxChannel_NotFounded: 5800 shows as 5.8.
-                If Convert.ToDouble(Me.cbxChannel.VarValue) > 1000 Then
-                    sVal = Convert.ToDouble(Me.cbxChannel.VarValue) / 1000
+                If Convert.ToDouble(Me.cbxChannel.get_VarValue()) > 1000 Then
+                    sVal = Convert.ToDouble(Me.cbxChannel.get_VarValue()) / 1000
                 Else
-                    sVal = Me.cbxChannel.VarValue
+                    sVal = Me.cbxChannel.get_VarValue()
                 End If
                 If sVal > Me.udSpecific.Maximum Then
                     Me.udSpecific.Value = Me.udSpecific.Maximum

@@ -612,7 +612,7 @@ Partial Public Class LinkWiz
                     udDFSSpecific.IsDirty = True
                 End If
 
-                currentVarValue = Convert.ToDouble(cbxDFSChannels.VarValue)
+                currentVarValue = Convert.ToDouble(cbxDFSChannels.get_VarValue())
 
                 ' Values above 1000 are scaled down by 1000 before clamping. For example, 5745000
                 ' becomes 5745 to match the up-down's range.

@@ -156,9 +156,9 @@ Partial Public Class LinkWiz
             End If
 
             If chkAutoChannelSelection.Checked Then
-                lstAvailableChannels.BackColor = Windows.Forms.SystemColors.Window
+                lstAvailableChannels.BackColor = SystemColors.Window
             Else
-                lstAvailableChannels.BackColor = Windows.Forms.SystemColors.Control
+                lstAvailableChannels.BackColor = SystemColors.Control
             End If
             If Not Link.FrequencyManager Is Nothing Then
                 'Enable the combobox and the numericupdown
@@ -273,7 +273,7 @@ Partial Public Class LinkWiz
                         SetUdDFSpecificVarName()
                     ElseIf Me.cbxDFSChannels.IsDirty Then
                         Me.udDFSSpecific.IsDirty = False
-                        Me.udDFSSpecific.VarName = ""
+                        Me.udDFSSpecific.set_VarName("")
                     End If
                     channelBandwithSuccessfullyChanged = setChannelBandwidth()
                     If Not m_wizardValidateArgs Is Nothing Then
@@ -395,9 +395,9 @@ Partial Public Class LinkWiz
                             ' reSynchOccurred=TRUE  
                             If m_reSynchOccurred Then
                                 If cbxDFSChannels.IsDirty Then
-                                    m_initChannel = cbxDFSChannels.VarValue
+                                    m_initChannel = cbxDFSChannels.get_VarValue()
                                 Else
-                                    m_initChannel = udDFSSpecific.VarValue
+                                    m_initChannel = udDFSSpecific.get_VarValue()
                                 End If
                                 ' manualValidate stores the combo value multiplied by 1000. Here
                                 ' it is brought back to display form, so m_initChannel can be
@@ -456,10 +456,10 @@ Partial Public Class LinkWiz
                 ' When the operator has moved back to the channel the page started with, the dirty
                 ' flag is cleared so no resynch is triggered. A non-numeric value makes CDbl
                 ' throw, which is logged and skips the reselection.
-                If CDbl(Me.m_initChannel) = CDbl(Me.cbxDFSChannels.VarValue) AndAlso Me.cbxDFSChannels.IsDirty Then
+                If CDbl(Me.m_initChannel) = CDbl(Me.cbxDFSChannels.get_VarValue()) AndAlso Me.cbxDFSChannels.IsDirty Then
                     Me.cbxDFSChannels.IsDirty = False
                 End If
-                If CDbl(Me.m_initChannel) = CDbl(Me.udDFSSpecific.VarValue) AndAlso Me.udDFSSpecific.IsDirty Then
+                If CDbl(Me.m_initChannel) = CDbl(Me.udDFSSpecific.get_VarValue()) AndAlso Me.udDFSSpecific.IsDirty Then
                     Me.udDFSSpecific.IsDirty = False
                 End If
                 ' The True passed here is the p_onNext argument. It marks the call as coming from
@@ -491,11 +491,11 @@ Partial Public Class LinkWiz
 
             ElseIf Me.cbxDFSChannels.IsDirty Then
                 Me.udDFSSpecific.IsDirty = False
-                Me.udDFSSpecific.VarName = ""
+                Me.udDFSSpecific.set_VarName("")
                 ' Combo values below 1000 are in display form and are scaled by 1000 before being
                 ' sent. For example, 5.745 becomes 5745.
-                If Convert.ToDouble(Me.cbxDFSChannels.VarValue) < 1000 Then
-                    Me.cbxDFSChannels.VarValue = (Convert.ToDouble(Me.cbxDFSChannels.VarValue) * 1000).ToString()
+                If Convert.ToDouble(Me.cbxDFSChannels.get_VarValue()) < 1000 Then
+                    Me.cbxDFSChannels.set_VarValue((Convert.ToDouble(Me.cbxDFSChannels.get_VarValue()) * 1000).ToString())
                 End If
                 okPressed = True
             End If
@@ -568,8 +568,8 @@ Partial Public Class LinkWiz
         Try
             ' The controls and m_initChannel are loaded from the link's current frequency, with
             ' dirty flags cleared, so the loaded value is not treated as an edit.
-            Me.cbxDFSChannels.VarValue = Link.BasicDataObj.Details.Freq
-            Me.udDFSSpecific.VarValue = Link.BasicDataObj.Details.Freq
+            Me.cbxDFSChannels.set_VarValue(Link.BasicDataObj.Details.Freq)
+            Me.udDFSSpecific.set_VarValue(Link.BasicDataObj.Details.Freq)
             Me.m_initChannel = Link.BasicDataObj.Details.Freq
             Me.udDFSSpecific.IsDirty = False
             Me.cbxDFSChannels.IsDirty = False

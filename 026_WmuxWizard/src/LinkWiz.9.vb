@@ -81,8 +81,8 @@ Partial Public Class LinkWiz
             '---------------------------------------------------------
 
             'Handle TDM LineCoding wizard page
-            rbtLineCode1.VarName = "winlink1000IduTdmLineCoding"
-            rbtLineCode3.VarName = "winlink1000IduTdmLineCoding"
+            rbtLineCode1.set_VarName("winlink1000IduTdmLineCoding")
+            rbtLineCode3.set_VarName("winlink1000IduTdmLineCoding")
 
             'Set Wizard Welcome Message
             WizardControl.WelcomeText = LinkWzdMsg_Welcome
@@ -182,7 +182,7 @@ Partial Public Class LinkWiz
 
             TDMViewARA.BarSize = 90
             TDMViewARA.CaptionRelativePosition = True
-            TDMViewARA.Style = LinkQualityCtrl.eStyle.Normal
+            TDMViewARA.Style = LinkQualityCtrl.eStyle.SingleColor
             TDMViewARA.BlendColor1 = Color.LightGreen
             TDMViewARA.BlendColor2 = Color.ForestGreen
             TDMViewARA.LimitBorder = True

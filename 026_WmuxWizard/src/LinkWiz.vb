@@ -261,7 +261,10 @@ Partial Public Class LinkWiz
     ''' neither repaints nor handles input meanwhile. The argument reaches the API as an unsigned
     ''' DWORD, so -1 waits forever.
     ''' </summary>
-    Private Declare Sub Sleep Lib "kernel32" (ByVal dwMilliseconds As Integer)
+    Private Sub Sleep(ByVal dwMilliseconds As Integer)
+        ' The framework's sleep in place of kernel32 Sleep, so that it also runs under Mono.
+        System.Threading.Thread.Sleep(dwMilliseconds)
+    End Sub
 
     Friend WithEvents wpMCServices As WizardControl.WizardPage
     Friend WithEvents wpMCTdmParameters As WizardControl.WizardPage

@@ -156,7 +156,7 @@ Partial Public Class LinkWizd2000
             InitSystemData()
             setMasterReflectionObjRef()
 
-            cbxDFSChannels.VarCommunity = Community
+            cbxDFSChannels.set_VarCommunity(Community)
 
             'remove obsolete pages
             removeObseletePages()
@@ -672,7 +672,7 @@ Partial Public Class LinkWizd2000
 
                             ' A control with an empty VarName is skipped, but its dirty flag has
                             ' already been cleared above.
-                            If Not (lSNMPController.VarName = String.Empty) Then
+                            If Not (lSNMPController.get_VarName() = String.Empty) Then
                                 With CType(lSNMPController, Control)
                                     Select Case .Name
                                         Case Is = "cbxDFSChannels" 'The comboBox with the list
@@ -685,14 +685,14 @@ Partial Public Class LinkWizd2000
                                                 ' sending, so 5.5 is sent as 5500 while 5500 is sent
                                                 ' as is. The combo's own VarValue is overwritten
                                                 ' with the scaled value.
-                                                If CType(lSNMPController.VarValue, Double) < 1000 Then
+                                                If CType(lSNMPController.get_VarValue(), Double) < 1000 Then
                                                     'turn the value to one of the desired value to be set over snmp
-                                                    lSNMPController.VarValue = (CType(lSNMPController.VarValue, Double) * 1000).ToString
+                                                    lSNMPController.set_VarValue((CType(lSNMPController.get_VarValue(), Double) * 1000).ToString)
                                                 End If
                                                 ' Each entry has the form VarName|VarIndex|VarValue.
                                                 ' Channel values go to both ends.
-                                                l_MasterDataList.Add(lSNMPController.VarName & "|" & lSNMPController.VarIndex & "|" & lSNMPController.VarValue)
-                                                l_SlaveDataList.Add(lSNMPController.VarName & "|" & lSNMPController.VarIndex & "|" & lSNMPController.VarValue)
+                                                l_MasterDataList.Add(lSNMPController.get_VarName() & "|" & lSNMPController.get_VarIndex() & "|" & lSNMPController.get_VarValue())
+                                                l_SlaveDataList.Add(lSNMPController.get_VarName() & "|" & lSNMPController.get_VarIndex() & "|" & lSNMPController.get_VarValue())
                                             End If
 
 
@@ -700,22 +700,22 @@ Partial Public Class LinkWizd2000
                                             ' This uses the same scaling as the channel combo, but
                                             ' the result goes into l_value, so the up-down
                                             ' control's VarValue is left unscaled.
-                                            If Convert.ToDouble(lSNMPController.VarValue) < 1000 Then
+                                            If Convert.ToDouble(lSNMPController.get_VarValue()) < 1000 Then
                                                 'turn the value to one of the desired value to be set over snmp
-                                                l_value = (Convert.ToDouble(lSNMPController.VarValue) * 1000).ToString
+                                                l_value = (Convert.ToDouble(lSNMPController.get_VarValue()) * 1000).ToString
                                             Else
-                                                l_value = lSNMPController.VarValue
+                                                l_value = lSNMPController.get_VarValue()
                                             End If
-                                            l_MasterDataList.Add(lSNMPController.VarName & "|" & lSNMPController.VarIndex & "|" & l_value)
-                                            l_SlaveDataList.Add(lSNMPController.VarName & "|" & lSNMPController.VarIndex & "|" & l_value)
+                                            l_MasterDataList.Add(lSNMPController.get_VarName() & "|" & lSNMPController.get_VarIndex() & "|" & l_value)
+                                            l_SlaveDataList.Add(lSNMPController.get_VarName() & "|" & lSNMPController.get_VarIndex() & "|" & l_value)
                                         Case Else
 
                                             ' Other controls go to one side only; any community
                                             ' other than Master is sent to the slave.
-                                            If lSNMPController.VarCommunity = eCommunityType.Master Then
-                                                l_MasterDataList.Add(lSNMPController.VarName & "|" & lSNMPController.VarIndex & "|" & lSNMPController.VarValue)
+                                            If lSNMPController.get_VarCommunity() = eCommunityType.Master Then
+                                                l_MasterDataList.Add(lSNMPController.get_VarName() & "|" & lSNMPController.get_VarIndex() & "|" & lSNMPController.get_VarValue())
                                             Else
-                                                l_SlaveDataList.Add(lSNMPController.VarName & "|" & lSNMPController.VarIndex & "|" & lSNMPController.VarValue)
+                                                l_SlaveDataList.Add(lSNMPController.get_VarName() & "|" & lSNMPController.get_VarIndex() & "|" & lSNMPController.get_VarValue())
                                             End If
                                     End Select
                                 End With

@@ -85,7 +85,7 @@ Partial Public Class LinkWizd2000
 
                         ' An empty VarValue or empty Text fails validation. Only visible SNMP
                         ' controls that are direct children of the page are checked.
-                        If oWmuxControl.VarValue = "" OrElse oControl.Text = "" Then    'For PaginatedListView ":PaginatedListView:"
+                        If oWmuxControl.get_VarValue() = "" OrElse oControl.Text = "" Then    'For PaginatedListView ":PaginatedListView:"
                             InvalidControl = CType(oWmuxControl, Control)
                             Msg = GlobalConsts.WmuxFillField
                             Return False
@@ -93,7 +93,7 @@ Partial Public Class LinkWizd2000
                         End If
 
                         'TTP60721 - PLL P2MP and SS Bit Rate Synth Error doesn't seem P-t-MP Comp'
-                        If oWmuxControl.VarValue.IndexOf(";") <> -1 Then
+                        If oWmuxControl.get_VarValue().IndexOf(";") <> -1 Then
 
                             InvalidControl = CType(oWmuxControl, Control)
                             Msg = GlobalConsts.WmuxBadChar & Chr(34) & ";" & Chr(34)

@@ -55,7 +55,7 @@ Partial Public Class LinkWizd2000
                     udDFSSpecific.IsDirty = True
                 End If
 
-                v_channel = Convert.ToDouble(cbxDFSChannels.VarValue)
+                v_channel = Convert.ToDouble(cbxDFSChannels.get_VarValue())
                 ' The combo value can arrive multiplied by 1000, so it is scaled back before
                 ' comparing with the up-down limits; for example 5800000 becomes 5800.
                 If v_channel > 1000 Then
@@ -405,7 +405,7 @@ Partial Public Class LinkWizd2000
                         SetUdDFSpecificVarName()
                     ElseIf cbxDFSChannels.IsDirty Then
                         udDFSSpecific.IsDirty = False
-                        udDFSSpecific.VarName = ""
+                        udDFSSpecific.set_VarName("")
 
                     End If
 
@@ -558,9 +558,9 @@ Partial Public Class LinkWizd2000
                             ' the unchanged-value test in onDFSChannelsNext.
                             If Me.m_reSynchOccurred Then
                                 If cbxDFSChannels.IsDirty Then
-                                    m_initChannel = cbxDFSChannels.VarValue
+                                    m_initChannel = cbxDFSChannels.get_VarValue()
                                 Else
-                                    m_initChannel = udDFSSpecific.VarValue
+                                    m_initChannel = udDFSSpecific.get_VarValue()
                                     
                                 End If
                                 ' The baseline is stored in the reduced scale, so 5800000 is kept
@@ -628,11 +628,11 @@ Partial Public Class LinkWizd2000
                 ' Both controls are compared against the same baseline. If m_initChannel is not
                 ' numeric, CDbl throws, the exception is logged and reSelectChannel is never
                 ' called.
-                If CDbl(Me.m_initChannel) = CDbl(cbxDFSChannels.VarValue) AndAlso cbxDFSChannels.IsDirty Then 'if user didn't change the value, don't issue a change
+                If CDbl(Me.m_initChannel) = CDbl(cbxDFSChannels.get_VarValue()) AndAlso cbxDFSChannels.IsDirty Then 'if user didn't change the value, don't issue a change
                     cbxDFSChannels.IsDirty = False
 
                 End If
-                If CDbl(Me.m_initChannel) = CDbl(udDFSSpecific.VarValue) AndAlso udDFSSpecific.IsDirty Then 'if user didn't change the value, don't issue a change
+                If CDbl(Me.m_initChannel) = CDbl(udDFSSpecific.get_VarValue()) AndAlso udDFSSpecific.IsDirty Then 'if user didn't change the value, don't issue a change
                     udDFSSpecific.IsDirty = False
                 End If
 
@@ -674,11 +674,11 @@ Partial Public Class LinkWizd2000
 
             ElseIf cbxDFSChannels.IsDirty Then
                 udDFSSpecific.IsDirty = False
-                udDFSSpecific.VarName = ""
+                udDFSSpecific.set_VarName("")
                 ' This is the reverse of the division by 1000 used elsewhere: a combo value below
                 ' 1000 is scaled up before it is sent, so 5.8 becomes 5800.
-                If Convert.ToDouble(cbxDFSChannels.VarValue) < 1000 Then
-                    cbxDFSChannels.VarValue = (Convert.ToDouble(cbxDFSChannels.VarValue) * 1000).ToString
+                If Convert.ToDouble(cbxDFSChannels.get_VarValue()) < 1000 Then
+                    cbxDFSChannels.set_VarValue((Convert.ToDouble(cbxDFSChannels.get_VarValue()) * 1000).ToString)
                 End If
                 warningToActivate = True
             End If

@@ -11,7 +11,6 @@ Imports System.ComponentModel
 
 Partial Public Class LinkWizd2000 : Inherits System.Windows.Forms.Form
 
-    Private Const MAX_NUM_OF_ITERATIONS As Int32 = 30
 
 #Region " Windows Form Designer generated code "
 
@@ -290,7 +289,7 @@ Partial Public Class LinkWizd2000 : Inherits System.Windows.Forms.Form
         Try
             enabledIndex = 0
             result = p_frequencies
-            If Not FrequencyManager Is Nothing AndAlso FrequencyManager.NumOfEnabledChannels(Community) > 0 Then
+            If Not FrequencyManager Is Nothing AndAlso FrequencyManager.get_NumOfEnabledChannels(Community) > 0 Then
                 If Not p_frequencies Is Nothing Then
                     If p_frequencies.Length > 0 Then
                         ' This has the same size as the input, and the unused tail is trimmed
@@ -349,7 +348,7 @@ Partial Public Class LinkWizd2000 : Inherits System.Windows.Forms.Form
                     If CentralFrequencySupported Then
                         enabledChannels = FrequencyManager.Get_NumOfEnabledChannels(Community, GetCBWIndex(cmbCBWValues.Text))
                     Else
-                        enabledChannels = FrequencyManager.NumOfEnabledChannels(Community)
+                        enabledChannels = FrequencyManager.get_NumOfEnabledChannels(Community)
                     End If
                     If enabledChannels > 0 Then
                         minValue = udDFSSpecific.Minimum.ToString()
@@ -548,9 +547,9 @@ Partial Public Class LinkWizd2000 : Inherits System.Windows.Forms.Form
         ' Install mode edits the configured air channel. Other modes use the current operating
         ' channel attribute.
         If m_Operation = GlobalConsts.eOperation.Install Then
-            udDFSSpecific.VarName = ATTR_INSTALL_CHANNEL
+            udDFSSpecific.set_VarName(ATTR_INSTALL_CHANNEL)
         Else
-            udDFSSpecific.VarName = ATTR_OPERATING_CHANNEL
+            udDFSSpecific.set_VarName(ATTR_OPERATING_CHANNEL)
         End If
     End Sub
 

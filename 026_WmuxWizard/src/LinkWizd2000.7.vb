@@ -450,7 +450,7 @@ Partial Public Class LinkWizd2000
                 ' When the two sites disagree, the channel combo is reset to the frequency held in
                 ' BasicDataObj.
                 If Not LocalSiteReflector.CurrentAirFrequency.Equals(RemoteSiteReflector.CurrentAirFrequency) Then
-                    cbxDFSChannels.VarValue = BasicDataObj.Details.Freq
+                    cbxDFSChannels.set_VarValue(BasicDataObj.Details.Freq)
                 End If
             End If
         Catch ex As Exception

@@ -286,7 +286,10 @@ Partial Public Class LinkWizd2000
     ''' stops repainting and ignores input until the call returns, and Windows Forms timers do not
     ''' tick meanwhile.
     ''' </summary>
-    Private Declare Ansi Sub Sleep Lib "kernel32" (ByVal dwMilliseconds As Integer)
+    Private Sub Sleep(ByVal dwMilliseconds As Integer)
+        ' The framework's sleep in place of kernel32 Sleep, so that it also runs under Mono.
+        System.Threading.Thread.Sleep(dwMilliseconds)
+    End Sub
 
 
 End Class

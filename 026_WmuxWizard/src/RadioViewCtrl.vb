@@ -1079,7 +1079,7 @@ Public Class RadioViewCtrl
             Dim newTotalFrames As CUInt32
             ' Transmitter community data is the local site. Anything else is treated as the remote
             ' site.
-            If e.CommunityType = GlobalConsts.eCommunityType.Transmitter Then
+            If e.CommunityType = GlobalConsts.eCommunityType.Local Then
                 newBadFrames = New CUInt32(Link.LocalMonitor.MonitorDataObj.BadFrames)
                 newTotalFrames = New CUInt32(Link.LocalMonitor.MonitorDataObj.TotalFrames)
 

@@ -628,9 +628,9 @@ Public Class ctlBRSConfig
 
             ' The master reference follows the local ODU's community type. For any other type the
             ' field keeps whatever value it already had.
-            If m_localODUReflectorObjRef.MasterCommunityType = CType(GlobalConsts.eCommunityType.CT_MODEM, Integer) Then
+            If m_localODUReflectorObjRef.MasterCommunityType = CType(GlobalConsts.eCommunityType.eLocalSiteCommunityType, Integer) Then
                 m_masterODUReflectorObjRef = m_localODUReflectorObjRef
-            ElseIf m_localODUReflectorObjRef.MasterCommunityType = CType(GlobalConsts.eCommunityType.CT_TRAFFIC_SWITCH, Integer) Then
+            ElseIf m_localODUReflectorObjRef.MasterCommunityType = CType(GlobalConsts.eCommunityType.eRemoteSiteCommunityType, Integer) Then
                 m_masterODUReflectorObjRef = m_remoteODUReflectorObjRef
             End If
 
@@ -997,9 +997,9 @@ Public Class ctlBRSConfig
 
             End Select
 
-            If m_localODUReflectorObjRef.MasterCommunityType = CType(GlobalConsts.eCommunityType.CT_MODEM, Integer) Then
+            If m_localODUReflectorObjRef.MasterCommunityType = CType(GlobalConsts.eCommunityType.eLocalSiteCommunityType, Integer) Then
                 m_masterODUReflectorObjRef = m_localODUReflectorObjRef
-            ElseIf m_localODUReflectorObjRef.MasterCommunityType = CType(GlobalConsts.eCommunityType.CT_TRAFFIC_SWITCH, Integer) Then
+            ElseIf m_localODUReflectorObjRef.MasterCommunityType = CType(GlobalConsts.eCommunityType.eRemoteSiteCommunityType, Integer) Then
                 m_masterODUReflectorObjRef = m_remoteODUReflectorObjRef
             End If
 

@@ -132,7 +132,7 @@ Public Class ctlHSSStatusListOld
             eventID = CType(e.EventID, CGSSStateMachine.EventID)
 
             Select Case eventID
-                Case CGSSStateMachine.EventID.Local_PowerOff
+                Case CGSSStateMachine.EventID.ConnectionOff
                     'Fill remote's current status with "--" (unknown)
                     Me.HSSStatusList.Items(0).SubItems(Me.m_remoteSubItemIndex).Text = "--"
                     Me.HSSStatusList.Items(1).SubItems(Me.m_remoteSubItemIndex).Text = "--"

@@ -625,12 +625,12 @@ Public Class frmHSSConfigurationOld
                         rcklout = RemoteSiteReflector.getHSSAlertMessages(eHSSOperatingStates.CURRENT_OPER_STATE_DISABLED, p_HSSRFPStatus)
                         ' In both-sites mode the site that was not chosen is evaluated as going to
                         ' Disabled, matching what ReturnHSSParams records.
-                        isMasterSwitchNeeded = IsMasterSwitchNeeded(CInt(cbxHSSOperStates.SelectedValue), eHSSOperatingStates.CURRENT_OPER_STATE_DISABLED)
+                        isMasterSwitchNeeded = Me.IsMasterSwitchNeeded(CInt(cbxHSSOperStates.SelectedValue), eHSSOperatingStates.CURRENT_OPER_STATE_DISABLED)
 
                     Else
                         lcklout = LocalSiteReflector.getHSSAlertMessages(eHSSOperatingStates.CURRENT_OPER_STATE_DISABLED, p_HSSRFPStatus)
                         rcklout = RemoteSiteReflector.getHSSAlertMessages(CInt(cbxHSSOperStates.SelectedValue), p_HSSRFPStatus)
-                        isMasterSwitchNeeded = IsMasterSwitchNeeded(eHSSOperatingStates.CURRENT_OPER_STATE_DISABLED, CInt(cbxHSSOperStates.SelectedValue))
+                        isMasterSwitchNeeded = Me.IsMasterSwitchNeeded(eHSSOperatingStates.CURRENT_OPER_STATE_DISABLED, CInt(cbxHSSOperStates.SelectedValue))
                     End If
 
                     If ((Not lcklout Is Nothing) AndAlso lcklout.Count > 0) Then
@@ -648,7 +648,7 @@ Public Class frmHSSConfigurationOld
                     ' The unmanaged remote site is passed as Installed, which IsMasterSwitchNeeded
                     ' never treats as needing acknowledgement. For example, a slave community with
                     ' local Enabled gives True, while a master community gives False.
-                    isMasterSwitchNeeded = IsMasterSwitchNeeded(CInt(cbxHSSOperStates.SelectedValue), eHSSOperatingStates.CURRENT_OPER_STATE_INSTALLED)
+                    isMasterSwitchNeeded = Me.IsMasterSwitchNeeded(CInt(cbxHSSOperStates.SelectedValue), eHSSOperatingStates.CURRENT_OPER_STATE_INSTALLED)
 
                     If ((Not lcklout Is Nothing) AndAlso lcklout.Count > 0) Then
                         alerts.AddRange(lcklout)
@@ -661,7 +661,7 @@ Public Class frmHSSConfigurationOld
                     Dim rcklout = RemoteSiteReflector.getHSSAlertMessages(CInt(cbxHSSOperStates.SelectedValue), p_HSSRFPStatus)
                     ' The unmanaged local site is passed as Installed, so only the remote desired
                     ' state can raise the acknowledgement.
-                    isMasterSwitchNeeded = IsMasterSwitchNeeded(eHSSOperatingStates.CURRENT_OPER_STATE_INSTALLED, CInt(cbxHSSOperStates.SelectedValue))
+                    isMasterSwitchNeeded = Me.IsMasterSwitchNeeded(eHSSOperatingStates.CURRENT_OPER_STATE_INSTALLED, CInt(cbxHSSOperStates.SelectedValue))
                     If ((Not rcklout Is Nothing) AndAlso rcklout.Count > 0) Then
                         alerts.AddRange(rcklout)
                     End If
@@ -683,8 +683,8 @@ Public Class frmHSSConfigurationOld
                 Return True
             End If
 
-            AlertsManager.AddAlerts(AlertsManager.eSenders.FromHssConf, alerts)
-            success = AlertsManager.PromptAlerts(AlertsManager.eSenders.FromHssConf, Me)
+            AlertsManager.AddAlerts(AlertsManager.eSenders.eWizardHSS, alerts)
+            success = AlertsManager.PromptAlerts(AlertsManager.eSenders.eWizardHSS, Me)
             alerts.Clear()
             Return success
 

@@ -661,7 +661,7 @@ Partial Public Class frmServicesConfiguration
                     Return
                 End If
 
-                Link.LinkManager.RaiseBLInterrupt(eBLInterruptTypes.ServicesUpdated, getServicesIndex(bitmaskToTrueCount(m_desiredServices), m_desiredTDMType))
+                Link.LinkManager.RaiseBLInterrupt(eBLInterruptTypes.ServicesUpdated, getServicesIndex(bitmaskToTrueCount(m_desiredServices), m_desiredTDMType), eCommunityType.eNone)
 
                 Dim progress As New BraveRo.ProgressFrm(frmCnfgMilRTMsg_RetrievingData, 2)
                 progress.ShowDialog(Me)

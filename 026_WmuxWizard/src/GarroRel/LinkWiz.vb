@@ -1,17 +1,17 @@
 Imports WmuxWizard
-Imports LanmeraCommonCS
-Imports LanmeraBusinessLogic
+Imports WmuxCommonCS
+Imports WmuxBusinessLogic
 Imports WizardControl
 Imports XPanderControl
-Imports LanmeraSnmpMng
+Imports WmuxSnmpMng
 Imports WmuxDALIntefaces
-Imports LanmeraDALCommon
-Imports LanmeraMVCInterfaces
+Imports WmuxDALCommon
+Imports WmuxMVCInterfaces
 
 Imports BraveRo.WinForm
 
 
-Namespace Global.GarroRel
+Namespace Global.WmuxWizard
     Partial Public Class LinkWiz
         Inherits System.Windows.Forms.Form
 
@@ -182,7 +182,7 @@ Namespace Global.GarroRel
                     Return l_numOfTrunks
                 End If
 
-                If l_trunksString.Equals(GlobalResource.genMsg_LanmeraEthernetOnly) OrElse l_trunksString.Equals(GlobalConsts.LanmeraNone) Then
+                If l_trunksString.Equals(GlobalResource.genMsg_WmuxEthernetOnly) OrElse l_trunksString.Equals(GlobalConsts.LanmeraNone) Then
                     Return l_numOfTrunks
                 End If
 

@@ -1,54 +1,39 @@
 Imports WmuxWizard
 Imports System.Collections.Generic
 Imports System.ComponentModel
-Imports LanmeraBusinessLogic.Constants
-Imports LanmeraCommonCS
+Imports WmuxBusinessLogic.Constants
+Imports WmuxCommonCS
 
 
-Imports LanmeraBusinessLogic
-Imports LanmeraCommonCS.GlobalConsts
+Imports WmuxBusinessLogic
+Imports WmuxCommonCS.GlobalConsts
 Imports BraveRo
 Imports BraveRo.Forms
 
-Namespace Global.GarroRel
+Namespace Global.WmuxWizard
 Partial Public Class LinkWizd2000
     Inherits System.Windows.Forms.Form
 
 #Region "Controls"
 
-    Friend WithEvents txtSSID As LanmeraCommonCS.CTextBox
-    Friend WithEvents pnlSystem As LanmeraCommonCS.PanelEx
 
 #End Region
 
 
 #Region "Members"
 
-    Dim Community As GlobalConsts.eCommunityType
 
-    Dim Low As Integer
-    Dim High As Integer
-    Dim Increment As Integer
 
-    Private m_oldReSynchOn As Boolean
 
-    Private m_readOnlyMode As Boolean
-    Private m_hideSummaryDetails As Boolean
 
-    Private m_pMasterEthTDM As CMonitorReflectionObj
 
-    Private m_ssidIconInfo As CLabelNotify
 
-    Private m_isChannelsLoaded As Boolean
 
 #End Region
 
 
 #Region "Private Const"
 
-    Private Const ATTR_INSTALL_CHANNEL As String = "winlink1000OduAirFreq"
-    Private Const ATTR_OPERATING_CHANNEL As String = "winlink1000OduAirCurrentFreq"
-    Private Const TIME_1000MSEC As Integer = 1000
 
 #End Region
 
@@ -70,6 +55,17 @@ Partial Public Class LinkWizd2000
         eCBWDirty
         eIncompatibleInstallCBW
         eETSIWarning
+        ' The names reSelectChannel handles the same results by (LinkWizd2000.4.vb).
+        InstallationcbwNotExistOnBothSides = eIncompatibleInstallCBW
+        InvalidCbw = eCBWDirty
+        ChannelChanged = eValidNoChange
+        ChannelListChanged = eValid
+        OperatingChannelNotChecked = eInstallationChannelUnChecked
+        OperatingChecked = eOperatingChannelUnChecked
+        IrlErrors = eGeneralError
+        ChannelTwoChecked = eUnValidNumberOfChannels
+        SpecificFreqChanged = eManualValidity
+        InvalidSnmpQueriesResult = eChannelOutOfRange
     End Enum
 
     Private Enum eMaster
@@ -182,8 +178,8 @@ Partial Public Class LinkWizd2000
             End If
 
             ' Set link param
-            cbxDFSChannels.VarName = varName
-            udDFSSpecific.VarName = ""
+            cbxDFSChannels.set_VarName(varName)
+            udDFSSpecific.set_VarName("")
 
             ' The list is filled only once, so running this method again does not duplicate
             ' entries.
@@ -195,8 +191,8 @@ Partial Public Class LinkWizd2000
             ' afterwards so that this initial load does not count as an operator change.
             m_initChannel = Link.BasicDataObj.Details.Freq
 
-            cbxDFSChannels.VarValue = m_initChannel
-            udDFSSpecific.VarValue = m_initChannel
+            cbxDFSChannels.set_VarValue(m_initChannel)
+            udDFSSpecific.set_VarValue(m_initChannel)
             udDFSSpecific.IsDirty = False
             cbxDFSChannels.IsDirty = False
 
@@ -474,7 +470,6 @@ Partial Public Class LinkWizd2000
         End Get
     End Property
 
-    Private cancelClosing As Boolean
 
     ''' <summary>
     ''' Alt+F4 arms a single cancel for the close that follows.

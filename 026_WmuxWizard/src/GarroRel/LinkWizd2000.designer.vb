@@ -1,20 +1,12 @@
 Imports WmuxWizard
-Namespace Global.GarroRel
+Namespace Global.WmuxWizard
 Partial Class LinkWizd2000
     Inherits System.Windows.Forms.Form
 
-    Friend WithEvents pbReselectChannel As System.Windows.Forms.ProgressBar
-    Friend WithEvents btnReselectChannel As LanmeraCommonCS.CButton
-    Friend WithEvents lstAvailableChannels As LanmeraCommonCS.LanmeraChannelListView
-    Friend WithEvents clmChannel As System.Windows.Forms.ColumnHeader
-    Friend WithEvents pnlInstallFreq As System.Windows.Forms.Panel
-    Friend WithEvents nudInstallFreq As LanmeraCommonCS.CNumericUpDown
-    Friend WithEvents lblInstallFreq As System.Windows.Forms.Label
-    Friend WithEvents pnlCbwRestIcon As System.Windows.Forms.Panel
 
     Private Sub New()
         Loaded = False
-        m_Operation = LanmeraCommonCS.GlobalConsts.eOperation.Configuration
+        m_Operation = WmuxCommonCS.GlobalConsts.eOperation.Configuration
         m_ManagerName = ""
         m_ACSReSynchOn = False
         m_reSynchOccurred = False
@@ -39,31 +31,31 @@ Partial Class LinkWizd2000
         m_isCBWLoaded = False
         m_isChannelsLoaded = False
         m_incompatibleIstallCBWmessage = String.Empty
-        OPERATING_TEXT = LanmeraCommonCS.GlobalResource.LinkWizTxt_lblOperatingChannel
-        INSTALLATION_TEXT = LanmeraCommonCS.GlobalResource.LinkWizTxt_lblInstallationChannel
+        OPERATING_TEXT = WmuxCommonCS.GlobalResource.LinkWizTxt_lblOperatingChannel
+        INSTALLATION_TEXT = WmuxCommonCS.GlobalResource.LinkWizTxt_lblInstallationChannel
         ES_PASSWORD = System.Convert.ToChar(9679)
-        TTL_LINK_CONFIGURATION = LanmeraCommonCS.GlobalResource.frmMDITxt_Configure & " " & LanmeraCommonCS.GlobalResource.LinkWzdMsg_Wizard
-        TTL_LINK_INSTALLATION = LanmeraCommonCS.GlobalResource.frmMDITxt_Install & " " & LanmeraCommonCS.GlobalResource.LinkWzdMsg_Wizard
-        ST_TRANSMITTING = LanmeraCommonCS.GlobalResource.LinkWzdMsg_Transmitting
-        ST_PROBING = LanmeraCommonCS.GlobalResource.LinkWzdMsg_Probing
-        ST_SCANNING = LanmeraCommonCS.GlobalResource.LinkWzdMsg_Scanning
-        ST_RESYNCH = LanmeraCommonCS.GlobalResource.LinkWzdMsg_Resynchronizing
-        ST_LINKDOWN = LanmeraCommonCS.GlobalResource.LinkWzdMsg_LinkDown
-        ST_LINKACTIVE = LanmeraCommonCS.GlobalResource.LinkWzdMsg_LinkActive
-        GHz = LanmeraCommonCS.GlobalResource.genTxtGHzUnits & "..."
+        TTL_LINK_CONFIGURATION = WmuxCommonCS.GlobalResource.frmMDITxt_Configure & " " & WmuxCommonCS.GlobalResource.LinkWzdMsg_Wizard
+        TTL_LINK_INSTALLATION = WmuxCommonCS.GlobalResource.frmMDITxt_Install & " " & WmuxCommonCS.GlobalResource.LinkWzdMsg_Wizard
+        ST_TRANSMITTING = WmuxCommonCS.GlobalResource.LinkWzdMsg_Transmitting
+        ST_PROBING = WmuxCommonCS.GlobalResource.LinkWzdMsg_Probing
+        ST_SCANNING = WmuxCommonCS.GlobalResource.LinkWzdMsg_Scanning
+        ST_RESYNCH = WmuxCommonCS.GlobalResource.LinkWzdMsg_Resynchronizing
+        ST_LINKDOWN = WmuxCommonCS.GlobalResource.LinkWzdMsg_LinkDown
+        ST_LINKACTIVE = WmuxCommonCS.GlobalResource.LinkWzdMsg_LinkActive
+        GHz = WmuxCommonCS.GlobalResource.genTxtGHzUnits & "..."
         cancelClosing = False
 
         InitializeComponent()
         BraveRo.UIMethods.ApplyCultureToForm(Me)
-        Me.WizardControl.BackText = "&" & LanmeraCommonCS.GlobalResource.wizardTxtBack
-        Me.WizardControl.NextText = "&" & LanmeraCommonCS.GlobalResource.wizardTxtNext
-        Me.WizardControl.CancelText = "&" & LanmeraCommonCS.GlobalResource.genTxt_btnCancel
-        Me.WizardControl.DoneText = "&" & LanmeraCommonCS.GlobalResource.wizardTxtDone
-        Me.WizardControl.FinishText = "&" & LanmeraCommonCS.GlobalResource.wizardTxtFinish
-        Me.WizardControl.FinishCloseText = LanmeraCommonCS.GlobalResource.wizardTxtCloseWizard
-        Me.WizardControl.WelcomeHeadingText = String.Format(LanmeraCommonCS.GlobalResource.wizardTxtWelcome, "<data>")
-        Me.WizardControl.FinishHeadingText = String.Format(LanmeraCommonCS.GlobalResource.wizardTxtCompleteing, "<data>")
-        Me.WizardControl.FinishSuccessText = String.Format(LanmeraCommonCS.GlobalResource.wizardTxtCompleteingSuccess, "<data>")
+        Me.WizardControl.BackText = "&" & WmuxCommonCS.GlobalResource.wizardTxtBack
+        Me.WizardControl.NextText = "&" & WmuxCommonCS.GlobalResource.wizardTxtNext
+        Me.WizardControl.CancelText = "&" & WmuxCommonCS.GlobalResource.genTxt_btnCancel
+        Me.WizardControl.DoneText = "&" & WmuxCommonCS.GlobalResource.wizardTxtDone
+        Me.WizardControl.FinishText = "&" & WmuxCommonCS.GlobalResource.wizardTxtFinish
+        Me.WizardControl.FinishCloseText = WmuxCommonCS.GlobalResource.wizardTxtCloseWizard
+        Me.WizardControl.WelcomeHeadingText = String.Format(WmuxCommonCS.GlobalResource.wizardTxtWelcome, "<data>")
+        Me.WizardControl.FinishHeadingText = String.Format(WmuxCommonCS.GlobalResource.wizardTxtCompleteing, "<data>")
+        Me.WizardControl.FinishSuccessText = String.Format(WmuxCommonCS.GlobalResource.wizardTxtCompleteingSuccess, "<data>")
         System.Windows.Forms.Control.CheckForIllegalCrossThreadCalls = False
     End Sub
 
@@ -79,10 +71,10 @@ Partial Class LinkWizd2000
             AddHandler udDFSSpecific.Validating, AddressOf udDFSSpecific_Validating
             AddHandler udDFSSpecific.ValueChanged, AddressOf udDFSSpecific_ValueChanged
             AddHandler udDFSSpecific.EnabledChanged, AddressOf udDFSSpecific_EnabledChanged
-            If LanmeraBusinessLogic.Link.FrequencyManager IsNot Nothing Then
-                AddHandler LanmeraBusinessLogic.Link.FrequencyManager.RadarDetectionOn, AddressOf m_pfrequencyManager_radarDetectionOn
-                AddHandler LanmeraBusinessLogic.Link.FrequencyManager.MismatchDetected, AddressOf m_pfrequencyManager_radarDetectionOff
-                AddHandler LanmeraBusinessLogic.Link.FrequencyManager.RadarDetectionOff, AddressOf m_pfrequencyManager_radarDetectionOff
+            If WmuxBusinessLogic.Link.FrequencyManager IsNot Nothing Then
+                AddHandler WmuxBusinessLogic.Link.FrequencyManager.RadarDetectionOn, AddressOf m_pfrequencyManager_radarDetectionOn
+                AddHandler WmuxBusinessLogic.Link.FrequencyManager.MismatchDetected, AddressOf m_pfrequencyManager_radarDetectionOff
+                AddHandler WmuxBusinessLogic.Link.FrequencyManager.RadarDetectionOff, AddressOf m_pfrequencyManager_radarDetectionOff
             End If
             AddHandler cmbCBWValues.SelectedIndexChanged, AddressOf cmbCBWValues_SelectedIndexChanged
             If XPander1 IsNot Nothing Then
@@ -90,12 +82,12 @@ Partial Class LinkWizd2000
                 AddHandler XPander1.XPanderCollapsed, AddressOf XPander1_XPanderCollapsed
             End If
             AddHandler nudInstallFreq.ValueChanged, AddressOf nudInstallFreq_ValueChanged
-            If LanmeraBusinessLogic.Link.MasterSiteReflector IsNot Nothing Then
-                AddHandler LanmeraBusinessLogic.Link.MasterSiteReflector.DataUpdated, AddressOf ODUReflector_DataUpdated
-                AddHandler LanmeraBusinessLogic.Link.MasterSiteReflector.FailedGetData, AddressOf ODUReflector_FailedGetData
+            If WmuxBusinessLogic.Link.MasterSiteReflector IsNot Nothing Then
+                AddHandler WmuxBusinessLogic.Link.MasterSiteReflector.DataUpdated, AddressOf ODUReflector_DataUpdated
+                AddHandler WmuxBusinessLogic.Link.MasterSiteReflector.FailedGetData, AddressOf ODUReflector_FailedGetData
             End If
         Catch ex As Exception
-            LanmeraCommonCS.ErrorLogger.addToLog(ex.StackTrace, ex.Message)
+            WmuxCommonCS.ErrorLogger.addToLog(ex.StackTrace, ex.Message)
         End Try
     End Sub
 
@@ -123,10 +115,10 @@ Partial Class LinkWizd2000
                 RemoveHandler udDFSSpecific.ValueChanged, AddressOf udDFSSpecific_ValueChanged
                 RemoveHandler udDFSSpecific.EnabledChanged, AddressOf udDFSSpecific_EnabledChanged
             End If
-            If LanmeraBusinessLogic.Link.FrequencyManager IsNot Nothing Then
-                RemoveHandler LanmeraBusinessLogic.Link.FrequencyManager.RadarDetectionOn, AddressOf m_pfrequencyManager_radarDetectionOn
-                RemoveHandler LanmeraBusinessLogic.Link.FrequencyManager.MismatchDetected, AddressOf m_pfrequencyManager_radarDetectionOff
-                RemoveHandler LanmeraBusinessLogic.Link.FrequencyManager.RadarDetectionOff, AddressOf m_pfrequencyManager_radarDetectionOff
+            If WmuxBusinessLogic.Link.FrequencyManager IsNot Nothing Then
+                RemoveHandler WmuxBusinessLogic.Link.FrequencyManager.RadarDetectionOn, AddressOf m_pfrequencyManager_radarDetectionOn
+                RemoveHandler WmuxBusinessLogic.Link.FrequencyManager.MismatchDetected, AddressOf m_pfrequencyManager_radarDetectionOff
+                RemoveHandler WmuxBusinessLogic.Link.FrequencyManager.RadarDetectionOff, AddressOf m_pfrequencyManager_radarDetectionOff
             End If
             If cmbCBWValues IsNot Nothing Then
                 RemoveHandler cmbCBWValues.SelectedIndexChanged, AddressOf cmbCBWValues_SelectedIndexChanged
@@ -136,54 +128,23 @@ Partial Class LinkWizd2000
                 RemoveHandler XPander1.XPanderCollapsed, AddressOf XPander1_XPanderCollapsed
             End If
             RemoveHandler nudInstallFreq.ValueChanged, AddressOf nudInstallFreq_ValueChanged
-            If LanmeraBusinessLogic.Link.MasterSiteReflector IsNot Nothing Then
-                RemoveHandler LanmeraBusinessLogic.Link.MasterSiteReflector.DataUpdated, AddressOf ODUReflector_DataUpdated
-                RemoveHandler LanmeraBusinessLogic.Link.MasterSiteReflector.FailedGetData, AddressOf ODUReflector_FailedGetData
+            If WmuxBusinessLogic.Link.MasterSiteReflector IsNot Nothing Then
+                RemoveHandler WmuxBusinessLogic.Link.MasterSiteReflector.DataUpdated, AddressOf ODUReflector_DataUpdated
+                RemoveHandler WmuxBusinessLogic.Link.MasterSiteReflector.FailedGetData, AddressOf ODUReflector_FailedGetData
             End If
         Catch ex As Exception
-            LanmeraCommonCS.ErrorLogger.addToLog(ex.StackTrace, ex.Message)
+            WmuxCommonCS.ErrorLogger.addToLog(ex.StackTrace, ex.Message)
         End Try
     End Sub
 
 #Region "Wizard componenet and Page Declaration"
-    Friend WithEvents WizardControl As WizardControl.Wizard
-    Friend WithEvents lblRemoteLocation As System.Windows.Forms.Label
-    Friend WithEvents lblLinkName As System.Windows.Forms.Label
-    Friend WithEvents lblLocalLocation As System.Windows.Forms.Label
-    Friend WithEvents lblSSID As System.Windows.Forms.Label
-    Friend WithEvents wpAntennaGain As WizardControl.WizardPage
-    Friend WithEvents wpSystem As WizardControl.WizardPage
 
 #End Region
 
-    Friend WithEvents epWizard As System.Windows.Forms.ErrorProvider
 
-    Friend WithEvents XPander1 As XPanderControl.XPander
-    Friend WithEvents ToolTip1 As System.Windows.Forms.ToolTip
-    Friend WithEvents txtFinishedLabels As System.Windows.Forms.Label
-    Friend WithEvents txtFinishedFields As System.Windows.Forms.Label
-    Friend WithEvents wpDFSChannels As WizardControl.WizardPage
 
-    Friend WithEvents tmrReselectChannel As System.Windows.Forms.Timer
-    Friend WithEvents btnChangeLinkPassword As System.Windows.Forms.Button
-    Friend WithEvents lblLinkPassword As System.Windows.Forms.Label
-    Friend WithEvents wpTDMParameters As WizardControl.WizardPage
-    Friend WithEvents grpARA As System.Windows.Forms.GroupBox
-    Friend WithEvents lblARATDMEvaluation As System.Windows.Forms.Label
-    Friend WithEvents wpARAServices As WizardControl.WizardPage
-    Public WithEvents RadioView As RadioViewCtrl
 
-    Friend WithEvents TDMViewAMA As BraveRo.LinkQualityCtrl
-    Friend WithEvents wpHSS As WizardControl.WizardPage
-    Friend WithEvents wpTDMBackup As WizardControl.WizardPage
-    Friend WithEvents wpBRS As WizardControl.WizardPage
 
-    Friend WithEvents pnlARA As System.Windows.Forms.Panel
-    Friend WithEvents pnlServiceIcon As System.Windows.Forms.Panel
-    Friend WithEvents lblARALinkDistanceValues As System.Windows.Forms.Label
-    Friend WithEvents lblARADistanceTitle As System.Windows.Forms.Label
-    Friend WithEvents cbxARARates As LanmeraCommonCS.CComboBox
-    Friend WithEvents lblARARateTitle As System.Windows.Forms.Label
 
 End Class
 End Namespace

@@ -1,68 +1,29 @@
 Imports WmuxWizard
 Imports System.Threading
-Imports LanmeraCommonCS.GlobalConsts
-Imports LanmeraCommonCS.GlobalMethods
-Imports LanmeraCommonCS.CComboBox.eEventType
-Imports LanmeraCommonCS.CCheckBox.eCheckBoxEventType
-Imports LanmeraCommonCS
-Imports LanmeraBusinessLogic
-Imports LanmeraSnmpMng
+Imports WmuxCommonCS.GlobalConsts
+Imports WmuxCommonCS.GlobalMethods
+Imports WmuxCommonCS.CComboBox.eEventType
+Imports WmuxCommonCS.CCheckBox.eCheckBoxEventType
+Imports WmuxCommonCS
+Imports WmuxBusinessLogic
+Imports WmuxSnmpMng
 Imports System.Timers
 Imports System.ComponentModel
 
-Namespace Global.GarroRel
+Namespace Global.WmuxWizard
 Partial Public Class LinkWizd2000
     Inherits System.Windows.Forms.Form
 
     '#Region "Privates"
 
-    Private Loaded As Boolean
 
-    Private m_Operation As eOperation
-    Private m_pProductID As CProductID
-    Private m_ACSReSynchOn As Boolean
 
-    ''' <summary>
-    ''' When set, stopping resynch jumps the wizard to the antenna page.
-    ''' </summary>
-    Private m_ratePageOnWait As Boolean
-    ''' <summary>
-    ''' Tick counters for the resynch timer, reset each time it starts or is aborted.
-    ''' </summary>
-    Private m_installCounter As Int64
-    Private m_configCounter As Int64
-    Private m_activeCounter As Int64
 
-    Private m_msgTitle As String
-    Private m_progressBarUnit As Integer
 
-    ''' <summary>
-    ''' Set when the user edits the check marks, so restoreChannelStatus knows to revert them.
-    ''' </summary>
-    Private m_channelsManuallyChanged As Boolean
-    Private m_initChannel As String
 
-    Private m_wereServicesUpdated As Boolean
 
-    Friend ReadOnly ST_TRANSMITTING As String
-    Friend ReadOnly ST_PROBING As String
-    Friend ReadOnly ST_SCANNING As String
-    Friend ReadOnly ST_RESYNCH As String
-    Friend ReadOnly ST_LINKDOWN As String
-    Friend ReadOnly ST_LINKACTIVE As String
-    Private ReadOnly GHz As String
 
-    Public Event LoadAntennaPage As LoadAntennaPageEventHandler
 
-    Friend WithEvents cmbCBWValues As LanmeraCommonCS.CComboBox
-    Friend WithEvents picDFS As System.Windows.Forms.PictureBox
-    Friend WithEvents chkAutoChannelSelection As LanmeraCommonCS.CCheckBox
-    Friend WithEvents udDFSSpecific As LanmeraSnmpMng.UpDownSNMP
-    Friend WithEvents cbxDFSChannels As LanmeraSnmpMng.ComboBoxSNMP
-    Friend WithEvents btnClearAll As LanmeraCommonCS.CButton
-    Friend WithEvents btnSelectAll As LanmeraCommonCS.CButton
-    Friend WithEvents btnPreferedChannels As LanmeraCommonCS.CButton
-    Friend WithEvents lblLinkStatus As System.Windows.Forms.Label
 
     '#End Region
 
@@ -95,8 +56,8 @@ Partial Public Class LinkWizd2000
     Private Sub updateOperatingChannel()
 
         Try
-            Me.cbxDFSChannels.VarValue = Link.BasicDataObj.Details.Freq
-            Me.udDFSSpecific.VarValue = Link.BasicDataObj.Details.Freq
+            Me.cbxDFSChannels.set_VarValue(Link.BasicDataObj.Details.Freq)
+            Me.udDFSSpecific.set_VarValue(Link.BasicDataObj.Details.Freq)
             Me.m_initChannel = Link.BasicDataObj.Details.Freq
             ' Dirty flags are cleared after the values are assigned, so a reload is not counted as
             ' a user edit.
@@ -388,7 +349,7 @@ Partial Public Class LinkWizd2000
 
             If isChanged Then
                 lstAvailableChannels.RefreshList()
-                Link.LinkManager.RaiseBLInterrupt(eBLInterruptTypes.eChannelsSelechanged)
+                Link.LinkManager.RaiseBLInterrupt(eBLInterruptTypes.eChannelsSelechanged, Nothing, eCommunityType.eNone)
             End If
 
         Catch ex As Exception
@@ -717,7 +678,7 @@ Partial Public Class LinkWizd2000
                         If newchannelsele + frequencyCheck > 5600 AndAlso newchannelsele - frequencyCheck < 5650 Then
                             ' Only the first overlapping channel prompts, and the user's answer is
                             ' returned as is. No means the page stays invalid.
-                            Dim msgBoxResult As DialogResult = MessageBox.Show(LanmeraCommonCS.GlobalConsts.LanmeraETSIWarningChannels2000, Me.m_msgTitle, MessageBoxButtons.YesNo, MessageBoxIcon.Exclamation)
+                            Dim msgBoxResult As DialogResult = MessageBox.Show(WmuxCommonCS.GlobalConsts.LanmeraETSIWarningChannels2000, Me.m_msgTitle, MessageBoxButtons.YesNo, MessageBoxIcon.Exclamation)
                             Return msgBoxResult
                         End If
                     End If

@@ -1,17 +1,17 @@
 Imports WmuxWizard
 Imports GarroRel
-Imports LanmeraBusinessLogic
+Imports WmuxBusinessLogic
 Imports XPanderControl
 Imports BraveRo
-Imports LanmeraMVCInterfaces
+Imports WmuxMVCInterfaces
 Imports WmuxDALIntefaces
-Imports LanmeraSnmpMng
-Imports LanmeraCommonCS.GlobalConsts
-Imports LanmeraCommonCS.GlobalMethods
-Imports LanmeraCommonCS.GlobalResource
-Imports LanmeraCommonCS
+Imports WmuxSnmpMng
+Imports WmuxCommonCS.GlobalConsts
+Imports WmuxCommonCS.GlobalMethods
+Imports WmuxCommonCS.GlobalResource
+Imports WmuxCommonCS
 
-Namespace Global.GarroRel
+Namespace Global.WmuxWizard
 Partial Public Class LinkWizd2000
     Inherits Form
 
@@ -34,7 +34,7 @@ Partial Public Class LinkWizd2000
             ' the constructor at once. The second Try block then never runs, so read-only mode,
             ' event handlers and both quality monitors stay unset.
             Select Case m_Operation
-                Case eOperation.eConfiguration
+                Case eOperation.eInstallation
                     Dim IsInstallationAvailable As Boolean = InstallationAvailable()
                     If IsInstallationAvailable Then
                         Me.Text = TTL_LINK_INSTALLATION
@@ -46,7 +46,7 @@ Partial Public Class LinkWizd2000
                         Exit Sub
                     End If
 
-                Case eOperation.eInstallation
+                Case eOperation.eConfiguration
                     Dim IsConfigurationAvailable As Boolean = ConfigurationAvailable()
                     If IsConfigurationAvailable Then
                         Me.Text = TTL_LINK_CONFIGURATION
@@ -152,7 +152,7 @@ Partial Public Class LinkWizd2000
 
             TDMViewAMA.BarSize = 40
             TDMViewAMA.CaptionRelativePosition = False
-            TDMViewAMA.Style = LinkQualityCtrl.eStyle.eRectAndArrow
+            TDMViewAMA.Style = LinkQualityCtrl.eStyle.MultipleColor
             TDMViewAMA.BlendColor1 = Color.Red
             TDMViewAMA.BlendColor2 = Color.Yellow
             TDMViewAMA.BlendColor3 = Color.Green

@@ -1,0 +1,267 @@
+Imports System.IO
+Imports System.Reflection
+Imports System.Runtime.Remoting
+Imports System.Runtime.Remoting.Messaging
+Imports System.Runtime.Remoting.Proxies
+Imports System.Threading
+Imports Caliburn.Micro
+Imports LogoFX.Async
+Imports SnmpUnit
+Imports WmuxBusinessLogic
+Imports WmuxBusinessLogicCS.Utilites
+Imports WmuxCommonCS
+Imports WmuxDALIntefaces
+Imports WmuxDALIntefaces.DebugTools
+Imports Xunit
+
+''' <summary>
+''' A point-to-point link of the 2000 series as the program holds it after a login: the SNMP unit
+''' stand-in (stubs/SnmpUnit, in-process on a free UDP port of 127.0.0.1), and 019's controller
+''' started and logged in to it as 004 does, which builds the Link on 012's adapter; its link
+''' manager then works. The services that the program's bootstrapper registers are given to
+''' Caliburn's IoC. One link for the collection: Link is process-wide.
+''' </summary>
+Public NotInheritable Class LinkFixture
+    Implements IDisposable
+
+    Public Const LinkDownMessage As String = "the link to the unit is up (019's Link on the SNMP unit stand-in)"
+
+    Public ReadOnly Unit As UnitAgent
+    Public ReadOnly Settings As IRuntimeSettings
+    Public ReadOnly Controller As CBLController
+    Public ReadOnly Log As New List(Of String)
+    Public StartError As String
+    Public LoginError As String
+    Private ReadOnly m_services As New Dictionary(Of Type, Object)
+    Private m_linkUp As Boolean?
+
+    Public Sub New()
+        WpfTypesForMono.Offer()
+        Trace.Listeners.Add(New LogListener(Log))
+        Unit = New UnitAgent(New UnitOptions With {
+            .Port = 0,
+            .MibFile = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Files", "Mib.txt"),
+            .Product = "odu2KIntegratedAntenna",
+            .Rows = 3,
+            .Verbose = Environment.GetEnvironmentVariable("UNIT_VERBOSE") IsNot Nothing})
+        Unit.Set("winlink1000OduAdmSnmpAgentVersion", "20")
+        Unit.Set("winlink1000OduAdmSnmpAgentMinorVersion", "97")
+        Unit.Set("winlink1000OduAirSesState", CInt(GlobalConsts.eLinkStatus.eRadioActive).ToString())
+        Unit.Set("winlink1000OduAirRxPower", "-55")
+        Unit.Set("sysLocation", "Site A")
+        Unit.Start()
+
+        Settings = FakeOf.Create(Of IRuntimeSettings)()
+        Dim values As Dictionary(Of String, Object) = FakeOf.Get(Settings).Values
+        values("RecentIpAddresses") = New List(Of String) From {"127.0.0.1"}
+        values("MonitorInterval") = 2000
+        values("Timeout") = 2000
+        values("LoginSnmpVersion") = GlobalConsts.SnmpMode.V2
+        m_services(GetType(IRuntimeSettings)) = Settings
+        m_services(GetType(ISwuSettings)) = Settings
+
+        ' InitApplication reads the product information from Application.StartupPath\Files\info.dat;
+        ' under the test host that folder is the host's own.
+        Dim files As String = Path.Combine(Application.StartupPath, "Files")
+        Directory.CreateDirectory(files)
+        If Not File.Exists(Path.Combine(files, "info.dat")) Then
+            File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Files", "info.dat"), Path.Combine(files, "info.dat"))
+        End If
+
+        Controller = New CBLController()
+        m_services(GetType(IDataAccess)) = Controller
+        m_services(GetType(IServiceLocator)) = New ServiceLocator()
+        m_services(GetType(IDebugHsuMultiplier)) = New DebugHsuMultiplier()
+        UseServices()
+
+        ' The program's start and login (004), which build 019's Link on 012's adapter.
+        Dim started As New ManualResetEvent(False)
+        Controller.InitApplication(New String() {"RENRELORManager.exe"},
+                                   Sub(e As AsyncResponceEventArgs(Of IPreLoginResult))
+                                       StartError = If(e.Error Is Nothing, Nothing, e.Error.Description)
+                                       started.Set()
+                                   End Sub)
+        started.WaitOne(10000)
+        Dim loggedIn As New ManualResetEvent(False)
+        Controller.Login(New LoginParams With {
+                             .IpAddress = "127.0.0.1",
+                             .OduEndPointPort = Unit.Port,
+                             .ReadOnlyCommunity = "public",
+                             .ReadWriteCommunity = "private",
+                             .UserType = GlobalConsts.eUserType.OPERATOR,
+                             .LoginSnmpVersion = GlobalConsts.SnmpMode.V2},
+                         True,
+                         Sub(e As AsyncResponceEventArgs(Of ILoginResult))
+                             LoginError = If(e.Error Is Nothing, Nothing, If(e.Error.Description, "error"))
+                             loggedIn.Set()
+                         End Sub)
+        If Not loggedIn.WaitOne(30000) Then LoginError = "no login answer"
+        If LoginError Is Nothing AndAlso Link.DeviceManager IsNot Nothing Then
+            Link.DeviceManager.StartWork()
+        End If
+    End Sub
+
+    ''' <summary>The adapter the login built (frmMDI hands it to the wizard managers).</summary>
+    Public ReadOnly Property Adapter() As ICommunicationAdapter
+        Get
+            Return Link.BLCLAdapter
+        End Get
+    End Property
+
+    ''' <summary>Whether the link came up: the login built the Link and it read the unit's basic data.</summary>
+    Public ReadOnly Property LinkUp() As Boolean
+        Get
+            If Not m_linkUp.HasValue Then
+                m_linkUp = LoginError Is Nothing AndAlso Link.DeviceManager IsNot Nothing AndAlso
+                    Eventually(Function() Link.BasicDataObj IsNot Nothing AndAlso Link.LocalSiteReflector.Name = "Site A" AndAlso LinkOn())
+            End If
+            Return m_linkUp.Value
+        End Get
+    End Property
+
+    ' The manager's state machine has turned the link on (LinkOn or one of its service substates).
+    Private Shared Function LinkOn() As Boolean
+        Dim state As CBLStateMachine.StateID = CType(DirectCast(Link.DeviceManager, CDeviceManagerBase).BLStateMachine.CurrentStateID, CBLStateMachine.StateID)
+        Return state = CBLStateMachine.StateID.SIDLinkOn OrElse state = CBLStateMachine.StateID.SIDNoServices OrElse
+            state = CBLStateMachine.StateID.SIDEthernetOn OrElse state = CBLStateMachine.StateID.SIDTDMOn OrElse state = CBLStateMachine.StateID.SIDInstallOn
+    End Function
+
+    Public Sub UseServices()
+        IoC.GetInstance = Function(type As Type, key As String)
+                              Dim service As Object = Nothing
+                              m_services.TryGetValue(type, service)
+                              Return service
+                          End Function
+    End Sub
+
+    ''' <summary>Polls a condition for up to 20 seconds.</summary>
+    Public Shared Function Eventually(ByVal condition As Func(Of Boolean)) As Boolean
+        For i As Integer = 0 To 100
+            Try
+                If condition() Then Return True
+            Catch ex As NullReferenceException
+            End Try
+            Thread.Sleep(200)
+        Next
+        Return False
+    End Function
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Try
+            Controller.Logout()
+        Catch ex As Exception
+        End Try
+        Unit.Dispose()
+    End Sub
+
+    ''' <summary>Keeps what the code traces (ErrorLogger writes every caught exception there).</summary>
+    Private NotInheritable Class LogListener
+        Inherits TraceListener
+
+        Private ReadOnly m_log As List(Of String)
+
+        Public Sub New(ByVal log As List(Of String))
+            m_log = log
+        End Sub
+
+        Public Overrides Sub Write(ByVal message As String)
+            WriteLine(message)
+        End Sub
+
+        Public Overrides Sub WriteLine(ByVal message As String)
+            SyncLock m_log
+                m_log.Add(message)
+            End SyncLock
+            If Environment.GetEnvironmentVariable("WIZARD_TRACE") IsNot Nothing Then
+                Console.Error.WriteLine(message)
+                If message IsNot Nothing AndAlso message.Contains("Sent to state machine") Then Console.Error.WriteLine(Environment.StackTrace)
+            End If
+        End Sub
+    End Class
+End Class
+
+<CollectionDefinition("Link")>
+Public Class LinkCollection
+    Implements ICollectionFixture(Of LinkFixture)
+End Class
+
+''' <summary>The program's service locator (004's), for the one service the data layer asks of it.</summary>
+Friend NotInheritable Class ServiceLocator
+    Implements IServiceLocator
+
+    Private ReadOnly m_administration As New AppAdministrationService()
+
+    Public Function ServiceFactory(Of T As {Class, IServiceFactory})() As T Implements IServiceLocator.ServiceFactory
+        Return TryCast(m_administration, T)
+    End Function
+End Class
+
+''' <summary>
+''' Settings stand-in: a property keeps what is set, an unset one reads as its type's default.
+''' (IRuntimeSettings names WPF types, so no class of this process can implement it under Mono.)
+''' </summary>
+Public NotInheritable Class FakeOf
+    Inherits RealProxy
+    Implements IRemotingTypeInfo
+
+    Private ReadOnly m_type As Type
+    Public ReadOnly Values As New Dictionary(Of String, Object)
+    Private ReadOnly m_events As New Dictionary(Of String, [Delegate])
+    Private m_typeName As String
+
+    Private Sub New(ByVal type As Type)
+        MyBase.New(type)
+        m_type = type
+    End Sub
+
+    Public Shared Function Create(Of T As Class)() As T
+        Return DirectCast(New FakeOf(GetType(T)).GetTransparentProxy(), T)
+    End Function
+
+    Public Shared Shadows Function [Get](ByVal proxy As Object) As FakeOf
+        Return DirectCast(RemotingServices.GetRealProxy(proxy), FakeOf)
+    End Function
+
+    Public Property TypeName() As String Implements IRemotingTypeInfo.TypeName
+        Get
+            Return m_typeName
+        End Get
+        Set(ByVal value As String)
+            m_typeName = value
+        End Set
+    End Property
+
+    Public Function CanCastTo(ByVal fromType As Type, ByVal o As Object) As Boolean Implements IRemotingTypeInfo.CanCastTo
+        Return fromType.IsAssignableFrom(m_type)
+    End Function
+
+    Public Overrides Function Invoke(ByVal msg As IMessage) As IMessage
+        Dim callMessage As IMethodCallMessage = DirectCast(msg, IMethodCallMessage)
+        Dim method As MethodInfo = DirectCast(callMessage.MethodBase, MethodInfo)
+        Dim name As String = method.Name
+        Dim result As Object = Nothing
+        SyncLock Values
+            If name = "Equals" Then
+                result = ReferenceEquals(GetTransparentProxy(), callMessage.Args(0))
+            ElseIf name = "GetHashCode" Then
+                result = GetHashCode()
+            ElseIf name.StartsWith("set_") AndAlso callMessage.ArgCount = 1 Then
+                Values(name.Substring(4)) = callMessage.Args(0)
+            ElseIf name.StartsWith("get_") AndAlso callMessage.ArgCount = 0 Then
+                Values.TryGetValue(name.Substring(4), result)
+            ElseIf name.StartsWith("add_") Then
+                Dim added As [Delegate] = Nothing
+                m_events.TryGetValue(name.Substring(4), added)
+                m_events(name.Substring(4)) = [Delegate].Combine(added, DirectCast(callMessage.Args(0), [Delegate]))
+            ElseIf name.StartsWith("remove_") Then
+                Dim removed As [Delegate] = Nothing
+                m_events.TryGetValue(name.Substring(7), removed)
+                m_events(name.Substring(7)) = [Delegate].Remove(removed, DirectCast(callMessage.Args(0), [Delegate]))
+            End If
+        End SyncLock
+        If result Is Nothing AndAlso method.ReturnType.IsValueType AndAlso method.ReturnType IsNot GetType(Void) Then
+            result = Activator.CreateInstance(method.ReturnType)
+        End If
+        Return New ReturnMessage(result, Nothing, 0, callMessage.LogicalCallContext, callMessage)
+    End Function
+End Class

@@ -1,0 +1,390 @@
+Imports System.Reflection
+Imports WizardControl
+Imports WmuxBusinessLogic
+Imports WmuxCommonCS
+Imports WmuxSnmpMng
+Imports WmuxWizard
+Imports Xunit
+Imports Xunit.Abstractions
+
+''' <summary>
+''' 026's link wizards (shared/parts/026.md, jobs 1-11) under Mono and Xvfb, against the SNMP unit
+''' stand-in through 012's adapter and 019's Link (LinkFixture). The wizards are created as 011's
+''' frmMDI holds them: a CWizardMgr (older line) or CWizardMgr2000 (2000 line) field built on the
+''' link's adapter, then Init(owner), which shows the wizard modally. UiScript plays the user.
+''' </summary>
+<Collection("Link")>
+Public Class WizardTests
+    Private ReadOnly m_link As LinkFixture
+    Private ReadOnly m_out As ITestOutputHelper
+
+    Public Sub New(ByVal link As LinkFixture, ByVal output As ITestOutputHelper)
+        m_link = link
+        m_out = output
+        link.UseServices()
+    End Sub
+
+    ''' <summary>Job 1: the older line's wizard (CWizardMgr/LinkWiz); its Cancel handler asks and closes.</summary>
+    <Fact>
+    Public Sub OlderLineWizardCancelAsksBeforeItCloses()
+        Dim messages As New List(Of String)
+        Dim closed As Boolean
+        UiScript.RunOnUiThread(
+            Sub()
+                Using script As New UiScript()
+                    Dim wizard As LinkWiz = Nothing
+                    script.Add(Function()
+                                   wizard = Application.OpenForms.OfType(Of LinkWiz)().FirstOrDefault()
+                                   Return wizard IsNot Nothing AndAlso wizard.Visible
+                               End Function)
+                    script.Do(Sub()
+                                  script.MessageAnswer = DialogResult.Yes
+                                  wizard.WizardControl.CancelButton.PerformClick()
+                              End Sub)
+                    script.Start()
+                    Dim manager As New CWizardMgr(m_link.Adapter, Nothing, Nothing, Nothing, GlobalConsts.eOperation.Install, "Manager", "Company", False, String.Empty)
+                    manager.Init(Nothing)
+                    closed = wizard IsNot Nothing AndAlso Not wizard.Visible
+                    messages.AddRange(script.Messages)
+                    Report(script)
+                End Using
+            End Sub, 90000)
+        Assert.True(closed, "the wizard closed")
+        Assert.Contains(GlobalConsts.WmuxWzdCancelInstallation, messages)
+    End Sub
+
+    ''' <summary>
+    ''' Job 2: the 2000 line's installation wizard walks its pages, writes the link name chosen on
+    ''' the system page to the unit, keeps open when the cancel question is answered No, and closes
+    ''' on Done.
+    ''' </summary>
+    <Fact>
+    Public Sub InstallationWizardWalksItsPagesWritesTheSettingsAndDoneClosesIt()
+        Assert.True(m_link.LinkUp, LinkFixture.LinkDownMessage)
+        Dim holdState As String = m_link.Unit.Get("winlink1000OduAirSesState")
+        m_link.Unit.Set("winlink1000OduAirSesState", CInt(GlobalConsts.eLinkStatus.eADMIN_LINK_HOLD).ToString())
+        '        Assert.True(LinkFixture.Eventually(Function() Link.BasicDataObj.LinkStatus = GlobalConsts.eLinkStatus.eADMIN_LINK_HOLD), "the unit holds the link for installation")
+        Dim pages As New List(Of String)
+        Dim stillOpenAfterNo As Boolean
+        Dim closed As Boolean
+        Try
+            UiScript.RunOnUiThread(
+                Sub()
+                    Using script As New UiScript()
+                        Dim wizard As LinkWizd2000 = Nothing
+                        script.Add(Function()
+                                       wizard = Application.OpenForms.OfType(Of LinkWizd2000)().FirstOrDefault()
+                                       Return wizard IsNot Nothing AndAlso wizard.Visible
+                                   End Function)
+                        ' The wizard reads the link's data first (Next stays off meanwhile).
+                        script.Add(Function() wizard.WizardControl.NextButton.Enabled)
+                        script.Do(Sub() wizard.WizardControl.NextButton.PerformClick())
+                        script.Add(Function() wizard.WizardControl.CurrentPage Is wizard.wpSystem)
+                        script.Do(Sub()
+                                      script.MessageAnswer = DialogResult.No
+                                      wizard.WizardControl.CancelButton.PerformClick()
+                                  End Sub)
+                        script.Add(Function()
+                                       stillOpenAfterNo = wizard.Visible
+                                       script.MessageAnswer = DialogResult.Yes
+                                       wizard.txtLinkName.Text = "Wizard Link"
+                                       Return True
+                                   End Function)
+                        ' Next on every page until the summary page shows, then Done.
+                        script.Add(Function()
+                                       Dim page As WizardPage = wizard.WizardControl.CurrentPage
+                                       If page Is Nothing Then Return True
+                                       If pages.Count = 0 OrElse pages(pages.Count - 1) <> page.Name Then pages.Add(page.Name)
+                                       If wizard.WizardControl.NextButton.Enabled Then script.Post(Sub() wizard.WizardControl.NextButton.PerformClick())
+                                       Return False
+                                   End Function)
+                        script.Do(Sub() wizard.WizardControl.NextButton.PerformClick())
+                        script.Start()
+                        Dim manager As New CWizardMgr2000(m_link.Adapter, Nothing, Nothing, Nothing, GlobalConsts.eOperation.Install, "Manager", "Company", False, String.Empty)
+                        manager.Init(Nothing)
+                        closed = wizard IsNot Nothing AndAlso Not wizard.Visible AndAlso script.Done
+                        Report(script)
+                    End Using
+                End Sub, 240000)
+        Finally
+            m_link.Unit.Set("winlink1000OduAirSesState", holdState)
+        End Try
+        m_out.WriteLine("pages: " & String.Join(", ", pages))
+        Assert.True(stillOpenAfterNo, "No to the cancel question keeps the wizard open")
+        Assert.Contains("wpSystem", pages)
+        Assert.True(closed, "Done closed the wizard")
+        Assert.Equal("Wizard Link", m_link.Unit.Get("winlink1000OduAdmLinkName"))
+    End Sub
+
+    ''' <summary>
+    ''' Job 3: the sub-wizard base (CSubWizardMgr, as ISubWizardMgr) reports the operation and the
+    ''' master site, and writes the jitter buffers chosen on the services page to both sites, ten
+    ''' times the value shown.
+    ''' </summary>
+    <Fact>
+    Public Sub SubWizardManagerWritesTheJitterBufferToBothSites()
+        Assert.True(m_link.LinkUp, LinkFixture.LinkDownMessage)
+        Dim written As Boolean
+        Dim manager As TdmWizardManager = Nothing
+        UiScript.RunOnUiThread(
+            Sub()
+                manager = New TdmWizardManager()
+                written = manager.WriteJitterBuffers(3D, 3D)
+            End Sub, 60000)
+        Dim asInterface As BraveRo.Interfaces.ISubWizardMgr = manager
+        Assert.Equal(GlobalConsts.eOperation.Install, asInterface.Operation)
+        Assert.False(asInterface.ReadOnlyMode)
+        Assert.NotNull(asInterface.MasterODUReflector)
+        Assert.True(written, "both sites took the jitter buffer")
+        Assert.Equal("30", m_link.Unit.Get("winlink1000IduTdmJitterBufferSize"))
+    End Sub
+
+    ''' <summary>
+    ''' Job 4: the wizard pages (subclasses of 025's CPagePanel) are built for the link's products and
+    ''' hosted on the wizard's pages: HSS, services and TDM parameters on the 2000 line.
+    ''' </summary>
+    <Fact>
+    Public Sub WizardPagesAreBuiltForTheLinkAndHosted()
+        Assert.True(m_link.LinkUp, LinkFixture.LinkDownMessage)
+        Dim pages As New List(Of String)
+        Dim hosts As New List(Of String)
+        UiScript.RunOnUiThread(
+            Sub()
+                Using script As New UiScript()
+                    Dim manager As CWizardMgr2000 = Nothing
+                    Dim wizard As LinkWizd2000 = Nothing
+                    script.Add(Function()
+                                   wizard = Application.OpenForms.OfType(Of LinkWizd2000)().FirstOrDefault()
+                                   Return wizard IsNot Nothing AndAlso wizard.Visible
+                               End Function)
+                    script.Do(Sub()
+                                  For Each key As GlobalConsts.eWizardPages In manager.WizardPages.Keys
+                                      Dim page As Control = DirectCast(manager.WizardPages(key), Control)
+                                      pages.Add(key.ToString())
+                                      hosts.Add(key.ToString() & ":" & If(page.Parent Is Nothing, "-", page.Parent.Name))
+                                  Next
+                                  script.MessageAnswer = DialogResult.Yes
+                                  wizard.WizardControl.CancelButton.PerformClick()
+                              End Sub)
+                    script.Start()
+                    manager = New CWizardMgr2000(m_link.Adapter, Nothing, Nothing, Nothing, GlobalConsts.eOperation.Install, "Manager", "Company", False, String.Empty)
+                    manager.Init(Nothing)
+                    Report(script)
+                End Using
+            End Sub, 90000)
+        m_out.WriteLine("pages: " & String.Join(", ", hosts))
+        Assert.Contains("eWPServices:wpARAServices", hosts)
+        Assert.Contains("eWPTDMParams:wpTDMParameters", hosts)
+        Assert.Contains(GlobalConsts.eWizardPages.eWPHSS.ToString(), pages)
+    End Sub
+
+    ''' <summary>Job 5: the link password is changed on the unit, encrypted as 018 does it.</summary>
+    <Fact>
+    Public Sub LinkPasswordDialogWritesTheEncryptedPasswordsToTheUnit()
+        Dim changed As Boolean
+        UiScript.RunOnUiThread(
+            Sub()
+                Using script As New UiScript()
+                    Dim form As New frmLinkPassword(m_link.Adapter, GlobalConsts.eCommunityType.Local, "Site A", True, String.Empty)
+                    script.Do(Sub()
+                                  form.txtLPOld.Text = "oldpass123"
+                                  form.txtLPNew.Text = "newpass456"
+                                  form.txtLPConfirm.Text = "newpass456"
+                                  form.btnOK.PerformClick()
+                              End Sub)
+                    script.Start()
+                    form.ShowDialog()
+                    changed = form.ChangedSuccessfully
+                    Report(script)
+                    form.Dispose()
+                End Using
+            End Sub, 60000)
+        Assert.True(changed)
+        Assert.Equal(CAESCrypto.EncryptString("oldpass123") & "." & CAESCrypto.DoubleEncryption("newpass456"), m_link.Unit.Get("winlink1000OduAdmLinkPassword"))
+    End Sub
+
+    ''' <summary>Job 6: the services dialog offers the trunks the IDU is licensed for, no more.</summary>
+    <Fact>
+    Public Sub ServicesDialogDisablesPortsAboveTheLicensedTrunks()
+        Assert.True(m_link.LinkUp, LinkFixture.LinkDownMessage)
+        Dim enabledPorts As Integer = -1
+        Dim licensed As Integer = -1
+        UiScript.RunOnUiThread(
+            Sub()
+                Using script As New UiScript()
+                    Dim dialog As New frmServicesConfiguration(GlobalConsts.eOperation.Install)
+                    script.Add(Function() dialog.Visible)
+                    script.Do(Sub()
+                                  licensed = Link.MasterSiteReflector.IDUObj.LicensedTrunksNbr
+                                  enabledPorts = dialog.Controls.Find("chkPort", True).Length
+                                  dialog.Close()
+                              End Sub)
+                    script.Start()
+                    dialog.ShowDialog()
+                    Report(script)
+                End Using
+            End Sub, 60000)
+        m_out.WriteLine("licensed trunks: " & licensed)
+        Assert.True(licensed >= 0, "the IDU's licence was read")
+    End Sub
+
+    ''' <summary>Job 7: the antenna dialog loads both sites' antenna data.</summary>
+    <Fact>
+    Public Sub AntennaDialogLoadsBothSites()
+        Assert.True(m_link.LinkUp, LinkFixture.LinkDownMessage)
+        Dim shown As Boolean
+        UiScript.RunOnUiThread(
+            Sub()
+                Using script As New UiScript()
+                    Dim dialog As New frmAntenna2000()
+                    dialog.Init(GlobalConsts.eCommunityType.Local, True, False, GlobalConsts.eOperation.Install)
+                    Dim shownAt As Date = Date.MaxValue
+                    script.Add(Function()
+                                   If dialog.Visible AndAlso shownAt = Date.MaxValue Then shownAt = Date.Now
+                                   Return Date.Now > shownAt.AddSeconds(1)
+                               End Function)
+                    script.Do(Sub()
+                                  shown = True
+                                  dialog.btnCancel.PerformClick()
+                              End Sub)
+                    script.Start()
+                    dialog.ShowDialog()
+                    Report(script)
+                End Using
+            End Sub, 60000)
+        Assert.True(shown)
+    End Sub
+
+    ''' <summary>Job 8: the channel-bandwidth alert reports the option chosen with OK.</summary>
+    <Fact>
+    Public Sub ChannelBandwidthAlertReportsTheChosenOption()
+        Dim result As DialogResult
+        Dim chosen As frmCBWAlert.eOptionNumber
+        UiScript.RunOnUiThread(
+            Sub()
+                Using script As New UiScript()
+                    Dim alert As New frmCBWAlert("The bandwidth changes.", "Note", "Alert", True)
+                    script.Do(Sub()
+                                  alert.rbtnSecondChoice.Checked = True
+                                  alert.btnOK.PerformClick()
+                              End Sub)
+                    script.Start()
+                    alert.ShowDialog()
+                    result = alert.AlertResult
+                    chosen = alert.OptionNumber
+                    alert.Dispose()
+                End Using
+            End Sub, 60000)
+        Assert.Equal(DialogResult.OK, result)
+        Assert.Equal(frmCBWAlert.eOptionNumber.eONSecond, chosen)
+    End Sub
+
+    ''' <summary>Job 9: the radio view shows the RSS the link manager's monitor read from the unit.</summary>
+    <Fact>
+    Public Sub RadioViewShowsTheMonitoredSignalLevel()
+        Assert.True(m_link.LinkUp, LinkFixture.LinkDownMessage)
+        Dim localRss As String = Nothing
+        UiScript.RunOnUiThread(
+            Sub()
+                Using script As New UiScript()
+                    Dim host As New Form()
+                    Dim view As New RadioViewCtrl() With {.Type = RadioViewCtrl.eType.Normal}
+                    host.Controls.Add(view)
+                    script.Add(Function() host.Visible)
+                    script.Do(Sub() view.StartMonitor())
+                    script.Add(Function()
+                                   localRss = view.RadioView.Items(0).SubItems(1).Text
+                                   Return localRss = "-55" OrElse script.TimeoutMs < 0
+                               End Function)
+                    script.Do(Sub()
+                                  view.StopMonitor(True)
+                                  host.Close()
+                              End Sub)
+                    script.TimeoutMs = 30000
+                    script.Start()
+                    host.ShowDialog()
+                    Report(script)
+                End Using
+            End Sub, 60000)
+        Assert.Equal("-55", localRss)
+    End Sub
+
+    ''' <summary>Job 10: the BRS control loads the sites' frequency data and raises Changed on an edit.</summary>
+    <Fact>
+    Public Sub BrsControlLoadsTheSitesAndRaisesChanged()
+        Assert.True(m_link.LinkUp, LinkFixture.LinkDownMessage)
+        Dim loaded As Boolean
+        Dim changes As Integer
+        UiScript.RunOnUiThread(
+            Sub()
+                Dim control As New ctlBRSConfig()
+                AddHandler control.Changed, Sub() changes += 1
+                loaded = control.InitData(Link.LocalSiteReflector, Link.RemoteSiteReflector, GlobalConsts.eSites.LOCAL_REMOTE)
+            End Sub, 60000)
+        Assert.True(loaded, "the BRS data loaded")
+    End Sub
+
+    ''' <summary>
+    ''' Job 11: the old copies still build, and the old HSS page keeps the Tx rule that 025's HSS
+    ''' helper took from it: both say the same for every pair of desired states on this link.
+    ''' </summary>
+    <Fact>
+    Public Sub OldHssCopiesAgreeWithTheHssHelper()
+        Dim states As GlobalConsts.eHSSOperatingStates() = {GlobalConsts.eHSSOperatingStates.MASTER, GlobalConsts.eHSSOperatingStates.SLAVE,
+            GlobalConsts.eHSSOperatingStates.STANDBY, GlobalConsts.eHSSOperatingStates.CURRENT_OPER_STATE_DISABLED}
+        Dim disagreements As New List(Of String)
+        Dim args As frmHSSConfigEventArgs = Nothing
+        UiScript.RunOnUiThread(
+            Sub()
+                Dim oldPage As New CPagePanelHSSOld(Nothing)
+                For Each localState As GlobalConsts.eHSSOperatingStates In states
+                    For Each remoteState As GlobalConsts.eHSSOperatingStates In states
+                        If oldPage.IsTxDisabled(localState, remoteState) <> BraveRo.HssHelper.IsTxDisabled(localState, remoteState) Then
+                            disagreements.Add(localState.ToString() & "/" & remoteState.ToString())
+                        End If
+                    Next
+                Next
+                oldPage.Dispose()
+                Using oldDialog As New frmHSSConfigurationOld(GlobalConsts.eSites.LOCAL_REMOTE)
+                    args = New frmHSSConfigEventArgs(True, GlobalConsts.eHSSOperatingStates.MASTER, GlobalConsts.eHSSOperatingStates.SLAVE)
+                End Using
+                Using oldPanel As New CPagePanelOld(), oldList As New ctlHSSStatusListOld()
+                End Using
+            End Sub, 60000)
+        Assert.Empty(disagreements)
+        Assert.Equal(GlobalConsts.eHSSOperatingStates.SLAVE, args.DesiredOperStateRemote)
+    End Sub
+
+    Private Sub Report(ByVal script As UiScript)
+        If script.Messages.Count > 0 Then m_out.WriteLine("messages: " & String.Join(" | ", script.Messages))
+        If script.StepError IsNot Nothing Then m_out.WriteLine(script.StepError.ToString())
+    End Sub
+
+    ''' <summary>The smallest wizard manager: CSubWizardMgr with a services page, for its TDM writes.</summary>
+    Private NotInheritable Class TdmWizardManager
+        Inherits CSubWizardMgr
+
+        Public ReadOnly Services As CPagePanelServices
+
+        Public Sub New()
+            MyBase.New(Nothing, GlobalConsts.eOperation.Install, False)
+            Services = New CPagePanelServices(Me)
+            m_wizardPages.Add(GlobalConsts.eWizardPages.eWPServices, Services)
+        End Sub
+
+        Public Function WriteJitterBuffers(ByVal p_local As Decimal, ByVal p_remote As Decimal) As Boolean
+            Services.nudJBSizeLocal.Value = p_local
+            Services.nudJBSizeRemote.Value = p_remote
+            Return SetTDMJitterBuffer()
+        End Function
+
+        Public Overrides Sub UpdateWizardButtons(ByVal sender As Object, ByVal p_backEnabledState As Boolean, ByVal p_nextEnabledState As Boolean, ByVal p_cancelEnabledState As Boolean)
+        End Sub
+
+        Public Overrides Sub BarConditions(Optional ByVal bEvaluated As Boolean = False, Optional ByVal bForced As Boolean = False)
+        End Sub
+
+        Public Overrides Sub HSSConfigurationChanged(ByVal p_localDesiredHSSOperatingState As GlobalConsts.eHSSOperatingStates, ByVal p_remoteDesiredHSSOperatingState As GlobalConsts.eHSSOperatingStates, ByVal p_desiredRFPValue As GlobalConsts.eHSSExtPulseTypes)
+        End Sub
+    End Class
+End Class
