@@ -174,7 +174,6 @@ Public NotInheritable Class LinkFixture
             End SyncLock
             If Environment.GetEnvironmentVariable("WIZARD_TRACE") IsNot Nothing Then
                 Console.Error.WriteLine(message)
-                If message IsNot Nothing AndAlso message.Contains("Sent to state machine") Then Console.Error.WriteLine(Environment.StackTrace)
             End If
         End Sub
     End Class

@@ -83,6 +83,7 @@ Public NotInheritable Class UiScript
             End If
             If m_index >= m_steps.Count OrElse m_waiting Then Return
             Dim index As Integer = m_index
+            LastStep = "step " & index & If(m_actions(index), " (action)", " (waiting)")
             If m_actions(index) Then
                 m_index = index + 1
                 m_invoker.BeginInvoke(New Action(Sub() RunAction(index)))
@@ -128,6 +129,8 @@ Public NotInheritable Class UiScript
     ''' Application.ThreadException handler would see them); Mono would otherwise end the
     ''' message loop and dispose every form.</summary>
     Public Shared ReadOnly UnhandledErrors As New List(Of String)
+    ''' <summary>The step the last script started, for the report of a UI thread that stopped answering.</summary>
+    Public Shared LastStep As String = String.Empty
 
     ''' <summary>Runs the action on a thread of its own (single-threaded apartment) and waits for it.</summary>
     Public Shared Sub RunOnUiThread(ByVal action As Action, ByVal timeoutMs As Integer)
@@ -150,12 +153,23 @@ Public NotInheritable Class UiScript
         thread.SetApartmentState(ApartmentState.STA)
         thread.Start()
         If Not thread.Join(timeoutMs) Then
-            Throw New TimeoutException("the UI did not finish in time")
+            Throw New TimeoutException("the UI did not finish in time; last: " & LastStep & "; messages: " & String.Join(" | ", OpenMessageBoxes()))
         End If
         If failure IsNot Nothing Then
             Throw New Exception("UI thread failed", failure)
         End If
     End Sub
+
+    Private Shared Function OpenMessageBoxes() As List(Of String)
+        Dim texts As New List(Of String)
+        Try
+            For Each form As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                texts.Add(form.GetType().Name & ":" & form.Text)
+            Next
+        Catch ex As Exception
+        End Try
+        Return texts
+    End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
         m_timer.Stop()

@@ -61,9 +61,6 @@ Public Class WizardTests
     <Fact>
     Public Sub InstallationWizardWalksItsPagesWritesTheSettingsAndDoneClosesIt()
         Assert.True(m_link.LinkUp, LinkFixture.LinkDownMessage)
-        Dim holdState As String = m_link.Unit.Get("winlink1000OduAirSesState")
-        m_link.Unit.Set("winlink1000OduAirSesState", CInt(GlobalConsts.eLinkStatus.eADMIN_LINK_HOLD).ToString())
-        '        Assert.True(LinkFixture.Eventually(Function() Link.BasicDataObj.LinkStatus = GlobalConsts.eLinkStatus.eADMIN_LINK_HOLD), "the unit holds the link for installation")
         Dim pages As New List(Of String)
         Dim stillOpenAfterNo As Boolean
         Dim closed As Boolean
@@ -107,7 +104,6 @@ Public Class WizardTests
                     End Using
                 End Sub, 240000)
         Finally
-            m_link.Unit.Set("winlink1000OduAirSesState", holdState)
         End Try
         m_out.WriteLine("pages: " & String.Join(", ", pages))
         Assert.True(stillOpenAfterNo, "No to the cancel question keeps the wizard open")

@@ -1,0 +1,512 @@
+Imports System.Globalization
+Imports System.IO
+Imports System.Reflection
+Imports System.Reflection.Emit
+Imports System.Runtime.CompilerServices
+Imports System.Threading
+Imports Caliburn.Micro
+Imports SeltaVel
+Imports SnmpUnit
+Imports WmuxBusinessLogic
+Imports WmuxBusinessLogicCS.Utilites
+Imports WmuxCommonCS
+Imports WmuxDALIntefaces
+Imports WmuxDALIntefaces.DebugTools
+Imports Xunit
+
+' Link (019) is process-wide, and each collection of this assembly builds its own link.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+''' <summary>
+''' 011 SeltaVel, the link main screen and its dialogs (shared/parts/011.md), under Mono and Xvfb
+''' against the SNMP unit stand-in: a 1000-series unit (release 7.90) on a free UDP port of
+''' 127.0.0.1, logged in through 019's CBLController as 004 does, and frmMDI hosted in a Form the
+''' way 016 hosts it, running on its own UI thread (SeltaVelLink). The tests act on the screen
+''' through that thread as a user would: menu clicks, toolbar buttons, typing and Apply.
+''' </summary>
+<Collection("SeltaVel link")>
+Public Class SeltaVelTests
+    Private ReadOnly m_link As SeltaVelLink
+
+    Public Sub New(ByVal link As SeltaVelLink)
+        m_link = link
+        link.UseServices()
+    End Sub
+
+    ''' <summary>Job 1: the provider 004 finds by reflection gives a new controller and a new main screen on each read.</summary>
+    <Fact>
+    Public Sub ProviderGivesANewControllerAndMainScreenOnEachRead()
+        Dim provider As New Ptp2KStandAloneProvider()
+        Assert.IsType(Of CUIManager)(provider.UIManager)
+        Assert.NotSame(provider.UIManager, provider.UIManager)
+        Dim screens As Object() = m_link.Ui(Function() New Object() {provider.MainForm, provider.MainForm})
+        Assert.IsType(Of frmMDI)(screens(0))
+        Assert.NotSame(screens(0), screens(1))
+        m_link.Ui(Sub()
+                      DirectCast(screens(0), Control).Dispose()
+                      DirectCast(screens(1), Control).Dispose()
+                  End Sub)
+    End Sub
+
+    ''' <summary>Job 7: CDialogsHandle lets a dialog open only when none is open.</summary>
+    <Fact>
+    Public Sub DialogsHandleLetsOneDialogOpenAtATime()
+        Using dialogs As New CDialogsHandle()
+            Assert.True(dialogs.Alone)
+            Assert.True(dialogs.Add("frmPassword"))
+            Assert.False(dialogs.Alone)
+            Assert.False(dialogs.Add("frmOptions"))
+            dialogs.Remove("frmPassword")
+            dialogs.Remove("frmOptions")
+            Assert.True(dialogs.Alone)
+        End Using
+    End Sub
+
+    ''' <summary>Job 2: RunMainForm starts the link; the main screen shows the unit's site name, address and the link's address.</summary>
+    <Fact>
+    Public Sub MainScreenShowsTheUnitsSiteAndAddress()
+        Assert.True(m_link.WaitFor(Function() m_link.Screen.xpRTLocal.Text = "Site A" AndAlso m_link.Screen.lblLLocalIpVal.Text = "192.0.2.10"),
+                    "site " & m_link.Ui(Function() m_link.Screen.xpRTLocal.Text))
+        Assert.Contains("127.0.0.1", m_link.Ui(Function() String.Join("|", m_link.Screen.sbMain.Panels.Cast(Of StatusBarPanel)().Select(Function(p) p.Text))))
+        Assert.True(m_link.Ui(Function() m_link.Screen.mnuCfgRtLocal.Enabled))
+    End Sub
+
+    ''' <summary>Job 4: the live monitor builds its radio panel for the link.</summary>
+    <Fact>
+    Public Sub MonitorBuildsTheRadioPanel()
+        Assert.True(m_link.WaitFor(Function() m_link.Screen.Controls.Find("m_ctlRadioInterface", True).Length = 1))
+    End Sub
+
+    ''' <summary>
+    ''' Job 5 (J82): the local site configuration (1000 series) shows the unit's values; a location
+    ''' typed and applied is set on the unit, and the dialog opened again reads it back.
+    ''' </summary>
+    <Fact>
+    Public Sub SiteConfigurationShowsTheUnitAndAppliesTheLocation()
+        Dim dialog As frmCnfgMilRT = m_link.OpenFromMenu(Of frmCnfgMilRT)(Function() m_link.Screen.mnuCfgRtLocal)
+        Assert.True(m_link.WaitFor(Function() dialog.Loaded, 90), "the dialog loaded the unit's data")
+        Assert.Equal("Unit One", m_link.Ui(Function() dialog.txtSysName.Text))
+        Assert.Equal("Site A", m_link.Ui(Function() dialog.txtSysLocation.Text))
+        Assert.Equal("192.0.2.10", m_link.Ui(Function() dialog.txtFirstIp.Text))
+
+        m_link.Ui(Sub() dialog.txtSysLocation.Text = "Roof B")
+        Assert.True(m_link.Ui(Function() Button(dialog, "cmdApply").Enabled), "Apply enabled by the change")
+        m_link.Post(Sub() Button(dialog, "cmdApply").PerformClick())
+        Assert.True(m_link.WaitFor(Function() m_link.Unit.Get("sysLocation") = "Roof B"), "location set on the unit")
+        m_link.Post(Sub() Button(dialog, "cmdOK").PerformClick())
+        Assert.True(m_link.WaitFor(Function() Not dialog.Visible))
+
+        dialog = m_link.OpenFromMenu(Of frmCnfgMilRT)(Function() m_link.Screen.mnuCfgRtLocal)
+        Assert.True(m_link.WaitFor(Function() dialog.Loaded, 90))
+        Assert.Equal("Roof B", m_link.Ui(Function() dialog.txtSysLocation.Text))
+        m_link.CloseDialogs()
+        m_link.Unit.Set("sysLocation", "Site A")
+    End Sub
+
+    ''' <summary>Job 3: each menu item opens the dialog its name says.</summary>
+    <Theory>
+    <InlineData("mnuAbout", "frmAbout")>
+    <InlineData("mnuPreferences", "frmOptions")>
+    <InlineData("mnuPassword", "frmPassword")>
+    <InlineData("mnuLocalActiveAlarms", "frmActiveAlarms")>
+    <InlineData("mnuToolsPM", "frmPerformanceMonitor1000")>
+    <InlineData("mnuComboConfiguration", "frmComboConfig1800")>
+    <InlineData("mnuHelpInfo", "frmGetDiagnostics")>
+    <InlineData("mnuUpdates", "frmUpdates")>
+    Public Sub MenuItemOpensItsDialog(ByVal menu As String, ByVal dialog As String)
+        Dim item As ToolStripMenuItem = m_link.Ui(Function() DirectCast(GetType(frmMDI).GetProperty(menu, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(m_link.Screen), ToolStripMenuItem))
+        m_link.Post(Sub() item.PerformClick())
+        Assert.True(m_link.WaitFor(Function() Application.OpenForms.Cast(Of Form)().Any(Function(f) f.GetType().Name = dialog AndAlso f.Visible)), dialog & " opened")
+        m_link.CloseDialogs()
+    End Sub
+
+    ''' <summary>Job 3: the toolbar's buttons do what their menu items do.</summary>
+    <Theory>
+    <InlineData("SiteLocalConfigureBtn", "frmCnfgMilRT")>
+    <InlineData("GetLinkInfoBtn", "frmGetDiagnostics")>
+    Public Sub ToolbarButtonOpensItsDialog(ByVal button As String, ByVal dialog As String)
+        m_link.Post(Sub()
+                        Dim toolbar As ToolBar = DirectCast(m_link.Screen.Controls.Find("MainToolb", True)(0), ToolBar)
+                        Dim pressed As ToolBarButton = toolbar.Buttons.Cast(Of ToolBarButton)().First(Function(b) b.Name = button)
+                        GetType(ToolBar).GetMethod("OnButtonClick", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(toolbar, {New ToolBarButtonClickEventArgs(pressed)})
+                    End Sub)
+        Assert.True(m_link.WaitFor(Function() Application.OpenForms.Cast(Of Form)().Any(Function(f) f.GetType().Name = dialog AndAlso f.Visible)), dialog & " opened")
+        m_link.CloseDialogs()
+    End Sub
+
+    ''' <summary>Job 3: Clear Events asks first, then empties the event log.</summary>
+    <Fact>
+    Public Sub ClearEventsAsksThenEmptiesTheEventLog()
+        m_link.Messages.Clear()
+        m_link.Post(Sub() m_link.Screen.mnuLogClear.PerformClick())
+        Assert.True(m_link.WaitFor(Function() m_link.Messages.Count > 0), "asked")
+        Assert.Contains(GlobalConsts.WmuxAskClearLog, m_link.Messages)
+        Assert.True(m_link.WaitFor(Function() EventCount(m_link.Screen) = 0), "log emptied")
+    End Sub
+
+    ''' <summary>Job 6: frmClock raises UpdateTime when the site's time is read again.</summary>
+    <Fact>
+    Public Sub ClockRaisesUpdateTime()
+        Dim raised As Boolean = m_link.Ui(Function()
+                                              Dim got As Boolean
+                                              Using clock As New frmClock("Site A", New Date(2020, 5, 1, 12, 0, 0))
+                                                  AddHandler clock.UpdateTime, Sub(ByRef dt As Date) got = True
+                                                  clock.Show()
+                                                  clock.btnRefresh.PerformClick()
+                                              End Using
+                                              Return got
+                                          End Function)
+        Assert.True(raised)
+    End Sub
+
+    Private Shared Function Button(ByVal form As Form, ByVal name As String) As Button
+        Return DirectCast(form.Controls.Find(name, True)(0), Button)
+    End Function
+
+    ''' <summary>The rows of the main screen's event log (025's trap viewer grid).</summary>
+    Private Shared Function EventCount(ByVal screen As frmMDI) As Integer
+        Dim viewer As Control = screen.Controls.Find("ctlTrapsViewer", True).FirstOrDefault()
+        If viewer Is Nothing Then viewer = DirectCast(screen.TrapViewer, Control)
+        Return viewer.Controls.Find("dataGridView1", True).OfType(Of DataGridView)().Sum(Function(g) g.Rows.Cast(Of DataGridViewRow)().Count(Function(r) Not r.IsNewRow))
+    End Function
+End Class
+
+<CollectionDefinition("SeltaVel link")>
+Public Class SeltaVelLinkCollection
+    Implements ICollectionFixture(Of SeltaVelLink)
+End Class
+
+''' <summary>
+''' The unit, the services 004's bootstrapper registers, one login, and the main screen running on
+''' a UI thread of its own for the collection. Message boxes the code shows are answered Yes/OK
+''' and their texts kept.
+''' </summary>
+Public NotInheritable Class SeltaVelLink
+    Implements IDisposable
+
+    Public Unit As UnitAgent
+    Public Settings As IRuntimeSettings
+    Public Controller As CBLController
+    Public Screen As frmMDI
+    Public ReadOnly Messages As New List(Of String)
+    Private m_host As Form
+    Private m_ui As CUIManager
+    Private m_thread As Thread
+    Private ReadOnly m_services As New Dictionary(Of Type, Object)
+
+    Public Sub New()
+        SeltaVelWpfTypes.Offer()
+        Start()
+    End Sub
+
+    <MethodImpl(MethodImplOptions.NoInlining)>
+    Private Sub Start()
+        Unit = New UnitAgent(New UnitOptions With {
+            .Port = 0,
+            .MibFile = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Files", "Mib.txt"),
+            .Product = "oduIntegratedAntenna",
+            .Rows = 3})
+        ' A unit of release 7.90 (the last before central-frequency channel lists).
+        Unit.Set("winlink1000OduAdmSnmpAgentVersion", "7")
+        Unit.Set("winlink1000OduAdmSnmpAgentMinorVersion", "90")
+        Unit.Set("winlink1000OduAirSesState", CInt(GlobalConsts.eLinkStatus.eRadioActive).ToString())
+        Unit.Set("sysLocation", "Site A")
+        Unit.Set("sysName", "Unit One")
+        Unit.Set("winlink1000OduAirSSID", "LINK0007")
+        Unit.Set("winlink1000OduAdmLinkName", "Link 7")
+        ' The unit's own configured addresses (documentation range; never contacted).
+        Unit.Set("winlink1000OduAdmAddres", "192.0.2.10")
+        Unit.Set("winlink1000OduAdmMask", "255.255.255.0")
+        Unit.Set("winlink1000OduAdmGateway", "192.0.2.1")
+        Unit.Set("winlink1000OduAgnNTPCfgTimeServerIP", "192.0.2.1")
+        Unit.Start()
+
+        Settings = FakeSettings.Create()
+        Dim values As Dictionary(Of String, Object) = FakeSettings.Values(Settings)
+        values("RecentIpAddresses") = New List(Of String) From {"127.0.0.1"}
+        values("MonitorInterval") = 2000
+        values("Timeout") = 2000
+        values("LoginSnmpVersion") = GlobalConsts.SnmpMode.V2
+        values("UserType") = GlobalConsts.eUserType.Installer
+
+        ' InitApplication reads the product information from Application.StartupPath\Files\info.dat.
+        Dim files As String = Path.Combine(Application.StartupPath, "Files")
+        Directory.CreateDirectory(files)
+        If Not File.Exists(Path.Combine(files, "info.dat")) Then
+            File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Files", "info.dat"), Path.Combine(files, "info.dat"))
+        End If
+
+        Controller = New CBLController()
+        m_services(GetType(IRuntimeSettings)) = Settings
+        m_services(GetType(ISwuSettings)) = Settings
+        m_services(GetType(IDataAccess)) = Controller
+        m_services(GetType(IServiceLocator)) = New AdministrationLocator()
+        m_services(GetType(IDebugHsuMultiplier)) = New DebugHsuMultiplier()
+        UseServices()
+
+        Dim started As New ManualResetEvent(False)
+        Controller.InitApplication(New String() {"RENRELORManager.exe"}, Sub(e) started.Set())
+        started.WaitOne(10000)
+        Dim loggedIn As New ManualResetEvent(False)
+        Controller.Login(New LoginParams With {.IpAddress = "127.0.0.1", .OduEndPointPort = Unit.Port, .ReadOnlyCommunity = "public",
+                                               .ReadWriteCommunity = "private", .UserType = GlobalConsts.eUserType.Installer,
+                                               .LoginSnmpVersion = GlobalConsts.SnmpMode.V2}, True, Sub(e) loggedIn.Set())
+        loggedIn.WaitOne(30000)
+
+        ' The main screen on its UI thread: 016 hosts frmMDI and calls RunMainForm(True).
+        Dim ready As New ManualResetEvent(False)
+        m_thread = New Thread(Sub()
+                                  m_host = New Form With {.Width = 1100, .Height = 700, .Text = "host"}
+                                  Dim provider As New Ptp2KStandAloneProvider()
+                                  Screen = DirectCast(provider.MainForm, frmMDI)
+                                  Screen.Dock = DockStyle.Fill
+                                  m_host.Controls.Add(Screen)
+                                  m_ui = DirectCast(provider.UIManager, CUIManager)
+                                  m_ui.MainForm = Screen
+                                  Dim answer As New System.Windows.Forms.Timer With {.Interval = 200}
+                                  AddHandler answer.Tick, AddressOf AnswerMessageBoxes
+                                  answer.Start()
+                                  AddHandler m_host.Shown, Sub()
+                                                               ready.Set()
+                                                               m_ui.RunMainForm(True)
+                                                           End Sub
+                                  Application.Run(m_host)
+                              End Sub)
+        m_thread.SetApartmentState(ApartmentState.STA)
+        m_thread.IsBackground = True
+        m_thread.Start()
+        ready.WaitOne(30000)
+        ' RunMainForm shows its progress dialog until the link's first data has arrived.
+        WaitFor(Function() Not Application.OpenForms.Cast(Of Form)().Any(Function(f) f.GetType().Name = "ProgressFrm" AndAlso f.Visible), 60)
+    End Sub
+
+    Public Sub UseServices()
+        IoC.GetInstance = Function(type As Type, key As String)
+                              Dim service As Object = Nothing
+                              m_services.TryGetValue(type, service)
+                              Return service
+                          End Function
+    End Sub
+
+    ''' <summary>Runs on the UI thread and returns its result.</summary>
+    Public Function Ui(Of T)(ByVal work As Func(Of T)) As T
+        Return DirectCast(m_host.Invoke(work), T)
+    End Function
+
+    Public Sub Ui(ByVal work As Action)
+        m_host.Invoke(work)
+    End Sub
+
+    ''' <summary>Queues work on the UI thread and returns at once (a click that opens a modal dialog).</summary>
+    Public Sub Post(ByVal work As Action)
+        m_host.BeginInvoke(work)
+    End Sub
+
+    ''' <summary>Polls a condition on the UI thread for up to the given seconds.</summary>
+    Public Function WaitFor(ByVal condition As Func(Of Boolean), Optional ByVal seconds As Integer = 30) As Boolean
+        Dim clock As Stopwatch = Stopwatch.StartNew()
+        Do
+            Try
+                If Ui(condition) Then Return True
+            Catch ex As Exception
+            End Try
+            Thread.Sleep(250)
+        Loop While clock.Elapsed.TotalSeconds < seconds
+        Return False
+    End Function
+
+    ''' <summary>Clicks a menu item and returns the dialog of the given type it opens.</summary>
+    Public Function OpenFromMenu(Of T As Form)(ByVal item As Func(Of ToolStripMenuItem)) As T
+        Dim menu As ToolStripMenuItem = Ui(item)
+        Post(Sub() menu.PerformClick())
+        Dim dialog As T = Nothing
+        WaitFor(Function()
+                    dialog = Application.OpenForms.OfType(Of T)().FirstOrDefault(Function(f) f.Visible)
+                    Return dialog IsNot Nothing
+                End Function)
+        Assert.NotNull(dialog)
+        Return dialog
+    End Function
+
+    ''' <summary>Closes the dialogs above the main screen, as their close boxes do.</summary>
+    Public Sub CloseDialogs()
+        For i As Integer = 1 To 5
+            Dim open As Boolean = Ui(Function()
+                                         Dim dialogs As List(Of Form) = Application.OpenForms.Cast(Of Form)().Where(Function(f) f IsNot m_host AndAlso f.Visible).ToList()
+                                         For Each dialog As Form In dialogs
+                                             dialog.Close()
+                                         Next
+                                         Return dialogs.Count > 0
+                                     End Function)
+            If Not open Then Return
+            Thread.Sleep(500)
+        Next
+    End Sub
+
+    Private Sub AnswerMessageBoxes(ByVal sender As Object, ByVal e As EventArgs)
+        For Each form As Form In Application.OpenForms.Cast(Of Form)().ToList()
+            If form.GetType().Name = "MessageBoxForm" AndAlso form.Visible Then
+                Dim text As FieldInfo = form.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
+                SyncLock Messages
+                    Messages.Add(If(text Is Nothing, form.Text, CStr(text.GetValue(form))))
+                End SyncLock
+                form.DialogResult = DialogResult.Yes
+            End If
+        Next
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Try
+            If m_host IsNot Nothing Then
+                CloseDialogs()
+                Ui(Sub()
+                       m_ui.ClearMonitor()
+                       m_host.Close()
+                   End Sub)
+            End If
+            m_thread.Join(10000)
+        Catch ex As Exception
+        End Try
+        Try
+            Controller.Logout()
+        Catch ex As Exception
+        End Try
+        Unit.Dispose()
+    End Sub
+
+    ''' <summary>The program's service locator (004's), for the one service the data layer asks of it.</summary>
+    Private NotInheritable Class AdministrationLocator
+        Implements IServiceLocator
+
+        Private ReadOnly m_administration As New AppAdministrationService()
+
+        Public Function ServiceFactory(Of T As {Class, IServiceFactory})() As T Implements IServiceLocator.ServiceFactory
+            Return TryCast(m_administration, T)
+        End Function
+    End Class
+End Class
+
+''' <summary>Settings stand-in: a property keeps what is set, an unset one reads as its type's default.</summary>
+Public NotInheritable Class FakeSettings
+    Inherits System.Runtime.Remoting.Proxies.RealProxy
+    Implements System.Runtime.Remoting.IRemotingTypeInfo
+
+    Private ReadOnly m_values As New Dictionary(Of String, Object)
+    Private ReadOnly m_events As New Dictionary(Of String, [Delegate])
+
+    Private Sub New()
+        MyBase.New(GetType(IRuntimeSettings))
+    End Sub
+
+    Public Property TypeName() As String Implements System.Runtime.Remoting.IRemotingTypeInfo.TypeName
+
+    Public Function CanCastTo(ByVal fromType As Type, ByVal o As Object) As Boolean Implements System.Runtime.Remoting.IRemotingTypeInfo.CanCastTo
+        Return fromType.IsAssignableFrom(GetType(IRuntimeSettings))
+    End Function
+
+    Public Shared Function Create() As IRuntimeSettings
+        Return DirectCast(New FakeSettings().GetTransparentProxy(), IRuntimeSettings)
+    End Function
+
+    Public Shared Function Values(ByVal proxy As Object) As Dictionary(Of String, Object)
+        Return DirectCast(System.Runtime.Remoting.RemotingServices.GetRealProxy(proxy), FakeSettings).m_values
+    End Function
+
+    Public Overrides Function Invoke(ByVal msg As System.Runtime.Remoting.Messaging.IMessage) As System.Runtime.Remoting.Messaging.IMessage
+        Dim callMessage As System.Runtime.Remoting.Messaging.IMethodCallMessage = DirectCast(msg, System.Runtime.Remoting.Messaging.IMethodCallMessage)
+        Dim method As MethodInfo = DirectCast(callMessage.MethodBase, MethodInfo)
+        Dim name As String = method.Name
+        Dim result As Object = Nothing
+        SyncLock m_values
+            If name = "Equals" Then
+                result = ReferenceEquals(GetTransparentProxy(), callMessage.Args(0))
+            ElseIf name = "GetHashCode" Then
+                result = GetHashCode()
+            ElseIf name.StartsWith("set_") AndAlso callMessage.ArgCount = 1 Then
+                m_values(name.Substring(4)) = callMessage.Args(0)
+            ElseIf name.StartsWith("get_") AndAlso callMessage.ArgCount = 0 Then
+                m_values.TryGetValue(name.Substring(4), result)
+            ElseIf name.StartsWith("add_") Then
+                Dim added As [Delegate] = Nothing
+                m_events.TryGetValue(name.Substring(4), added)
+                m_events(name.Substring(4)) = [Delegate].Combine(added, DirectCast(callMessage.Args(0), [Delegate]))
+            ElseIf name.StartsWith("remove_") Then
+                Dim removed As [Delegate] = Nothing
+                m_events.TryGetValue(name.Substring(7), removed)
+                m_events(name.Substring(7)) = [Delegate].Remove(removed, DirectCast(callMessage.Args(0), [Delegate]))
+            End If
+        End SyncLock
+        If result Is Nothing AndAlso method.ReturnType.IsValueType AndAlso method.ReturnType IsNot GetType(Void) Then
+            result = Activator.CreateInstance(method.ReturnType)
+        End If
+        Return New System.Runtime.Remoting.Messaging.ReturnMessage(result, Nothing, 0, callMessage.LogicalCallContext, callMessage)
+    End Function
+End Class
+
+''' <summary>
+''' Hands Mono the four WPF types that the signatures of IRuntimeSettings and 018/019's converters
+''' name (like tests/UnitTests' WpfTypesForMono): Color, MessageBoxResult, IValueConverter and
+''' IMultiValueConverter, made in memory when those assemblies ask for PresentationCore or
+''' PresentationFramework.
+''' </summary>
+Public NotInheritable Class SeltaVelWpfTypes
+    Private Shared ReadOnly Made As New Dictionary(Of String, Assembly)
+    Private Shared m_offered As Boolean
+
+    Public Shared Sub Offer()
+        SyncLock Made
+            If m_offered Then Return
+            m_offered = True
+        End SyncLock
+        AddHandler AppDomain.CurrentDomain.AssemblyResolve, AddressOf Resolve
+    End Sub
+
+    Private Shared Function Resolve(ByVal sender As Object, ByVal e As ResolveEventArgs) As Assembly
+        Dim name As String = New AssemblyName(e.Name).Name
+        Dim by As String = If(e.RequestingAssembly Is Nothing, Nothing, e.RequestingAssembly.GetName().Name)
+        If (name <> "PresentationCore" AndAlso name <> "PresentationFramework") OrElse
+           (by <> "WmuxCommonCS" AndAlso by <> "WmuxDALCommon" AndAlso by <> "WmuxBusinessLogic") Then
+            Return Nothing
+        End If
+        SyncLock Made
+            Dim result As Assembly = Nothing
+            If Not Made.TryGetValue(name, result) Then
+                result = Make(name)
+                Made(name) = result
+            End If
+            Return result
+        End SyncLock
+    End Function
+
+    Private Shared Function Make(ByVal name As String) As Assembly
+        Dim made As AssemblyBuilder = AppDomain.CurrentDomain.DefineDynamicAssembly(New AssemblyName(name) With {.Version = New Version(4, 0, 0, 0)}, AssemblyBuilderAccess.Run)
+        Dim [module] As ModuleBuilder = made.DefineDynamicModule(name)
+        If name = "PresentationCore" Then
+            Dim color As TypeBuilder = [module].DefineType("System.Windows.Media.Color", TypeAttributes.Public Or TypeAttributes.Sealed Or TypeAttributes.SequentialLayout, GetType(ValueType))
+            For Each channel As String In {"A", "R", "G", "B"}
+                color.DefineField(channel, GetType(Byte), FieldAttributes.Public)
+            Next
+            color.CreateType()
+        Else
+            Dim result As EnumBuilder = [module].DefineEnum("System.Windows.MessageBoxResult", TypeAttributes.Public, GetType(Integer))
+            result.DefineLiteral("None", 0)
+            result.DefineLiteral("OK", 1)
+            result.DefineLiteral("Cancel", 2)
+            result.DefineLiteral("Yes", 6)
+            result.DefineLiteral("No", 7)
+            result.CreateType()
+            Converter([module], "System.Windows.Data.IValueConverter", GetType(Object))
+            Converter([module], "System.Windows.Data.IMultiValueConverter", GetType(Object()))
+        End If
+        Return made
+    End Function
+
+    ''' <summary>object Convert(value(s), Type, object, CultureInfo); ConvertBack(object, Type or Type[], object, CultureInfo).</summary>
+    Private Shared Sub Converter(ByVal [module] As ModuleBuilder, ByVal name As String, ByVal values As Type)
+        Dim type As TypeBuilder = [module].DefineType(name, TypeAttributes.Public Or TypeAttributes.Interface Or TypeAttributes.Abstract)
+        Const abstractMethod As MethodAttributes = MethodAttributes.Public Or MethodAttributes.Abstract Or MethodAttributes.Virtual Or MethodAttributes.HideBySig Or MethodAttributes.NewSlot
+        type.DefineMethod("Convert", abstractMethod, GetType(Object), {values, GetType(Type), GetType(Object), GetType(CultureInfo)})
+        type.DefineMethod("ConvertBack", abstractMethod, values, {GetType(Object), If(values Is GetType(Object), GetType(Type), GetType(Type())), GetType(Object), GetType(CultureInfo)})
+        type.CreateType()
+    End Sub
+End Class
