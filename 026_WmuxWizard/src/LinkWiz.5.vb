@@ -439,7 +439,7 @@ Partial Public Class LinkWiz
     Private Sub CleanErrors(ByRef myPage As WizardPage)
 
         Try
-            For Each ctr As Control In myPage.Controls
+            For Each ctr As Control In myPage.Controls.Cast(Of Control)().ToList()  ' a copy: under Mono SetError adds icon controls to the page
                 Me.setControlError(ctr, "")
             Next
         Catch ex As Exception

@@ -165,7 +165,7 @@ Partial Public Class LinkWizd2000
 
         Try
             Dim oControl As Control
-            For Each oControl In myPage.Controls
+            For Each oControl In myPage.Controls.Cast(Of Control)().ToList()  ' a copy: under Mono SetError adds icon controls to the page
                 setControlError(oControl, "")
             Next
 

@@ -21,7 +21,7 @@ Public NotInheritable Class UiScript
     Public StepError As Exception
     ''' <summary>After this long the script gives up: it closes the open forms, so that the test
     ''' fails instead of hanging.</summary>
-    Public TimeoutMs As Integer = 45000
+    Public TimeoutMs As Integer = 40000
     Private ReadOnly m_clock As New Diagnostics.Stopwatch()
 
     ''' <summary>Actions are posted through this control's message queue instead of running inside
