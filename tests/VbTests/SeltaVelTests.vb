@@ -195,7 +195,7 @@ Public NotInheritable Class SeltaVelLink
     Private ReadOnly m_services As New Dictionary(Of Type, Object)
 
     Public Sub New()
-        SeltaVelWpfTypes.Offer()
+        WpfTypesForMono.Offer()
         Start()
     End Sub
 
@@ -441,72 +441,4 @@ Public NotInheritable Class FakeSettings
         End If
         Return New System.Runtime.Remoting.Messaging.ReturnMessage(result, Nothing, 0, callMessage.LogicalCallContext, callMessage)
     End Function
-End Class
-
-''' <summary>
-''' Hands Mono the four WPF types that the signatures of IRuntimeSettings and 018/019's converters
-''' name (like tests/UnitTests' WpfTypesForMono): Color, MessageBoxResult, IValueConverter and
-''' IMultiValueConverter, made in memory when those assemblies ask for PresentationCore or
-''' PresentationFramework.
-''' </summary>
-Public NotInheritable Class SeltaVelWpfTypes
-    Private Shared ReadOnly Made As New Dictionary(Of String, Assembly)
-    Private Shared m_offered As Boolean
-
-    Public Shared Sub Offer()
-        SyncLock Made
-            If m_offered Then Return
-            m_offered = True
-        End SyncLock
-        AddHandler AppDomain.CurrentDomain.AssemblyResolve, AddressOf Resolve
-    End Sub
-
-    Private Shared Function Resolve(ByVal sender As Object, ByVal e As ResolveEventArgs) As Assembly
-        Dim name As String = New AssemblyName(e.Name).Name
-        Dim by As String = If(e.RequestingAssembly Is Nothing, Nothing, e.RequestingAssembly.GetName().Name)
-        If (name <> "PresentationCore" AndAlso name <> "PresentationFramework") OrElse
-           (by <> "WmuxCommonCS" AndAlso by <> "WmuxDALCommon" AndAlso by <> "WmuxBusinessLogic") Then
-            Return Nothing
-        End If
-        SyncLock Made
-            Dim result As Assembly = Nothing
-            If Not Made.TryGetValue(name, result) Then
-                result = Make(name)
-                Made(name) = result
-            End If
-            Return result
-        End SyncLock
-    End Function
-
-    Private Shared Function Make(ByVal name As String) As Assembly
-        Dim made As AssemblyBuilder = AppDomain.CurrentDomain.DefineDynamicAssembly(New AssemblyName(name) With {.Version = New Version(4, 0, 0, 0)}, AssemblyBuilderAccess.Run)
-        Dim [module] As ModuleBuilder = made.DefineDynamicModule(name)
-        If name = "PresentationCore" Then
-            Dim color As TypeBuilder = [module].DefineType("System.Windows.Media.Color", TypeAttributes.Public Or TypeAttributes.Sealed Or TypeAttributes.SequentialLayout, GetType(ValueType))
-            For Each channel As String In {"A", "R", "G", "B"}
-                color.DefineField(channel, GetType(Byte), FieldAttributes.Public)
-            Next
-            color.CreateType()
-        Else
-            Dim result As EnumBuilder = [module].DefineEnum("System.Windows.MessageBoxResult", TypeAttributes.Public, GetType(Integer))
-            result.DefineLiteral("None", 0)
-            result.DefineLiteral("OK", 1)
-            result.DefineLiteral("Cancel", 2)
-            result.DefineLiteral("Yes", 6)
-            result.DefineLiteral("No", 7)
-            result.CreateType()
-            Converter([module], "System.Windows.Data.IValueConverter", GetType(Object))
-            Converter([module], "System.Windows.Data.IMultiValueConverter", GetType(Object()))
-        End If
-        Return made
-    End Function
-
-    ''' <summary>object Convert(value(s), Type, object, CultureInfo); ConvertBack(object, Type or Type[], object, CultureInfo).</summary>
-    Private Shared Sub Converter(ByVal [module] As ModuleBuilder, ByVal name As String, ByVal values As Type)
-        Dim type As TypeBuilder = [module].DefineType(name, TypeAttributes.Public Or TypeAttributes.Interface Or TypeAttributes.Abstract)
-        Const abstractMethod As MethodAttributes = MethodAttributes.Public Or MethodAttributes.Abstract Or MethodAttributes.Virtual Or MethodAttributes.HideBySig Or MethodAttributes.NewSlot
-        type.DefineMethod("Convert", abstractMethod, GetType(Object), {values, GetType(Type), GetType(Object), GetType(CultureInfo)})
-        type.DefineMethod("ConvertBack", abstractMethod, values, {GetType(Object), If(values Is GetType(Object), GetType(Type), GetType(Type())), GetType(Object), GetType(CultureInfo)})
-        type.CreateType()
-    End Sub
 End Class

@@ -15,8 +15,10 @@ Friend NotInheritable Class WpfTypesForMono
     Private Shared s_offered As Boolean
 
     Public Shared Sub Offer()
-        If s_offered Then Return
-        s_offered = True
+        SyncLock Made
+            If s_offered Then Return
+            s_offered = True
+        End SyncLock
         AddHandler AppDomain.CurrentDomain.AssemblyResolve, AddressOf Resolve
     End Sub
 
