@@ -90,14 +90,17 @@ namespace WmuxCommonCS
             eRetrieveHssEthDiscovery, eRetrieveSnmpDiscoveryOperMode, PRE_SPECTRUM, HQOS, BRIDGE_COLLECTION, ODU_PORT_VLAN_CONFIGURATIONS,
             IDU_PORT_VLAN_MEMBERSHIP, RADIO_TX_STATE, RADIO_TX_STATE2, CRC_ERRORS, TRANSMIT_DROPS, ETHERNET_PORTS_STATUS, SITE_DISCOVERY_PROCESS,
             linkStateRestart, CMI_MESSAGES, LoadEventsLog, UpdateLinkStatus, eSendChat }
-        public enum eBusinessLogicTypes { eNone, none = eNone, eSNMP_TYPE, eNORMAL_TYPE, BLUI, eSingle, eMulti, SwuPrimaryNmsMode,
+        public enum eBusinessLogicTypes { eNone, none = eNone, eNORMAL_TYPE, BLUI, eSingle, eMulti, SwuPrimaryNmsMode,
             SwuReceiveHardwareManufacturingList, MULTIPLE_ATTR_GET, SIMPLE_GET, PERIODIC_ATTR_SET, HBS, Data, SoftwareUpgrade, BLMQueryResponse,
-            BLUpdateOnce, blInit, Init, UI, MIB, GeneralConfigurationBL, SNMPGet, SNMPSet, eBLT_WMUX_CLIENT, Utility, Configuration, SERVICE_BL,
+            BLUpdateOnce, blInit, Init, UI, GeneralConfigurationBL, SNMPGet, SNMPSet, eBLT_WMUX_CLIENT, Utility, Configuration, SERVICE_BL,
             CONFIG_BL, UI_REQUEST, ALWAYS_REQUEST, MPMainBL, StatusMsgs, Changes, Other, Undefined, SWU, eSWULogic = SWU, MultiGetType, Unknown,
             eUnknown = Unknown, Device, NOT_KNOWN, CLEAR_LOOPBACK, Wmux, Rtc, Status, DO_NOT_LOG, SystemSelection, BL_GET_REQUEST,
             BL_auto_manual, eDiagnostics, BLTypeCPM, BLTypeAPM,
             // The set that 019's detector waits on (the SNMP service answers the UI kind with UISetResponseArrived).
-            BL_SET_REQUEST = BLUI }
+            BL_SET_REQUEST = BLUI,
+            // The requests that wait for their answer (008 DeviceBase's gets and sets, 009 CCpeManagerDirect's
+            // alignment reads): the service answers the UI kind through UIResponseArrived / UISetResponseArrived.
+            eSNMP_TYPE = BLUI, MIB = BLUI }
         public enum eCBWACSStates { eCBWACSStateNone, NotSupported, NotSelected, Selected, Configured, eCBWACSStateShouldBeAdded,
             eCBWACSStateAlreadyAssigned, eEnabled, ENABLED = eEnabled, eRestricted, eAutoDisabled, ENABLED_NO_ACS, ENABLED_ACS_SUPPORTED, CBW5,
             CBW10, CBW20, eCBWBlocked }
@@ -326,7 +329,7 @@ namespace WmuxCommonCS
             // 009's device models ask for, answer and pass on (sector and point-to-point data layers).
             Monitor, HbsGettingCompressedMonitor = Monitor, bts_regular = Monitor, LinksMonitor = Monitor,
             stMpHaveHeadConfig = Monitor, GET_RAW_MONITOR_VALUES = Monitor, wm_BpmpMpBasicHierarchyGet = Monitor,
-            MonitoringAttributes = Monitor, MonitorQuery = Monitor, eMonitor = Monitor, monitor_stage = Monitor, Init_Bts, Init_Cpe, Agent,
+            MonitoringAttributes = Monitor, MonitorQuery = Monitor, eMonitor = Monitor, monitor_stage = Monitor, Init_Bts, Agent,
             AgtVersTest = Agent, stFirstTime = Agent, AGENT = Agent, PostAgent, PnmTestQuery = PostAgent,
             POST_AGENT = PostAgent, Site, Links, ChangesCounter_Bts, ChangesCounter_Cpe, CpeRegister, CPERegisterQuery = CpeRegister,
             PortConnections, PortConnectionsQuery = PortConnections, CpeRegisterConfig, CPERegisterConfigQuery = CpeRegisterConfig,
@@ -340,7 +343,7 @@ namespace WmuxCommonCS
             PerfMonIntervalData = PerfMon_IntervalData, PerfMon_DayData, PerfMonDayData = PerfMon_DayData, PerfMonThreshold, SpectrumViewData,
             PreSpectrumViewData, SpectrumFrequencyData, BandPlanConfigData, PreSiteConfig, PreSiteConfigStage = PreSiteConfig,
             PreSiteConfigQuery = PreSiteConfig, cookieData, MonitorRestricted, GPSData, GpsDataStage = GPSData, BandMismatch,
-            BandMismatchStage = BandMismatch, Alignment_AngleData, Alignment_LastReportStateData, Alignment_FinalData,
+            BandMismatchStage = BandMismatch, Alignment_FinalData,
             AlignmentFinalDataStage = Alignment_FinalData, MobilityCpeIds, ChangesCounter, CbwInitData, PtpRemoteData,
             PTP_RemoteDataQuery = PtpRemoteData, FreqIdSubBands, SC_Get, SC_Init, ATPC_Init, AtpcInit = ATPC_Init, AutomaticAlignment,
             ChangesCounter_BtsRemote, LocalChannelSetting, ComboChannelSettings, SoftwareUpgrade_Status, SoftwareUpgrade_Error,
@@ -350,7 +353,7 @@ namespace WmuxCommonCS
             COMMON_RadiusAuthenticationAccess, COMMON_UserManagement, COMMON_InitialHandshaking, LocalConnectionModes, eQS_GET_COMPRESSED_BAND,
             eQS_SHOW_RADIUS_AUTHENTICATION, SubProjectTypeStage, SUB_PROJECT_TYPE = SubProjectTypeStage, SubprojectType = SubProjectTypeStage,
             ChangesCounterCpesQuery, ChangesCounterLinkQuery, ReadConfSite, ReadConfSiteTable, AlignmentLastReportStateStage, MobilityStage,
-            Init_Sync, eQS_KPI_REPORT, eQUERY_SET, eQUERY_PROG_REPORT_INFO, eQUERY_GET_AGENT_VERSION, eQUERY_GET_AGENT_VERSION_SIXTEEN,
+            Init_Sync, eQS_KPI_REPORT, eQUERY_PROG_REPORT_INFO, eQUERY_GET_AGENT_VERSION, eQUERY_GET_AGENT_VERSION_SIXTEEN,
             eQUERY_GET_SW_PRODUCT_INFO, eQUERY_DEVICE_IDENTIFICATION, eQUERY_DEVICE_FW_VERSION, eQUERY_AGENT_VERSION,
             AgentVersionQuery = eQUERY_AGENT_VERSION, eQUERY_MAINT_ODU, eQUERY_MAINT_ODU_HARDWARE, eQUERY_MAINT_IDU_PLM, eQUERY_MAINT_IDU,
             eQUERY_IDU_LICENSE_KEY, eQUERY_GENERATE_REQ_LICENSE_KEY, eQUERY_SNMP_MANAGMENT_COM, eQUERY_EXTERNAL_RT, eQUERY_RBL_BOARD_TELECOM,
@@ -388,8 +391,7 @@ namespace WmuxCommonCS
             wm_BpmpMpBasicServiceCategoryIndexPppoeGet, wm_BpmpMpBasicServiceCategoryPppoeGet, wm_BpmpMpDiagnosticBitHbsCpesGet,
             wm_BpmpMpDiagnosticBcuGetLinkStatus, BtsGettingCpeStatusOpenLoop, ReadCpeData,
             ReadCpeDataAndResource, ReadBtsStatus, StartTxPower, StartRSL, ReadGreenField, SRV_SYNC, BTS_LINK_CONFIG, BTS_GPS_MONITOR, CRP_REG_CONIG,
-            CPE_DEVICE_DATA_INIT, COUNTERS_UPDATE, CPE_BIT_FAILED, CPE_STATS_UPDATE, ALIGNMENT_INIT, ALIGNMENT_MANUAL_ANGLE, ALIGNMENT_LAST_REPORT,
-            ALIGNMENT_FINAL, PRE_TILT, CHANNEL_ADMIN_STATE, ChannelAdminState = CHANNEL_ADMIN_STATE, ComboPage, S0101ConfigCounter,
+            COUNTERS_UPDATE, CPE_BIT_FAILED, CPE_STATS_UPDATE, PRE_TILT, CHANNEL_ADMIN_STATE, ChannelAdminState = CHANNEL_ADMIN_STATE, ComboPage, S0101ConfigCounter,
             S0102SMRegistrationTimeout, S0205ThresholdsPerfMonCurrent, S0207ThresholdsPerfMon15MinutesIntervalDay,
             S0206ThresholdsPerfMon15MinutesInterval, S0209ThresholdsRemotePerfMonThreshold, S0402BVlanTableSupported, S0519CpeGeoLocationsInfo,
             S0508HssUpaIpTable, S0507HssMonitor, S0511HssAssosiatedCU, S0510HssAssosiatedCUDescription, S0509HssDiscoverOdu,
@@ -478,8 +480,14 @@ namespace WmuxCommonCS
             VXWORKS2LINUX = SoftwareUpgrade_SwuVxWorks2Linux, STAGE_GET_VX_WORKS_2_LINUX_STATUS = SoftwareUpgrade_SwuVxWorks2Linux,
             UPDATE_SWU_STATUS = UlcSwuStatus, ULC_SW_STATUS = UlcSwuStatus, UPDATE_SWU_ERROR = UlcSwuError, ULC_SW_ERROR = UlcSwuError,
             UPDATE_SWU_METADATA = UlcSwuMetadata, ULC_SW_METADATA = UlcSwuMetadata, SWUPDATE_CONFIRM = ManagerIp, eUpdateCpeManagerIp = ManagerIp,
-            // The upgrade devices' sets, answered as the UI set stage (008 SwuSnmpBasedDeviceBase.SetDataRequest).
-            STAGE_SET_RESPONSE = SetConfigParameters}
+            // The upgrade devices' sets and the data layer's (008 SwuSnmpBasedDeviceBase and DeviceBase
+            // SetDataRequest), answered as the UI set stage.
+            STAGE_SET_RESPONSE = SetConfigParameters, eQUERY_SET = SetConfigParameters,
+            // The HSU-direct device's (009 CCpeManagerDirect) init and alignment reads, as the query
+            // catalogue (008 MpQueriesHelper) builds them, and the catalogue's keys for those queries.
+            Init_Cpe = e_Init_CPE, Alignment_AngleData = AlignmentAngleStage, Alignment_LastReportStateData = AlignmentLastReportStateStage,
+            CPE_DEVICE_DATA_INIT = e_Init_CPE, ALIGNMENT_INIT = CbwInitData, ALIGNMENT_MANUAL_ANGLE = AlignmentAngleStage,
+            ALIGNMENT_LAST_REPORT = AlignmentLastReportStateStage, ALIGNMENT_FINAL = AlignmentFinalDataStage}
         public enum eRFPState { SUPPORTED, UNSUPPORTED, Unmonitored, eRFPSNotDefined, PPSCanNotBeSupported, NVOL, OFF, EDONotAvailable }
         public enum eRFPStateGSS { eNotDefined }
         // SNMP error-status codes (RFC 3416: 0 noError, 2 noSuchName, 3 badValue, 4 readOnly, 5 genErr); the manager's own statuses from 100 on

@@ -83,8 +83,8 @@ namespace UnitTests
             string[] results = RunInDomain(null, Alignment.Run);
 
             // Detected as an HSU (012: TypeCPE), then the frequency and bandwidth picked on the page
-            // as the unit's operating channel and channel bandwidth.
-            Assert.Equal(new[] { ((int)GlobalConsts.eProjectType.TypeCPE).ToString(), "5745000", "40000" }, results);
+            // as the unit's operating channel and channel bandwidth, and the unit's answer to the set.
+            Assert.Equal(new[] { ((int)GlobalConsts.eProjectType.TypeCPE).ToString(), "5745000", "40000", "answered" }, results);
         }
 
         // ---- the field tool's side, in its own domain ----
@@ -267,10 +267,13 @@ namespace UnitTests
                             Until(() => page.CurrentCbw != null);
                             page.CurrentCbw = "40";
                             page.CurrentFrequency = "5745.000";
-                            page.PerformSetData(null);
+                            var answered = new ManualResetEventSlim();
+                            page.PerformSetData(answered.Set);
                             Until(() => unit.Get("ChannelBW") == "40000");
                             results.Add(unit.Get("OperationChannel"));
                             results.Add(unit.Get("ChannelBW"));
+                            // The page goes on once the unit has answered the set (008 DeviceBase.SetDataRequest).
+                            results.Add(answered.Wait(Wait) ? "answered" : "no answer");
                         }
                     }
                 }
