@@ -65,8 +65,9 @@ namespace UnitTests
 
                 string[] statuses = RunInDomain("127.0.0.1:" + server.Port, FieldClient.Exchange);
 
-                // The orders file as the server keeps it; an unknown project; the result file upload.
-                Assert.Equal(new[] { (int)WorkingOrderDownloadStatus.Sucess + "", (int)WorkingOrderDownloadStatus.IncorrectProjectIdFound + "", "uploaded" }, statuses);
+                // The orders file as the server keeps it (the status the controller reads as retrieved);
+                // an unknown project; the result file upload.
+                Assert.Equal(new[] { (int)WorkingOrderDownloadStatus.WorkingOrderRetrived + "", (int)WorkingOrderDownloadStatus.IncorrectProjectIdFound + "", "uploaded" }, statuses);
                 Assert.Equal(File.ReadAllBytes(server.OrdersFile(ProjectId)),
                     File.ReadAllBytes(Path.Combine(_root, "WorkingOrders", ProjectId + ".wo")));
                 Assert.Equal("result of order 11", File.ReadAllText(Path.Combine(server.ResultsFolder(ProjectId), FieldClient.ResultFile)));

@@ -6,7 +6,6 @@ namespace WmuxDALIntefaces.Fta.Data
   public enum WorkingOrderDownloadStatus
   {
     Unknown,
-    Success,
     NoConnectionToServer,
     ProjectNotFound,
     NoOrdersAvailable,
@@ -20,11 +19,9 @@ namespace WmuxDALIntefaces.Fta.Data
     ContentNotModified,
     IncorrectFile,
     IncorrectProjectIdFound,
-    LastUpdateStamp,
     MobileNetworkNotConnected,
     NoMatchingCriterion,
     ServerInternalProblem,
-    Sucess,
     UnknownError,
     WifiNetworkNotConnected,
     WorkingOrderRetrived,
@@ -35,5 +32,10 @@ namespace WmuxDALIntefaces.Fta.Data
     ConfigNotchanged = ContentNotModified,
     SoftwareUgradeInProgress = UpgradeRequired,
     CommunicationProblem = ConnectionFailed,
+    // The answers as 009's HTTP helper names them (200: the orders file came; 304: not modified since
+    // the last update stamp), read by the controller and 022 under the names above.
+    Success = WorkingOrderRetrived,
+    Sucess = WorkingOrderRetrived,
+    LastUpdateStamp = ContentNotModified,
   }
 }
