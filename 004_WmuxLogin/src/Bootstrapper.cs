@@ -20,6 +20,9 @@ using WmuxCommonCS;
 using WmuxDALIntefaces;
 using WmuxDALIntefaces.Services;
 using WmuxDALIntefaces.DebugTools;
+using WmuxDALIntefaces.Fta;
+using WmuxDALImpl.Fta;
+using VelmeVan.Pages.ViewModels;
 using ZalmeRio.Ftps;
 
 namespace WmuxLogin
@@ -261,6 +264,7 @@ namespace WmuxLogin
             containerBuilder.RegisterHandler(typeof(IKmzFileCreator), null,
                                              CreateRelevantAssemblyType<IKmzFileCreator>);
             containerBuilder.RegisterSingleton(typeof(FtpsServerWrapper), null, typeof(FtpsServerWrapper));
+            containerBuilder.RegisterSingleton(typeof(IFtaSharedDataService), null, typeof(FtaSharedDataService));
 
             LocalizationManager.GetAssemblyNames = () => new[] { Assembly.Load(WMUX_COMMONCS_DLL).CodeBase };
         }
@@ -467,6 +471,14 @@ namespace WmuxLogin
                 }
 
 
+            }
+            // The field tool (022, WinTouch) has no start of its own: with the argument WINTouch the
+            // program starts it in place of the manager's shell, its window once the controller (009)
+            // has initialised the application.
+            if (e.Args.Contains(GlobalResource.WINTouch.Replace(" ", "")))
+            {
+                IoC.Get<IDataAccess>().FtaController.Init(() => IoC.Get<IWindowManager>().ShowWindow(new HostingWindowViewModel()));
+                return;
             }
             base.OnStartup(sender, e);
         }
