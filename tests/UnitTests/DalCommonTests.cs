@@ -324,6 +324,8 @@ namespace UnitTests
                 var answer = new AutoResetEvent(false);
                 service.ResultsRegistration(results, "127.0.0.1", "0", (sender, e) => { lock (answered) answered.Add(e.QueryStage); answer.Set(); });
                 service.UIResponseArrived += (sender, e) => { lock (answered) answered.Add(e.QueryStage); answer.Set(); };
+                // The set's answer, which DeviceBase.SetDataRequest waits for.
+                service.UISetResponseArrived += (sender, e) => { lock (answered) answered.Add(e.QueryStage); answer.Set(); };
 
                 // A stage of values, queued and sent by the engine's timer.
                 service.EnqueueQuery(new BLQueryMP(GlobalConsts.eQueryStages.AGENT, GlobalConsts.eCommunityType.Local,
