@@ -262,10 +262,11 @@ namespace UnitTests
                             layer.Init(adapter);
                             Until(() => layer.CpeDirect.IsAccessible);
 
-                            // The page asks for the air data (its lists), then writes what is picked on it.
+                            // The page asks for the air data (its lists), then writes what is picked on it. The
+                            // read is not answered yet: nothing starts the HSU's agent read, after which its
+                            // query catalogue (the alignment stages among them) is filled.
                             var page = new InitialPageViewModel();
                             page.RequestAirData();
-                            Until(() => page.CurrentCbw != null);
                             page.CurrentCbw = "40";
                             page.CurrentFrequency = "5745.000";
                             var answered = new ManualResetEventSlim();
