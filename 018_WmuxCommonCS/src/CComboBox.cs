@@ -199,6 +199,22 @@ namespace WmuxCommonCS
             }
         }
         /// <summary>
+        /// The window is made with Text as its caption: Windows takes a null one, Mono's X11 driver
+        /// does not, so an unset Text is given to it as empty.
+        /// </summary>
+        protected override CreateParams CreateParams
+        {
+            get
+            {
+                CreateParams cp = base.CreateParams;
+                if (cp.Caption == null)
+                {
+                    cp.Caption = string.Empty;
+                }
+                return cp;
+            }
+        }
+        /// <summary>
         /// indicated that control is read only
         /// </summary>
         public bool IsReadOnly

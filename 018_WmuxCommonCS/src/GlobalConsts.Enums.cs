@@ -422,8 +422,10 @@ namespace WmuxCommonCS
             gotRealTimeClock, GET_ACTIVE_ALARMS, QUERY_RETURN_CRITERIA, SET_BTF, DTC, QE_CMD_BACK_TO_FACTORY_SETTING, QueryStage_SlaveIDU_Complete,
             QueryStage_MasterODU_Complete, QueryStage_MasterIDU_failed, QueryStage_SlaveIDU_failed, ReadIDU, Completed, Background, Query_DeviceType,
             eIdu, eResetCard, eSWULocal, eNMI, eSWULocalCPUId, eSWULocalSetDescr, MONITOR_CONFIG, MonitorConfigQuery = MONITOR_CONFIG, ARA_SERVICES,
-            CHANNELS_STATE, CHANNELS_AVAIL_STATE, CHANNELS_DEFAULT, IDU_CONFIG, IDUConfigQuery = IDU_CONFIG, CONFIG_IN_WORK, SERVICES,
-            ServicesQuery = SERVICES, CBASIC_DATA, CONFIG_SITE, AIR_RSL_RADIO, AIR_ECC_RADIO, CONFIG_VLANTAGGING, CONFIG_RING, siteMonitor_stage, eActiveAlarmsDataUpdated, GET_ANTENNA, GET_PRE_SPECTRUM_DATA, GET_SPECTRUM_DATA, GET_PRE_ASSOCIATED_DATA,
+            // 019's site configuration monitor is one stage: StartConfigMonitor queues CONFIG_IN_WORK, its attributes are
+            // read under siteMonitor_stage and their results are handled as MonitorConfigQuery (the values after them are kept).
+            CHANNELS_STATE, CHANNELS_AVAIL_STATE, CHANNELS_DEFAULT, IDU_CONFIG, IDUConfigQuery = IDU_CONFIG, CONFIG_IN_WORK = MONITOR_CONFIG, SERVICES = IDU_CONFIG + 2,
+            ServicesQuery = SERVICES, CBASIC_DATA, CONFIG_SITE, AIR_RSL_RADIO, AIR_ECC_RADIO, CONFIG_VLANTAGGING, CONFIG_RING, siteMonitor_stage = MONITOR_CONFIG, eActiveAlarmsDataUpdated = CONFIG_RING + 2, GET_ANTENNA, GET_PRE_SPECTRUM_DATA, GET_SPECTRUM_DATA, GET_PRE_ASSOCIATED_DATA,
             GET_QOS_DATA, PortConfig, EhssConfig, EhssMembershipConfig, GET_SYNC_LOSS_THRESHOLD, GET_PREFERED_CHANNELS, GetCrcError,
             GetSpectrumTimeout, GET_PRE_ASSOCIATED_HSS_DATA, GET_ASSOCIATED_HSS_DATA, GET_PRE_HSS_DISCOVERY, GET_HSS_DISCOVERY, GetVlanTaggingConfig,
             AgenVersion, AirQuery, AdvancedAirQuery, AvailableSerivcesQuery, InitialQuery, ChannelQuery,
@@ -510,8 +512,10 @@ namespace WmuxCommonCS
             LOCAL_ONLY = Local, Remote, REMOTE = Remote, esRemote = Remote, eRemoteSite = Remote, REMOTE_SITE = Remote, RemoteSite = Remote,
             RMT = Remote, DISPLAY_RIGHT_SITE = Remote, REMOTE_ONLY = Remote, eRemote = Remote, Both, esBoth = Both, eBoth = Both,
             LOCAL_AND_REMOTE_SITE = Both, LocalAndRemote = Both, LOCAL_AND_REMOTE = Both, eBothSites = Both, DISPLAY_SITES_BOTH = Both, ALL = Both,
-            BothSides = Both, LOCAL_REMOTE = Both, bothSites = Both, BTS, CPE, BTS_AND_CPE, AT_BTS, AT_CPE, Master, MASTER_SITE = Master, SLAVE_SITE,
-            Slave = SLAVE_SITE, Site_100, ODU, IDU, IDU1, IDU2, enMaster, UnKnown }
+            BothSides = Both, LOCAL_REMOTE = Both, bothSites = Both, BTS, CPE, BTS_AND_CPE, AT_BTS, AT_CPE, Master, Slave,
+            Site_100, ODU, IDU, IDU1, IDU2, enMaster, UnKnown,
+            // 025's HSS site tab names the site it shows (local or remote) so, as eCommunityType does.
+            MASTER_SITE = Local, SLAVE_SITE = Remote }
         public enum eSNMPcFeatures { BACKUP_LOG, KPIS, KPI_DAILY, KPI_MONTHLY, KPI_YEARLY, AGG_DAILY, AGG_MONTHLY, AGG_YEARLY, SWU, BULK_BACKUP,
             PREFERENCES, SHOW_RESTORE_ALL_TAB,
             // the periodic run that the tools' command line names "periodicBackup" (015)
