@@ -243,13 +243,14 @@ namespace WmuxCommonCS
             eLinkStatus_ConnectInterrupted, eLinkStatus_Initializing, eLinkStatus_DeviceMissing, eLinkIDUMismatch, ENABLED, PENDING_ENABLED,
             InstallationMode_Disconnected, WaitingForLink, DisconnectingToAllowInstallation, UnknownState, Atpc, WaitRemoteConnecting,
             ScanForMinimalFreq, ScanForPreInstallFreq, InstallationMode_Connected, Configuration_Changing, FailedToSwitchToWaitingForLink,
-            LS_PENDING_ON_ACTIVATE, LinkTFP, LinkTFPInstall, eADMIN_LINK_HOLD, ePASSIVEHOLD, eSTEADYSTATE, eTTHOLD, eLinkStatus_Probing,
+            LS_PENDING_ON_ACTIVATE, LinkTFP, LinkTFPInstall, ePASSIVEHOLD, eTTHOLD, eLinkStatus_Probing,
             PROBING = eLinkStatus_Probing, eLinkStatus_Scanning, eScanning = eLinkStatus_Scanning, SCANNING = eLinkStatus_Scanning, eScanned,
             eSuspectLinkDown, TrunkConfigured, RemoteTrunkConfigured, Installed, RemoteInstalled, linked, linked_and_aligned, PartialUp, InSync, Up,
             WmuxLSActive, WmuxLSInstallFullComp, WmuxLSScanning, WmuxLSProbing, WmuxLSTransmitting, WmuxLSUpdating, WmuxLSSoftUpgrade,
             WmuxLSActiveWComp, WmuxLSInstallWComp, WmuxLSSpectrumAnalysis, WmuxNotResponding, WmuxLSDown, WmuxLSDisabled, WmuxLSBITFailed,
             WmuxLSInactive, WmuxLSIncompatibleIDU, NA, eDemoMode, eDeviceNotFound, eLinkBad, eNotAssociated, eResetting, eSlaveNotFound, eStarting,
-            eStopping, eStopped, eConnectingWR, eConnectingWR_Checking, eRadioActive, eRadioHW, eEthLink, eQAM, eLinkError, eEthLinkError,
+            // 026's 2000 wizard names the 2000 link's active and installation states so too.
+            eStopping, eStopped, eConnectingWR, eConnectingWR_Checking, eRadioActive, eSTEADYSTATE = eRadioActive, eRadioHW, eADMIN_LINK_HOLD = eRadioHW, eEthLink, eQAM, eLinkError, eEthLinkError,
             eNoMngStationsConnection, eUnitDown, eUnitUp, eESN1, eESN2, eEthBridge, eProductIDReset, eLinkLocalInitiating,
             eLinkLocalWaitingConnected, eLinkInitiating, eLinkRemoteNearConnected, eLinkRemoteFarConnected, eLinkAlarm, eLinkNoTraffic, eLinkOil,
             eLinkSquelch }
@@ -326,7 +327,8 @@ namespace WmuxCommonCS
             // 009's device models ask for, answer and pass on (sector and point-to-point data layers).
             Monitor, HbsGettingCompressedMonitor = Monitor, bts_regular = Monitor, LinksMonitor = Monitor,
             stMpHaveHeadConfig = Monitor, GET_RAW_MONITOR_VALUES = Monitor, wm_BpmpMpBasicHierarchyGet = Monitor,
-            MonitoringAttributes = Monitor, MonitorQuery = Monitor, eMonitor = Monitor, monitor_stage = Monitor, Init_Bts, Init_Cpe, Agent,
+            // 019's ODU managers read the remote side's monitor as SNMP_GET_PROD_ID.
+            MonitoringAttributes = Monitor, MonitorQuery = Monitor, eMonitor = Monitor, monitor_stage = Monitor, SNMP_GET_PROD_ID = Monitor, Init_Bts, Init_Cpe, Agent,
             AgtVersTest = Agent, stFirstTime = Agent, AGENT = Agent, PostAgent, PnmTestQuery = PostAgent,
             POST_AGENT = PostAgent, Site, Links, ChangesCounter_Bts, ChangesCounter_Cpe, CpeRegister, CPERegisterQuery = CpeRegister,
             PortConnections, PortConnectionsQuery = PortConnections, CpeRegisterConfig, CPERegisterConfigQuery = CpeRegisterConfig,
@@ -439,7 +441,7 @@ namespace WmuxCommonCS
             GetHssRemoteDiscoveryTable, EthernetPortsConfig, RetrieveBridgeCollection, RetrieveRadioTxState, RetrieveRadioTxState2, CrcErrors,
             TransmitDrops, RetrieveEthernetPortsStatus, linkStateRestarts, CMI_MESSAGES, RetrieveScanEnv, ARA_SERVICES_LIST_LABEL_STATE, UPDATE_OS,
             UPGRADE_DATA, PERF_ALARMS, ADVANCED_ALARMS, ODU_SPECIFIC_ATTRIBUTES_INITIAL, eQEssentialData, eQEth, eQTDM, eDiagnostics, MIB_GENERAL,
-            MAX_TX_POWER, TDM_BACKUP, LAN_INFO, SFP_INFO, MIB_SEMI_COMPLEX_1, TDM_LINES, MILLIWATT_MIB, SNMP_GET_PROD_ID, CPM_MANAGER, GET_TABLE_CPM,
+            MAX_TX_POWER, TDM_BACKUP, LAN_INFO, SFP_INFO, MIB_SEMI_COMPLEX_1, TDM_LINES, MILLIWATT_MIB, CPM_MANAGER, GET_TABLE_CPM,
             GET_PM, SET_THRESHOLDS_APM, APM_MANAGER, GetActiveAlarmsTable, SetSignalQuality, ePreSpectrumData, eSpectrumData, Stage2_Q, Stage0_Q,
             Stage3_Q, Stage1_Q, Stage6_Q, Stage4_Q, Stage12_Q, Stage9_Q, Stage15_Q, Stage13_Q, Stage16_Q, Stage14_Q, Stage18_Q, Stage19_Q, Stage88_Q,
             Stage50_Q, Stage52_Q, Stage53_Q, Stage55_Q, Stage21_Q, Stage54_Q, Stage81_Q, Stage82_Q, Stage85_Q, Stage86_Q, Stage87_Q, Stage98_Q,

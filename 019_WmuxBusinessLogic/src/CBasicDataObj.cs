@@ -292,6 +292,13 @@ namespace WmuxBusinessLogic
                     case GlobalConsts.eLinkStatus.eStopped:
                     case GlobalConsts.eLinkStatus.eConnectingWR:
                     case GlobalConsts.eLinkStatus.eConnectingWR_Checking:
+                    // the 2000 link's states (CODUReflectionManager reads them back from LinkStatus)
+                    case GlobalConsts.eLinkStatus.eRadioActive:
+                    case GlobalConsts.eLinkStatus.eRadioHW:
+                    case GlobalConsts.eLinkStatus.eEthLink:
+                    case GlobalConsts.eLinkStatus.eQAM:
+                    case GlobalConsts.eLinkStatus.eLinkError:
+                    case GlobalConsts.eLinkStatus.eEthLinkError:
                         linkStatusToCompare = p_linkStatus;
                         break;
                     case GlobalConsts.eLinkStatus.eDisconnected:

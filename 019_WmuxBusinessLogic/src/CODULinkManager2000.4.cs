@@ -413,7 +413,7 @@ namespace WmuxBusinessLogic
                 {
                     // IDU inventory is read only while IDU monitoring is active and the side has
                     // values. Otherwise l_iduObj stays null and nothing is updated.
-                    if (m_OIDMonitorTable[BLConsts.eObjFields.ObjFieldIDU2000Data].Activated && (m_localAttributesValues != null))
+                    if (m_OIDMonitorTable[BLConsts.eObjFields.basic_link_idu_product_type].Activated && (m_localAttributesValues != null))
                     {
                         l_attributesValues = m_localAttributesValues;
                         if (m_localIDUObj == null)
@@ -424,7 +424,7 @@ namespace WmuxBusinessLogic
                 }
                 else if (p_communityType == GlobalConsts.eCommunityType.RemoteInfo)
                 {
-                    if (m_OIDMonitorTable[BLConsts.eObjFields.ObjFieldIDU2000Data].Activated && (m_remoteAttributesValues != null))
+                    if (m_OIDMonitorTable[BLConsts.eObjFields.basic_link_idu_product_type].Activated && (m_remoteAttributesValues != null))
                     {
                         l_attributesValues = m_remoteAttributesValues;
                         if (m_remoteIDUObj == null)

@@ -488,12 +488,12 @@ namespace WmuxBusinessLogic
 
     public string LinkName
     {
-      set { addDirtyAttribute(BLConsts.eObjFields.DB_LINK_NAME, value); }
+      set { addDirtyAttribute(BLConsts.eObjFields.basic_link_name, value); }
     }
 
     public string LinkId
     {
-      set { addDirtyAttribute(BLConsts.eObjFields.LINK_ID, value); }
+      set { addDirtyAttribute(BLConsts.eObjFields.basic_link_ssid, value); }
     }
 
     public int MaxEIRP

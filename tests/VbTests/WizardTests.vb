@@ -58,13 +58,16 @@ Public Class WizardTests
     ''' the system page to the unit, keeps open when the cancel question is answered No, and closes
     ''' on Done.
     ''' </summary>
-    <Fact(Skip:="019: installation is offered only while Link.BasicDataObj.LinkStatus is eADMIN_LINK_HOLD, but CBasicDataObj.OduAirSesState passes on none of the states CODUReflectionManager.CheckLinkTransitionState keeps the link on for, so LinkWizd2000 stops early and its system page cannot validate")>
+    <Fact>
     Public Sub InstallationWizardWalksItsPagesWritesTheSettingsAndDoneClosesIt()
         Assert.True(m_link.LinkUp, LinkFixture.LinkDownMessage)
         Dim pages As New List(Of String)
         Dim stillOpenAfterNo As Boolean
         Dim closed As Boolean
+        ' The unit reports the installation state (admin link hold) while the wizard runs.
+        m_link.Unit.Set("winlink1000OduAirSesState", CInt(GlobalConsts.eLinkStatus.eADMIN_LINK_HOLD).ToString())
         Try
+            Assert.True(LinkFixture.Eventually(Function() Link.BasicDataObj.LinkStatus = GlobalConsts.eLinkStatus.eADMIN_LINK_HOLD), "the link took the installation state")
             UiScript.RunOnUiThread(
                 Sub()
                     Using script As New UiScript()
@@ -120,6 +123,7 @@ Public Class WizardTests
                     End Using
                 End Sub, 200000)
         Finally
+            m_link.Unit.Set("winlink1000OduAirSesState", CInt(GlobalConsts.eLinkStatus.eRadioActive).ToString())
         End Try
         m_out.WriteLine("pages: " & String.Join(", ", pages))
         Assert.True(stillOpenAfterNo, "No to the cancel question keeps the wizard open")
@@ -133,7 +137,7 @@ Public Class WizardTests
     ''' master site, and writes the jitter buffers chosen on the services page to both sites, ten
     ''' times the value shown.
     ''' </summary>
-    <Fact(Skip:="019: the 2000 link manager reads no IDU data from the unit (ObjFieldIDU2000Data missing from its OID table), so it has no jitter-buffer object to write")>
+    <Fact(Skip:="019: CODUReflectionManager.3.cs registers the configuration attributes under numbered stages (QUERY_STAGE_COMMON, QUERY_STAGE_TWO, ...) while UpdateInternalData dispatches the named stages (AirQuery, ServicesQuery, ...), so updateTDMJitterBufferValues never runs and the sites have no jitter-buffer object (TdmJitterBufferSize queues nothing)")>
     Public Sub SubWizardManagerWritesTheJitterBufferToBothSites()
         Assert.True(m_link.LinkUp, LinkFixture.LinkDownMessage)
         Dim written As Boolean
@@ -216,10 +220,16 @@ Public Class WizardTests
     End Sub
 
     ''' <summary>Job 6: the services dialog offers the trunks the IDU is licensed for, no more.</summary>
-    <Fact(Skip:="019: the link holds no IDU object (IDUObj is Nothing), so the licensed trunk count is unknown")>
+    <Fact>
     Public Sub ServicesDialogDisablesPortsAboveTheLicensedTrunks()
         Assert.True(m_link.LinkUp, LinkFixture.LinkDownMessage)
         Dim licensed As Integer = -1
+        ' The unit's IDU: four trunks mounted, two licensed.
+        m_link.Unit.Set("winlink1000IduAdmHwRev", "B")
+        m_link.Unit.Set("winlink1000IduAdmSwRev", "2.7.00")
+        m_link.Unit.Set("winlink1000IduAdmMountedTrunks", "4")
+        m_link.Unit.Set("winlink1000IduAdmLicensedTrunks", "2")
+        Assert.True(LinkFixture.Eventually(Function() Link.LocalSiteReflector.IDUObj.LicensedTrunksNbr = 2 AndAlso Link.RemoteSiteReflector.IDUObj.LicensedTrunksNbr = 2), "the link manager read both sites' IDU")
         UiScript.RunOnUiThread(
             Sub()
                 Using script As New UiScript()
@@ -238,7 +248,7 @@ Public Class WizardTests
                 End Using
             End Sub, 60000)
         m_out.WriteLine("licensed trunks: " & licensed)
-        Assert.True(licensed >= 0, "the IDU's licence was read")
+        Assert.Equal(2, licensed)
     End Sub
 
     ''' <summary>Job 7: the antenna dialog loads both sites' antenna data.</summary>
@@ -323,7 +333,7 @@ Public Class WizardTests
     End Sub
 
     ''' <summary>Job 10: the BRS control loads the sites' frequency data and raises Changed on an edit.</summary>
-    <Fact(Skip:="019: the 2000-series unit is not a high-resolution (BRS) product, and ctlBRSConfig.InitData finds no BRS data on its reflectors")>
+    <Fact(Skip:="019: the channel bandwidths (UpdateCBWValues) are read only in the AirQuery stage, which UpdateInternalData never gets: CODUReflectionManager.3.cs registers the attributes under numbered stages (QUERY_STAGE_COMMON, ...), so ctlBRSConfig.InitData finds no bandwidth list on the reflectors")>
     Public Sub BrsControlLoadsTheSitesAndRaisesChanged()
         Assert.True(m_link.LinkUp, LinkFixture.LinkDownMessage)
         Dim loaded As Boolean
