@@ -439,7 +439,7 @@ namespace WmuxBusinessLogic
         if (((CODUReflectionManager)m_ODUManager).get_TDMJBObj(m_isLocal) != null)
         {
           ((CODUReflectionManager)m_ODUManager).get_TDMJBObj(m_isLocal).TdmJitterBufferSize = value;
-          addDirtyAttribute(BLConsts.eObjFields.TDM_JITTER_BUFFER_SIZE, value);
+          addDirtyAttribute(BLConsts.eObjFields.TDM_JB_SIZE, value);
         }
       }
     }
@@ -448,7 +448,7 @@ namespace WmuxBusinessLogic
     {
       set
       {
-        addDirtyAttribute(BLConsts.eObjFields.TDM_JITTER_BUFFER_SIZE_EVAL, value);
+        addDirtyAttribute(BLConsts.eObjFields.TDM_JB_EVAL_SIZE, value);
       }
     }
 

@@ -137,11 +137,12 @@ Public Class WizardTests
     ''' master site, and writes the jitter buffers chosen on the services page to both sites, ten
     ''' times the value shown.
     ''' </summary>
-    <Fact(Skip:="019: CODUReflectionManager.3.cs registers the configuration attributes under numbered stages (QUERY_STAGE_COMMON, QUERY_STAGE_TWO, ...) while UpdateInternalData dispatches the named stages (AirQuery, ServicesQuery, ...), so updateTDMJitterBufferValues never runs and the sites have no jitter-buffer object (TdmJitterBufferSize queues nothing)")>
+    <Fact>
     Public Sub SubWizardManagerWritesTheJitterBufferToBothSites()
         Assert.True(m_link.LinkUp, LinkFixture.LinkDownMessage)
         Dim written As Boolean
         Dim manager As TdmWizardManager = Nothing
+        Assert.True(LinkFixture.Eventually(Function() Link.MasterSiteReflector IsNot Nothing AndAlso Link.LocalSiteReflector.TDMJBObj IsNot Nothing AndAlso Link.RemoteSiteReflector.TDMJBObj IsNot Nothing), "the link manager read both sites' jitter buffers")
         UiScript.RunOnUiThread(
             Sub()
                 manager = New TdmWizardManager()
@@ -333,11 +334,12 @@ Public Class WizardTests
     End Sub
 
     ''' <summary>Job 10: the BRS control loads the sites' frequency data and raises Changed on an edit.</summary>
-    <Fact(Skip:="019: the channel bandwidths (UpdateCBWValues) are read only in the AirQuery stage, which UpdateInternalData never gets: CODUReflectionManager.3.cs registers the attributes under numbered stages (QUERY_STAGE_COMMON, ...), so ctlBRSConfig.InitData finds no bandwidth list on the reflectors")>
+    <Fact(Skip:="019: CODUReflectionManager.InitCBWMappingTable maps the unit's bandwidth state codes 1-3 to the states CBW5/CBW10/CBW20, while UpdateCBWValues lists a bandwidth only in the states ENABLED_NO_ACS/ENABLED_ACS_SUPPORTED, so no site has a bandwidth list and ctlBRSConfig.InitData loads nothing")>
     Public Sub BrsControlLoadsTheSitesAndRaisesChanged()
         Assert.True(m_link.LinkUp, LinkFixture.LinkDownMessage)
         Dim loaded As Boolean
         Dim changes As Integer
+        Assert.True(LinkFixture.Eventually(Function() Link.MasterSiteReflector IsNot Nothing AndAlso Link.LocalSiteReflector.AvailableChannelBandwidths.Count > 0 AndAlso Link.RemoteSiteReflector.AvailableChannelBandwidths.Count > 0), "the link manager read both sites' bandwidths")
         UiScript.RunOnUiThread(
             Sub()
                 Dim control As New ctlBRSConfig()
