@@ -439,7 +439,7 @@ namespace WmuxBusinessLogic
         if (((CODUReflectionManager)m_ODUManager).get_TDMJBObj(m_isLocal) != null)
         {
           ((CODUReflectionManager)m_ODUManager).get_TDMJBObj(m_isLocal).TdmJitterBufferSize = value;
-          addDirtyAttribute(BLConsts.eObjFields.TDM_JITTER_BUFFER_SIZE, value);
+          addDirtyAttribute(BLConsts.eObjFields.TDM_JB_SIZE, value);
         }
       }
     }
@@ -448,7 +448,7 @@ namespace WmuxBusinessLogic
     {
       set
       {
-        addDirtyAttribute(BLConsts.eObjFields.TDM_JITTER_BUFFER_SIZE_EVAL, value);
+        addDirtyAttribute(BLConsts.eObjFields.TDM_JB_EVAL_SIZE, value);
       }
     }
 
@@ -488,12 +488,12 @@ namespace WmuxBusinessLogic
 
     public string LinkName
     {
-      set { addDirtyAttribute(BLConsts.eObjFields.DB_LINK_NAME, value); }
+      set { addDirtyAttribute(BLConsts.eObjFields.basic_link_name, value); }
     }
 
     public string LinkId
     {
-      set { addDirtyAttribute(BLConsts.eObjFields.LINK_ID, value); }
+      set { addDirtyAttribute(BLConsts.eObjFields.basic_link_ssid, value); }
     }
 
     public int MaxEIRP

@@ -58,13 +58,16 @@ Public Class WizardTests
     ''' the system page to the unit, keeps open when the cancel question is answered No, and closes
     ''' on Done.
     ''' </summary>
-    <Fact(Skip:="019: installation is offered only while Link.BasicDataObj.LinkStatus is eADMIN_LINK_HOLD, but CBasicDataObj.OduAirSesState passes on none of the states CODUReflectionManager.CheckLinkTransitionState keeps the link on for, so LinkWizd2000 stops early and its system page cannot validate")>
+    <Fact>
     Public Sub InstallationWizardWalksItsPagesWritesTheSettingsAndDoneClosesIt()
         Assert.True(m_link.LinkUp, LinkFixture.LinkDownMessage)
         Dim pages As New List(Of String)
         Dim stillOpenAfterNo As Boolean
         Dim closed As Boolean
+        ' The unit reports the installation state (admin link hold) while the wizard runs.
+        m_link.Unit.Set("winlink1000OduAirSesState", CInt(GlobalConsts.eLinkStatus.eADMIN_LINK_HOLD).ToString())
         Try
+            Assert.True(LinkFixture.Eventually(Function() Link.BasicDataObj.LinkStatus = GlobalConsts.eLinkStatus.eADMIN_LINK_HOLD), "the link took the installation state")
             UiScript.RunOnUiThread(
                 Sub()
                     Using script As New UiScript()
@@ -120,6 +123,7 @@ Public Class WizardTests
                     End Using
                 End Sub, 200000)
         Finally
+            m_link.Unit.Set("winlink1000OduAirSesState", CInt(GlobalConsts.eLinkStatus.eRadioActive).ToString())
         End Try
         m_out.WriteLine("pages: " & String.Join(", ", pages))
         Assert.True(stillOpenAfterNo, "No to the cancel question keeps the wizard open")
@@ -133,11 +137,12 @@ Public Class WizardTests
     ''' master site, and writes the jitter buffers chosen on the services page to both sites, ten
     ''' times the value shown.
     ''' </summary>
-    <Fact(Skip:="019: the 2000 link manager reads no IDU data from the unit (ObjFieldIDU2000Data missing from its OID table), so it has no jitter-buffer object to write")>
+    <Fact>
     Public Sub SubWizardManagerWritesTheJitterBufferToBothSites()
         Assert.True(m_link.LinkUp, LinkFixture.LinkDownMessage)
         Dim written As Boolean
         Dim manager As TdmWizardManager = Nothing
+        Assert.True(LinkFixture.Eventually(Function() Link.MasterSiteReflector IsNot Nothing AndAlso Link.LocalSiteReflector.TDMJBObj IsNot Nothing AndAlso Link.RemoteSiteReflector.TDMJBObj IsNot Nothing), "the link manager read both sites' jitter buffers")
         UiScript.RunOnUiThread(
             Sub()
                 manager = New TdmWizardManager()
@@ -216,10 +221,16 @@ Public Class WizardTests
     End Sub
 
     ''' <summary>Job 6: the services dialog offers the trunks the IDU is licensed for, no more.</summary>
-    <Fact(Skip:="019: the link holds no IDU object (IDUObj is Nothing), so the licensed trunk count is unknown")>
+    <Fact>
     Public Sub ServicesDialogDisablesPortsAboveTheLicensedTrunks()
         Assert.True(m_link.LinkUp, LinkFixture.LinkDownMessage)
         Dim licensed As Integer = -1
+        ' The unit's IDU: four trunks mounted, two licensed.
+        m_link.Unit.Set("winlink1000IduAdmHwRev", "B")
+        m_link.Unit.Set("winlink1000IduAdmSwRev", "2.7.00")
+        m_link.Unit.Set("winlink1000IduAdmMountedTrunks", "4")
+        m_link.Unit.Set("winlink1000IduAdmLicensedTrunks", "2")
+        Assert.True(LinkFixture.Eventually(Function() Link.LocalSiteReflector.IDUObj.LicensedTrunksNbr = 2 AndAlso Link.RemoteSiteReflector.IDUObj.LicensedTrunksNbr = 2), "the link manager read both sites' IDU")
         UiScript.RunOnUiThread(
             Sub()
                 Using script As New UiScript()
@@ -238,7 +249,7 @@ Public Class WizardTests
                 End Using
             End Sub, 60000)
         m_out.WriteLine("licensed trunks: " & licensed)
-        Assert.True(licensed >= 0, "the IDU's licence was read")
+        Assert.Equal(2, licensed)
     End Sub
 
     ''' <summary>Job 7: the antenna dialog loads both sites' antenna data.</summary>
@@ -323,11 +334,12 @@ Public Class WizardTests
     End Sub
 
     ''' <summary>Job 10: the BRS control loads the sites' frequency data and raises Changed on an edit.</summary>
-    <Fact(Skip:="019: the 2000-series unit is not a high-resolution (BRS) product, and ctlBRSConfig.InitData finds no BRS data on its reflectors")>
+    <Fact(Skip:="019: CODUReflectionManager.InitCBWMappingTable maps the unit's bandwidth state codes 1-3 to the states CBW5/CBW10/CBW20, while UpdateCBWValues lists a bandwidth only in the states ENABLED_NO_ACS/ENABLED_ACS_SUPPORTED, so no site has a bandwidth list and ctlBRSConfig.InitData loads nothing")>
     Public Sub BrsControlLoadsTheSitesAndRaisesChanged()
         Assert.True(m_link.LinkUp, LinkFixture.LinkDownMessage)
         Dim loaded As Boolean
         Dim changes As Integer
+        Assert.True(LinkFixture.Eventually(Function() Link.MasterSiteReflector IsNot Nothing AndAlso Link.LocalSiteReflector.AvailableChannelBandwidths.Count > 0 AndAlso Link.RemoteSiteReflector.AvailableChannelBandwidths.Count > 0), "the link manager read both sites' bandwidths")
         UiScript.RunOnUiThread(
             Sub()
                 Dim control As New ctlBRSConfig()
