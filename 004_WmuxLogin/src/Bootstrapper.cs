@@ -472,13 +472,12 @@ namespace WmuxLogin
 
 
             }
-            // The field tool (022, WinTouch) has no start of its own: with the argument WINTouch the
-            // program starts it in place of the manager's shell, its window once the controller (009)
-            // has initialised the application.
-            if (e.Args.Contains(GlobalResource.WINTouch.Replace(" ", "")))
+            // The field tool (022, WinTouch) shows beside the manager's shell when its preference
+            // "show on startup" (ShowWinTouchAppOnStartup, on by default) is set: its window once the
+            // controller (009) has initialised the application.
+            if (RuntimeSettings.ShowWinTouchAppOnStartup == true)
             {
                 IoC.Get<IDataAccess>().FtaController.Init(() => IoC.Get<IWindowManager>().ShowWindow(new HostingWindowViewModel()));
-                return;
             }
             base.OnStartup(sender, e);
         }
