@@ -1,6 +1,7 @@
 using System;
 using System.Collections.Generic;
 using System.IO;
+using System.IO.Compression;
 using System.Linq;
 using System.Net;
 using System.Reflection;
@@ -13,6 +14,7 @@ using System.Xml.Serialization;
 using Caliburn.Micro;
 using SnmpUnit;
 using VelmeVan.AntAlignment.ViewModels;
+using VelmeVan.Pages.ViewModels;
 using WmuxCommonCS;
 using WmuxDALImpl;
 using WmuxDALImpl.Fta;
@@ -24,6 +26,7 @@ using WmuxDALIntefaces.Fta;
 using WmuxDALIntefaces.Fta.Data;
 using WmuxDALIntefaces.Interfaces;
 using WmuxDALIntefaces.Services;
+using WmuxDALIntefaces.SiteSurveyor;
 using WmuxSnmpMng;
 using WorkOrderServer;
 using Xunit;
@@ -86,6 +89,35 @@ namespace UnitTests
             // Detected as an HSU (012: TypeCPE), then the frequency and bandwidth picked on the page
             // as the unit's operating channel and channel bandwidth, and the unit's answer to the set.
             Assert.Equal(new[] { ((int)GlobalConsts.eProjectType.TypeCPE).ToString(), "5745000", "40000", "answered" }, results);
+        }
+
+        [Fact]
+        public void FetchedOrdersFillTheOrderTableAndAStoredResultMarksItsOrderAndGoesUp()
+        {
+            using (var server = new OrderServer(0, Path.Combine(_root, "server")))
+            {
+                server.Start();
+                var orders = new ProjectWorkingOrders { ProjectID = ProjectId, ProjectName = "North" };
+                orders.SiteWalkWorkingOrders.Add(new SiteWalkWorkingOrder { ID = 11, SmallCellName = "Pole 11" });
+                orders.CommissioningWorkingOrders.Add(new CommissioningWorkingOrder { ID = 12, SmallCellName = "Pole 12" });
+                using (var file = File.Create(server.OrdersFile(ProjectId)))
+                    new XmlSerializer(typeof(ProjectWorkingOrders)).Serialize(file, orders);
+
+                string[] results = RunInDomain("127.0.0.1:" + server.Port, FieldController.Run);
+
+                // The site-walk orders in 022's table and the project's name; the order marked
+                // as done once its result is stored, and the result file uploaded from the folder.
+                Assert.Equal(new[] { "Pole 11", "North", "True", "uploaded" }, results);
+                string uploaded = Directory.GetFiles(server.ResultsFolder(ProjectId)).Single();
+                Assert.Matches(@"^11_4711_0_0_[^_]+_1_\d{14}\.jvts\.gz$", Path.GetFileName(uploaded));
+                using (var file = File.OpenRead(uploaded))
+                using (var zip = new GZipStream(file, CompressionMode.Decompress))
+                {
+                    var stored = (Results)new XmlSerializer(typeof(Results)).Deserialize(zip);
+                    Assert.Equal(11, stored.SiteWalkResults.WorkingOrderID);
+                    Assert.Equal(ProjectId, stored.SiteWalkResults.ProjectID);
+                }
+            }
         }
 
         // ---- the field tool's side, in its own domain ----
@@ -160,6 +192,71 @@ namespace UnitTests
                 http.SendHttpRequestToServer(s => { status = s; done.Set(); });
                 Assert.True(done.Wait(Wait), "the server's answer");
                 return status;
+            }
+        }
+
+        /// <summary>
+        /// 009's controller opening the project (OpenProject: the local orders file, then the server's),
+        /// 022's order table over its orders, then a site-walk result stored for the order picked. No
+        /// runtime settings here: under Mono a second domain that makes the WPF stand-ins
+        /// (WpfTypesForMono) besides the alignment's brings the runtime down.
+        /// </summary>
+        private static class FieldController
+        {
+            public static void Run()
+            {
+                string root = (string)AppDomain.CurrentDomain.GetData("root");
+                var shared = new SharedData(root) { ProjectId = ProjectId };
+                Directory.CreateDirectory(shared.WorkingOrdersPath);
+                Directory.CreateDirectory(shared.ResultsPath);
+                IDataAccess dataAccess = Stand.Of<IDataAccess>();
+                IUserDataLayer dataLayer = Stand.Of<IUserDataLayer>();
+                Stand.Get(dataLayer).Values["SiteSurveyor"] = Stand.Of<ISiteSurveyor>();
+                Stand.Get(dataAccess).Values["DataLayer"] = dataLayer;
+                var services = new Dictionary<Type, object>
+                {
+                    [typeof(IFtaSharedDataService)] = shared,
+                    [typeof(IDataAccess)] = dataAccess,
+                    [typeof(IServiceLocator)] = new Locator(new Tiles())
+                };
+                IoC.GetInstance = (type, key) => services.TryGetValue(type, out var service) ? service : null;
+                var results = new List<string>();
+                try
+                {
+                    using (var controller = new FtaProcessController())
+                    {
+                        Stand.Get(dataAccess).Values["FtaController"] = controller;
+                        shared.FtaWorkingMode = FtaModes.SiteWalk;
+                        controller.OpenProject();
+                        Until(() => shared.ServerConnectionState == ConnectionStates.CONNECTED);
+
+                        var table = new WorkingOrderListViewModel();
+                        typeof(WorkingOrderListViewModel).GetMethod("ReadOrder", BindingFlags.Instance | BindingFlags.NonPublic).Invoke(table, null);
+                        results.Add(string.Join(",", table.Orders.Select(o => o.SmallCellName)));
+                        results.Add(shared.ProjectName);
+
+                        shared.CurrentOrder = table.Orders[0].Order;
+                        controller.StoreSiteWalkOutputData(new List<ITputChannelData>());
+                        results.Add(table.Orders[0].Order.ResultsExist.ToString());
+                        Until(() => Directory.GetFiles(shared.ResultsPath).Length == 0);
+                        results.Add(Directory.GetFiles(shared.ResultsPath).Length == 0 ? "uploaded" : "not uploaded");
+                    }
+                }
+                finally
+                {
+                    shared.CloseApplicationRequest(); // ends the HTTP log's writer thread
+                    AppDomain.CurrentDomain.SetData("results", results.ToArray());
+                }
+            }
+
+            /// <summary>The singleton services' factory for the map tiles the controller asks of it after a fetch.</summary>
+            private sealed class Tiles : ISingletoneServiceFactory, ITilesDownloadHelper
+            {
+                public T Service<T>() where T : class, ISingletoneService { return this as T; }
+                public void RemoveAllServices() { }
+                public void RemoveService<T>() where T : ISingletoneService { }
+                public void DownloadTiles(IWorkingOrdersCollection internalWorkingOrders, int projectId) { }
+                public void Dispose() { }
             }
         }
 
@@ -294,28 +391,28 @@ namespace UnitTests
                 GlobalConsts.m_Info = new Info(GlobalConsts.WmuxCompanyInfoName.Split(' ')[0], ref failed, ref error);
                 Assert.False(failed, error.ToString());
             }
-
-            private static void Until(Func<bool> condition)
-            {
-                DateTime end = DateTime.UtcNow.AddMilliseconds(Wait);
-                while (!condition() && DateTime.UtcNow < end)
-                    Thread.Sleep(50);
-            }
         }
 
-        /// <summary>004's ServiceLocator for the one factory the data layer asks of it.</summary>
+        private static void Until(Func<bool> condition)
+        {
+            DateTime end = DateTime.UtcNow.AddMilliseconds(Wait);
+            while (!condition() && DateTime.UtcNow < end)
+                Thread.Sleep(50);
+        }
+
+        /// <summary>004's ServiceLocator for the one factory the data layer (or the controller) asks of it.</summary>
         private sealed class Locator : IServiceLocator
         {
-            private readonly IAppAdministrationService _administration;
+            private readonly object _factory;
 
-            public Locator(IAppAdministrationService administration)
+            public Locator(object factory)
             {
-                _administration = administration;
+                _factory = factory;
             }
 
             public T ServiceFactory<T>() where T : class, IServiceFactory
             {
-                return _administration as T;
+                return _factory as T;
             }
         }
 

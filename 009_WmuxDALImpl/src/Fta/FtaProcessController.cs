@@ -165,6 +165,9 @@ namespace WmuxDALImpl.Fta
             // The project id must be copied before InitApplication starts, since the pre-login
             // callback may already use shared data.
             _sharedData.ProjectId = _settings.FtaProjectId;
+            // The folders the HTTP helper writes the orders files into and lists the results of.
+            System.IO.Directory.CreateDirectory(_sharedData.WorkingOrdersPath);
+            System.IO.Directory.CreateDirectory(_sharedData.ResultsPath);
 
             IoC.Get<IDataAccess>().InitApplication(Environment.GetCommandLineArgs(), InitAppCallback);
 

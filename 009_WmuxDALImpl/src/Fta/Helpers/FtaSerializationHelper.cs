@@ -1,4 +1,8 @@
+using System;
+using System.IO;
+using System.IO.Compression;
 using System.Windows;
+using System.Xml.Serialization;
 using WmuxCommonCS;
 using WmuxDALImpl.Fta.Data;
 using WmuxDALIntefaces;
@@ -21,6 +25,7 @@ namespace WmuxDALImpl.Fta.Helpers
         private const string INSTALLATION_ZIP_FILE_NAME = "InstallationResult.data";
 
         private readonly IRuntimeSettings _settings;
+        private ProjectWorkingOrders _orders;
 
         public string OrdersDate { get; private set; }
         public string FtaProjectName { get; private set; }
@@ -46,10 +51,42 @@ namespace WmuxDALImpl.Fta.Helpers
             _settings = IoC.Get<IRuntimeSettings>();
         }
 
+        /// <summary>
+        /// Reads the project's working-order file as the HTTP helper stores the server's answer
+        /// (WorkingOrdersPath\&lt;ProjectId&gt;.wo, ProjectWorkingOrders as XML). Null when there is
+        /// none or it cannot be read; isUpdated is true when the project or the number of its
+        /// orders differs from the last read.
+        /// </summary>
         public IWorkingOrdersCollection ReadWorkingOrder(out bool isUpdated)
         {
             isUpdated = false;
-            return null;
+            string path = Path.Combine(_sharedData.WorkingOrdersPath, _sharedData.ProjectId + ".wo");
+            if (!File.Exists(path))
+            {
+                return null;
+            }
+
+            ProjectWorkingOrders orders;
+            try
+            {
+                using (var file = File.OpenRead(path))
+                {
+                    orders = (ProjectWorkingOrders)new XmlSerializer(typeof(ProjectWorkingOrders)).Deserialize(file);
+                }
+            }
+            catch (Exception ex)
+            {
+                ErrorLogger.AddToLog("WinTouch ERROR: Unable to read working orders file ({0}). {1}", path, ex.Message);
+                return null;
+            }
+
+            isUpdated = IsUpdateRequired(_orders, orders);
+            _orders = orders;
+            OrdersDate = orders.Date;
+            FtaProjectName = orders.ProjectName;
+            IsDebugMode = orders.DebugMode;
+            _sharedData.ProjectName = orders.ProjectName;
+            return new WorkingOrdersCollection(orders);
         }
 
         #region Private methods
@@ -86,12 +123,27 @@ namespace WmuxDALImpl.Fta.Helpers
 
         #region Internal methods
 
+        /// <summary>
+        /// Writes the results into ResultsPath under the name the HTTP helper makes the upload's URL
+        /// from (WOID_PID_MAJOR_MINOR_HOST_TYPE_TIME.jvts.gz, TYPE the working mode): the results as
+        /// XML, gzip-compressed.
+        /// </summary>
         internal void StoreDataToFile(Results result)
         {
+            string fileName = string.Format("{0}_{1}_{2}_{3}_{4}_{5}_{6:yyyyMMddHHmmss}.jvts.gz", _sharedData.CurrentOrder.ID,
+                _sharedData.ProjectId, _sharedData.MajorVersion, _sharedData.MinorVersion, _sharedData.HostName,
+                (int)_sharedData.FtaWorkingMode, DateTime.Now);
+            using (var file = File.Create(Path.Combine(_sharedData.ResultsPath, fileName)))
+            using (var zip = new GZipStream(file, CompressionMode.Compress))
+            {
+                new XmlSerializer(typeof(Results)).Serialize(zip, result);
+            }
         }
 
+        /// <summary>The current order (one of the orders read here) now has results.</summary>
         internal void UpdateCurrentOrderStatus()
         {
+            ((WorkingOrder)_sharedData.CurrentOrder).ResultsExist = true;
         }
 
         #endregion
