@@ -120,6 +120,10 @@ namespace WmuxDALImpl
 
             // Adding business layer the initial acquisition data query for the CpeDirect driver to the queue
             this.InsertQueryToQueue(eQueryStages.CPE_DEVICE_DATA_INIT, SessionId, eBusinessLogicTypes.UI);
+            // The first read, as the base unit's Init starts it: the agent stage, whose answer
+            // (UpdateAgentVersionValues) goes on to the capabilities and fills the query catalogue.
+            _queriesHelper.FillQuery(_queries, eQueryStages.stFirstTime, _mibDeviceType);
+            this.InsertQueryToQueue(eQueryStages.stFirstTime, SessionId, eBusinessLogicTypes.MPMainBL);
             // Only UART connections schedule the broadcast-setting action, with a 35000 ms delay.
             if (m_settings.ConnectionType == eConnectionTypes.UART)
                 m_service.AddActionToScheduler(new SchedulerData(BLConsts.eMpScheduleActions.BROADCAST_SETTING), 35000, ServiceScheduleTimerFired);

@@ -17,10 +17,12 @@ using VelmeVan.AntAlignment.ViewModels;
 using VelmeVan.Pages.ViewModels;
 using WmuxCommonCS;
 using WmuxDALImpl;
+using WmuxDALImpl.AntennaAlignment;
 using WmuxDALImpl.Fta;
 using WmuxDALImpl.Fta.Data;
 using WmuxDALImpl.Fta.Helpers;
 using WmuxDALIntefaces;
+using WmuxDALIntefaces.AntennaAlignment;
 using WmuxDALIntefaces.DebugTools;
 using WmuxDALIntefaces.Fta;
 using WmuxDALIntefaces.Fta.Data;
@@ -35,18 +37,21 @@ namespace UnitTests
 {
     /// <summary>
     /// The field tool's workflow below WPF (issue 19): 009's working-order exchange against the
-    /// working-order server stand-in (stubs/WorkOrderServer) and 022's alignment page against the SNMP
-    /// unit stand-in (stubs/SnmpUnit). Each runs in an application domain of its own, so that the
-    /// settings it reads are its own (the server's host and port: "ftaserverhost").
+    /// working-order server stand-in (stubs/WorkOrderServer) and 022's alignment page and 009's
+    /// alignment against the SNMP unit stand-in (stubs/SnmpUnit). The exchange runs in an application
+    /// domain of its own, so that the settings it reads are its own (the server's host and port:
+    /// "ftaserverhost"); the alignment in one domain shared by its tests (AlignmentDomain).
     /// </summary>
-    public class FieldWorkflowTests : IDisposable
+    public class FieldWorkflowTests : IDisposable, IClassFixture<FieldWorkflowTests.AlignmentDomain>
     {
         private const int Wait = 15000;
         private const int ProjectId = 4711;
         private readonly string _root = Path.Combine(Path.GetTempPath(), "fieldworkflow-" + Guid.NewGuid().ToString("N"));
+        private readonly AlignmentDomain _alignment;
 
-        public FieldWorkflowTests()
+        public FieldWorkflowTests(AlignmentDomain alignment)
         {
+            _alignment = alignment;
             Directory.CreateDirectory(_root);
         }
 
@@ -84,11 +89,22 @@ namespace UnitTests
         [Fact]
         public void AlignmentPageWritesTheChannelPickedOnItToTheUnit()
         {
-            string[] results = RunInDomain(null, Alignment.Run);
+            string[] results = _alignment.Run(Alignment.Run);
 
-            // Detected as an HSU (012: TypeCPE), then the frequency and bandwidth picked on the page
-            // as the unit's operating channel and channel bandwidth, and the unit's answer to the set.
-            Assert.Equal(new[] { ((int)GlobalConsts.eProjectType.TypeCPE).ToString(), "5745000", "40000", "answered" }, results);
+            // Detected as an HSU (012: TypeCPE); the page's air data (the unit's channel bandwidth,
+            // 20000 kHz); then the frequency and bandwidth picked on the page as the unit's operating
+            // channel and channel bandwidth, and the unit's answer to the set.
+            Assert.Equal(new[] { ((int)GlobalConsts.eProjectType.TypeCPE).ToString(), "20", "5745000", "40000", "answered" }, results);
+        }
+
+        [Fact]
+        public void AlignmentStartsTheUnitsAlignmentAndReadsItsAimAngle()
+        {
+            string[] results = _alignment.Run(Alignment.Aim);
+
+            // 009's alignment element: the unit's alignment command set to Initial, then the aim
+            // angle polled from the unit (its current manual angle).
+            Assert.Equal(new[] { ((int)GlobalConsts.eProjectType.TypeCPE).ToString(), ((int)AlignmentMode.Initial).ToString(), "12" }, results);
         }
 
         [Fact]
@@ -261,7 +277,7 @@ namespace UnitTests
         }
 
         /// <summary>
-        /// 022's first alignment page on 009's HSU-direct data layer, wired as 019's CBLController does
+        /// 022's first alignment page and 009's alignment element on 009's HSU-direct data layer, wired as 019's CBLController does
         /// at login (012's adapter, the detection read, then the layer it makes for an HSU, Asn:
         /// CpeDataLayer.Init), against the SNMP unit stand-in. The runtime settings and the other services the layer fetches from IoC are
         /// stand-ins of their 005 interfaces (004/019 register the real ones).
@@ -275,11 +291,21 @@ namespace UnitTests
             /// </summary>
             public static void Run()
             {
+                InDomain(results => WithLayer(results, Page));
+            }
+
+            public static void Aim()
+            {
+                InDomain(results => WithLayer(results, AimAngle));
+            }
+
+            private static void InDomain(Action<List<string>> action)
+            {
                 WpfTypesForMono.Offer();
                 var results = new List<string>();
                 try
                 {
-                    Align(results);
+                    action(results);
                 }
                 finally
                 {
@@ -287,7 +313,7 @@ namespace UnitTests
                 }
             }
 
-            private static void Align(List<string> results)
+            private static void WithLayer(List<string> results, Action<UnitAgent, CpeDataLayer, List<string>> use)
             {
                 var services = new Dictionary<Type, object>();
                 IoC.GetInstance = (type, key) => services.TryGetValue(type, out var service) ? service : null;
@@ -357,24 +383,50 @@ namespace UnitTests
                             Stand.Get(dataAccess).Values["DataLayer"] = layer;
                             Stand.Get(dataAccess).Values["CpeDataLayer"] = layer;
                             layer.Init(adapter);
-                            Until(() => layer.CpeDirect.IsAccessible);
-
-                            // The page asks for the air data (its lists), then writes what is picked on it. The
-                            // read is not answered yet: nothing starts the HSU's agent read, after which its
-                            // query catalogue (the alignment stages among them) is filled.
-                            var page = new InitialPageViewModel();
-                            page.RequestAirData();
-                            page.CurrentCbw = "40";
-                            page.CurrentFrequency = "5745.000";
-                            var answered = new ManualResetEventSlim();
-                            page.PerformSetData(answered.Set);
-                            Until(() => unit.Get("ChannelBW") == "40000");
-                            results.Add(unit.Get("OperationChannel"));
-                            results.Add(unit.Get("ChannelBW"));
-                            // The page goes on once the unit has answered the set (008 DeviceBase.SetDataRequest).
-                            results.Add(answered.Wait(Wait) ? "answered" : "no answer");
+                            // The unit's first read (agent, capabilities) fills its query catalogue, the
+                            // alignment stages among them; then the device makes its channel manager anew.
+                            object first = layer.CpeDirect.ChannelManager;
+                            Until(() => layer.CpeDirect.ChannelManager != first);
+                            use(unit, layer, results);
                         }
                     }
+                }
+            }
+
+            private static void Page(UnitAgent unit, CpeDataLayer layer, List<string> results)
+            {
+                // The page asks for the air data (its lists), then writes what is picked on it.
+                var page = new InitialPageViewModel();
+                page.RequestAirData();
+                Until(() => page.CurrentCbw != null);
+                results.Add(page.CurrentCbw);
+                page.CurrentCbw = "40";
+                page.CurrentFrequency = "5745.000";
+                var answered = new ManualResetEventSlim();
+                page.PerformSetData(answered.Set);
+                Until(() => unit.Get("ChannelBW") == "40000");
+                results.Add(unit.Get("OperationChannel"));
+                results.Add(unit.Get("ChannelBW"));
+                // The page goes on once the unit has answered the set (008 DeviceBase.SetDataRequest).
+                results.Add(answered.Wait(Wait) ? "answered" : "no answer");
+            }
+
+            private static void AimAngle(UnitAgent unit, CpeDataLayer layer, List<string> results)
+            {
+                unit.Set("CurrentManualAngle", "12");
+                var angles = new System.Collections.Concurrent.BlockingCollection<int>();
+                IAntennaAlignmentElement element = layer.AntAlignmnetElement;
+                element.CurrentAngleChanged += angles.Add;
+                try
+                {
+                    element.StartAlignmentProcess();
+                    bool read = angles.TryTake(out int angle, Wait);
+                    results.Add(unit.Get("AlignmentCmd"));
+                    results.Add(read ? angle.ToString() : "no angle");
+                }
+                finally
+                {
+                    ((IDisposable)element).Dispose();
                 }
             }
 
@@ -390,6 +442,27 @@ namespace UnitTests
                 GlobalConsts.eErrorsNumbers error = GlobalConsts.eErrorsNumbers.eInfoNewFailure;
                 GlobalConsts.m_Info = new Info(GlobalConsts.WmuxCompanyInfoName.Split(' ')[0], ref failed, ref error);
                 Assert.False(failed, error.ToString());
+            }
+        }
+
+        /// <summary>
+        /// The one domain the alignment tests share: under Mono a second domain that makes the WPF
+        /// stand-ins (WpfTypesForMono) brings the runtime down, so the HSU's data layer runs in this
+        /// one for each of them. Its settings are the tests' (018 App.config).
+        /// </summary>
+        public sealed class AlignmentDomain : IDisposable
+        {
+            private readonly AppDomain _domain = AppDomain.CreateDomain("alignment", null, AppDomain.CurrentDomain.SetupInformation);
+
+            public string[] Run(CrossAppDomainDelegate action)
+            {
+                _domain.DoCallBack(action);
+                return (string[])_domain.GetData("results");
+            }
+
+            public void Dispose()
+            {
+                AppDomain.Unload(_domain);
             }
         }
 
