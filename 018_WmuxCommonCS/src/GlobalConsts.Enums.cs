@@ -393,7 +393,7 @@ namespace WmuxCommonCS
             wm_BpmpMpBasicServiceCategoryIndexPppoeGet, wm_BpmpMpBasicServiceCategoryPppoeGet, wm_BpmpMpDiagnosticBitHbsCpesGet,
             wm_BpmpMpDiagnosticBcuGetLinkStatus, BtsGettingCpeStatusOpenLoop, ReadCpeData,
             ReadCpeDataAndResource, ReadBtsStatus, StartTxPower, StartRSL, ReadGreenField, SRV_SYNC, BTS_LINK_CONFIG, BTS_GPS_MONITOR, CRP_REG_CONIG,
-            COUNTERS_UPDATE, CPE_BIT_FAILED, CPE_STATS_UPDATE, PRE_TILT, CHANNEL_ADMIN_STATE, ChannelAdminState = CHANNEL_ADMIN_STATE, ComboPage, S0101ConfigCounter,
+            CPE_BIT_FAILED, PRE_TILT, CHANNEL_ADMIN_STATE, ChannelAdminState = CHANNEL_ADMIN_STATE, ComboPage, S0101ConfigCounter,
             S0102SMRegistrationTimeout, S0205ThresholdsPerfMonCurrent, S0207ThresholdsPerfMon15MinutesIntervalDay,
             S0206ThresholdsPerfMon15MinutesInterval, S0209ThresholdsRemotePerfMonThreshold, S0402BVlanTableSupported, S0519CpeGeoLocationsInfo,
             S0508HssUpaIpTable, S0507HssMonitor, S0511HssAssosiatedCU, S0510HssAssosiatedCUDescription, S0509HssDiscoverOdu,
@@ -409,8 +409,8 @@ namespace WmuxCommonCS
             StartRead8021pPolicyCfg, BTSMonitor_MRC, PTP_RemoteServiceGroupRedundancy, ReadEnableSncGmt, ReadUlcSwStatus, ReadUlcSwError,
             ReadUlcSwMetadata, StartBTSMonitor, CPE_EMS, Cpe_EMS_SuppFutureSupport, CPE_MONITOR_CHANNELS_BANDS, CPE_RADIO_STATE_MACHINE,
             CPE_GEO_INFO, CPE_ANTENNA_ALIGNMENT_STATUS, CPE_ANTENNA_ALIGNMENT_FINAL_DATA, CPE_PRE_SITE_CONFIG, CPE_SITE_CONFIG, WIFI_MONITOR,
-            CPE_CONFIG_PAGE, Cpe_EMS_QosSupport, AgentVersionCheckQuery, MonitorCountersQuery, MonitorSiteConfigQuery, InitValuesQuery,
-            CapabilitiesQuery, HistEventsQuery, HistEventCountQuery, ActiveAlarmCountQuery, HssAssociatedHscQuery, HssDiscoveredOdusNumber,
+            CPE_CONFIG_PAGE, Cpe_EMS_QosSupport, MonitorCountersQuery, MonitorSiteConfigQuery,
+            HistEventsQuery, HistEventCountQuery, ActiveAlarmCountQuery, HssAssociatedHscQuery, HssDiscoveredOdusNumber,
             GeneralCookieQuery, PreInterfaceTableQuery, PreHssAssociatedHscNumberQuery, eRemoteInitStage, eRemoteDataStage, eConfig, eQos,
             eJsonConfig, eQST_CHECK_TX, stGeneric, stBasicBroadcast, stMpCpeMgmtGeneric, stMpToBtsDiffParams,
             stMpCpeRegsiterConfig, Changes, SwuGetUlcStatus, SwuGetUlcError, SwuGetUlcMetadata, PerffMonCurr, PerffMonInt, PerffMonHist,
@@ -493,7 +493,13 @@ namespace WmuxCommonCS
             // catalogue (008 MpQueriesHelper) builds them, and the catalogue's keys for those queries.
             Init_Cpe = e_Init_CPE, Alignment_AngleData = AlignmentAngleStage, Alignment_LastReportStateData = AlignmentLastReportStateStage,
             CPE_DEVICE_DATA_INIT = e_Init_CPE, ALIGNMENT_INIT = CbwInitData, ALIGNMENT_MANUAL_ANGLE = AlignmentAngleStage,
-            ALIGNMENT_LAST_REPORT = AlignmentLastReportStateStage, ALIGNMENT_FINAL = AlignmentFinalDataStage}
+            ALIGNMENT_LAST_REPORT = AlignmentLastReportStateStage, ALIGNMENT_FINAL = AlignmentFinalDataStage,
+            // Its monitor and counter reads: the catalogue's monitor stage and the link change-counter stage
+            // (008 ChangesCounterQuery) that it fills with the HSU's names, addresses and channel bandwidth.
+            CPE_STATS_UPDATE = Monitor, COUNTERS_UPDATE = ChangesCounterLinkQuery,
+            // The sync device's (009 SyncDevice) first read: the agent stage, the capabilities stage and
+            // the sync init stage (008 InitSyncQuery), as its catalogue (008 SyncQueriesHelper) builds them.
+            AgentVersionCheckQuery = Agent, CapabilitiesQuery = SwCapability, InitValuesQuery = e_Init_Sync}
         public enum eRFPState { SUPPORTED, UNSUPPORTED, Unmonitored, eRFPSNotDefined, PPSCanNotBeSupported, NVOL, OFF, EDONotAvailable }
         public enum eRFPStateGSS { eNotDefined }
         // SNMP error-status codes (RFC 3416: 0 noError, 2 noSuchName, 3 badValue, 4 readOnly, 5 genErr); the manager's own statuses from 100 on

@@ -108,6 +108,16 @@ namespace UnitTests
         }
 
         [Fact]
+        public void FieldControllerConnectsToTheUnit()
+        {
+            string[] results = _alignment.Run(Alignment.Connect);
+
+            // 009's controller started as 022's hosting window starts it: logged in, it is connected
+            // once the HSU's data layer raises its first monitor update.
+            Assert.Equal(new[] { ((int)GlobalConsts.eProjectType.TypeCPE).ToString(), ConnectionStates.CONNECTED.ToString() }, results);
+        }
+
+        [Fact]
         public void FetchedOrdersFillTheOrderTableAndAStoredResultMarksItsOrderAndGoesUp()
         {
             using (var server = new OrderServer(0, Path.Combine(_root, "server")))
@@ -266,7 +276,7 @@ namespace UnitTests
             }
 
             /// <summary>The singleton services' factory for the map tiles the controller asks of it after a fetch.</summary>
-            private sealed class Tiles : ISingletoneServiceFactory, ITilesDownloadHelper
+            internal sealed class Tiles : ISingletoneServiceFactory, ITilesDownloadHelper
             {
                 public T Service<T>() where T : class, ISingletoneService { return this as T; }
                 public void RemoveAllServices() { }
@@ -297,6 +307,11 @@ namespace UnitTests
             public static void Aim()
             {
                 InDomain(results => WithLayer(results, AimAngle));
+            }
+
+            public static void Connect()
+            {
+                InDomain(results => WithLayer(results, Connects));
             }
 
             private static void InDomain(Action<List<string>> action)
@@ -347,7 +362,7 @@ namespace UnitTests
                     Stand.Get(dataAccess).Values["OutFileWriter"] = outFile;
                     Stand.Get(dataAccess).Values["MpTrapCatcherManager"] = Stand.Of<IMpTrapCollection>();
                     services[typeof(IDataAccess)] = dataAccess;
-                    services[typeof(IServiceLocator)] = new Locator(Stand.Of<IAppAdministrationService>());
+                    services[typeof(IServiceLocator)] = new Locator(Stand.Of<IAppAdministrationService>(), new FieldController.Tiles());
                     services[typeof(IDebugHsuMultiplier)] = Stand.Of<IDebugHsuMultiplier>();
                     services[typeof(IFtaSharedDataService)] = new FtaSharedDataService();
 
@@ -430,6 +445,24 @@ namespace UnitTests
                 }
             }
 
+            private static void Connects(UnitAgent unit, CpeDataLayer layer, List<string> results)
+            {
+                // The login (004/019's IDataAccess) answers with the data layer made above.
+                IDataAccess dataAccess = IoC.Get<IDataAccess>();
+                Stand.Get(dataAccess).Values["Login"] = (Func<object[], object>)(args =>
+                {
+                    ((Action<LogoFX.Async.AsyncResponceEventArgs<ILoginResult>>)args[2])(new LogoFX.Async.AsyncResponceEventArgs<ILoginResult>());
+                    return null;
+                });
+                IFtaSharedDataService shared = IoC.Get<IFtaSharedDataService>();
+                using (var controller = new FtaProcessController())
+                {
+                    controller.StartApplication();
+                    Until(() => shared.DeviceConnectionState == ConnectionStates.CONNECTED);
+                    results.Add(shared.DeviceConnectionState.ToString());
+                }
+            }
+
             /// <summary>The product information (Files/info.dat) that CBLController.InitApplication loads.</summary>
             private static void ProductInfo()
             {
@@ -473,19 +506,19 @@ namespace UnitTests
                 Thread.Sleep(50);
         }
 
-        /// <summary>004's ServiceLocator for the one factory the data layer (or the controller) asks of it.</summary>
+        /// <summary>004's ServiceLocator for the factories the data layer and the controller ask of it.</summary>
         private sealed class Locator : IServiceLocator
         {
-            private readonly object _factory;
+            private readonly object[] _factories;
 
-            public Locator(object factory)
+            public Locator(params object[] factories)
             {
-                _factory = factory;
+                _factories = factories;
             }
 
             public T ServiceFactory<T>() where T : class, IServiceFactory
             {
-                return _factory as T;
+                return _factories.OfType<T>().FirstOrDefault();
             }
         }
 
