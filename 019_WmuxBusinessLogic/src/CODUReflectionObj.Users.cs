@@ -334,7 +334,7 @@ namespace WmuxBusinessLogic
 
       set
       {
-        addDirtyAttribute(BLConsts.eObjFields.OPERATION_MODE, value);
+        addDirtyAttribute(BLConsts.eObjFields.basic_link_srvMode, value);
       }
     }
 
@@ -397,7 +397,7 @@ namespace WmuxBusinessLogic
       set
       {
         m_buzzerAdminState = value;
-        addDirtyAttribute(BLConsts.eObjFields.BUZZER_ADMINISTRATIVE_STATE, value);
+        addDirtyAttribute(BLConsts.eObjFields.INIT_BUZZER_ADMIN_STATE, value);
       }
     }
 

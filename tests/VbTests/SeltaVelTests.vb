@@ -159,6 +159,91 @@ Public Class SeltaVelTests
         Assert.True(raised)
     End Sub
 
+    ''' <summary>Job 4: Clear Counters has the monitor clear both sites' counters, and says so in the event log.</summary>
+    <Fact>
+    Public Sub ClearCountersIsNotedInTheEventLog()
+        m_link.Post(Sub() m_link.Screen.mnuClearCounters.PerformClick())
+        Assert.True(m_link.WaitFor(Function() EventTexts(m_link.Screen).Any(Function(t) t.Contains(GlobalResource.ctlMonitorMsg_TdmCountersCleared))))
+    End Sub
+
+    ''' <summary>
+    ''' Job 3: Software Upgrade opens the host's upgrade window (OnSwuButtonPressed, 004) for the
+    ''' unit's address; the upgrade's traps reach the event log while it is open.
+    ''' </summary>
+    <Fact>
+    Public Sub SoftwareUpgradeOpensTheHostsUpgradeWindowForTheUnit()
+        Dim upgrade As New HostUpgradeWindow()
+        Dim asked As List(Of String) = Nothing
+        m_link.Ui(Sub() m_link.Screen.OnSwuButtonPressed = Function(addresses)
+                                                                asked = addresses
+                                                                Return upgrade
+                                                            End Function)
+        m_link.Post(Sub() m_link.Screen.mnuSoftwareUpgrade.PerformClick())
+        Assert.True(m_link.WaitFor(Function() asked IsNot Nothing))
+        Assert.Contains("192.0.2.10", asked)
+        Assert.True(m_link.Ui(Function() m_link.Screen.IsSwuActive))
+        m_link.Ui(Sub() upgrade.Trap("Upgrade started", "192.0.2.10"))
+        Assert.True(m_link.WaitFor(Function() EventTexts(m_link.Screen).Any(Function(t) t.Contains("Upgrade started"))))
+        m_link.Ui(Sub() upgrade.Close())
+        Assert.False(m_link.Ui(Function() m_link.Screen.IsSwuActive))
+    End Sub
+
+    ''' <summary>Job 5: Refresh (File menu) reads the unit again: a contact changed on the unit shows.</summary>
+    <Fact>
+    Public Sub SiteConfigurationRefreshReadsTheUnitAgain()
+        Dim dialog As frmCnfgMilRT = OpenSiteConfiguration()
+        m_link.Unit.Set("sysContact", "Desk 4")
+        m_link.Post(Sub() Item(Of MenuItem)(dialog, "mnuFileRefresh").PerformClick())
+        Assert.True(m_link.WaitFor(Function() dialog.txtSysContact.Text = "Desk 4", 60), "contact " & m_link.Ui(Function() dialog.txtSysContact.Text))
+        m_link.CloseDialogs()
+    End Sub
+
+    ''' <summary>Job 5: the Actions menu's buzzer items set the unit's buzzer and check the mode chosen.</summary>
+    <Fact>
+    Public Sub SiteConfigurationBuzzerItemSetsTheUnitsBuzzer()
+        Dim dialog As frmCnfgMilRT = OpenSiteConfiguration()
+        Dim off As MenuItem = m_link.Ui(Function() Item(Of MenuItem)(dialog, "mnuActionsBuzzerOff"))
+        m_link.Messages.Clear()
+        m_link.Post(Sub() off.PerformClick())
+        Assert.True(m_link.WaitFor(Function() m_link.Unit.Get("winlink1000OduBuzzerAdminState") = CInt(GlobalConsts.BuzzerMode.Off).ToString()),
+                    m_link.Unit.Get("winlink1000OduBuzzerAdminState") & " " & String.Join(" | ", m_link.Messages))
+        Assert.True(m_link.WaitFor(Function() off.Checked))
+        m_link.CloseDialogs()
+    End Sub
+
+    ''' <summary>Job 5: Installation Mode (Actions menu) asks first, then puts the unit into installation mode.</summary>
+    <Fact>
+    Public Sub SiteConfigurationInstallationModePutsTheUnitIntoInstallation()
+        Dim dialog As frmCnfgMilRT = OpenSiteConfiguration()
+        m_link.Unit.Set("winlink1000OduSrvMode", "3")
+        m_link.Messages.Clear()
+        m_link.Post(Sub() Item(Of MenuItem)(dialog, "mnuActionsInstallationMode").PerformClick())
+        Assert.True(m_link.WaitFor(Function() m_link.Unit.Get("winlink1000OduSrvMode") = CInt(GlobalConsts.eUnitOperationModes.Installation).ToString()), String.Join(" | ", m_link.Messages))
+        Assert.NotEmpty(m_link.Messages)
+        m_link.CloseDialogs()
+    End Sub
+
+    ''' <summary>Opens the local site configuration from the menu and waits until it has the unit's data.</summary>
+    Private Function OpenSiteConfiguration() As frmCnfgMilRT
+        Dim dialog As frmCnfgMilRT = m_link.OpenFromMenu(Of frmCnfgMilRT)(Function() m_link.Screen.mnuCfgRtLocal)
+        Assert.True(m_link.WaitFor(Function() dialog.Loaded, 90), "the dialog loaded the unit's data")
+        Return dialog
+    End Function
+
+    ''' <summary>A control or menu item that a form declares WithEvents (Private in the designer).</summary>
+    Private Shared Function Item(Of T)(ByVal form As Object, ByVal name As String) As T
+        Return DirectCast(form.GetType().GetProperty(name, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(form), T)
+    End Function
+
+    ''' <summary>The texts of the main screen's event log rows.</summary>
+    Private Function EventTexts(ByVal screen As frmMDI) As List(Of String)
+        Return m_link.Ui(Function()
+                             Dim viewer As Control = DirectCast(screen.TrapViewer, Control)
+                             Return viewer.Controls.Find("dataGridView1", True).OfType(Of DataGridView)().SelectMany(Function(g) g.Rows.Cast(Of DataGridViewRow)()) _
+                                 .Where(Function(r) Not r.IsNewRow).Select(Function(r) String.Join(" ", r.Cells.Cast(Of DataGridViewCell)().Select(Function(c) Convert.ToString(c.Value)))).ToList()
+                         End Function)
+    End Function
+
     Private Shared Function Button(ByVal form As Form, ByVal name As String) As Button
         Return DirectCast(form.Controls.Find(name, True)(0), Button)
     End Function
@@ -169,6 +254,25 @@ Public Class SeltaVelTests
         If viewer Is Nothing Then viewer = DirectCast(screen.TrapViewer, Control)
         Return viewer.Controls.Find("dataGridView1", True).OfType(Of DataGridView)().Sum(Function(g) g.Rows.Cast(Of DataGridViewRow)().Count(Function(r) Not r.IsNewRow))
     End Function
+End Class
+
+''' <summary>The host's upgrade window as frmMDI sees it (004 opens 017's window and hands it back).</summary>
+Public NotInheritable Class HostUpgradeWindow
+    Implements ISwuManager
+
+    Public Event SoftwareUpgradeMainClosed As Action Implements ISwuManager.SoftwareUpgradeMainClosed
+    Public Event SendTrapToLogger As Action(Of String, String, GlobalConsts.eTrapType) Implements ISwuManager.SendTrapToLogger
+
+    Public Sub Trap(ByVal text As String, ByVal address As String)
+        RaiseEvent SendTrapToLogger(text, address, GlobalConsts.eTrapType.STATUS_TRAP)
+    End Sub
+
+    Public Sub Close()
+        RaiseEvent SoftwareUpgradeMainClosed()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+    End Sub
 End Class
 
 <CollectionDefinition("SeltaVel link")>

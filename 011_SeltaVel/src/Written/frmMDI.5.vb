@@ -633,7 +633,6 @@ Partial Public Class frmMDI
             If m_swuManager Is Nothing Then Return
             AddHandler m_swuManager.SendTrapToLogger, AddressOf SoftwareUpgradeMain_SendTrap
             AddHandler m_swuManager.SoftwareUpgradeMainClosed, AddressOf SoftwareUpgradeMain_FormClosed
-            mnuSoftwareUpgrade.Enabled = False
         Catch ex As Exception
             ErrorLogger.addToLog(ex.StackTrace, ex.Message)
         End Try
