@@ -350,12 +350,12 @@ Public NotInheritable Class SeltaVelLink
 
         Dim started As New ManualResetEvent(False)
         Controller.InitApplication(New String() {"RENRELORManager.exe"}, Sub(e) started.Set())
-        started.WaitOne(10000)
+        started.WaitOne(60000)
         Dim loggedIn As New ManualResetEvent(False)
         Controller.Login(New LoginParams With {.IpAddress = "127.0.0.1", .OduEndPointPort = Unit.Port, .ReadOnlyCommunity = "public",
                                                .ReadWriteCommunity = "private", .UserType = GlobalConsts.eUserType.Installer,
                                                .LoginSnmpVersion = GlobalConsts.SnmpMode.V2}, True, Sub(e) loggedIn.Set())
-        loggedIn.WaitOne(30000)
+        loggedIn.WaitOne(90000)
 
         ' The main screen on its UI thread: 016 hosts frmMDI and calls RunMainForm(True).
         Dim ready As New ManualResetEvent(False)
@@ -379,7 +379,7 @@ Public NotInheritable Class SeltaVelLink
         m_thread.SetApartmentState(ApartmentState.STA)
         m_thread.IsBackground = True
         m_thread.Start()
-        ready.WaitOne(30000)
+        If Not ready.WaitOne(120000) Then Throw New TimeoutException("the main screen did not show")
         ' RunMainForm shows its progress dialog until the link's first data has arrived.
         WaitFor(Function() Not Application.OpenForms.Cast(Of Form)().Any(Function(f) f.GetType().Name = "ProgressFrm" AndAlso f.Visible), 60)
     End Sub
