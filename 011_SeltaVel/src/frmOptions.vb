@@ -1287,7 +1287,7 @@ Partial Friend Class frmOptions
                 m_settings.TrapPassword = Me.txtTrapPswd.Text
 
                 Dim errMsg As String = ""
-                Dim status As Boolean = MultiServiceStarter.ServiceStarter.WinSnmpHelper.UpdateTrapService(m_settings.TrapUser, m_settings.TrapPassword, m_settings.GetAuthProtocol(m_settings.AuthenticationMode), errMsg, "-1", -1)
+                Dim status As Boolean = MultiServiceStarter.ServiceStarter.WinSnmpHelper.UpdateTrapService(m_settings.TrapUser, m_settings.TrapPassword, m_settings.GetAuthProtocol(m_settings.AuthenticationMode), "-1", errMsg, -1)
 
                 ErrorLogger.addToLog(errMsg, String.Empty, If(status, LogLevel.Info, LogLevel.eError))
             End If

@@ -223,6 +223,43 @@ Public Class SeltaVelTests
         m_link.CloseDialogs()
     End Sub
 
+    ''' <summary>
+    ''' Job 6: Preferences sends the trap user and password to the local trap service through 007's
+    ''' client (its Thrift service, 020, is played by a recorder on a free port).
+    ''' </summary>
+    <Fact>
+    Public Sub PreferencesSendTheTrapUserToTheTrapService()
+        Dim service As New TrapServiceRecorder()
+        Dim listener As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        listener.Start()
+        Dim port As Integer = DirectCast(listener.LocalEndpoint, Net.IPEndPoint).Port
+        listener.Stop()
+        Dim server As New Thrift.Server.TSimpleServer(New TrapInfo.Thrift.TrapInfoService.Processor(service), New Thrift.Transport.TServerSocket(port, 1000))
+        Dim serving As New Thread(Sub()
+                                      Try
+                                          server.Serve()
+                                      Catch ex As Exception
+                                      End Try
+                                  End Sub) With {.IsBackground = True}
+        serving.Start()
+        MultiServiceStarter.ServiceStarter.WinSnmpHelper.ServerPort = port
+        Try
+            Dim options As frmOptions = m_link.OpenFromMenu(Of frmOptions)(Function() m_link.Screen.mnuPreferences)
+            m_link.Ui(Sub()
+                          options.txtTrapUser.Text = "trapper"
+                          options.txtTrapPswd.Text = "secret12"
+                      End Sub)
+            m_link.Post(Sub() Button(options, "btnApply").PerformClick())
+            Assert.True(service.Received.WaitOne(30000), "the trap service was called")
+            Assert.Equal("trapper", service.Info.User)
+            Assert.Equal("secret12", service.Info.Password)
+            Assert.Equal("-1", service.Info.PrivProtocol)
+        Finally
+            server.Stop()
+            m_link.CloseDialogs()
+        End Try
+    End Sub
+
     ''' <summary>Opens the local site configuration from the menu and waits until it has the unit's data.</summary>
     Private Function OpenSiteConfiguration() As frmCnfgMilRT
         Dim dialog As frmCnfgMilRT = m_link.OpenFromMenu(Of frmCnfgMilRT)(Function() m_link.Screen.mnuCfgRtLocal)
@@ -253,6 +290,27 @@ Public Class SeltaVelTests
         Dim viewer As Control = screen.Controls.Find("ctlTrapsViewer", True).FirstOrDefault()
         If viewer Is Nothing Then viewer = DirectCast(screen.TrapViewer, Control)
         Return viewer.Controls.Find("dataGridView1", True).OfType(Of DataGridView)().Sum(Function(g) g.Rows.Cast(Of DataGridViewRow)().Count(Function(r) Not r.IsNewRow))
+    End Function
+End Class
+
+''' <summary>The local trap service (020) as its Thrift clients see it: keeps what it was sent.</summary>
+Public NotInheritable Class TrapServiceRecorder
+    Implements TrapInfo.Thrift.TrapInfoService.Iface
+
+    Public ReadOnly Received As New ManualResetEvent(False)
+    Public Info As TrapInfo.Thrift.TrapInfo
+
+    Public Function UpdateNMSTrapService(ByVal sent As TrapInfo.Thrift.TrapInfo) As TrapInfo.Thrift.Status Implements TrapInfo.Thrift.TrapInfoService.Iface.UpdateNMSTrapService
+        Info = sent
+        Received.Set()
+        Return TrapInfo.Thrift.Status.Success
+    End Function
+
+    Public Sub UpdateDestinationPort(ByVal port As Integer) Implements TrapInfo.Thrift.TrapInfoService.Iface.UpdateDestinationPort
+    End Sub
+
+    Public Function GetVersion() As Integer Implements TrapInfo.Thrift.TrapInfoService.Iface.GetVersion
+        Return 1
     End Function
 End Class
 
