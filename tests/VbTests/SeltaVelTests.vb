@@ -159,6 +159,128 @@ Public Class SeltaVelTests
         Assert.True(raised)
     End Sub
 
+    ''' <summary>Job 4: Clear Counters has the monitor clear both sites' counters, and says so in the event log.</summary>
+    <Fact>
+    Public Sub ClearCountersIsNotedInTheEventLog()
+        m_link.Post(Sub() m_link.Screen.mnuClearCounters.PerformClick())
+        Assert.True(m_link.WaitFor(Function() EventTexts(m_link.Screen).Any(Function(t) t.Contains(GlobalResource.ctlMonitorMsg_TdmCountersCleared))))
+    End Sub
+
+    ''' <summary>
+    ''' Job 3: Software Upgrade opens the host's upgrade window (OnSwuButtonPressed, 004) for the
+    ''' unit's address; the upgrade's traps reach the event log while it is open.
+    ''' </summary>
+    <Fact>
+    Public Sub SoftwareUpgradeOpensTheHostsUpgradeWindowForTheUnit()
+        Dim upgrade As New HostUpgradeWindow()
+        Dim asked As List(Of String) = Nothing
+        m_link.Ui(Sub() m_link.Screen.OnSwuButtonPressed = Function(addresses)
+                                                                asked = addresses
+                                                                Return upgrade
+                                                            End Function)
+        m_link.Post(Sub() m_link.Screen.mnuSoftwareUpgrade.PerformClick())
+        Assert.True(m_link.WaitFor(Function() asked IsNot Nothing))
+        Assert.Contains("192.0.2.10", asked)
+        Assert.True(m_link.Ui(Function() m_link.Screen.IsSwuActive))
+        m_link.Ui(Sub() upgrade.Trap("Upgrade started", "192.0.2.10"))
+        Assert.True(m_link.WaitFor(Function() EventTexts(m_link.Screen).Any(Function(t) t.Contains("Upgrade started"))))
+        m_link.Ui(Sub() upgrade.Close())
+        Assert.False(m_link.Ui(Function() m_link.Screen.IsSwuActive))
+    End Sub
+
+    ''' <summary>Job 5: Refresh (File menu) reads the unit again: a contact changed on the unit shows.</summary>
+    <Fact>
+    Public Sub SiteConfigurationRefreshReadsTheUnitAgain()
+        Dim dialog As frmCnfgMilRT = OpenSiteConfiguration()
+        m_link.Unit.Set("sysContact", "Desk 4")
+        m_link.Post(Sub() Item(Of MenuItem)(dialog, "mnuFileRefresh").PerformClick())
+        Assert.True(m_link.WaitFor(Function() dialog.txtSysContact.Text = "Desk 4", 60), "contact " & m_link.Ui(Function() dialog.txtSysContact.Text))
+        m_link.CloseDialogs()
+    End Sub
+
+    ''' <summary>Job 5: the Actions menu's buzzer items set the unit's buzzer and check the mode chosen.</summary>
+    <Fact>
+    Public Sub SiteConfigurationBuzzerItemSetsTheUnitsBuzzer()
+        Dim dialog As frmCnfgMilRT = OpenSiteConfiguration()
+        Dim off As MenuItem = m_link.Ui(Function() Item(Of MenuItem)(dialog, "mnuActionsBuzzerOff"))
+        m_link.Messages.Clear()
+        m_link.Post(Sub() off.PerformClick())
+        Assert.True(m_link.WaitFor(Function() m_link.Unit.Get("winlink1000OduBuzzerAdminState") = CInt(GlobalConsts.BuzzerMode.Off).ToString()),
+                    m_link.Unit.Get("winlink1000OduBuzzerAdminState") & " " & String.Join(" | ", m_link.Messages))
+        Assert.True(m_link.WaitFor(Function() off.Checked))
+        m_link.CloseDialogs()
+    End Sub
+
+    ''' <summary>Job 5: Installation Mode (Actions menu) asks first, then puts the unit into installation mode.</summary>
+    <Fact>
+    Public Sub SiteConfigurationInstallationModePutsTheUnitIntoInstallation()
+        Dim dialog As frmCnfgMilRT = OpenSiteConfiguration()
+        m_link.Unit.Set("winlink1000OduSrvMode", "3")
+        m_link.Messages.Clear()
+        m_link.Post(Sub() Item(Of MenuItem)(dialog, "mnuActionsInstallationMode").PerformClick())
+        Assert.True(m_link.WaitFor(Function() m_link.Unit.Get("winlink1000OduSrvMode") = CInt(GlobalConsts.eUnitOperationModes.Installation).ToString()), String.Join(" | ", m_link.Messages))
+        Assert.NotEmpty(m_link.Messages)
+        m_link.CloseDialogs()
+    End Sub
+
+    ''' <summary>
+    ''' Job 6: Preferences sends the trap user and password to the local trap service through 007's
+    ''' client (its Thrift service, 020, is played by a recorder on a free port).
+    ''' </summary>
+    <Fact>
+    Public Sub PreferencesSendTheTrapUserToTheTrapService()
+        Dim service As New TrapServiceRecorder()
+        Dim listener As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        listener.Start()
+        Dim port As Integer = DirectCast(listener.LocalEndpoint, Net.IPEndPoint).Port
+        listener.Stop()
+        Dim server As New Thrift.Server.TSimpleServer(New TrapInfo.Thrift.TrapInfoService.Processor(service), New Thrift.Transport.TServerSocket(port, 1000))
+        Dim serving As New Thread(Sub()
+                                      Try
+                                          server.Serve()
+                                      Catch ex As Exception
+                                      End Try
+                                  End Sub) With {.IsBackground = True}
+        serving.Start()
+        MultiServiceStarter.ServiceStarter.WinSnmpHelper.ServerPort = port
+        Try
+            Dim options As frmOptions = m_link.OpenFromMenu(Of frmOptions)(Function() m_link.Screen.mnuPreferences)
+            m_link.Ui(Sub()
+                          options.txtTrapUser.Text = "trapper"
+                          options.txtTrapPswd.Text = "secret12"
+                      End Sub)
+            m_link.Post(Sub() Button(options, "btnApply").PerformClick())
+            Assert.True(service.Received.WaitOne(30000), "the trap service was called")
+            Assert.Equal("trapper", service.Info.User)
+            Assert.Equal("secret12", service.Info.Password)
+            Assert.Equal("-1", service.Info.PrivProtocol)
+        Finally
+            server.Stop()
+            m_link.CloseDialogs()
+        End Try
+    End Sub
+
+    ''' <summary>Opens the local site configuration from the menu and waits until it has the unit's data.</summary>
+    Private Function OpenSiteConfiguration() As frmCnfgMilRT
+        Dim dialog As frmCnfgMilRT = m_link.OpenFromMenu(Of frmCnfgMilRT)(Function() m_link.Screen.mnuCfgRtLocal)
+        Assert.True(m_link.WaitFor(Function() dialog.Loaded, 90), "the dialog loaded the unit's data")
+        Return dialog
+    End Function
+
+    ''' <summary>A control or menu item that a form declares WithEvents (Private in the designer).</summary>
+    Private Shared Function Item(Of T)(ByVal form As Object, ByVal name As String) As T
+        Return DirectCast(form.GetType().GetProperty(name, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(form), T)
+    End Function
+
+    ''' <summary>The texts of the main screen's event log rows.</summary>
+    Private Function EventTexts(ByVal screen As frmMDI) As List(Of String)
+        Return m_link.Ui(Function()
+                             Dim viewer As Control = DirectCast(screen.TrapViewer, Control)
+                             Return viewer.Controls.Find("dataGridView1", True).OfType(Of DataGridView)().SelectMany(Function(g) g.Rows.Cast(Of DataGridViewRow)()) _
+                                 .Where(Function(r) Not r.IsNewRow).Select(Function(r) String.Join(" ", r.Cells.Cast(Of DataGridViewCell)().Select(Function(c) Convert.ToString(c.Value)))).ToList()
+                         End Function)
+    End Function
+
     Private Shared Function Button(ByVal form As Form, ByVal name As String) As Button
         Return DirectCast(form.Controls.Find(name, True)(0), Button)
     End Function
@@ -169,6 +291,46 @@ Public Class SeltaVelTests
         If viewer Is Nothing Then viewer = DirectCast(screen.TrapViewer, Control)
         Return viewer.Controls.Find("dataGridView1", True).OfType(Of DataGridView)().Sum(Function(g) g.Rows.Cast(Of DataGridViewRow)().Count(Function(r) Not r.IsNewRow))
     End Function
+End Class
+
+''' <summary>The local trap service (020) as its Thrift clients see it: keeps what it was sent.</summary>
+Public NotInheritable Class TrapServiceRecorder
+    Implements TrapInfo.Thrift.TrapInfoService.Iface
+
+    Public ReadOnly Received As New ManualResetEvent(False)
+    Public Info As TrapInfo.Thrift.TrapInfo
+
+    Public Function UpdateNMSTrapService(ByVal sent As TrapInfo.Thrift.TrapInfo) As TrapInfo.Thrift.Status Implements TrapInfo.Thrift.TrapInfoService.Iface.UpdateNMSTrapService
+        Info = sent
+        Received.Set()
+        Return TrapInfo.Thrift.Status.Success
+    End Function
+
+    Public Sub UpdateDestinationPort(ByVal port As Integer) Implements TrapInfo.Thrift.TrapInfoService.Iface.UpdateDestinationPort
+    End Sub
+
+    Public Function GetVersion() As Integer Implements TrapInfo.Thrift.TrapInfoService.Iface.GetVersion
+        Return 1
+    End Function
+End Class
+
+''' <summary>The host's upgrade window as frmMDI sees it (004 opens 017's window and hands it back).</summary>
+Public NotInheritable Class HostUpgradeWindow
+    Implements ISwuManager
+
+    Public Event SoftwareUpgradeMainClosed As Action Implements ISwuManager.SoftwareUpgradeMainClosed
+    Public Event SendTrapToLogger As Action(Of String, String, GlobalConsts.eTrapType) Implements ISwuManager.SendTrapToLogger
+
+    Public Sub Trap(ByVal text As String, ByVal address As String)
+        RaiseEvent SendTrapToLogger(text, address, GlobalConsts.eTrapType.STATUS_TRAP)
+    End Sub
+
+    Public Sub Close()
+        RaiseEvent SoftwareUpgradeMainClosed()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+    End Sub
 End Class
 
 <CollectionDefinition("SeltaVel link")>
@@ -246,12 +408,12 @@ Public NotInheritable Class SeltaVelLink
 
         Dim started As New ManualResetEvent(False)
         Controller.InitApplication(New String() {"RENRELORManager.exe"}, Sub(e) started.Set())
-        started.WaitOne(10000)
+        started.WaitOne(60000)
         Dim loggedIn As New ManualResetEvent(False)
         Controller.Login(New LoginParams With {.IpAddress = "127.0.0.1", .OduEndPointPort = Unit.Port, .ReadOnlyCommunity = "public",
                                                .ReadWriteCommunity = "private", .UserType = GlobalConsts.eUserType.Installer,
                                                .LoginSnmpVersion = GlobalConsts.SnmpMode.V2}, True, Sub(e) loggedIn.Set())
-        loggedIn.WaitOne(30000)
+        loggedIn.WaitOne(90000)
 
         ' The main screen on its UI thread: 016 hosts frmMDI and calls RunMainForm(True).
         Dim ready As New ManualResetEvent(False)
@@ -275,7 +437,7 @@ Public NotInheritable Class SeltaVelLink
         m_thread.SetApartmentState(ApartmentState.STA)
         m_thread.IsBackground = True
         m_thread.Start()
-        ready.WaitOne(30000)
+        If Not ready.WaitOne(120000) Then Throw New TimeoutException("the main screen did not show")
         ' RunMainForm shows its progress dialog until the link's first data has arrived.
         WaitFor(Function() Not Application.OpenForms.Cast(Of Form)().Any(Function(f) f.GetType().Name = "ProgressFrm" AndAlso f.Visible), 60)
     End Sub
