@@ -437,9 +437,8 @@ namespace WmuxCommonCS
             AgenVersion, AirQuery, QUERY_STAGE_COMMON = AirQuery, AdvancedAirQuery, AvailableSerivcesQuery, InitialQuery, ChannelQuery,
             HistoryEventsCounterQuery, HistoryEventsCounter = HistoryEventsCounterQuery, InstallationWizardQuery, LicenseKey,
             eQueryStageLicenseKey = LicenseKey, ChatData, SiteConfigData, VLANTaggingData, RingData, SetData, QueryAndSetData, AlarmQuery,
-            AlarmHistoryQuery, RouterQuery, RSTEvaluationTestData, ETSIEvaluationTestData, QUERY_STAGE_ZERO, QUERY_STAGE_TWO,
-            QUERY_STAGE_SIX, QUERY_STAGE_ONE, QUERY_STAGE_FOUR, QUERY_STAGE_TWELVE, QUERY_STAGE_ELEVEN, QUERY_STAGE_TEN, QUERY_STAGE_FIFTY,
-            QUERY_STAGE_TWENTY_ONE, AccessSiteParametersState, InitialConfiguration, RecentEventsState, InterfaceTableQuery,
+            AlarmHistoryQuery, RouterQuery, RSTEvaluationTestData, ETSIEvaluationTestData, QUERY_STAGE_ZERO,
+            QUERY_STAGE_ELEVEN, QUERY_STAGE_TEN, AccessSiteParametersState, InitialConfiguration, RecentEventsState, InterfaceTableQuery,
             SetCommand, General, SetCommandAsync, VLANAdjustedParams, eGetActAlarmSiteDesc, eGetHistoryEvents, GetHistoryEvents = eGetHistoryEvents,
             eSpectrumBinListRetrieved, eGetIduVlanData, eGetOduSfpPortsData, eOduHubBridgeModeRetrieved, ePortConnectionRetrieved,
             eAfterSyncLossThreshold, eSnmpDiscovery, eHssDiscoveryData, eRetrieveCrcData, eAfterCrcConfiguration, eRingConfigurationRetrieved,
@@ -448,10 +447,8 @@ namespace WmuxCommonCS
             TransmitDrops, RetrieveEthernetPortsStatus, linkStateRestarts, CMI_MESSAGES, RetrieveScanEnv, ARA_SERVICES_LIST_LABEL_STATE, UPDATE_OS,
             UPGRADE_DATA, PERF_ALARMS, ADVANCED_ALARMS, ODU_SPECIFIC_ATTRIBUTES_INITIAL, eQEssentialData, eQEth, eQTDM, eDiagnostics, MIB_GENERAL,
             MAX_TX_POWER, TDM_BACKUP, LAN_INFO, SFP_INFO, MIB_SEMI_COMPLEX_1, TDM_LINES, MILLIWATT_MIB, CPM_MANAGER, GET_TABLE_CPM,
-            GET_PM, SET_THRESHOLDS_APM, APM_MANAGER, GetActiveAlarmsTable, SetSignalQuality, ePreSpectrumData, eSpectrumData, Stage2_Q, Stage0_Q,
-            Stage3_Q, Stage1_Q, Stage6_Q, Stage4_Q, Stage12_Q, Stage9_Q, Stage15_Q, Stage13_Q, Stage16_Q, Stage14_Q, Stage18_Q, Stage19_Q, Stage88_Q,
-            Stage50_Q, Stage52_Q, Stage53_Q, Stage55_Q, Stage21_Q, Stage54_Q, Stage81_Q, Stage82_Q, Stage85_Q, Stage86_Q, Stage87_Q, Stage98_Q,
-            Stage99_Q, Stage102_Q, Stage100_Q, Stage101_Q, Stage114_Q, CpeRemoteStaticIp, eQueryStage2, eQueryStage5, eQueryStage7, eQueryStageIdle,
+            GET_PM, SET_THRESHOLDS_APM, APM_MANAGER, GetActiveAlarmsTable, SetSignalQuality, ePreSpectrumData, eSpectrumData, Stage0_Q, Stage9_Q,
+            Stage102_Q, CpeRemoteStaticIp, eQueryStage2, eQueryStage5, eQueryStage7, eQueryStageIdle,
             eQueryStageBATCH_SET_DONE, eQueryStageBATCH_GET_DONE, eQueryStageGeneveRing, eQueryStageEX8, eQueryStageEX4, eQueryStage8,
             eQueryStageStatus, eChatMessageUpdate,
             // The SNMP adapter's (012) own detection read, answered through its DetectionResponse
@@ -493,7 +490,19 @@ namespace WmuxCommonCS
             // catalogue (008 MpQueriesHelper) builds them, and the catalogue's keys for those queries.
             Init_Cpe = e_Init_CPE, Alignment_AngleData = AlignmentAngleStage, Alignment_LastReportStateData = AlignmentLastReportStateStage,
             CPE_DEVICE_DATA_INIT = e_Init_CPE, ALIGNMENT_INIT = CbwInitData, ALIGNMENT_MANUAL_ANGLE = AlignmentAngleStage,
-            ALIGNMENT_LAST_REPORT = AlignmentLastReportStateStage, ALIGNMENT_FINAL = AlignmentFinalDataStage}
+            ALIGNMENT_LAST_REPORT = AlignmentLastReportStateStage, ALIGNMENT_FINAL = AlignmentFinalDataStage,
+            // The ODU link managers' (019) attribute stages (the base table's QUERY_STAGE_*, the 2000 series' StageN_Q)
+            // are the stages whose updates UpdateInternalData runs for their attributes.
+            QUERY_STAGE_ONE = InitialQuery, QUERY_STAGE_TWO = ServicesQuery, QUERY_STAGE_FOUR = AvailableSerivcesQuery,
+            QUERY_STAGE_SIX = AdvancedAirQuery, QUERY_STAGE_TWELVE = IDUConfigQuery, QUERY_STAGE_TWENTY_ONE = SiteConfigData,
+            QUERY_STAGE_FIFTY = ChatData, Stage1_Q = InitialQuery, Stage2_Q = AirQuery, Stage3_Q = ServicesQuery,
+            Stage4_Q = AvailableSerivcesQuery, Stage6_Q = AdvancedAirQuery, Stage12_Q = IDUConfigQuery, Stage13_Q = InstallationWizardQuery,
+            Stage14_Q = HistoryEventsQuery, Stage15_Q = LicenseKey, Stage16_Q = HistoryEventsCounterQuery, Stage18_Q = GET_PRE_SPECTRUM_DATA,
+            Stage19_Q = GET_SPECTRUM_DATA, Stage21_Q = SiteConfigData, Stage50_Q = ChatData, Stage52_Q = RingData, Stage53_Q = VLANTaggingData,
+            Stage54_Q = PortConfig, Stage55_Q = GET_QOS_DATA, Stage81_Q = EhssConfig, Stage82_Q = EhssMembershipConfig,
+            Stage85_Q = GET_SYNC_LOSS_THRESHOLD, Stage86_Q = GET_PREFERED_CHANNELS, Stage87_Q = GetCrcError, Stage88_Q = GetSpectrumTimeout,
+            Stage98_Q = GET_PRE_ASSOCIATED_HSS_DATA, Stage99_Q = GET_ASSOCIATED_HSS_DATA, Stage100_Q = GET_PRE_HSS_DISCOVERY,
+            Stage101_Q = GET_HSS_DISCOVERY, Stage114_Q = GetVlanTaggingConfig }
         public enum eRFPState { SUPPORTED, UNSUPPORTED, Unmonitored, eRFPSNotDefined, PPSCanNotBeSupported, NVOL, OFF, EDONotAvailable }
         public enum eRFPStateGSS { eNotDefined }
         // SNMP error-status codes (RFC 3416: 0 noError, 2 noSuchName, 3 badValue, 4 readOnly, 5 genErr); the manager's own statuses from 100 on
