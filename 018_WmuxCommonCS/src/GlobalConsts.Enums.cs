@@ -533,10 +533,11 @@ namespace WmuxCommonCS
             LOCAL_ONLY = Local, Remote, REMOTE = Remote, esRemote = Remote, eRemoteSite = Remote, REMOTE_SITE = Remote, RemoteSite = Remote,
             RMT = Remote, DISPLAY_RIGHT_SITE = Remote, REMOTE_ONLY = Remote, eRemote = Remote, Both, esBoth = Both, eBoth = Both,
             LOCAL_AND_REMOTE_SITE = Both, LocalAndRemote = Both, LOCAL_AND_REMOTE = Both, eBothSites = Both, DISPLAY_SITES_BOTH = Both, ALL = Both,
-            BothSides = Both, LOCAL_REMOTE = Both, bothSites = Both, BTS, CPE, BTS_AND_CPE, AT_BTS, AT_CPE, Master, Slave,
+            BothSides = Both, LOCAL_REMOTE = Both, bothSites = Both, BTS, CPE, BTS_AND_CPE, AT_BTS, AT_CPE,
             Site_100, ODU, IDU, IDU1, IDU2, enMaster, UnKnown,
-            // 025's HSS site tab names the site it shows (local or remote) so, as eCommunityType does.
-            MASTER_SITE = Local, SLAVE_SITE = Remote }
+            // 025's HSS site tab names the site it shows (local or remote) so, as eCommunityType does; 011's site
+            // configuration and 025's HSS monitor window name them Master/Slave for the hot standby and HSS controls.
+            MASTER_SITE = Local, SLAVE_SITE = Remote, Master = Local, Slave = Remote }
         public enum eSNMPcFeatures { BACKUP_LOG, KPIS, KPI_DAILY, KPI_MONTHLY, KPI_YEARLY, AGG_DAILY, AGG_MONTHLY, AGG_YEARLY, SWU, BULK_BACKUP,
             PREFERENCES, SHOW_RESTORE_ALL_TAB,
             // the periodic run that the tools' command line names "periodicBackup" (015)
