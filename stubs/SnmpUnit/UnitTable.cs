@@ -218,7 +218,10 @@ namespace SnmpUnit
         public static SnmpValue Parse(UnitNode node, string text)
         {
             var syntax = node.Syntax;
-            if (syntax.StartsWith("Integer", StringComparison.Ordinal)) return new Integer(text);
+            // An integer node set to text (the IDU product type that 019's 2000-series IDU reads as
+            // "IDU_<type>_<trunks>") is answered as an octet string.
+            int number;
+            if (syntax.StartsWith("Integer", StringComparison.Ordinal)) return int.TryParse(text, NumberStyles.Integer, CultureInfo.InvariantCulture, out number) ? (SnmpValue)new Integer(text) : new OctetString(text);
             if (syntax == "IpAddress") return new IpAddress(text);
             if (syntax == "Counter") return new Counter32(uint.Parse(text, CultureInfo.InvariantCulture));
             if (syntax == "Gauge") return new Gauge(text);

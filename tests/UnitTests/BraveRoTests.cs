@@ -18,8 +18,8 @@ namespace UnitTests
     /// <summary>
     /// 025 BraveRo's WinForms jobs under Mono and Xvfb, against the SNMP unit stand-in (stubs/SnmpUnit,
     /// in-process on a free UDP port of 127.0.0.1): the trap viewer shows and pages the traps the unit
-    /// sends (J14), the link-quality control shows the throughput read from the unit (J13), and a named
-    /// message box gives a saved answer back without asking again (the box of CRegional/CQuickInstall).
+    /// sends (J14), and a named message box gives a saved answer back without asking again (the box of
+    /// CRegional/CQuickInstall). The link-quality control is in BraveRoLinkTests (fed through 019).
     /// </summary>
     public class BraveRoTests : IDisposable
     {
@@ -33,7 +33,6 @@ namespace UnitTests
                 Port = 0,
                 MibFile = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Files", "Mib.txt")
             });
-            _unit.Set("winlink1000IduSrvEthThroughput", "87");
             _unit.Start();
         }
 
@@ -71,36 +70,6 @@ namespace UnitTests
                     Assert.Equal("127.0.0.1", grid.Rows[before + 229].Cells[4].Value);
                     Assert.Equal("Trunk 1 is down", grid.Rows[before].Cells[2].Value);
                     Assert.Contains("Trunk 250 is down", viewer.RetrieveData(cancel => false));
-                }
-            }
-            finally
-            {
-                adapter.Dispose();
-            }
-        }
-
-        [Fact]
-        public void LinkQualityControlShowsTheThroughputReadFromTheUnit()
-        {
-            var adapter = Connect();
-            try
-            {
-                SNMPVariables read = null;
-                Assert.Equal(GlobalConsts.ErrorStatusSNMP.SNMPERR_NoError, adapter.GetData(new List<string> { "winlink1000IduSrvEthThroughput|0" },
-                    GlobalConsts.eCommunityType.Local, GlobalConsts.eBusinessLogicTypes.Other, ref read));
-                double throughput = double.Parse(read[0].Value);
-
-                using (var form = new Form())
-                {
-                    var quality = new LinkQualityCtrl { Dock = DockStyle.Fill, MonitorEnabled = true };
-                    form.Controls.Add(quality);
-                    form.Show();
-                    quality.EthUpdatedData(GlobalConsts.eCommunityType.eLocal, 0, 100, throughput, new List<double> { 0, 100 });
-                    quality.EthUpdatedData(GlobalConsts.eCommunityType.eRemote, 0, 100, throughput / 2, new List<double> { 0, 100 });
-                    Application.DoEvents();
-
-                    Assert.Equal("87", quality.RadioView.Items[0].SubItems[1].Text);
-                    Assert.Equal("43.5", quality.RadioView.Items[0].SubItems[2].Text);
                 }
             }
             finally

@@ -93,7 +93,7 @@ namespace UnitTests
         }
 
         /// <summary>The unit, the services the program registers (as 004's bootstrapper does), and one login.</summary>
-        public sealed class LoggedIn : IDisposable
+        public class LoggedIn : IDisposable
         {
             private readonly Dictionary<Type, object> _services = new Dictionary<Type, object>();
             public readonly UnitAgent Unit;
@@ -103,7 +103,12 @@ namespace UnitTests
             public string StartError;
             public string LoginError;
 
-            public LoggedIn()
+            public LoggedIn() : this(null)
+            {
+            }
+
+            /// <param name="seed">Sets what the unit holds besides the common values, before the login reads it.</param>
+            protected LoggedIn(Action<UnitAgent> seed)
             {
                 Unit = new UnitAgent(new UnitOptions
                 {
@@ -119,6 +124,7 @@ namespace UnitTests
                 Unit.Set("winlink1000OduAirRxPower", "-55");
                 Unit.Set("sysLocation", "Site A");
                 Unit.Set("winlink1000OduAdmLinkName", "Link 7");
+                if (seed != null) seed(Unit);
                 Unit.Start();
 
                 var values = Fake.Get(Settings).Values;
