@@ -498,7 +498,7 @@ namespace WmuxCommonCS
             // the sync init stage (008 InitSyncQuery), as its catalogue (008 SyncQueriesHelper) builds them.
             AgentVersionCheckQuery = Agent, CapabilitiesQuery = SwCapability, InitValuesQuery = e_Init_Sync,
             // The ODU link managers' (019) attribute stages (the base table's QUERY_STAGE_*, the 2000 series' StageN_Q)
-            // are the stages whose updates UpdateInternalData runs for their attributes.
+            // are the stages under which UpdateInternalData runs the updates that read their attributes.
             QUERY_STAGE_ONE = InitialQuery, QUERY_STAGE_TWO = ServicesQuery, QUERY_STAGE_FOUR = AvailableSerivcesQuery,
             QUERY_STAGE_SIX = AdvancedAirQuery, QUERY_STAGE_TWELVE = IDUConfigQuery, QUERY_STAGE_TWENTY_ONE = SiteConfigData,
             QUERY_STAGE_FIFTY = ChatData, Stage1_Q = InitialQuery, Stage2_Q = AirQuery, Stage3_Q = ServicesQuery,
