@@ -199,6 +199,18 @@ namespace WmuxCommonCS
             }
         }
         /// <summary>
+        /// Windows' combo box gives Text the chosen item's text before it raises SelectedIndexChanged;
+        /// Mono's list-style combo box does not set Text, so the item's text is given to it here.
+        /// </summary>
+        protected override void OnSelectedIndexChanged(EventArgs e)
+        {
+            if (SelectedIndex != -1)
+            {
+                Text = GetItemText(Items[SelectedIndex]);
+            }
+            base.OnSelectedIndexChanged(e);
+        }
+        /// <summary>
         /// The window is made with Text as its caption: Windows takes a null one, Mono's X11 driver
         /// does not, so an unset Text is given to it as empty.
         /// </summary>

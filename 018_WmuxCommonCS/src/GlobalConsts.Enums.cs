@@ -438,7 +438,7 @@ namespace WmuxCommonCS
             HistoryEventsCounterQuery, HistoryEventsCounter = HistoryEventsCounterQuery, InstallationWizardQuery, LicenseKey,
             eQueryStageLicenseKey = LicenseKey, ChatData, SiteConfigData, CONFIG_SITE = SiteConfigData, VLANTaggingData, RingData, SetData, QueryAndSetData, AlarmQuery,
             AlarmHistoryQuery, RouterQuery, RSTEvaluationTestData, ETSIEvaluationTestData, QUERY_STAGE_ZERO,
-            QUERY_STAGE_ELEVEN, QUERY_STAGE_TEN, AccessSiteParametersState, InitialConfiguration, RecentEventsState, InterfaceTableQuery,
+            AccessSiteParametersState, InitialConfiguration, RecentEventsState, InterfaceTableQuery,
             SetCommand, General, SetCommandAsync, VLANAdjustedParams, eGetActAlarmSiteDesc, eGetHistoryEvents, GetHistoryEvents = eGetHistoryEvents,
             eSpectrumBinListRetrieved, eGetIduVlanData, eGetOduSfpPortsData, eOduHubBridgeModeRetrieved, ePortConnectionRetrieved,
             eAfterSyncLossThreshold, eSnmpDiscovery, eHssDiscoveryData, eRetrieveCrcData, eAfterCrcConfiguration, eRingConfigurationRetrieved,
@@ -447,7 +447,7 @@ namespace WmuxCommonCS
             TransmitDrops, RetrieveEthernetPortsStatus, linkStateRestarts, CMI_MESSAGES, RetrieveScanEnv, ARA_SERVICES_LIST_LABEL_STATE, UPDATE_OS,
             UPGRADE_DATA, PERF_ALARMS, ADVANCED_ALARMS, ODU_SPECIFIC_ATTRIBUTES_INITIAL, eQEssentialData, eQEth, eQTDM, eDiagnostics, MIB_GENERAL,
             MAX_TX_POWER, TDM_BACKUP, LAN_INFO, SFP_INFO, MIB_SEMI_COMPLEX_1, TDM_LINES, MILLIWATT_MIB, CPM_MANAGER, GET_TABLE_CPM,
-            GET_PM, SET_THRESHOLDS_APM, APM_MANAGER, GetActiveAlarmsTable, SetSignalQuality, ePreSpectrumData, eSpectrumData, Stage0_Q, Stage9_Q,
+            GET_PM, SET_THRESHOLDS_APM, APM_MANAGER, GetActiveAlarmsTable, SetSignalQuality, ePreSpectrumData, eSpectrumData, Stage0_Q,
             Stage102_Q, CpeRemoteStaticIp, eQueryStage2, eQueryStage5, eQueryStage7, eQueryStageIdle,
             eQueryStageBATCH_SET_DONE, eQueryStageBATCH_GET_DONE, eQueryStageGeneveRing, eQueryStageEX8, eQueryStageEX4, eQueryStage8,
             eQueryStageStatus, eChatMessageUpdate,
@@ -508,7 +508,10 @@ namespace WmuxCommonCS
             Stage54_Q = PortConfig, Stage55_Q = GET_QOS_DATA, Stage81_Q = EhssConfig, Stage82_Q = EhssMembershipConfig,
             Stage85_Q = GET_SYNC_LOSS_THRESHOLD, Stage86_Q = GET_PREFERED_CHANNELS, Stage87_Q = GetCrcError, Stage88_Q = GetSpectrumTimeout,
             Stage98_Q = GET_PRE_ASSOCIATED_HSS_DATA, Stage99_Q = GET_ASSOCIATED_HSS_DATA, Stage100_Q = GET_PRE_HSS_DISCOVERY,
-            Stage101_Q = GET_HSS_DISCOVERY, Stage114_Q = GetVlanTaggingConfig }
+            Stage101_Q = GET_HSS_DISCOVERY, Stage114_Q = GetVlanTaggingConfig,
+            // The channel list's attributes (operating, available and default state of each channel) are read
+            // together under the stage whose results UpdateChannelsData turns into the list.
+            QUERY_STAGE_TEN = ChannelQuery, QUERY_STAGE_ELEVEN = ChannelQuery, Stage9_Q = ChannelQuery }
         public enum eRFPState { SUPPORTED, UNSUPPORTED, Unmonitored, eRFPSNotDefined, PPSCanNotBeSupported, NVOL, OFF, EDONotAvailable }
         public enum eRFPStateGSS { eNotDefined }
         // SNMP error-status codes (RFC 3416: 0 noError, 2 noSuchName, 3 badValue, 4 readOnly, 5 genErr); the manager's own statuses from 100 on

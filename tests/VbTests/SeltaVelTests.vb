@@ -19,7 +19,7 @@ Imports Xunit
 
 ''' <summary>
 ''' 011 SeltaVel, the link main screen and its dialogs (shared/parts/011.md), under Mono and Xvfb
-''' against the SNMP unit stand-in: a 1000-series unit (release 7.90) on a free UDP port of
+''' against the SNMP unit stand-in: a 1000-series unit (release 7.95) on a free UDP port of
 ''' 127.0.0.1, logged in through 019's CBLController as 004 does, and frmMDI hosted in a Form the
 ''' way 016 hosts it, running on its own UI thread (SeltaVelLink). The tests act on the screen
 ''' through that thread as a user would: menu clicks, toolbar buttons, typing and Apply.
@@ -79,7 +79,8 @@ Public Class SeltaVelTests
 
     ''' <summary>
     ''' Job 5 (J82): the local site configuration (1000 series) shows the unit's values; a location
-    ''' typed and applied is set on the unit, and the dialog opened again reads it back.
+    ''' typed and applied is set on the unit (Apply passes the channel check of a 7.95 unit against the
+    ''' channel list that 019 reads), and the dialog opened again reads it back.
     ''' </summary>
     <Fact>
     Public Sub SiteConfigurationShowsTheUnitAndAppliesTheLocation()
@@ -368,9 +369,22 @@ Public NotInheritable Class SeltaVelLink
             .MibFile = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Files", "Mib.txt"),
             .Product = "oduIntegratedAntenna",
             .Rows = 3})
-        ' A unit of release 7.90 (the last before central-frequency channel lists).
+        ' A unit of release 7.95, the first with central-frequency channel lists: the site configuration
+        ' takes its channels from the unit's channel table and checks the chosen one against it on Apply.
         Unit.Set("winlink1000OduAdmSnmpAgentVersion", "7")
-        Unit.Set("winlink1000OduAdmSnmpAgentMinorVersion", "90")
+        Unit.Set("winlink1000OduAdmSnmpAgentMinorVersion", "95")
+        ' The table: three channels from 5.740 GHz in steps of 5 MHz, all operating, available and
+        ' default; the unit works on the second.
+        Unit.Set("winlink1000OduAirMinFrequency", "5740")
+        Unit.Set("winlink1000OduAirMaxFrequency", "5750")
+        Unit.Set("winlink1000OduAirFreqResolution", "5")
+        Unit.Set("winlink1000OduAirFreq", "5745")
+        Unit.Set("winlink1000OduAirNumberOfChannels", "3")
+        For channel As Integer = 1 To 3
+            Unit.Set("winlink1000OduAirChannelsOperState." & channel, "1")
+            Unit.Set("winlink1000OduAirChannelsAvail." & channel, "1")
+            Unit.Set("winlink1000OduAirChannelsDefaultFreq." & channel, "1")
+        Next
         Unit.Set("winlink1000OduAirSesState", CInt(GlobalConsts.eLinkStatus.eRadioActive).ToString())
         Unit.Set("sysLocation", "Site A")
         Unit.Set("sysName", "Unit One")
