@@ -125,12 +125,12 @@ namespace WmuxCommonCS
             NULL, COMMUNITY_NULL = NULL, Undefined, eUndefined = Undefined, Session, comUNDEFINED, NA, Custom, nullLoginCommunity, ULC, ctCommunity1 = Local,
             // 025 names the local and the remote site so too (the values after them are kept).
             ctCommunity2 = P2pRemoteWrite, Public_Site2 = P2pRemoteWrite, Public_Site1 = Local, ELeft = Local, ERight = P2pRemoteWrite, Both = ULC + 7, eBoth = Both, ODUAir1 = Local, ODUAir2 = P2pRemoteWrite, UNKNOW_COMM = Both + 3, MASTER_SITE = Local, SLAVE_SITE = P2pRemoteWrite,
-            CommunityA = Local, CommunityB = P2pRemoteWrite, ePublic = UNKNOW_COMM + 5, communityPublic = ePublic, evpNone, eSLAVE, Slave = eSLAVE, eSlaveCommunity = eSLAVE,
-            SLAVE_COMMUNITY_TYPE = eSLAVE, Subscriber, Agent, Misc, ODU, CommunityAll, community_all = CommunityAll, Administrator, Configuration,
+            CommunityA = Local, CommunityB = P2pRemoteWrite, ePublic = UNKNOW_COMM + 5, communityPublic = ePublic, evpNone,
+            Subscriber = evpNone + 2, Agent, Misc, ODU, CommunityAll, community_all = CommunityAll, Administrator, Configuration,
             ReadOnlyCommunity, Community_1, Community_2, eGet_Set, cmtyPM, cmtyODU1, eLinkOdu, Unit, Radio, GSR_RT, eMILRT, GOLD_COMMUNITY,
             READ_COMM, eCommunity1_Set, ATPCMinimized, eCommL16000, eCommR1800, eCommPublicSite1, eCommPublicSite2, ideviceWriteCom, rwCMD, rwGET,
-            Link, IDU1COMMunity, IDU2COMMunity, eCTSlave, eCTMaster, Farend, HSS, LSS, Unknown, Master, eMasterCommunity = Master,
-            MASTER_COMMUNITY_TYPE = Master, SNMP_CONFIGURATION, CT_MODEM, CT_TRAFFIC_SWITCH, SMU, IDU_4E, ARA_SUPPLIER_POLICE, ARA_PIPELINE,
+            Link, IDU1COMMunity, IDU2COMMunity, eCTSlave, eCTMaster, Farend, HSS, LSS, Unknown,
+            SNMP_CONFIGURATION = Unknown + 2, CT_MODEM, CT_TRAFFIC_SWITCH, SMU, IDU_4E, ARA_SUPPLIER_POLICE, ARA_PIPELINE,
             eInvalidCommunity, INVALID = eInvalidCommunity, EthernetModem, NETMAN, TEST, ctManagedCommunity, ctProtectionCommunity, Transmitter,
             COMMUNITY_GLOBAL_NEW, COMMUNITY_GLOBAL_OLD, eMasterCom, eCommunityType_101, eCommunityType_102, eSlaveCom, eSNMP_COMMUNITY_NAME_SET,
             eSNMP_COMMUNITY_NAME_SET2, eOtherCommunity, comOdu1, comOdu2, UNDEFINE, PvtIrus = UNDEFINE + 3, Write,
@@ -138,6 +138,11 @@ namespace WmuxCommonCS
             // The detector's queries (019 ProjectDetector) go through the queue of the unit at the login
             // address, which a proxy may stand in front of.
             WMUX_COMM_TYPE_PROXY = Local ,
+            // The master and slave communities are the local and the remote site: 026's wizards write the local reflector
+            // as the master and the remote one as the slave and compare a site's MasterCommunityType with them, and 011's
+            // site configuration shows the remote site as the slave.
+            Master = Local, eMasterCommunity = Local, MASTER_COMMUNITY_TYPE = Local,
+            eSLAVE = P2pRemoteWrite, Slave = P2pRemoteWrite, eSlaveCommunity = P2pRemoteWrite, SLAVE_COMMUNITY_TYPE = P2pRemoteWrite,
             // The two sides of a link as the point-to-point manager (019) reads them.
             LocalInfo = Local, RemoteInfo = P2pRemoteWrite}
         public enum eConnectionTypes { UART, Hyper, ctV3, CONNECTION_TYPE_INDIRECT, Indoors, serial, DIRECT_COMMUNITY, LOCAL_COMMUNITY,
@@ -429,7 +434,7 @@ namespace WmuxCommonCS
             // 019's site configuration monitor is one stage: StartConfigMonitor queues CONFIG_IN_WORK, its attributes are
             // read under siteMonitor_stage and their results are handled as MonitorConfigQuery (the values after them are kept).
             CHANNELS_STATE, CHANNELS_AVAIL_STATE, CHANNELS_DEFAULT, IDU_CONFIG, IDUConfigQuery = IDU_CONFIG, CONFIG_IN_WORK = MONITOR_CONFIG, SERVICES = IDU_CONFIG + 2,
-            ServicesQuery = SERVICES, CBASIC_DATA, AIR_RSL_RADIO, AIR_ECC_RADIO, CONFIG_VLANTAGGING, CONFIG_RING, siteMonitor_stage = MONITOR_CONFIG, eActiveAlarmsDataUpdated = CONFIG_RING + 2, GET_ANTENNA, GET_PRE_SPECTRUM_DATA, GET_SPECTRUM_DATA, GET_PRE_ASSOCIATED_DATA,
+            ServicesQuery = SERVICES, CBASIC_DATA, AIR_RSL_RADIO, AIR_ECC_RADIO, CONFIG_VLANTAGGING, CONFIG_RING, siteMonitor_stage = MONITOR_CONFIG, eActiveAlarmsDataUpdated = CONFIG_RING + 2, GET_PRE_SPECTRUM_DATA, GET_SPECTRUM_DATA,
             GET_QOS_DATA, PortConfig, EhssConfig, EhssMembershipConfig, GET_SYNC_LOSS_THRESHOLD, GET_PREFERED_CHANNELS, GetCrcError,
             GetSpectrumTimeout, GET_PRE_ASSOCIATED_HSS_DATA, GET_ASSOCIATED_HSS_DATA, GET_PRE_HSS_DISCOVERY, GET_HSS_DISCOVERY, GetVlanTaggingConfig,
             // 019's ODU managers register the attributes that AirQuery's updaters read (bandwidths, Tx power, MIR,
@@ -448,7 +453,7 @@ namespace WmuxCommonCS
             UPGRADE_DATA, PERF_ALARMS, ADVANCED_ALARMS, ODU_SPECIFIC_ATTRIBUTES_INITIAL, eQEssentialData, eQEth, eQTDM, eDiagnostics, MIB_GENERAL,
             MAX_TX_POWER, TDM_BACKUP, LAN_INFO, SFP_INFO, MIB_SEMI_COMPLEX_1, TDM_LINES, MILLIWATT_MIB, CPM_MANAGER, GET_TABLE_CPM,
             GET_PM, SET_THRESHOLDS_APM, APM_MANAGER, GetActiveAlarmsTable, SetSignalQuality, ePreSpectrumData, eSpectrumData, Stage0_Q,
-            Stage102_Q, CpeRemoteStaticIp, eQueryStage2, eQueryStage5, eQueryStage7, eQueryStageIdle,
+            Stage102_Q, CpeRemoteStaticIp, eQueryStage5, eQueryStage7, eQueryStageIdle,
             eQueryStageBATCH_SET_DONE, eQueryStageBATCH_GET_DONE, eQueryStageGeneveRing, eQueryStageEX8, eQueryStageEX4, eQueryStage8,
             eQueryStageStatus, eChatMessageUpdate,
             // The SNMP adapter's (012) own detection read, answered through its DetectionResponse
@@ -511,7 +516,10 @@ namespace WmuxCommonCS
             Stage101_Q = GET_HSS_DISCOVERY, Stage114_Q = GetVlanTaggingConfig,
             // The channel list's attributes (operating, available and default state of each channel) are read
             // together under the stage whose results UpdateChannelsData turns into the list.
-            QUERY_STAGE_TEN = ChannelQuery, QUERY_STAGE_ELEVEN = ChannelQuery, Stage9_Q = ChannelQuery }
+            QUERY_STAGE_TEN = ChannelQuery, QUERY_STAGE_ELEVEN = ChannelQuery, Stage9_Q = ChannelQuery,
+            // The 2000 series' updates that read the services stage's attributes (ATDD limits, distance table, TDM
+            // line parameters) and the monitor's antenna type, and the air stage read again while the air is modified.
+            GET_PRE_ASSOCIATED_DATA = ServicesQuery, GET_ANTENNA = Monitor, eQueryStage2 = AirQuery }
         public enum eRFPState { SUPPORTED, UNSUPPORTED, Unmonitored, eRFPSNotDefined, PPSCanNotBeSupported, NVOL, OFF, EDONotAvailable }
         public enum eRFPStateGSS { eNotDefined }
         // SNMP error-status codes (RFC 3416: 0 noError, 2 noSuchName, 3 badValue, 4 readOnly, 5 genErr); the manager's own statuses from 100 on
