@@ -84,6 +84,8 @@ Public Class SeltaVelTests
     ''' </summary>
     <Fact>
     Public Sub SiteConfigurationShowsTheUnitAndAppliesTheLocation()
+        Assert.True(m_link.WaitFor(Function() Link.FrequencyManager.GetDefaultFrequencies(GlobalConsts.eCommunityType.LOCAL) IsNot Nothing, 60),
+                    "019 read the unit's channel list")
         Dim dialog As frmCnfgMilRT = m_link.OpenFromMenu(Of frmCnfgMilRT)(Function() m_link.Screen.mnuCfgRtLocal)
         Assert.True(m_link.WaitFor(Function() dialog.Loaded, 90), "the dialog loaded the unit's data")
         Assert.Equal("Unit One", m_link.Ui(Function() dialog.txtSysName.Text))
@@ -95,7 +97,8 @@ Public Class SeltaVelTests
         m_link.Post(Sub() Button(dialog, "cmdApply").PerformClick())
         Assert.True(m_link.WaitFor(Function() m_link.Unit.Get("sysLocation") = "Roof B"), "location set on the unit")
         m_link.Post(Sub() Button(dialog, "cmdOK").PerformClick())
-        Assert.True(m_link.WaitFor(Function() Not dialog.Visible))
+        ' The main screen disposes the dialog once its ShowDialog has returned and lets the next one open.
+        Assert.True(m_link.WaitFor(Function() dialog.IsDisposed))
 
         dialog = m_link.OpenFromMenu(Of frmCnfgMilRT)(Function() m_link.Screen.mnuCfgRtLocal)
         Assert.True(m_link.WaitFor(Function() dialog.Loaded, 90))
