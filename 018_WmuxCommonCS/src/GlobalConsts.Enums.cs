@@ -152,7 +152,9 @@ namespace WmuxCommonCS
             eEmptyOEMInInfoNew, eEmptyAESInInfoNew, eNullAESInInfoNew, eInfoNewFailure, eMissingInfoFile, eAESDecryptedFileMissing, eAESNewFailure,
             eAESReadFileEmptyContent, eAESReadFileFailure, InfoFileRequestErrorsMask }
         public enum eEthPortAdminState { GE, FE }
-        public enum eFails { None, eNone = None, Response, EMinor, EMajor, eWarningFail }
+        // EMinor first: 012 reports a timed-out request with default(eFails), and the adapter raises a
+        // missing response (BLNoResponse) for a minor failure.
+        public enum eFails { EMinor, None, eNone = None, Response, EMajor, eWarningFail }
         public enum eFrameFillMode { Full, eFrameFillModeAll, FullMptChannel }
         public enum eGbeOduSupport { GbeSupported }
         public enum eGBESupport { eEnabled }
@@ -426,7 +428,7 @@ namespace WmuxCommonCS
             ServicesQuery = SERVICES, CBASIC_DATA, CONFIG_SITE, AIR_RSL_RADIO, AIR_ECC_RADIO, CONFIG_VLANTAGGING, CONFIG_RING, siteMonitor_stage, eActiveAlarmsDataUpdated, GET_ANTENNA, GET_PRE_SPECTRUM_DATA, GET_SPECTRUM_DATA, GET_PRE_ASSOCIATED_DATA,
             GET_QOS_DATA, PortConfig, EhssConfig, EhssMembershipConfig, GET_SYNC_LOSS_THRESHOLD, GET_PREFERED_CHANNELS, GetCrcError,
             GetSpectrumTimeout, GET_PRE_ASSOCIATED_HSS_DATA, GET_ASSOCIATED_HSS_DATA, GET_PRE_HSS_DISCOVERY, GET_HSS_DISCOVERY, GetVlanTaggingConfig,
-            AgenVersion, AirQuery, AdvancedAirQuery, AvailableSerivcesQuery, InitialQuery, ChannelQuery,
+            AirQuery, AdvancedAirQuery, AvailableSerivcesQuery, InitialQuery, ChannelQuery,
             HistoryEventsCounterQuery, HistoryEventsCounter = HistoryEventsCounterQuery, InstallationWizardQuery, LicenseKey,
             eQueryStageLicenseKey = LicenseKey, ChatData, SiteConfigData, VLANTaggingData, RingData, SetData, QueryAndSetData, AlarmQuery,
             AlarmHistoryQuery, RouterQuery, RSTEvaluationTestData, ETSIEvaluationTestData, QUERY_STAGE_ZERO, QUERY_STAGE_COMMON, QUERY_STAGE_TWO,
@@ -457,8 +459,9 @@ namespace WmuxCommonCS
             LOCAL_CONNECTION_MODE_DATA = LocalConnectionModes, RADIUS_USER_AUTHENTICATION_ACCESS = COMMON_RadiusAuthenticationAccess,
             SNMP_USER_PROFILE_1 = COMMON_UserManagement,
             // The detection devices' (019) steps: the connection type, the unit's own address (read
-            // through a transparent link), and the set mode, as the query catalogue (008) builds them.
-            Connection = ConnectionTypeStage, BroadcastIp = IpAddressStage, OduSetMode = SetModeStage,
+            // through a transparent link), and the set mode, as the query catalogue (008) builds them;
+            // the base unit's and HSU's agent version is the agent stage.
+            Connection = ConnectionTypeStage, BroadcastIp = IpAddressStage, OduSetMode = SetModeStage, AgenVersion = Agent,
             // The detector's set of several attributes (019), answered as the UI set stage.
             UI_SET_MULTI = SetConfigParameters,
             // The software upgrade's stages (008 SwuQueriesHelper builds each under the key that its

@@ -486,7 +486,7 @@ namespace WmuxBusinessLogic
             try
             {
                 IUserDataLayer dataLayer;
-                if (this.m_settings.ProjectType == GlobalConsts.eProjectType.BS || this.m_settings.ProjectType == GlobalConsts.eProjectType.BS2K)
+                if (this.m_settings.ProjectType == GlobalConsts.eProjectType.TypeBTS || this.m_settings.ProjectType == GlobalConsts.eProjectType.BS2K)
                 {
                     if (this.m_settings.SubProjectType == GlobalConsts.SubProjectTypes.PTP)
                     {
@@ -504,9 +504,9 @@ namespace WmuxBusinessLogic
                     }
                     dataLayer = this.m_dataLayer;
                 }
-                else if (this.m_settings.ProjectType == GlobalConsts.eProjectType.Asn || this.m_settings.ProjectType == GlobalConsts.eProjectType.Asn2K)
+                else if (this.m_settings.ProjectType == GlobalConsts.eProjectType.TypeCPE || this.m_settings.ProjectType == GlobalConsts.eProjectType.Asn2K)
                 {
-                    if (this.m_settings.SubProjectType == GlobalConsts.SubProjectTypes.PTPSU)
+                    if (this.m_settings.SubProjectType == GlobalConsts.SubProjectTypes.PTP_CpeProjectType)
                     {
                         if ((this.m_dataLayer as PointToPointDataLayer<ICpePtp>) == null)
                         {

@@ -763,6 +763,7 @@ namespace WmuxBusinessLogic
                 case GlobalConsts.eProjectType.BTS_FDD:
                 case GlobalConsts.eProjectType.EVNELIA_5378_BTS:
                 case GlobalConsts.eProjectType.BTS_UNKNOWN:
+                case GlobalConsts.eProjectType.TypeBTS:
                     // These 5K product types are allowed only when the info file does not set
                     // RW5KSupported to "0". A missing key or a read error counts as supported.
                     if (IsEvnelia5KSupported)
@@ -777,6 +778,7 @@ namespace WmuxBusinessLogic
                     break;
                 
                 case GlobalConsts.eProjectType.CPE_WOD:
+                case GlobalConsts.eProjectType.TypeCPE:
                     if (IsEvnelia5KSupported)
                     {
                         _detectionDevice = new DetectionDeviceCpe(_dataHolder, IpParams.IPAddress);

@@ -202,7 +202,7 @@ namespace UnitTests
         }
 
         /// <summary>Settings stand-in: properties keep what is set; unset ones read as their type's default.</summary>
-        private sealed class Fake : RealProxy, IRemotingTypeInfo
+        internal sealed class Fake : RealProxy, IRemotingTypeInfo
         {
             private readonly Type _type;
             public readonly Dictionary<string, object> Values = new Dictionary<string, object>();

@@ -16,6 +16,7 @@ namespace UnitTests
     /// The login flow itself (CBLController with the runtime settings) cannot run under Mono: IRuntimeSettings
     /// names WPF types, and even a proxy of it stops the runtime.
     /// </summary>
+    [Collection("Caliburn IoC")]
     public class MainProgramTests : IDisposable
     {
         private readonly Func<Type, string, object> _previousGetInstance = IoC.GetInstance;

@@ -1,0 +1,181 @@
+using System;
+using System.Collections.Generic;
+using System.IO;
+using System.Threading;
+using Caliburn.Micro;
+using LogoFX.Async;
+using SnmpUnit;
+using WmuxBusinessLogic;
+using WmuxBusinessLogicCS.Utilites;
+using WmuxCommonCS;
+using WmuxDALIntefaces;
+using WmuxDALIntefaces.DebugTools;
+using WmuxDALIntefaces.Interfaces;
+using Xunit;
+
+namespace UnitTests
+{
+    /// <summary>
+    /// The main program's login flow below WPF (004 PelveTroViewModel: OnViewLoaded, ProcessLogon,
+    /// ProcessLogonCallback, ActivateMainScreen), run as the shell runs it against a sector base unit
+    /// (stubs/SnmpUnit, oduHBSIntegratedAntenna, on a free UDP port of 127.0.0.1): IDataAccess (019's
+    /// CBLController, as 004's bootstrapper registers it, with 004's ServiceLocator) starts the
+    /// application, logs in, and on an invalid read-write community continues read-only; the data layer
+    /// it creates is the one ActivateMainScreen picks the main screen by (Sector: the sector main screen,
+    /// IMainScreenPtMp). The runtime settings are a stand-in: 019's RuntimeSettings holds WPF colours.
+    /// </summary>
+    [Collection("Caliburn IoC")]
+    public class LoginFlowTests : IDisposable
+    {
+        private const int Wait = 30000;
+        private readonly Dictionary<Type, object> _services = new Dictionary<Type, object>();
+        private readonly Func<Type, string, object> _previousGetInstance = IoC.GetInstance;
+        private readonly IRuntimeSettings _settings = BusinessLogicTests.Fake.Of<IRuntimeSettings>();
+        private readonly CBLController _controller = new CBLController();
+        private readonly UnitAgent _unit;
+
+        public LoginFlowTests()
+        {
+            _unit = new UnitAgent(new UnitOptions
+            {
+                Port = 0,
+                MibFile = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Files", "Mib.txt"),
+                Product = "oduHBSIntegratedAntenna",
+                Verbose = Environment.GetEnvironmentVariable("UNIT_VERBOSE") != null
+            });
+            _unit.Set("MajorAgentVersion", "33");
+            _unit.Set("MinorAgentversion", "15");
+            _unit.Set("BtsState", "7");
+            _unit.Start();
+
+            var values = BusinessLogicTests.Fake.Get(_settings).Values;
+            values["RecentIpAddresses"] = new List<string> { "127.0.0.1" };
+            values["MonitorInterval"] = 2000;
+            values["Timeout"] = 2000;
+            values["SectorMonitorHeaders"] = new Dictionary<GlobalConsts.ColumnNames, IGridColumn>();
+            values["LinkMonitorHeaders"] = new Dictionary<GlobalConsts.ColumnNames, IGridColumn>();
+
+            // InitApplication reads the product information from Application.StartupPath\Files\info.dat;
+            // under the test host that folder is the host's own.
+            string files = Path.Combine(System.Windows.Forms.Application.StartupPath, "Files");
+            Directory.CreateDirectory(files);
+            if (!File.Exists(Path.Combine(files, "info.dat")))
+            {
+                File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Files", "info.dat"), Path.Combine(files, "info.dat"));
+            }
+
+            // What PelveTroBootstrapper.OnConfigure registers and the login flow asks for.
+            _services[typeof(IRuntimeSettings)] = _settings;
+            _services[typeof(ISwuSettings)] = _settings;
+            _services[typeof(IDataAccess)] = _controller;
+            _services[typeof(IServiceLocator)] = new WmuxLogin.ServiceLocator();
+            _services[typeof(IDebugHsuMultiplier)] = new DebugHsuMultiplier();
+            IoC.GetInstance = (type, key) => _services.TryGetValue(type, out var service) ? service : null;
+
+            // PelveTroViewModel.OnViewLoaded: the program's command line without options.
+            AsyncResponceEventArgs<IPreLoginResult> started = Answer<IPreLoginResult>(done => _controller.InitApplication(new[] { "RENRELORManager.exe" }, new ResultCallback<IPreLoginResult>(done)));
+            Assert.Null(started.Error);
+            Assert.True(started.Responce.WithLogin);
+        }
+
+        public void Dispose()
+        {
+            _controller.Logout();
+            _unit.Dispose();
+            IoC.GetInstance = _previousGetInstance;
+        }
+
+        [Fact]
+        public void LoginToASectorBaseUnitCreatesTheSectorDataLayer()
+        {
+            AsyncResponceEventArgs<ILoginResult> login = Answer<ILoginResult>(done => _controller.Login(Params("private"), true, done));
+
+            Assert.Null(login.Error);
+            Assert.Equal(GlobalConsts.eProjectType.TypeBTS, _settings.ProjectType);
+            // ActivateMainScreen's first choice: the sector main screen, on the base unit of the layer.
+            Assert.NotNull(_controller.Sector);
+            Assert.IsType<WmuxDALImpl.SectorDataLayer>(_controller.DataLayer);
+            Assert.True(Eventually(() => _controller.Sector.Bts != null && _controller.Sector.Bts.Status == BLConsts.eBtsStates.transceiving), "base unit read");
+            Assert.False(_settings.IsReadOnlyMode);
+        }
+
+        [Fact]
+        public void InvalidWriteCommunityIsReportedAndTheLoginContinuesReadOnly()
+        {
+            AsyncResponceEventArgs<ILoginResult> login = Answer<ILoginResult>(done => _controller.Login(Params("wrong"), true, done));
+
+            // ProcessLogonCallback's first branch: this message offers read-only; no data layer yet.
+            Assert.NotNull(login.Error);
+            Assert.Equal(GlobalConsts.WmuxInValidReadWriteCommunity, login.Error.Description);
+            Assert.Null(_controller.DataLayer);
+
+            AsyncResponceEventArgs<ILoginResult> continued = Answer<ILoginResult>(done => _controller.ContinueLogin(new ContinueLoginParams { ReadOnly = true }, done));
+
+            Assert.Null(continued.Error);
+            Assert.True(_settings.IsReadOnlyMode);
+            Assert.NotNull(_controller.Sector);
+            Assert.True(Eventually(() => _controller.Sector.Bts != null && _controller.Sector.Bts.Status == BLConsts.eBtsStates.transceiving), "base unit read");
+        }
+
+        /// <summary>
+        /// The login form's parameters (LoginScreenViewModel → ProcessLogon), SNMPv2c, stored in the
+        /// settings as ProcessLogon's UpdateSettings does before it calls Login.
+        /// </summary>
+        private LoginParams Params(string writeCommunity)
+        {
+            _settings.UserType = GlobalConsts.eUserType.OPERATOR;
+            _settings.LoginSnmpVersion = GlobalConsts.SnmpMode.V2;
+            return new LoginParams
+            {
+                IpAddress = "127.0.0.1",
+                OduEndPointPort = _unit.Port,
+                ReadOnlyCommunity = "public",
+                ReadWriteCommunity = writeCommunity,
+                UserType = GlobalConsts.eUserType.OPERATOR,
+                LoginSnmpVersion = GlobalConsts.SnmpMode.V2
+            };
+        }
+
+        private static AsyncResponceEventArgs<T> Answer<T>(Action<Action<AsyncResponceEventArgs<T>>> call)
+        {
+            AsyncResponceEventArgs<T> answer = null;
+            var answered = new ManualResetEvent(false);
+            // Without the test runner's synchronization context (the program's is WPF's dispatcher):
+            // the layers' AsyncOperations would post their periodic callbacks to the runner's few
+            // worker threads and starve it.
+            SynchronizationContext runner = SynchronizationContext.Current;
+            SynchronizationContext.SetSynchronizationContext(null);
+            try
+            {
+                call(e =>
+                {
+                    answer = e;
+                    answered.Set();
+                });
+            }
+            finally
+            {
+                SynchronizationContext.SetSynchronizationContext(runner);
+            }
+            Assert.True(answered.WaitOne(Wait), "answered within " + Wait + " ms");
+            return answer;
+        }
+
+        private static bool Eventually(Func<bool> condition)
+        {
+            DateTime end = DateTime.UtcNow.AddMilliseconds(Wait);
+            while (DateTime.UtcNow < end)
+            {
+                try
+                {
+                    if (condition()) return true;
+                }
+                catch (NullReferenceException)
+                {
+                }
+                Thread.Sleep(100);
+            }
+            return false;
+        }
+    }
+}
