@@ -13,7 +13,7 @@ namespace PelveTro.Extensions
     /// <summary>
     /// ISingletoneServiceFactory of the manager (handed out once by 004's ServiceLocator): one shared
     /// instance per service interface, keyed by its simple name, made on first request. A service with
-    /// no creator (ITilesDownloadHelper, IApiHelper: tools only) gives null, and the error is logged.
+    /// no creator (IApiHelper: tools only) gives null, and the error is logged.
     /// </summary>
     public class SingletoneServiceFactory : ISingletoneServiceFactory
     {
@@ -29,6 +29,7 @@ namespace PelveTro.Extensions
             { typeof(IGridColumnsVisibilityService).Name, () => new GridColumnsVisibilityService() },
             { typeof(IMapService).Name, () => new MapService() },
             { typeof(IProgressReporterService).Name, () => new ProgressReporterService() },
+            { typeof(ITilesDownloadHelper).Name, () => new WmuxDALImpl.Fta.TilesDownloadHelper() },
         };
 
         public T Service<T>() where T : class, ISingletoneService
