@@ -13,8 +13,7 @@ namespace UnitTests
     /// The main program's (004) plumbing that runs without WPF: the window factory keeps one window per
     /// view type, device and identifier (a second request brings it to the front; CloseWindow forgets it),
     /// and the service locator creates each factory once, through the module provider that 016 supplies.
-    /// The login flow itself (CBLController with the runtime settings) cannot run under Mono: IRuntimeSettings
-    /// names WPF types, and even a proxy of it stops the runtime.
+    /// The login flow below WPF is in LoginFlowTests.
     /// </summary>
     [Collection("Caliburn IoC")]
     public class MainProgramTests : IDisposable
