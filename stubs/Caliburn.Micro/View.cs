@@ -1,6 +1,7 @@
 // Stands in for Caliburn.Micro's View.Model attached property (xmlns "http://www.caliburnproject.org"):
 // a ContentControl whose View.Model is set shows the view that the naming convention finds for that
-// model (…ViewModels.XViewModel → …Views.XView), with the model as its DataContext.
+// model (…ViewModels.XViewModel → …Views.XView), with the model as its DataContext and the view's
+// named elements joined to it by ViewModelBinder.
 using System.Windows;
 using System.Windows.Controls;
 using System.Windows.Markup;
@@ -38,6 +39,7 @@ namespace Caliburn.Micro
             var element = view as FrameworkElement;
             if (element != null)
                 element.DataContext = e.NewValue;
+            ViewModelBinder.Bind(e.NewValue, view);
             var viewAware = e.NewValue as IViewAware;
             if (viewAware != null)
                 viewAware.AttachView(view);

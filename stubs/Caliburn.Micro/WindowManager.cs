@@ -1,7 +1,8 @@
 // Stands in for Caliburn.Micro's IWindowManager and WindowManager: shows a view model in a window
 // (modal or not). The view is found by name (…ViewModels.XViewModel → …Views.XView) in the model's
-// assembly and in AssemblySource; the window's DataContext is the model, the model is activated,
-// asked CanClose when the window closes and deactivated (closed) after it.
+// assembly and in AssemblySource; the window's DataContext is the model (the view's named elements
+// joined to it by ViewModelBinder), the model is activated, asked CanClose when the window closes and
+// deactivated (closed) after it.
 using System;
 using System.Collections.Generic;
 using System.ComponentModel;
@@ -46,6 +47,7 @@ namespace Caliburn.Micro
             }
 
             window.DataContext = rootModel;
+            ViewModelBinder.Bind(rootModel, view);
             if (rootModel is IHaveDisplayName && BindingOperations.GetBinding(window, Window.TitleProperty) == null)
                 window.SetBinding(Window.TitleProperty, new Binding("DisplayName") { Mode = BindingMode.TwoWay });
 
