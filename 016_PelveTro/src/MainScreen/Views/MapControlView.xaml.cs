@@ -1,0 +1,11 @@
+namespace PelveTro.MainScreen.Views
+{
+    /// <summary>The view of MapControlViewModel, found by the ViewModel-to-View naming convention.</summary>
+    public partial class MapControlView : System.Windows.Controls.UserControl
+    {
+        public MapControlView()
+        {
+            InitializeComponent();
+        }
+    }
+}
