@@ -109,7 +109,7 @@ namespace Caliburn.Micro
             }
         }
 
-        /// <summary>Finds and creates the view of a model by the naming convention.</summary>
+        /// <summary>Finds and creates the view of a model by the naming convention, or the view its UseView attribute names.</summary>
         public static UIElement LocateView(object model, object context = null)
         {
             var modelType = model.GetType();
@@ -119,6 +119,9 @@ namespace Caliburn.Micro
                 viewName = viewName.Substring(0, tick);
             if (viewName.EndsWith("ViewModel"))
                 viewName = viewName.Substring(0, viewName.Length - "Model".Length);
+            var useView = (UseViewAttribute)Attribute.GetCustomAttribute(modelType, typeof(UseViewAttribute));
+            if (useView != null)
+                viewName = viewName.Substring(0, viewName.LastIndexOf('.') + 1) + useView.ViewName;
             if (context != null)
                 viewName = viewName.Substring(0, viewName.Length - "View".Length) + "." + context;
 

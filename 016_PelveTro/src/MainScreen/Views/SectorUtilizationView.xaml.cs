@@ -6,6 +6,8 @@ namespace PelveTro.MainScreen.Views
         public SectorUtilizationView()
         {
             InitializeComponent();
+            // The model's load-time setup runs when the view is loaded.
+            Loaded += (sender, e) => ((ViewModels.SectorUtilizationViewModel)DataContext).OnLoaded();
         }
     }
 }

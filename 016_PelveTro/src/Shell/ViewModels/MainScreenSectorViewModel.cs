@@ -46,7 +46,9 @@ namespace PelveTro.Shell.ViewModels
             CpeCards = new CpeCardsViewModel(Presenter);
             Map = new MapControlViewModel(Presenter);
             Utilization = new SectorUtilizationViewModel();
+            Utilization.Init(Presenter);
             SectorInfo = new SectorInfoViewModel(_sector.Bts);
+            SectorInfo.CreateSectorAllocation();
             Updates = new UpdatesViewModel(_sector);
             StatusBarData = new MainScreenStatusBarViewModel(_sector.Bts);
             NotifyOfPropertyChange(string.Empty);

@@ -1,5 +1,5 @@
 // Stands in for Caliburn.Micro.UseViewAttribute, a LogoFX extension of Caliburn.Micro (its users import
-// only Caliburn.Micro; Caliburn.Micro.Core 5.0.258 has no such attribute).
+// only Caliburn.Micro; Caliburn.Micro.Core 5.0.258 has no such attribute). WindowManager.LocateView reads it.
 using System;
 
 namespace Caliburn.Micro
