@@ -160,7 +160,9 @@ namespace WmuxCommonCS
             eEmptyOEMInInfoNew, eEmptyAESInInfoNew, eNullAESInInfoNew, eInfoNewFailure, eMissingInfoFile, eAESDecryptedFileMissing, eAESNewFailure,
             eAESReadFileEmptyContent, eAESReadFileFailure, InfoFileRequestErrorsMask }
         public enum eEthPortAdminState { GE, FE }
-        public enum eFails { None, eNone = None, Response, EMinor, EMajor, eWarningFail }
+        // EMinor first: 012 reports a timed-out request with default(eFails), and the adapter raises a
+        // missing response (BLNoResponse) for a minor failure.
+        public enum eFails { EMinor, None, eNone = None, Response, EMajor, eWarningFail }
         public enum eFrameFillMode { Full, eFrameFillModeAll, FullMptChannel }
         public enum eGbeOduSupport { GbeSupported }
         public enum eGBESupport { eEnabled }
@@ -439,7 +441,7 @@ namespace WmuxCommonCS
             GetSpectrumTimeout, GET_PRE_ASSOCIATED_HSS_DATA, GET_ASSOCIATED_HSS_DATA, GET_PRE_HSS_DISCOVERY, GET_HSS_DISCOVERY, GetVlanTaggingConfig,
             // 019's ODU managers register the attributes that AirQuery's updaters read (bandwidths, Tx power, MIR,
             // jitter buffers) under QUERY_STAGE_COMMON.
-            AgenVersion, AirQuery, QUERY_STAGE_COMMON = AirQuery, AdvancedAirQuery, AvailableSerivcesQuery, InitialQuery, ChannelQuery,
+            AirQuery, QUERY_STAGE_COMMON = AirQuery, AdvancedAirQuery, AvailableSerivcesQuery, InitialQuery, ChannelQuery,
             HistoryEventsCounterQuery, HistoryEventsCounter = HistoryEventsCounterQuery, InstallationWizardQuery, LicenseKey,
             eQueryStageLicenseKey = LicenseKey, ChatData, SiteConfigData, CONFIG_SITE = SiteConfigData, VLANTaggingData, RingData, SetData, QueryAndSetData, AlarmQuery,
             AlarmHistoryQuery, RouterQuery, RSTEvaluationTestData, ETSIEvaluationTestData, QUERY_STAGE_ZERO,
@@ -467,8 +469,9 @@ namespace WmuxCommonCS
             LOCAL_CONNECTION_MODE_DATA = LocalConnectionModes, RADIUS_USER_AUTHENTICATION_ACCESS = COMMON_RadiusAuthenticationAccess,
             SNMP_USER_PROFILE_1 = COMMON_UserManagement,
             // The detection devices' (019) steps: the connection type, the unit's own address (read
-            // through a transparent link), and the set mode, as the query catalogue (008) builds them.
-            Connection = ConnectionTypeStage, BroadcastIp = IpAddressStage, OduSetMode = SetModeStage,
+            // through a transparent link), and the set mode, as the query catalogue (008) builds them;
+            // the base unit's and HSU's agent version is the agent stage.
+            Connection = ConnectionTypeStage, BroadcastIp = IpAddressStage, OduSetMode = SetModeStage, AgenVersion = Agent,
             // The detector's set of several attributes (019), answered as the UI set stage.
             UI_SET_MULTI = SetConfigParameters,
             // The software upgrade's stages (008 SwuQueriesHelper builds each under the key that its

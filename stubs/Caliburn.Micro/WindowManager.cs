@@ -1,7 +1,8 @@
 // Stands in for Caliburn.Micro's IWindowManager and WindowManager: shows a view model in a window
 // (modal or not). The view is found by name (…ViewModels.XViewModel → …Views.XView) in the model's
-// assembly and in AssemblySource; the window's DataContext is the model, the model is activated,
-// asked CanClose when the window closes and deactivated (closed) after it.
+// assembly and in AssemblySource; the window's DataContext is the model (the view's named elements
+// joined to it by ViewModelBinder), the model is activated, asked CanClose when the window closes and
+// deactivated (closed) after it.
 using System;
 using System.Collections.Generic;
 using System.ComponentModel;
@@ -46,6 +47,7 @@ namespace Caliburn.Micro
             }
 
             window.DataContext = rootModel;
+            ViewModelBinder.Bind(rootModel, view);
             if (rootModel is IHaveDisplayName && BindingOperations.GetBinding(window, Window.TitleProperty) == null)
                 window.SetBinding(Window.TitleProperty, new Binding("DisplayName") { Mode = BindingMode.TwoWay });
 
@@ -107,7 +109,7 @@ namespace Caliburn.Micro
             }
         }
 
-        /// <summary>Finds and creates the view of a model by the naming convention.</summary>
+        /// <summary>Finds and creates the view of a model by the naming convention, or the view its UseView attribute names.</summary>
         public static UIElement LocateView(object model, object context = null)
         {
             var modelType = model.GetType();
@@ -117,6 +119,9 @@ namespace Caliburn.Micro
                 viewName = viewName.Substring(0, tick);
             if (viewName.EndsWith("ViewModel"))
                 viewName = viewName.Substring(0, viewName.Length - "Model".Length);
+            var useView = (UseViewAttribute)Attribute.GetCustomAttribute(modelType, typeof(UseViewAttribute));
+            if (useView != null)
+                viewName = viewName.Substring(0, viewName.LastIndexOf('.') + 1) + useView.ViewName;
             if (context != null)
                 viewName = viewName.Substring(0, viewName.Length - "View".Length) + "." + context;
 
