@@ -74,7 +74,6 @@ namespace UnitTests
                     local.CurrentEthThroughput, local.RemaingRatesMaster);
                 quality.EthUpdatedData(GlobalConsts.eCommunityType.eRemote, Link.RemoteMonitor.MinPeriodicEthThroughput,
                     Link.RemoteMonitor.MaxPeriodicEthThroughput, Link.RemoteMonitor.CurrentEthThroughput, Link.RemoteMonitor.RemaingRatesMaster);
-                Application.DoEvents();
 
                 Assert.Equal("87", quality.RadioView.Items[0].SubItems[1].Text);
                 Assert.Equal("87", quality.RadioView.Items[0].SubItems[2].Text);
