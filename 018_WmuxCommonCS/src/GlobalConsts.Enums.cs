@@ -398,7 +398,7 @@ namespace WmuxCommonCS
             wm_BpmpMpBasicCpesSnmpGet, wm_BpmpMpBasicCpeDlAllocationIndicationGet, wm_BpmpMpDiagnosticBcuFramingErrorGet,
             wm_BpmpMpBasicWanNumberOfCpesGet, wm_BpmpMpBasicNetworkStatusGet, wm_BpmpMpBasicLowLevelHierarchyGet,
             wm_BpmpMpBasicServiceCategoryIndexPppoeGet, wm_BpmpMpBasicServiceCategoryPppoeGet, wm_BpmpMpDiagnosticBitHbsCpesGet,
-            wm_BpmpMpDiagnosticBcuGetLinkStatus, BtsGettingCpeStatusOpenLoop, ReadCpeData,
+            BtsGettingCpeStatusOpenLoop = wm_BpmpMpDiagnosticBitHbsCpesGet + 2, ReadCpeData,
             ReadCpeDataAndResource, ReadBtsStatus, StartTxPower, StartRSL, ReadGreenField, SRV_SYNC, BTS_LINK_CONFIG, BTS_GPS_MONITOR, CRP_REG_CONIG,
             CPE_BIT_FAILED, PRE_TILT, CHANNEL_ADMIN_STATE, ChannelAdminState = CHANNEL_ADMIN_STATE, ComboPage, S0101ConfigCounter,
             S0102SMRegistrationTimeout, S0205ThresholdsPerfMonCurrent, S0207ThresholdsPerfMon15MinutesIntervalDay,
@@ -482,7 +482,7 @@ namespace WmuxCommonCS
             eUpdateAttributesStage2 = PostAgent, GENERAL_CONFIG_QUERY_2 = PostAgent,
             INVENTORY = EQS_Inventory, STAGE_GET_PRODUCT_ATTRIBUTES = EQS_Inventory, SwuProductAttributes = EQS_Inventory,
             LINKS_CONFIG = EQS_LinksConfig, LinksConfig = EQS_LinksConfig, STAGE_GETTING_LINKS_CONFIGURATION = EQS_LinksConfig,
-            eUpdateLinkMp = EQS_LinksConfig, INDIRECT_LINKS = EQS_LinksConfig,
+            eUpdateLinkMp = EQS_LinksConfig, INDIRECT_LINKS = EQS_LinksConfig, wm_BpmpMpDiagnosticBcuGetLinkStatus = EQS_LinksConfig,
             STAGE_GETTING_REMOTE_IP_ADDRESS = IpAddressStage, SwuRemoteIp = IpAddressStage,
             SWUPADTE_QUERY_BUR = eQS_UPDATE_UPTIME_FOR_SWU_BACKUP_RESTORE, STAGE_GET_UP_TIME = eQS_UPDATE_UPTIME_FOR_SWU_BACKUP_RESTORE,
             KPI = eQS_KPI_REPORT, STAGE_GET_KPI_FILES = eQS_KPI_REPORT, STAGE_GET_EQUIP_BAND_COMBO = PRE_COMBO,
@@ -627,7 +627,8 @@ namespace WmuxCommonCS
         // port numbers compared with NumberOfPorts (CCpeManager)
         public enum LanPortNumber { Lan1 = 1, Lan2 }
         public enum LocalConnectionModes { ReadOnly, LOCAL_RESCUE_LINK, Yes, No }
-        public enum MainDefaultViewOption { }
+        // the sector screen's HSU views (RuntimeSettings.DefaultView; 0 is the grid)
+        public enum MainDefaultViewOption { Grid, Cards, Map }
         public enum MapDefaultViewOption { road, aerial, hybrid, OpenStreetMap }
         // role of a JalnoVia unit, cast from its SNMP value (005 ISwuDeviceJalnoVia, 008)
         public enum MasterSlaveMode { }

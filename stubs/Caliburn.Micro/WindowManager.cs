@@ -1,8 +1,8 @@
 // Stands in for Caliburn.Micro's IWindowManager and WindowManager: shows a view model in a window
 // (modal or not). The view is found by name (…ViewModels.XViewModel → …Views.XView) in the model's
 // assembly and in AssemblySource; the window's DataContext is the model (the view's named elements
-// joined to it by ViewModelBinder), the model is activated, asked CanClose when the window closes and
-// deactivated (closed) after it.
+// joined to it by ViewModelBinder), the model is activated, asked CanClose when the window closes (the
+// close waits for its answer) and deactivated (closed) after it.
 using System;
 using System.Collections.Generic;
 using System.ComponentModel;
@@ -67,17 +67,28 @@ namespace Caliburn.Micro
             if (activate != null)
                 activate.Activate();
 
+            var closeConfirmed = false;
             window.Closing += (s, e) =>
             {
                 var guard = rootModel as IGuardClose;
-                if (guard == null || e.Cancel)
+                if (guard == null || e.Cancel || closeConfirmed)
                     return;
-                // The answer counts only when it comes back at once; a later answer cannot stop
-                // this close.
-                var answered = false;
-                var canClose = true;
-                guard.CanClose(result => { answered = true; canClose = result; });
-                e.Cancel = answered && !canClose;
+                // An answer that comes back at once decides this close; until an answer comes the
+                // close is cancelled, and a later yes closes the window then.
+                var pending = true;
+                bool? answer = null;
+                guard.CanClose(result =>
+                {
+                    if (pending)
+                        answer = result;
+                    else if (result)
+                    {
+                        closeConfirmed = true;
+                        window.Close();
+                    }
+                });
+                pending = false;
+                e.Cancel = answer != true;
             };
             window.Closed += (s, e) =>
             {

@@ -41,7 +41,7 @@ namespace UnitTests
     /// IDataAccess and the other services the layers fetch from IoC are stand-ins of their 005
     /// interfaces (004/019 register the real ones).
     /// </summary>
-    public class DataLayerSnmpTests : IDisposable
+    public partial class DataLayerSnmpTests : IDisposable
     {
         private const int Wait = 20000;
         private readonly Dictionary<Type, object> _services = new Dictionary<Type, object>();
