@@ -1,8 +1,8 @@
 // Stands in for Caliburn.Micro's SimpleContainer in the shape the parts call (handlers are
 // Func<object>). The served Caliburn.Micro.Core's SimpleContainer does the work: singletons,
-// per-request instances, constructor injection. An unnamed registration is kept under the empty key:
-// the served container would add it to a named entry of the same service registered before it, while
-// an unnamed request (and constructor injection) takes the entry with no name first.
+// per-request instances, constructor injection. Named registrations are kept in a container of their
+// own: the served one adds an unnamed registration to a named entry of the same service registered
+// before it, and an unnamed request then finds two handlers.
 extern alias CaliburnCore;
 using System;
 using System.Collections.Generic;
@@ -13,6 +13,7 @@ namespace Caliburn.Micro
     public class SimpleContainer
     {
         private readonly CoreContainer _container = new CoreContainer();
+        private readonly CoreContainer _named = new CoreContainer();
 
         public SimpleContainer()
         {
@@ -22,27 +23,32 @@ namespace Caliburn.Micro
 
         public void RegisterInstance(Type service, string key, object implementation)
         {
-            _container.RegisterInstance(service, key ?? string.Empty, implementation);
+            For(key).RegisterInstance(service, key, implementation);
         }
 
         public void RegisterPerRequest(Type service, string key, Type implementation)
         {
-            _container.RegisterPerRequest(service, key ?? string.Empty, implementation);
+            For(key).RegisterPerRequest(service, key, implementation);
         }
 
         public void RegisterSingleton(Type service, string key, Type implementation)
         {
-            _container.RegisterSingleton(service, key ?? string.Empty, implementation);
+            For(key).RegisterSingleton(service, key, implementation);
         }
 
         public void RegisterHandler(Type service, string key, Func<object> handler)
         {
-            _container.RegisterHandler(service, key ?? string.Empty, c => handler());
+            For(key).RegisterHandler(service, key, c => handler());
         }
 
         public object GetInstance(Type service, string key)
         {
-            return _container.GetInstance(service, key);
+            return For(key).GetInstance(service, key);
+        }
+
+        private CoreContainer For(string key)
+        {
+            return string.IsNullOrEmpty(key) ? _container : _named;
         }
 
         public IEnumerable<object> GetAllInstances(Type service)

@@ -319,8 +319,11 @@ namespace UnitTests
     /// The WPF types that the data layers' own types name: Color (PresentationCore) and MessageBoxResult
     /// (PresentationFramework) in 005's IRuntimeSettings, and the value-converter interfaces
     /// (PresentationFramework) of the converters that 009's monitor-file helpers hold. Mono has no WPF:
-    /// without them no settings object and no data layer can be made. They are offered to the two
-    /// assemblies that name them (WmuxCommonCS, WmuxDALCommon) only, and from the start, because Mono
+    /// without them no settings object and no data layer can be made. With them, the types that 004's
+    /// bootstrapper and the Caliburn stand-in's BootstrapperBase name in their fields and overrides
+    /// (Application, StartupEventArgs, DispatcherUnhandledExceptionEventArgs), so that 004's container
+    /// can be configured (MainProgramStartTests). They are offered to the assemblies that name them
+    /// (WmuxCommonCS, WmuxDALCommon, Caliburn.Micro, RENRELORManager) only, and from the start, because Mono
     /// remembers an assembly that once failed to load (the runtime then stops at the settings). Where
     /// WPF is installed the real assemblies load and this is never asked.
     /// </summary>
@@ -338,7 +341,7 @@ namespace UnitTests
         {
             string name = new AssemblyName(e.Name).Name;
             string by = e.RequestingAssembly == null ? null : e.RequestingAssembly.GetName().Name;
-            if ((name != "PresentationCore" && name != "PresentationFramework") || (by != "WmuxCommonCS" && by != "WmuxDALCommon"))
+            if ((name != "PresentationCore" && name != "PresentationFramework" && name != "WindowsBase") || (by != "WmuxCommonCS" && by != "WmuxDALCommon" && by != "Caliburn.Micro" && by != "RENRELORManager"))
                 return null;
             lock (Made)
             {
@@ -352,7 +355,9 @@ namespace UnitTests
         {
             AssemblyBuilder assembly = AppDomain.CurrentDomain.DefineDynamicAssembly(new AssemblyName(name) { Version = new Version(4, 0, 0, 0) }, AssemblyBuilderAccess.Run);
             ModuleBuilder module = assembly.DefineDynamicModule(name);
-            if (name == "PresentationCore")
+            if (name == "WindowsBase")
+                module.DefineType("System.Windows.Threading.DispatcherUnhandledExceptionEventArgs", TypeAttributes.Public, typeof(EventArgs)).CreateType();
+            else if (name == "PresentationCore")
             {
                 TypeBuilder color = module.DefineType("System.Windows.Media.Color", TypeAttributes.Public | TypeAttributes.Sealed | TypeAttributes.SequentialLayout, typeof(ValueType));
                 foreach (string channel in new[] { "A", "R", "G", "B" })
@@ -368,6 +373,8 @@ namespace UnitTests
                 result.DefineLiteral("Yes", 6);
                 result.DefineLiteral("No", 7);
                 result.CreateType();
+                module.DefineType("System.Windows.Application", TypeAttributes.Public).CreateType();
+                module.DefineType("System.Windows.StartupEventArgs", TypeAttributes.Public, typeof(EventArgs)).CreateType();
                 Converter(module, "System.Windows.Data.IValueConverter", typeof(object));
                 Converter(module, "System.Windows.Data.IMultiValueConverter", typeof(object[]));
             }
