@@ -13,6 +13,7 @@ using WmuxDALIntefaces;
 using WmuxDALCommon;
 using WmuxDALIntefaces.Services;
 using PelveTro.Dialogs.ViewModels.Pages;
+using PelveTro.Dialogs.ViewModels.RadiusUserAuthentication;
 using BraveRo.Dialogs.ViewModels;
 using System.Net.Sockets;
 
@@ -1053,6 +1054,14 @@ namespace PelveTro.Dialogs.ViewModels
             get
             {
                 return ActionCommand.Do(OpenRadiusAuthenticationDialog);
+            }
+        }
+
+        public ICommand OpenRadiusAuthenticationTokenCommand
+        {
+            get
+            {
+                return ActionCommand.Do(() => IoC.Get<IWindowManager>().ShowDialog(new RadiusAuthenticationTokenViewModel(m_device)));
             }
         }
 

@@ -213,6 +213,17 @@ namespace PelveTro.MainScreen.ViewModels
             }
         }
 
+        /// <summary>
+        /// Gets the save events command: the trap catcher asks for the file and writes the log to it.
+        /// </summary>
+        public ICommand SaveEventsCommand
+        {
+            get
+            {
+                return ActionCommand.When(HaveEvents).Do(() => IoC.Get<IDataAccess>().MpTrapCatcherManager.SaveToFile());
+            }
+        }
+
         Func<bool> HaveEvents
         {
             get

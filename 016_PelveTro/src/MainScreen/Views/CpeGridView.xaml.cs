@@ -8,8 +8,7 @@ namespace PelveTro.MainScreen.Views
     public partial class CpeGridView : UserControl
     {
         /// <summary>
-        /// Toolbar buttons use x:Name, which Caliburn.Micro binds by convention to view-model
-        /// actions of the same name.
+        /// Toolbar buttons bind the Presenter's commands, which act on the selected unit.
         /// </summary>
         public CpeGridView()
         {
