@@ -35,7 +35,7 @@ namespace BrireNor.WinForm
 
 		private const string HIGHLINK_CPE = "Highlink_CPE";
 
-		private const string HIGHLINK_DEF = "Highlink";
+		private const string HIGHLINK_DEF = "HighLink";
 
 		public const string FTP_USER_NAME = "renrelor";
 
@@ -859,7 +859,7 @@ namespace BrireNor.WinForm
 						    File.Move(cb4File, str3 + CSWUHandler.SWU_ODU_CARRIER_DEAFULTS_INI_PATH_TEMP);
 						}
 
-					    // The CPE tree becomes the "Highlink" folder and the BTS tree is deleted,
+					    // The CPE tree becomes the "HighLink" folder and the BTS tree is deleted,
 					    // so the moves above must come first.
 					    CSWUHandler.RemoveHbsHighLink(str1);
 					}
@@ -880,7 +880,7 @@ namespace BrireNor.WinForm
 
 		/// <summary>
 		/// For the controllers of 013: keeps the CPE tree (isCpe) or the BTS tree of the package copied
-		/// to destinationPath as its "Highlink" folder. False when the copy holds neither tree.
+		/// to destinationPath as its "HighLink" folder. False when the copy holds neither tree.
 		/// </summary>
 		public static bool RenameHighLinkDirectory(bool isCpe, string destinationPath)
 		{
@@ -910,7 +910,7 @@ namespace BrireNor.WinForm
 
 		private static void RemoveCpeHighLink(string l_currentFilePath)
 		{
-			// The BTS tree replaces any existing "Highlink" folder, and the CPE tree is discarded.
+			// The BTS tree replaces any existing "HighLink" folder, and the CPE tree is discarded.
 			if (Directory.Exists(string.Concat(l_currentFilePath, CSWUHandler.HIGHLINK_BTS)))
 			{
 				if (Directory.Exists(string.Concat(l_currentFilePath, CSWUHandler.HIGHLINK_DEF)))
@@ -927,7 +927,7 @@ namespace BrireNor.WinForm
 
 		private static void RemoveHbsHighLink(string l_currentFilePath)
 		{
-			// The CPE tree replaces any existing "Highlink" folder, and the BTS tree is discarded.
+			// The CPE tree replaces any existing "HighLink" folder, and the BTS tree is discarded.
 			if (Directory.Exists(string.Concat(l_currentFilePath, CSWUHandler.HIGHLINK_CPE)))
 			{
 				if (Directory.Exists(string.Concat(l_currentFilePath, CSWUHandler.HIGHLINK_DEF)))

@@ -62,7 +62,7 @@ namespace BrireNor.Helpers
 
         /// <summary>
         /// Keeps the package tree of the device kind (the CPE tree for a CPE, else the base's) as the
-        /// "Highlink" folder of the copy at destinationPath. A lite package carries one tree only.
+        /// "HighLink" folder of the copy at destinationPath. A lite package carries one tree only.
         /// </summary>
         public static bool RenameHighLinkDirectory(GlobalConsts.eProjectType projectType, string destinationPath, bool isLitePackage)
         {

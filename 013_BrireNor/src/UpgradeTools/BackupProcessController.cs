@@ -86,9 +86,11 @@ namespace BrireNor.UpgradeTools
                 device = state as ISnmpBasedDeviceForSwu;
             }
 
-            // Any other device type is ignored with no status change and no DeviceFinish call.
+            // Any other device (the placeholder of a unit that did not answer) is left as it is,
+            // but reports completion, or the pool would never empty.
             if (device == null)
             {
+                _swuThreadPoolMechanism.DeviceFinish((IDeviceForSwu)state);
                 return;
             }
             if (IsCanceled)

@@ -4,7 +4,6 @@ using System;
 using System.ComponentModel;
 using System.Linq.Expressions;
 using System.Reflection;
-using System.Runtime.Serialization;
 
 namespace Caliburn.Micro
 {
@@ -13,9 +12,12 @@ namespace Caliburn.Micro
     /// <summary>
     /// Base of objects that raise PropertyChanged. The handlers run on the calling thread.
     /// </summary>
-    [DataContract] // a data contract, so that the parts' [DataContract] models (backups, settings files) may derive from it
+    // Serializable, so that the parts' [DataContract] models (backups, settings files) may derive from it,
+    // while Json.NET still saves all public properties of the models that are not data contracts (015's settings).
+    [Serializable]
     public class NotifyPropertyChangedBase<T> : INotifyPropertyChanged where T : NotifyPropertyChangedBase<T>
     {
+        [field: NonSerialized]
         public event PropertyChangedEventHandler PropertyChanged;
 
         /// <summary>Raises PropertyChanged for the property that the expression names (() => Name).</summary>
@@ -56,7 +58,7 @@ namespace LogoFX.Data
 
     /// <summary>Base of the data objects (LogoFX.Data.Model): an int Id, a Name and a Description,
     /// which the parts' models read and set without declaring them (009's devices, features, diagnostics).</summary>
-    [DataContract]
+    [Serializable]
     public class Model : NotifyPropertyChangedBase<Model>, IModel<int>
     {
         private int _id;

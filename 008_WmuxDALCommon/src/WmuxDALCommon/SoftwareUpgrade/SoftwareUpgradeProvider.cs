@@ -483,7 +483,7 @@ namespace WmuxDALCommon.SoftwareUpgrade
                     else
                     {
                         // only public-recover deviices
-                        if (ipAddress != IoC.Get<IRuntimeSettings>().IpAddress && IoC.Get<IRuntimeSettings>().IsSnmpRadiusAuthenticationRequired && snmpUserName == "swu-internal-user")
+                        if (IoC.Get<IRuntimeSettings>() != null && ipAddress != IoC.Get<IRuntimeSettings>().IpAddress && IoC.Get<IRuntimeSettings>().IsSnmpRadiusAuthenticationRequired && snmpUserName == "swu-internal-user")
                         {
                             result = new SwuDeviceBts(_snmpService, ipAddress, community, snmpUserName, snmpPassword, sessionId, communityType) { SnmpMode = snmpMode, AuthMode = authMode, ProviderMode = ProviderMode,
                                 OriginalIp = deviceIp, PrivacyMode = privacyMode };

@@ -63,6 +63,31 @@ namespace BrireNor.Shell.ViewModels
 			}
 		}
 
+		/// <summary>The unit that Add takes by hand (shown while the provider's IsAddDeviceEnabled is set).</summary>
+		public string NewDeviceAddress { get; set; }
+
+		public string NewDeviceCommunity { get; set; }
+
+		public ICommand AddDeviceCommand
+		{
+			get
+			{
+				return ActionCommand
+					.When(IsShowAddAvailable)
+					.Do(AddDevice);
+			}
+		}
+
+		public ICommand SaveListCommand
+		{
+			get
+			{
+				return ActionCommand
+					.When(() => _swuProvider.DevicesForSwu.Count > 0)
+					.Do(SaveListDialog);
+			}
+		}
+
 		public ICommand RemoveCommand
 		{
 			get
@@ -93,8 +118,38 @@ namespace BrireNor.Shell.ViewModels
 
 		private void ShowAddDeviceDialog()
 		{
-		    // This only sets the provider flag. The add-device input is driven by that flag.
+		    // This only sets the provider flag. The add-device input is driven by that flag (AddDevice).
 		    _swuProvider.IsAddDeviceEnabled = true;
+		}
+
+		/// <summary>The unit typed by hand is added as a line of a device list file: "address,community".</summary>
+		private void AddDevice()
+		{
+			Dispatch.OnUiThread(() => { _swuProvider.IsLoadingDevices = true; });
+			if (!AnalizeDeviceList(NewDeviceAddress + "," + NewDeviceCommunity))
+			{
+				Dispatch.OnUiThread(() => { _swuProvider.IsLoadingDevices = false; });
+			}
+			if (_parsingFailure)
+			{
+				MessageBoxViewModel.Show(_parsingFailedStr.ToString(), GlobalResource.swuTxtSwuTitle, MessageBoxButton.OK, MessageBoxImage.None, false, null);
+			}
+		}
+
+		/// <summary>Saves the list as a device list file, which "Add from file..." reads back.</summary>
+		private void SaveListDialog()
+		{
+			var sfd = new SaveFileDialog()
+				{
+					Filter = "Device list file |*.txt",
+					InitialDirectory = _settings.SwuConfigFolder
+				};
+			if (sfd.ShowDialog() != true)
+			{
+				return;
+			}
+			_settings.SwuConfigFolder = Path.GetDirectoryName(sfd.FileName);
+			_swuProvider.SaveDeviceConfiguration(sfd.FileName);
 		}
 
 		private bool IsShowAddAvailable()

@@ -273,6 +273,7 @@ namespace VelmeVan.Pages.ViewModels
             Controller.ApplicationStateChanged += ControllerOnApplicationStateChanged;
             Controller.ServerCommunicationError += ControllerOnServerCommunicationError;
             Controller.NavigationItemChanged += ControllerOnNavigationItemChanged;
+            SharedData.OnShowAppAboutRequested += SharedDataOnShowAppAboutRequested;
         }
 
         /// <summary>
@@ -284,6 +285,7 @@ namespace VelmeVan.Pages.ViewModels
             Controller.ApplicationStateChanged -= ControllerOnApplicationStateChanged;
             Controller.ServerCommunicationError -= ControllerOnServerCommunicationError;
             Controller.NavigationItemChanged -= ControllerOnNavigationItemChanged;
+            SharedData.OnShowAppAboutRequested -= SharedDataOnShowAppAboutRequested;
 
             // The holder page gets CleanUp here, not Dispose; CurrentPage may still refer to it.
             if (WorkingOrderHolderPage != null)
@@ -313,6 +315,16 @@ namespace VelmeVan.Pages.ViewModels
                 // Only the Preferences item acts here; all other items are ignored.
                 IsPreferencesOpen = true;
             }
+        }
+
+        /// <summary>
+        /// The preferences' About: the pop-up shows the application's name, version and build.
+        /// </summary>
+        private void SharedDataOnShowAppAboutRequested()
+        {
+            ErrorPagePopUpText = GlobalResource.frmAboutMsg_About + " " + SharedData.ApplicationName + Environment.NewLine +
+                                 "Version: " + Settings.Version + " (Build " + Settings.Build + ")";
+            IsFtaMessageBoxVisible = true;
         }
 
         /// <summary>

@@ -3,7 +3,7 @@ using System.Windows.Controls;
 using System.Windows.Interactivity;
 using BraveRo.Dialogs.ViewModels;
 
-namespace BraveRo.Dialogs.Views.ConfigurationRestore
+namespace BraveRo.Dialogs.Views
 {
     // ReSharper disable once UnusedMember.Global
     /// <summary>
