@@ -338,7 +338,7 @@ namespace UnitTests
         {
             string name = new AssemblyName(e.Name).Name;
             string by = e.RequestingAssembly == null ? null : e.RequestingAssembly.GetName().Name;
-            if ((name != "PresentationCore" && name != "PresentationFramework") || (by != "WmuxCommonCS" && by != "WmuxDALCommon"))
+            if ((name != "PresentationCore" && name != "PresentationFramework") || (by != "WmuxCommonCS" && by != "WmuxDALCommon" && by != "BrireNor" && by != "BraveRo"))
                 return null;
             lock (Made)
             {
@@ -368,10 +368,20 @@ namespace UnitTests
                 result.DefineLiteral("Yes", 6);
                 result.DefineLiteral("No", 7);
                 result.CreateType();
+                Enum(module, "System.Windows.MessageBoxButton", "OK", 0, "OKCancel", 1, "YesNoCancel", 3, "YesNo", 4);
+                Enum(module, "System.Windows.MessageBoxImage", "None", 0, "Error", 16, "Question", 32, "Warning", 48, "Information", 64);
                 Converter(module, "System.Windows.Data.IValueConverter", typeof(object));
                 Converter(module, "System.Windows.Data.IMultiValueConverter", typeof(object[]));
             }
             return assembly;
+        }
+
+        private static void Enum(ModuleBuilder module, string name, params object[] literals)
+        {
+            EnumBuilder type = module.DefineEnum(name, TypeAttributes.Public, typeof(int));
+            for (int i = 0; i < literals.Length; i += 2)
+                type.DefineLiteral((string)literals[i], literals[i + 1]);
+            type.CreateType();
         }
 
         /// <summary>object Convert(value(s), Type, object, CultureInfo); ConvertBack(object, Type or Type[], object, CultureInfo).</summary>

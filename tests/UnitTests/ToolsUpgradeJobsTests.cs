@@ -1,0 +1,245 @@
+using System;
+using System.Collections.Generic;
+using System.IO;
+using System.Linq;
+using System.Net;
+using System.Net.Sockets;
+using System.Reflection;
+using System.Reflection.Metadata;
+using System.Reflection.PortableExecutable;
+using BraveRo.Dialogs.ViewModels;
+using System.Threading;
+using BraneRex;
+using BrireNor;
+using BrireNor.Helpers;
+using BrireNor.Shell.ViewModels;
+using BrireNor.UpgradeTools;
+using BrireNor.WinForm;
+using Caliburn.Micro;
+using RW_ToolsDALImpl;
+using RW_ToolsDALImpl.Services;
+using SnmpUnit;
+using WmuxCommonCS;
+using WmuxCommonCS.Modules.Classes;
+using WmuxDALCommon.SoftwareUpgrade;
+using WmuxDALIntefaces;
+using WmuxDALIntefaces.RW_Tools;
+using Xunit;
+using ZalmeRio.Ftps;
+
+namespace UnitTests
+{
+    /// <summary>
+    /// Issue 28: the tools program's settings, scheduled backup and upgrade device list under the
+    /// tools host (no IRuntimeSettings registered), against the SNMP unit stand-in on 127.0.0.1:161
+    /// and 003's FTPS server on port 21 (the unit's flash disk); the upgrade's package copy; the build
+    /// output the tools and the field alignment start programs from.
+    /// </summary>
+    [Collection("Upgrade tools")]
+    public class ToolsUpgradeJobsTests : IDisposable
+    {
+        private const string Loopback = "127.0.0.1";
+        private readonly string _dir = Path.Combine(Path.GetTempPath(), "ToolsJobs_" + Guid.NewGuid().ToString("N"));
+        private readonly Func<Type, string, object> _previousIoC = IoC.GetInstance;
+        private readonly Dictionary<Type, object> _services = new Dictionary<Type, object>();
+        private FtpsServerWrapper _ftps;
+        private UnitAgent _unit;
+
+        public ToolsUpgradeJobsTests()
+        {
+            Directory.CreateDirectory(_dir);
+            _services[typeof(IServiceLocator)] = new ServiceLocatorTools();
+            IoC.GetInstance = (type, key) => _services.TryGetValue(type, out var service) ? service : null;
+            _services[typeof(IToolAccess)] = new ToolsAccessController();
+        }
+
+        public void Dispose()
+        {
+            SysLogger.StopSysLogger();
+            _unit?.Dispose();
+            _ftps?.StopServer();
+            IoC.GetInstance = _previousIoC;
+            File.Delete(GlobalConsts.NmsTempFolderRnmsPath + "inapi.json.backup");
+            Directory.Delete(_dir, true);
+        }
+
+        /// <summary>
+        /// J64/J107: syslog preferences saved by one settings object are read by the next start's; its
+        /// scheduled backup over an answering and a silent unit ends, and the lines the tools' shell
+        /// sends around it reach the syslog listener.
+        /// </summary>
+        [Fact]
+        public void ScheduledBackupWithSavedSyslogEndsOverASilentUnit()
+        {
+            var listener = new TcpListener(IPAddress.Loopback, 0);
+            listener.Start();
+            var lines = new List<string>();
+            listener.BeginAcceptTcpClient(r =>
+            {
+                using (var reader = new StreamReader(listener.EndAcceptTcpClient(r).GetStream()))
+                    for (string line; (line = reader.ReadLine()) != null;)
+                        lock (lines) lines.Add(line);
+            }, null);
+            string file = Path.Combine(_dir, "RuntimeSettings.json");
+            var saved = new RuntimeSettingsSnmpc { BulkBakupFolder = Path.Combine(_dir, "backups"), SwuBackupFolderPath = Path.Combine(_dir, "backups") };
+            saved.PeriodicLoggingSettings.XmlOutputFolder = Path.Combine(_dir, "xml");
+            saved.SyslogSettings.EnableSyslogging = true;
+            saved.SyslogSettings.Port = ((IPEndPoint)listener.LocalEndpoint).Port;
+            saved.Save(file);
+            var settings = new RuntimeSettingsSnmpc();
+            settings.Load(file);
+            UseSettings(settings);
+            StartUnit("oduHSUIntegratedAntenna");
+            StartFlashDisk();
+            WriteBackupJob(Loopback, "127.0.0.2");
+            var finished = new ManualResetEvent(false);
+            var manager = IoC.Get<IToolAccess>().ScheduledBackupManager;
+            manager.OnTaskFinished += () =>
+            {
+                SysLogger.Log("Finished logging process", GlobalConsts.SysLogLevel.INFORMATIONAL, GlobalConsts.SysLogFacility.LOCAL_USE_1);
+                finished.Set();
+            };
+
+            manager.StartProcess();
+            SysLogger.Log("Start logging process", GlobalConsts.SysLogLevel.INFORMATIONAL, GlobalConsts.SysLogFacility.LOCAL_USE_1);
+
+            Assert.True(finished.WaitOne(TimeSpan.FromSeconds(120)), "backup finished");
+            manager.Cleanup();
+            Assert.Single(Directory.GetFiles(settings.BulkBakupFolder, "127.0.0.1_*.backup"));
+            WaitFor(() => { lock (lines) return lines.Count == 2; });
+            Assert.EndsWith("Start logging process", lines[0]);
+            Assert.EndsWith("Finished logging process", lines[1]);
+            listener.Stop();
+        }
+
+        /// <summary>J51: under the tools host a base unit added by hand is listed; the list is saved and read back.</summary>
+        [Fact]
+        public void DeviceAddedByHandIsSavedAndReadBack()
+        {
+            UseSettings(new RuntimeSettingsSnmpc { SwuSnmpVersion = GlobalConsts.SnmpMode.SnmpV2c });
+            StartUnit("oduHBSIntegratedAntenna");
+            var provider = IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<ISoftwareUpgradeProvider>();
+            provider.ProviderMode = GlobalConsts.SwuProviderMode.Tool;
+            provider.InitDevicesForSwu(new List<BLConsts.IpCommunityPair>());   // the window opened by the tools' launch, here with no units
+            var list = new SwuDeviceListViewModel(provider, new PackageServiceProvider()) { NewDeviceAddress = Loopback, NewDeviceCommunity = "public" };
+
+            // "Add..." and the input's Add (their commands need WPF's command manager, which Mono lacks).
+            Call(list, "ShowAddDeviceDialog");
+            Call(list, "AddDevice");
+            WaitFor(() => provider.DevicesForSwu.Count == 1 && !provider.IsLoadingDevices, 30);
+            Assert.IsType<SwuDeviceBts>(provider.DevicesForSwu.Single());
+            Assert.False(provider.IsAddDeviceEnabled);
+            string file = Path.Combine(_dir, "devices.txt");
+            Assert.True(provider.SaveDeviceConfiguration(file));   // what "Save list..." calls with the chosen file
+            provider.RemoveAllDevices();
+            // "Add from file..." reads the chosen file's text into AnalizeDeviceList.
+            Call(list, "AnalizeDeviceList", File.ReadAllText(file));
+            WaitFor(() => provider.DevicesForSwu.Count == 1 && !provider.IsLoadingDevices, 30);
+            Assert.Equal(Loopback, provider.DevicesForSwu.Single().IpAddress);
+            provider.CleanUp();
+        }
+
+        /// <summary>J53: an upgrade run copies the package to the unit's folder and keeps its HighLink tree (case-sensitive file system).</summary>
+        [Fact]
+        public void UpgradeCopyKeepsTheHighLinkFolder()
+        {
+            string package = Path.Combine(_dir, "package");
+            Directory.CreateDirectory(Path.Combine(package, "SWUpgrade", "FlashDisk", "HighLink", "Bin"));
+            File.WriteAllText(Path.Combine(package, "SWUpgrade", "FlashDisk", "HighLink", "Bin", "oduComp"), "image");
+            string work = Path.Combine(_dir, Loopback);
+
+            SwuProcessHelper.CopyDirectory(package, work);
+
+            Assert.True(SwuProcessHelper.RenameHighLinkDirectory(GlobalConsts.eProjectType.eCpe, work, false));
+            Assert.True(File.Exists(Path.Combine(work, "SWUpgrade", "FlashDisk", "HighLink", "Bin", "oduComp")));
+        }
+
+        /// <summary>J62/J02: the manager sits beside RW_Tools.exe, and AlignmentDebugInfo.exe beside the main program's data layer.</summary>
+        [Fact]
+        public void BuildPutsTheManagerAndTheDebugCollectorWhereTheyAreStarted()
+        {
+            string configuration = new DirectoryInfo(AppDomain.CurrentDomain.BaseDirectory).Name;
+            string root = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", ".."));
+            string tools = Path.Combine(root, "015_RWTools", "bin", configuration);
+            string manager = Path.Combine(root, "004_WmuxLogin", "bin", configuration);
+
+            Assert.True(File.Exists(Path.Combine(tools, "RW_Tools.exe")));
+            Assert.True(File.Exists(Path.Combine(tools, "RENRELORManager.exe")));
+            Assert.True(File.Exists(Path.Combine(manager, "WmuxDALCommon.dll")));
+            Assert.True(File.Exists(Path.Combine(manager, "AlignmentDebugInfo.exe")));
+        }
+
+        /// <summary>
+        /// J56: the VxWorks restore window's view has the name that the Caliburn stand-in's lookup
+        /// (WindowManager.LocateView) forms from its model's: ".ViewModels." to ".Views.", less "Model".
+        /// The lookup creates the WPF view, which Mono cannot: the name is read from BraveRo's metadata.
+        /// </summary>
+        [Fact]
+        public void VxWorksRestoreViewIsWhereTheViewLookupLooks()
+        {
+            string view = typeof(VxWorksRestoreViewModel).FullName.Replace(".ViewModels.", ".Views.");
+            using (var pe = new PEReader(File.OpenRead(typeof(VxWorksRestoreViewModel).Assembly.Location)))
+            {
+                MetadataReader metadata = pe.GetMetadataReader();
+                Assert.Contains(view.Substring(0, view.Length - "Model".Length), metadata.TypeDefinitions.Select(metadata.GetTypeDefinition)
+                    .Select(type => metadata.GetString(type.Namespace) + "." + metadata.GetString(type.Name)));
+            }
+        }
+
+        private void UseSettings(RuntimeSettingsSnmpc settings)
+        {
+            _services[typeof(IRuntimeSettingsSnmpc)] = settings;
+            _services[typeof(ISwuSettings)] = settings;
+        }
+
+        private void StartUnit(string product)
+        {
+            _unit = new UnitAgent(new UnitOptions { Port = 161, MibFile = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Files", "Mib.txt"), Product = product });
+            _unit.Set("MajorAgentVersion", "31");
+            _unit.Set("MinorAgentversion", "90");
+            _unit.Set("SwRevision", "4.9.35_b100_Jan 01 2024");
+            _unit.Start();
+        }
+
+        /// <summary>The unit's flash disk: the FTPS server's folder with the files a backup reads.</summary>
+        private void StartFlashDisk()
+        {
+            _ftps = new FtpsServerWrapper();
+            _services[typeof(FtpsServerWrapper)] = _ftps;
+            bool started = false;
+            _ftps.StartServer((ok, msg) => started = ok, CSWUHandler.FTP_USER_NAME, CSWUHandler.FTP_PASSWORD, 1, Loopback);
+            Assert.True(started);
+            string flashDisk = Path.Combine(DefaultSettings.Settings.SwuFolderPath, "flashDisk", "HighLink");
+            foreach (string file in new[] { "Bin/oduComp", "CFG/cfg.ini", "MNG/MibLnk.txt", "Config/Defaults/defaults.ini", "Config/Odu/device.ini" })
+            {
+                Directory.CreateDirectory(Path.GetDirectoryName(Path.Combine(flashDisk, file)));
+                File.WriteAllText(Path.Combine(flashDisk, file), "unit " + file);
+            }
+        }
+
+        /// <summary>The scheduled backup's job file, DES-encrypted as the web launch leaves it.</summary>
+        private static void WriteBackupJob(params string[] ips)
+        {
+            string devices = string.Join(",", ips.Select(ip => "{\"deviceType\":\"su\",\"ip\":\"" + ip + "\",\"port\":\"161\",\"protocol\":\"snmpV1\",\"readCommunity\":\"public\",\"writeCommunity\":\"private\",\"authType\":\"MD5\",\"encryptType\":\"DES\"}"));
+            Directory.CreateDirectory(GlobalConsts.NmsTempFolderRnmsPath);
+            File.WriteAllText(GlobalConsts.NmsTempFolderRnmsPath + "inapi.json.backup",
+                DesCrypto.Encrypt("{\"version\":\"v1\",\"feature\":\"backup\",\"devicesAccess\":[" + devices + "]}", GlobalMethods.GetAppSettingsKey("mdapi")));
+        }
+
+        private static void Call(object target, string method, params object[] arguments)
+        {
+            target.GetType().GetMethod(method, BindingFlags.Instance | BindingFlags.NonPublic).Invoke(target, arguments);
+        }
+
+        private static void WaitFor(Func<bool> condition, int seconds = 10)
+        {
+            DateTime end = DateTime.Now.AddSeconds(seconds);
+            while (!condition())
+            {
+                if (DateTime.Now > end)
+                    throw new TimeoutException("waited " + seconds + " s");
+                Thread.Sleep(200);
+            }
+        }
+    }
+}
