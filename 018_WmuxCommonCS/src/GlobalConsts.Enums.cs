@@ -310,7 +310,9 @@ namespace WmuxCommonCS
             Gs_600, S40_sway_620, SNMPc, ptMobile, Safran, SKYEDGE_II, PTP25600, TORLALIO, BRS, Fibber,
             DualLink, Hub, RADWINGSS, RENRELOR5000BS, RENRELOR5000SS, WMUX5000_GPS, WMUX5000, UNIT_UNKNOWN, WMUX4000, WMUX3000, ePTP800G20, ePMP450m, ePTP450, ePTP600, ePTP40G, BH_TDD_V2, BTS_FDD, EVNELIA_5378_BTS, BTS_UNKNOWN,
             CPE_WOD, ULC_HIGH, ULC_MIDDLE, ULC_LOW, EVNELIA_5250, BH_EVNELIA_5100, eSA, WCT2KA, WCT1K03, e800, BS, BS2K,
-            Asn, Asn2K, SyncUnit, GeoSynchronizationUnit, eSite1000, Sync, RpCpeRpCpe, RpCpes, BalancedRpCpeRpCpe, BalancedRpCpes, PtpLink,
+            Asn, Asn2K,
+            // 019's controller picks the sync data layer by these names for the units 012 detects as TypeISU / TypeGSU.
+            SyncUnit = eIsu, GeoSynchronizationUnit = eGsu, eSite1000 = Asn2K + 3, Sync, RpCpeRpCpe, RpCpes, BalancedRpCpeRpCpe, BalancedRpCpes, PtpLink,
             // One product family under the names its parts give it (012 detection, 009 detectors, 019 Link,
             // 011/013/017): the 2000 series point-to-point unit, and the 1000 series one.
             e2000FlexX = Type2K, e2000 = Type2K, prjMilRT2000 = Type2K, WMUX2000 = Type2K, RENRELOR2000 = Type2K, BH_TDD = Type2K,

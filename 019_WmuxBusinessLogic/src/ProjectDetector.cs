@@ -757,6 +757,8 @@ namespace WmuxBusinessLogic
                     _detectionDevice = new DetectionDeviceBase(_dataHolder, IpParams.IPAddress);
                     break;
                 case GlobalConsts.eProjectType.BH_TDD_V2:
+                case GlobalConsts.eProjectType.SyncUnit:
+                case GlobalConsts.eProjectType.GeoSynchronizationUnit:
                     _detectionDevice = new DetectionDeviceBase(_dataHolder, IpParams.IPAddress);
                     break;
 
