@@ -300,8 +300,9 @@ namespace WmuxCommonCS
             TypeISU = eIsu, eWave1, eAp5, eCpe, Cpe = eCpe, CPE = eCpe, TypeCPE = eCpe, eBeacon, eRdu, eRdths, eRu, GC_PROJECT_TYPE_HSU, Isu_Bts,
             DuoULC_Bts, Ulc_Bts, NotKnown, JalnoVia, UlcHsu, Unrecognized, BTS, TypeBTS = BTS, Cmts, Nvg300Hsu, Radius, EClr, bdApp, sbu,
             GC_PROJECT_TYPE_ODU, eBaseStationSW, Gss, GSS = Gss, TypeGSS = Gss, eGSS = Gss, PT_NA, PT_HALO2K, PT_NEPTUNE, PT_ORION, PT_VENUS,
-            PT_URANUS_3K, PT_URANUS, PT_SEC, HubBaseStation, BANDIT, CPE_ULC, WMUX_GSU, WMUX_ISU, MP, TypeUGS, Type2K, _2K = Type2K, TypeCPE_SLAVE,
-            TypeCPEt, MANAGER, VSAT, Satellite, TDMA, PTP, PMP, eptSingleSiteSmall, eptSingleSiteLarge, eptSingleSiteMedium, ePT7000,
+            PT_URANUS_3K, PT_URANUS, PT_SEC, HubBaseStation, BANDIT, CPE_ULC, WMUX_GSU, WMUX_ISU, MP, TypeUGS, Type2K, _2K = Type2K,
+            // 012's detection names the HSUs whose product id ends in .3 (and the maker's other ids) apart.
+            TypeCPE_SLAVE = eCpe, TypeCPEt = eCpe, MANAGER = Type2K + 3, VSAT, Satellite, TDMA, PTP, PMP, eptSingleSiteSmall, eptSingleSiteLarge, eptSingleSiteMedium, ePT7000,
             ePT9000E7_MD1_BandD, ePT9000E3, SLink, DLink, ETSI, HUBEVAL, IUEVAL, HarmonyCPE,
             // 013's upgrade factory names the package types that 013's package reader sets (swu.xml
             // project_type); GPS keeps the value it had after them.

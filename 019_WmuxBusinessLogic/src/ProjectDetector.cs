@@ -759,6 +759,7 @@ namespace WmuxBusinessLogic
                 case GlobalConsts.eProjectType.BH_TDD_V2:
                 case GlobalConsts.eProjectType.SyncUnit:
                 case GlobalConsts.eProjectType.GeoSynchronizationUnit:
+                case GlobalConsts.eProjectType.Gss:
                     _detectionDevice = new DetectionDeviceBase(_dataHolder, IpParams.IPAddress);
                     break;
 

@@ -1,0 +1,139 @@
+using System;
+using System.Collections.Generic;
+using System.IO;
+using System.Threading;
+using Caliburn.Micro;
+using LogoFX.Async;
+using SnmpUnit;
+using WmuxBusinessLogic;
+using WmuxBusinessLogicCS.Utilites;
+using WmuxCommonCS;
+using WmuxDALImpl;
+using WmuxDALImpl.Classes.Managers;
+using WmuxDALIntefaces;
+using WmuxDALIntefaces.DebugTools;
+using WmuxDALIntefaces.Interfaces;
+using Xunit;
+
+namespace UnitTests
+{
+    /// <summary>
+    /// Issue 23: 019's CBLController.InitApplication + Login against stubs/SnmpUnit for each product
+    /// kind the SNMP manager detects, as LoginFlowTests runs it for the sector base unit.
+    /// </summary>
+    [Collection("Caliburn IoC")]
+    public class DeviceKindsLoginTests : IDisposable
+    {
+        private const int Wait = 30000;
+        private readonly Dictionary<Type, object> _services = new Dictionary<Type, object>();
+        private readonly Func<Type, string, object> _previousGetInstance = IoC.GetInstance;
+        private readonly IRuntimeSettings _settings = BusinessLogicTests.Fake.Of<IRuntimeSettings>();
+        private readonly CBLController _controller = new CBLController();
+        private UnitAgent _unit;
+
+        public void Dispose()
+        {
+            _controller.Logout();
+            if (_unit != null) _unit.Dispose();
+            IoC.GetInstance = _previousGetInstance;
+        }
+
+        [Fact]
+        public void SectorBaseUnitReachesTheSectorDataLayer()
+        {
+            Assert.IsType<SectorDataLayer>(LogIn("oduHBSIntegratedAntenna"));
+        }
+
+        [Fact]
+        public void HsuWithADotThreeProductIdReachesTheHsuDataLayer()
+        {
+            Assert.IsType<CpeDataLayer>(LogIn("oduHSUEmbeddedAntenna"));
+        }
+
+        [Fact]
+        public void IsuReachesTheSyncDataLayer()
+        {
+            Assert.IsType<SyncDataLayer<IInternetSyncDevice>>(LogIn("hssISU"));
+        }
+
+        [Fact]
+        public void GsuReachesTheSyncDataLayer()
+        {
+            Assert.IsType<SyncDataLayer<IGeoposiotionSyncDevice>>(LogIn("hssGSU"));
+        }
+
+        [Fact]
+        public void GssReachesTheLink()
+        {
+            Assert.IsType<Link>(LogIn("oduGSUExternalAntenna"));
+        }
+
+        /// <summary>Starts the unit as the product, the application, and logs in (SNMPv2c, operator).</summary>
+        private IUserDataLayer LogIn(string product)
+        {
+            _unit = new UnitAgent(new UnitOptions
+            {
+                Port = 0,
+                MibFile = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Files", "Mib.txt"),
+                Product = product
+            });
+            _unit.Set("MajorAgentVersion", "33");
+            _unit.Set("MinorAgentversion", "15");
+            _unit.Start();
+
+            var values = BusinessLogicTests.Fake.Get(_settings).Values;
+            values["RecentIpAddresses"] = new List<string> { "127.0.0.1" };
+            values["MonitorInterval"] = 2000;
+            values["Timeout"] = 2000;
+            values["SectorMonitorHeaders"] = new Dictionary<GlobalConsts.ColumnNames, IGridColumn>();
+            values["LinkMonitorHeaders"] = new Dictionary<GlobalConsts.ColumnNames, IGridColumn>();
+            string files = Path.Combine(System.Windows.Forms.Application.StartupPath, "Files");
+            Directory.CreateDirectory(files);
+            if (!File.Exists(Path.Combine(files, "info.dat")))
+                File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Files", "info.dat"), Path.Combine(files, "info.dat"));
+            _services[typeof(IRuntimeSettings)] = _settings;
+            _services[typeof(ISwuSettings)] = _settings;
+            _services[typeof(IDataAccess)] = _controller;
+            _services[typeof(IServiceLocator)] = new WmuxLogin.ServiceLocator();
+            _services[typeof(IDebugHsuMultiplier)] = new DebugHsuMultiplier();
+            IoC.GetInstance = (type, key) => _services.TryGetValue(type, out var service) ? service : null;
+
+            Assert.Null(Answer<IPreLoginResult>(done => _controller.InitApplication(new[] { "RENRELORManager.exe" }, new ResultCallback<IPreLoginResult>(done))).Error);
+            _settings.UserType = GlobalConsts.eUserType.OPERATOR;
+            _settings.LoginSnmpVersion = GlobalConsts.SnmpMode.V2;
+            AsyncResponceEventArgs<ILoginResult> login = Answer<ILoginResult>(done => _controller.Login(new LoginParams
+            {
+                IpAddress = "127.0.0.1",
+                OduEndPointPort = _unit.Port,
+                ReadOnlyCommunity = "public",
+                ReadWriteCommunity = "private",
+                UserType = GlobalConsts.eUserType.OPERATOR,
+                LoginSnmpVersion = GlobalConsts.SnmpMode.V2
+            }, true, done));
+            Assert.Null(login.Error);
+            return _controller.DataLayer;
+        }
+
+        internal static AsyncResponceEventArgs<T> Answer<T>(Action<Action<AsyncResponceEventArgs<T>>> call)
+        {
+            AsyncResponceEventArgs<T> answer = null;
+            var answered = new ManualResetEvent(false);
+            SynchronizationContext runner = SynchronizationContext.Current;
+            SynchronizationContext.SetSynchronizationContext(null);
+            try
+            {
+                call(e =>
+                {
+                    answer = e;
+                    answered.Set();
+                });
+            }
+            finally
+            {
+                SynchronizationContext.SetSynchronizationContext(runner);
+            }
+            Assert.True(answered.WaitOne(Wait), "answered within " + Wait + " ms");
+            return answer;
+        }
+    }
+}
