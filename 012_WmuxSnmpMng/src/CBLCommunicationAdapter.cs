@@ -192,9 +192,16 @@ namespace WmuxSnmpMng
 
                 if (e.IsAsynch)
                 {
-                    // Only these query stages are treated as table walks; any other asynchronous
-                    // stage falls through to routing by business-logic type.
+                    // Only these query stages (the ones GetSubTreeAsynch's callers walk with) are
+                    // treated as table walks; any other asynchronous stage falls through to routing
+                    // by business-logic type.
                     if (e.QueryStage == GlobalConsts.eQueryStages.NetStatusNextGet ||
+                        e.QueryStage == GlobalConsts.eQueryStages.GET_TABLE_CPM ||
+                        e.QueryStage == GlobalConsts.eQueryStages.eActiveAlarmsDataUpdated ||
+                        e.QueryStage == GlobalConsts.eQueryStages.GET_ACTIVE_ALARMS ||
+                        e.QueryStage == GlobalConsts.eQueryStages.GetRFInfoNetworksListPerSub ||
+                        e.QueryStage == GlobalConsts.eQueryStages.GetRFInfoNetworksListPerBand ||
+                        e.QueryStage == GlobalConsts.eQueryStages.GetBlackList_D2D ||
                         e.QueryStage == GlobalConsts.eQueryStages.NextScannedNetworkTableGet ||
                         e.QueryStage == GlobalConsts.eQueryStages.NextPPPTunnelInfoTableGet ||
                         e.QueryStage == GlobalConsts.eQueryStages.PerformanceTableGet ||

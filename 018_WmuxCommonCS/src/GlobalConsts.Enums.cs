@@ -95,7 +95,9 @@ namespace WmuxCommonCS
             BLUpdateOnce, blInit, Init, UI, GeneralConfigurationBL, SNMPGet, SNMPSet, eBLT_WMUX_CLIENT, Utility, Configuration, SERVICE_BL,
             CONFIG_BL, UI_REQUEST, ALWAYS_REQUEST, MPMainBL, StatusMsgs, Changes, Other, Undefined, SWU, eSWULogic = SWU, MultiGetType, Unknown,
             eUnknown = Unknown, Device, NOT_KNOWN, CLEAR_LOOPBACK, Wmux, Rtc, Status, DO_NOT_LOG, SystemSelection, BL_GET_REQUEST,
-            BL_auto_manual, eDiagnostics, BLTypeCPM, BLTypeAPM,
+            BL_auto_manual, eDiagnostics,
+            // 019's performance monitor: its counters are a multi-request, its thresholds are answered as the UI's.
+            BLTypeCPM = MultiGetType, BLTypeAPM = UI,
             // The set that 019's detector waits on (the SNMP service answers the UI kind with UISetResponseArrived).
             BL_SET_REQUEST = BLUI,
             // The requests that wait for their answer (008 DeviceBase's gets and sets, 009 CCpeManagerDirect's
@@ -377,7 +379,8 @@ namespace WmuxCommonCS
             CheckUpdatesValidation, PerfMonThresholds, SpectrumNumberOfChannels, SpectrumViewPreData, eQS_GET_COMBO_FREQ_BAND_ID,
             HISTORYCOUNTER_TABLE, EQS_Inventory, SetModeStage, SET_MODE = SetModeStage, eQS_UPDATE_UPTIME_FOR_SWU_BACKUP_RESTORE, eQS_LQD_REPORT,
             ACTIVEALARM_ROOT_TABLE, eQS_GET_COMBO_BAND, ACTIVEALARMS_TABLE, ActiveAlarmsTableQuery = ACTIVEALARMS_TABLE,
-            eQueryStage_ActiveAlarmsTable = ACTIVEALARMS_TABLE, SoftwareUpgrade_SwuVxWorks2Linux, ConnectionTypeStage,
+            // 011's active-alarms form waits for the walk that 019's CActiveAlarmsModel starts.
+            eQueryStage_ActiveAlarmsTable = eActiveAlarmsDataUpdated, SoftwareUpgrade_SwuVxWorks2Linux = ACTIVEALARMS_TABLE + 1, ConnectionTypeStage,
             CONNECTION_TYPE = ConnectionTypeStage, AlignmentAngleStage, MacAddressStage, MAC_ADDRESS = MacAddressStage, MacAddress = MacAddressStage,
             SERVICE_CHANGED_REMOTE_BTS, IpAddressStage, IP_ADDRESS = IpAddressStage, HISTORYEVENTS_TABLE, CookieStage,
             PRE_COMBO, DetectionStage, DETECTION = DetectionStage, e_Init_Sync, e_Init_BTS, e_Init_CPE,
