@@ -324,9 +324,9 @@ namespace WmuxSnmpMng
                 {
                     // ignore ex
                 }
-                // Minor failures report a missing response; major failures report the community
-                // and endpoint so listeners can treat the target as lost. Other severities raise
-                // nothing.
+                // Minor failures report a missing response; major failures, and the keep-alive
+                // failures the manager reports as Response, report the community and endpoint so
+                // listeners can treat the target as lost. Other severities raise nothing.
                 switch (e.Severity)
 					 {
 						 case GlobalConsts.eFails.EMinor:
@@ -336,6 +336,7 @@ namespace WmuxSnmpMng
                                      e.RemoteIPEndPoint, e.CommunityString, e.Id, e.SessionID, e.SnmpUserName, e.SnmpPassword) { SnmpMode = e.SnmpMode });
 							 }
 							 break;
+						 case GlobalConsts.eFails.Response:
 						 case GlobalConsts.eFails.EMajor:
 							 if (BLMajorFailure != null)
 							 {

@@ -537,8 +537,9 @@ namespace WmuxCommonCS
             SNMPERR_NoError = ERR_NO_ERROR, eSNMP_OK = ERR_NO_ERROR, NO_ERROR = ERR_NO_ERROR, eOK = ERR_NO_ERROR, None = ERR_NO_ERROR,
             SNMP_NO_ERROR = ERR_NO_ERROR, Succeed = ERR_NO_ERROR, eNoError = ERR_NO_ERROR, NO_SNMP_ERROR = ERR_NO_ERROR, NoSuchNameError = 2,
             NO_SUCH_NAME = NoSuchNameError, BadValue, SNMP_READONLY, ReadOnlyValue = SNMP_READONLY, READ_ONLY = SNMP_READONLY, GeneralError,
-            SNMPERR_GeneralError = GeneralError, GenErr = GeneralError, ERROR_STATUS_GEN = GeneralError, NOREPLY = 100, SNMPERR_NoResponse = NOREPLY,
-            ERR_ALL_QUERIES_FAILED, ERR_ITEM_NO_INSTANCES, CONNECTION_BROKEN, AcessToTunnelDenied, SNMP_TIMEOUT, Timeout = SNMP_TIMEOUT,
+            SNMPERR_GeneralError = GeneralError, GenErr = GeneralError, ERROR_STATUS_GEN = GeneralError, NOREPLY = 100,
+            // 012's adapter reports a request that timed out as SNMPERR_NoResponse; 009's devices read it as a timeout.
+            SNMPERR_NoResponse = SNMP_TIMEOUT, ERR_ALL_QUERIES_FAILED = NOREPLY + 1, ERR_ITEM_NO_INSTANCES, CONNECTION_BROKEN, AcessToTunnelDenied, SNMP_TIMEOUT, Timeout = SNMP_TIMEOUT,
             RequestTimeout = SNMP_TIMEOUT, ZeroString, ExpectedValuesMissing, InvalidResponse, NoCommunity, WrongOperationMode, MacSecurityInvalid,
             ProgramError, SNMPOperations, Response, UnknownErr }
         public enum eSavedMessages { OtaConnectDialogResult }

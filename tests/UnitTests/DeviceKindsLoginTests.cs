@@ -68,6 +68,19 @@ namespace UnitTests
             Assert.IsType<Link>(LogIn("oduGSUExternalAntenna"));
         }
 
+        [Fact]
+        public void StoppedUnitRaisesTheDisconnection()
+        {
+            LogIn("oduHBSIntegratedAntenna");
+            Assert.True(_controller.IsConnected);
+            var disconnected = new ManualResetEvent(false);
+            // 004's shell reconnects on this change of IsConnected.
+            _controller.PropertyChanged += (s, e) => { if (e.PropertyName == "IsConnected" && !_controller.IsConnected) disconnected.Set(); };
+            _unit.Dispose();
+            _unit = null;
+            Assert.True(disconnected.WaitOne(60000), "disconnection raised");
+        }
+
         /// <summary>Starts the unit as the product, the application, and logs in (SNMPv2c, operator).</summary>
         private IUserDataLayer LogIn(string product)
         {
