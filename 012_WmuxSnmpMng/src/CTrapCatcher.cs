@@ -474,8 +474,32 @@ namespace WmuxSnmpMng
             }
         }
 
+        /// <summary>
+        /// A v2c notification carries the v1 trap as variables (RFC 3584): sysUpTime.0, snmpTrapOID.0
+        /// (the enterprise, 0 and the specific trap), the trap's variables, then snmpTrapEnterprise.0.
+        /// It is treated as the v1 trap it stands for.
+        /// </summary>
         protected void NotificationTreatment(NotificationMessage message)
         {
+            if (message.Variables.Count < 3)
+                return;
+
+            string trapOid = message.Variables[1].Value.ToString();
+            int specific = trapOid.LastIndexOf('.');
+            string enterprise = trapOid.Substring(0, specific);
+            var trap = new TrapMessage
+            {
+                Enterprise = enterprise.EndsWith(".0") ? enterprise.Substring(0, enterprise.Length - 2) : enterprise,
+                SpecificTrap = Convert.ToInt32(trapOid.Substring(specific + 1)),
+                AgentAddress = message.Origin == null ? string.Empty : message.Origin.Address.ToString(),
+                Community = message.Community
+            };
+            for (int i = 2; i < message.Variables.Count; i++)
+            {
+                if (!message.Variables[i].Id.StartsWith("1.3.6.1.6.3.1.1.4.3"))
+                    trap.Variables.Add(message.Variables[i]);
+            }
+            TrapTreatment(trap);
         }
 
         #region BDU(02.12.2016)

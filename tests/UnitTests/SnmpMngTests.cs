@@ -163,6 +163,28 @@ namespace UnitTests
             }
         }
 
+        /// <summary>Issue 23: a v2c notification is treated as the v1 trap it stands for (here, as the catcher is a singleton).</summary>
+        [Fact]
+        public void V2cTrapReachesRecievedTrap()
+        {
+            int port = FreeUdpPort();
+            var manager = new CTrapCatcherManager(port);
+            string caught = null;
+            var raised = new ManualResetEvent(false);
+            manager.RecievedTrap += (message, severity, location, sender) => { caught = message + "|" + severity + "|" + sender; raised.Set(); };
+            try
+            {
+                Assert.True(manager.OpenDartSNMPCatcher("127.0.0.1", GlobalConsts.eProjectType.Unknown, Prefix));
+                _unit.SendTrap("trunkStateChanged", "127.0.0.1:" + port, "v2c", (int)GlobalConsts.eTrapType.Critical, "Trunk 2 is down");
+                Assert.True(raised.WaitOne(5000), "trap raised");
+                Assert.Equal("Trunk 2 is down|" + GlobalConsts.eTrapType.Critical + "|127.0.0.1", caught);
+            }
+            finally
+            {
+                manager.CloseSNMPCatcher();
+            }
+        }
+
         private static int FreeUdpPort()
         {
             using (var probe = new System.Net.Sockets.UdpClient(new IPEndPoint(IPAddress.Loopback, 0)))
