@@ -2391,6 +2391,8 @@ namespace WmuxSnmpMng
                     return Dart.Snmp.PrivacyProtocol.Aes;
                 case GlobalConsts.SnmpV3PrivacyMode.aes192:
                     return Dart.Snmp.PrivacyProtocol.Aes192;
+                case GlobalConsts.SnmpV3PrivacyMode.DES:
+                    return Dart.Snmp.PrivacyProtocol.Des;
                 default:
                     return Dart.Snmp.PrivacyProtocol.Aes;
             }

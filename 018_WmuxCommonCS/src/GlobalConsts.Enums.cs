@@ -651,7 +651,7 @@ namespace WmuxCommonCS
             v3_LocalDeliverAndWireless, Enabled, V1_V3_Combined, DEFAULT, Disabled, BOTH, NotSet, One, Undefined, UNDEFINED = Undefined,
             eSNMPModeV1AndV3, Alternate, Regular, DalSnmp, Unknown }
         public enum SnmpTrapMode { Snmpv2c, v1, SNMPv1 = v1, Disabled, SNMP3_1, v3 }
-        public enum SnmpV3PrivacyMode { NONE, None = NONE, AES, aes = AES, NoPrivacy, DES, Des = DES, aes192, Des56, NoAuthNoPriv, Aes128, NoAes,
+        public enum SnmpV3PrivacyMode { NONE, None = NONE, AES, aes = AES, NoPrivacy, DES, Des = DES, aes192, Des56 = DES, NoAuthNoPriv = aes192 + 2, Aes128, NoAes,
             Aes256 }
         public enum SshProtocol { TELNET, V1AndV2, Only, SshEnabled, SshDisabled }
         public enum StrictHttpsSupportStates { DISABLED, Disabled = DISABLED, Enabled }
