@@ -186,6 +186,7 @@ namespace WmuxBusinessLogic
                 RaiseRadiusAuthentificationProxyError();
                 return;
             }
+            IpParams.IPAddress = m_settings.IpAddress;
             _detectionInProcess = true;
             var service = new TelnetAuthentificationService();
             service.SendTelnetRequest(RadiusResponceReceived);

@@ -1,6 +1,7 @@
 // Stand-in for a radio unit's telnet service, for 002_OutdoorTest (AlignmentDebugInfo.exe).
 // It listens on 127.0.0.1 only, asks for login and password (user "service"), and answers
-// `getattr` and the BSA_* table commands from the values it keeps in UnitTables.
+// `getattr` and the BSA_* table commands from the values it keeps in UnitTables. Users of its
+// RadiusUsers table log in as RADIUS users (008 TelnetAuthentificationService, 019/009's RADIUS login).
 // Start: mono TelnetUnit.exe <port> [password]   (port 0 picks a free one; it prints the port)
 using System;
 using System.Collections.Generic;
@@ -36,6 +37,10 @@ namespace TelnetUnit
         private readonly TcpListener m_listener;
         private readonly string m_password;
         public readonly UnitTables Tables = new UnitTables();
+        /// <summary>Users the unit's RADIUS server accepts (user, password); 008's telnet RADIUS login reads the status lines they get.</summary>
+        public readonly Dictionary<string, string> RadiusUsers = new Dictionary<string, string>();
+        /// <summary>The session timeout, in seconds, that a RADIUS login reports.</summary>
+        public int RadiusSessionTimeout = 600;
         public int Port { get; private set; }
 
         public UnitServer(int port, string password)
@@ -78,19 +83,23 @@ namespace TelnetUnit
                 {
                     NetworkStream stream = client.GetStream();
                     Send(stream, new byte[] { IAC, DO, TERMINAL_TYPE }); // the client may refuse it
-                    bool loggedIn = false;
+                    bool loggedIn = false, radius = false;
                     for (int tries = 0; tries < 3 && !loggedIn; tries++)
                     {
                         Send(stream, "\r\nRadio unit (stand-in)\r\nlogin: ");
                         string user = ReadLine(stream);
                         Send(stream, "Password: ");
                         string password = ReadLine(stream);
-                        loggedIn = user == User && password == m_password;
+                        string radiusPassword;
+                        radius = user != null && RadiusUsers.TryGetValue(user, out radiusPassword) && password == radiusPassword;
+                        loggedIn = radius || (user == User && password == m_password);
                         if (!loggedIn)
                             Send(stream, "\r\nLogin incorrect\r\n");
                     }
                     if (!loggedIn)
                         return;
+                    if (radius)
+                        Send(stream, "\r\n\r\nRADIUS  authentication ok\r\nAccess level: read-write\r\nSession timeout: " + RadiusSessionTimeout + " seconds\r\n");
                     Send(stream, "\r\nWelcome\r\n" + Prompt);
                     while (true)
                     {

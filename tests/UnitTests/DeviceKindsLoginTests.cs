@@ -1,6 +1,7 @@
 using System;
 using System.Collections.Generic;
 using System.IO;
+using System.Reflection;
 using System.Threading;
 using Caliburn.Micro;
 using LogoFX.Async;
@@ -81,8 +82,29 @@ namespace UnitTests
             Assert.True(disconnected.WaitOne(60000), "disconnection raised");
         }
 
+        [Fact]
+        public void RadiusLoginFinishesAndARenewalKeepsTheSession()
+        {
+            // 008's telnet RADIUS login calls the unit's telnet port.
+            using (var telnet = new TelnetUnit.UnitServer(23, TelnetUnit.UnitServer.DefaultPassword))
+            {
+                telnet.RadiusUsers["radius-user"] = "radius-password";
+                telnet.Start();
+                BusinessLogicTests.Fake.Get(_settings).Values["IsTelnetAuthenticationRequired"] = true;
+                Assert.IsType<SectorDataLayer>(LogIn("oduHBSIntegratedAntenna", "radius-user", "radius-password"));
+                Assert.True(_settings.IsRadiusAuthenticationActive);
+
+                // What the data layer's renewal timer runs when the session's timeout (less 30 s) comes.
+                telnet.RadiusSessionTimeout = 900;
+                typeof(CDataLayerBase).GetMethod("RenewTelnetSession", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(_controller.DataLayer, new object[] { null });
+                for (int i = 0; i < 100 && _settings.RadiusSessionTimeOut != 870000; i++) Thread.Sleep(100);
+                Assert.Equal(870000, _settings.RadiusSessionTimeOut);
+                Assert.True(_controller.IsConnected);
+            }
+        }
+
         /// <summary>Starts the unit as the product, the application, and logs in (SNMPv2c, operator).</summary>
-        private IUserDataLayer LogIn(string product)
+        private IUserDataLayer LogIn(string product, string user = null, string password = null)
         {
             _unit = new UnitAgent(new UnitOptions
             {
@@ -120,6 +142,8 @@ namespace UnitTests
                 OduEndPointPort = _unit.Port,
                 ReadOnlyCommunity = "public",
                 ReadWriteCommunity = "private",
+                SnmpUserName = user,
+                SnmpPassword = password,
                 UserType = GlobalConsts.eUserType.OPERATOR,
                 LoginSnmpVersion = GlobalConsts.SnmpMode.V2
             }, true, done));

@@ -75,7 +75,8 @@ namespace WmuxDALCommon.Services
         /// <summary>Logged in, but the status line says read-only.</summary>
         InsufficientAccessLevel,
 
-        Ok = Success,
+        // 009's RADIUS renewal logs off on Ok, which the telnet login never reports.
+        Ok = InsufficientAccessLevel + 1,
         Succeeded = Success,
         AccessRejected = Reject,
         Fail = Reject,
