@@ -186,6 +186,7 @@ namespace WmuxBusinessLogic
                 RaiseRadiusAuthentificationProxyError();
                 return;
             }
+            IpParams.IPAddress = m_settings.IpAddress;
             _detectionInProcess = true;
             var service = new TelnetAuthentificationService();
             service.SendTelnetRequest(RadiusResponceReceived);
@@ -757,6 +758,9 @@ namespace WmuxBusinessLogic
                     _detectionDevice = new DetectionDeviceBase(_dataHolder, IpParams.IPAddress);
                     break;
                 case GlobalConsts.eProjectType.BH_TDD_V2:
+                case GlobalConsts.eProjectType.SyncUnit:
+                case GlobalConsts.eProjectType.GeoSynchronizationUnit:
+                case GlobalConsts.eProjectType.Gss:
                     _detectionDevice = new DetectionDeviceBase(_dataHolder, IpParams.IPAddress);
                     break;
 
