@@ -299,6 +299,12 @@ namespace WmuxBusinessLogic
                     case GlobalConsts.eLinkStatus.eQAM:
                     case GlobalConsts.eLinkStatus.eLinkError:
                     case GlobalConsts.eLinkStatus.eEthLinkError:
+                    // the older line's installation states (LinkWiz and frmMDI's quick install read them back)
+                    case GlobalConsts.eLinkStatus.TrunkConfigured:
+                    case GlobalConsts.eLinkStatus.RemoteTrunkConfigured:
+                    case GlobalConsts.eLinkStatus.Installed:
+                    case GlobalConsts.eLinkStatus.RemoteInstalled:
+                    case GlobalConsts.eLinkStatus.InstallMode:
                         linkStatusToCompare = p_linkStatus;
                         break;
                     case GlobalConsts.eLinkStatus.eDisconnected:

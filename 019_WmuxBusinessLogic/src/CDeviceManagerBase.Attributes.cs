@@ -144,6 +144,7 @@ namespace WmuxBusinessLogic
         protected internal const string ATTR_ODU_COMBO_SWITCH_BAND = "winlink1000OduAirComboSwitchSubBand";
         protected internal const string ATTR_ODU_LICENSE_KEY = "winlink1000OduAdmActivationKey";
         protected internal const string ATTR_ODU_SERIAL_NUMBER = "winlink1000OduAdmSN";
+        protected internal const string ATTR_ODU_MAC_ADDRESS = "ifPhysAddress";
         protected internal const string ATTR_ODU_SET_MODE = "winlink1000OduAgnGenSetMode";
         protected internal const string ATTR_ODU_TELNET_ENABLE = "winlink1000GeneralTelnetSupport";
         protected internal const string ATTR_POS_SERVICES_REMAINING_RATE = "winlink1000IduSrvRemainingRate";

@@ -1199,7 +1199,7 @@ namespace WmuxBusinessLogic
                 data.ODUSWRevision = RetrieveStringResult(values, ATTR_ODU_SW_REV, out text) ? text : string.Empty;
                 data.ODUSerialNumber = RetrieveStringResult(values, ATTR_ODU_SERIAL_NUMBER, out text) ? text : string.Empty;
                 data.ODUAggregatedCapacity = RetrieveStringResult(values, ATTR_ODU_AGGREGATED_CAPACITY, out text) ? text : string.Empty;
-                data.ODUMacAddress = string.Empty;
+                data.ODUMacAddress = RetrieveStringResult(values, ATTR_ODU_MAC_ADDRESS + "1", out text) ? text : string.Empty;
                 if (RetrieveIntResult(values, ATTR_CPU_ID, out cpu))
                 {
                     data.CPUId = (GlobalConsts.eCPUId)cpu;

@@ -36,6 +36,7 @@ namespace WmuxBusinessLogic
                 m_OIDMappingTable.Add(BLConsts.eObjFields.eFTDMTypeEval, new AttributeWrapper(GlobalConsts.eQueryStages.Stage0_Q, ATTR_TDM_TYPE_EVAL, m_BasicMIBAttrIndices, null, 1L));
                 m_OIDMappingTable.Add(BLConsts.eObjFields.eFAvailableRate, new AttributeWrapper(GlobalConsts.eQueryStages.Stage3_Q, ATTR_AVAILABLE_RATE_INDEX, m_RateMIBAttrIndices, null, 1L));
                 m_OIDMappingTable.Add(BLConsts.eObjFields.eFODUSerialNumber, new AttributeWrapper(GlobalConsts.eQueryStages.Stage1_Q, ATTR_ODU_SERIAL_NUMBER, m_BasicMIBAttrIndices, null, 1L));
+                m_OIDMappingTable.Add(BLConsts.eObjFields.eOduMacAddress, new AttributeWrapper(GlobalConsts.eQueryStages.Stage1_Q, ATTR_ODU_MAC_ADDRESS, m_BasicMibIndex1, null, 1L));
                 // This is the first entry on Stage6_Q. Several unrelated attributes share that
                 // stage, such as the IDU detection mode and the antenna TX mode and status.
                 // Changing an entry's stage therefore moves its read into a different query batch.
