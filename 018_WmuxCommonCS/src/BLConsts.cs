@@ -873,8 +873,8 @@ namespace WmuxCommonCS
                 eDfsSwitch = 2,
                 eHighResolutionSwitch = 3,
                 // Names callers use: new values go on from the last; a name for a declared member takes its value.
-                Acs = 4, ALWAYS_DFS = 5, Automatic = 6, AutomaticWithIP = 7, CANCEL = 8, Combo_HOPPING = 9, Dfs = 10, FixedChannel = 11,
-                Full32 = 12, InactiveMode = 13, INSTALL = 14, MasterSlaveSwitching = 15, Reset = 16, SWITCH = 17, SwitchAllowed = 18,
+                Acs = 4, ALWAYS_DFS = 5, Automatic = 6, AutomaticWithIP = 7, CANCEL = InactiveMode, Combo_HOPPING = 9, Dfs = 10, FixedChannel = 11,
+                Full32 = 12, InactiveMode = 13, INSTALL = SwitchAllowed, MasterSlaveSwitching = 15, Reset = 16, SWITCH = SwitchNotAllowed, SwitchAllowed = 18,
                 SwitchNotAllowed = 19, UI = 20
             }
 
@@ -1743,7 +1743,7 @@ namespace WmuxCommonCS
                 RING_ID, RING_LINK_MODE, RING_MAX_ALLOWED_TIME_FROM_LAST_RPM, RING_MIN_REQUIRED_TIME_FOR_RECOVERY, RingIDs,
                 RingMaxAllowedTimeFromLastRPM, RingMinTimeRequiredForRecovery, RingRPLLinkMode, RingRPLMinLinkState, RingVLANID, rpl_status,
                 RxRfFreq, SerialNumber, SiteName, SNMP_MODE, SNMPsysContact, SNMPsysName, SPECTRUM_ANALYSIS_OPERATION, SPECTRUM_ANALYSIS_TIMEOUT,
-                SWITCH_SUB_BAND, SwitchTaggingModeLANPortA, SwitchTaggingModeLANPortB, SwitchTaggingModeSFPPort, SwitchTaggingNativeVLAN,
+                SWITCH_SUB_BAND = eFCOMBO_SWITCH_BAND, SwitchTaggingModeLANPortA = SPECTRUM_ANALYSIS_TIMEOUT + 2, SwitchTaggingModeLANPortB, SwitchTaggingModeSFPPort, SwitchTaggingNativeVLAN,
                 SwitchVlanTagging, SYNC_LOSS_THRESH, SYS_UP_TIME, SYSUP_TIME, TDM_CURRENT_TX_CLOCK, TDM_JB_DEFAULT_SIZE, TDM_JB_EVAL_SIZE,
                 TDM_JB_MAX_SIZE, TDM_JB_MIN_SIZE, TDM_JB_SIZE, TDM_JITTER_BUFFER_SIZE, TDM_JITTER_BUFFER_SIZE_EVAL, TDM_LINE_CODING, TDM_LOOPBACK,
                 TDM_TRUNK_TYPE, TDM_TRUNK_TYPE_EVAL, TDM_TX_CLOCK_AVAILABLE_STATE, TDMBackupLink, TDMBackupMode, TDMInterfaceLoopback,

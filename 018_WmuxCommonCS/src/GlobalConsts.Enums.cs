@@ -124,7 +124,7 @@ namespace WmuxCommonCS
             read_write = eCommunityTypeRemote + 3, ReadWriteCommunity = read_write, eReadWrite = read_write, eCommunityTypeUsrPtpMonitor, eCommunityTypeUsrPtpLink, NotValid,
             NULL, COMMUNITY_NULL = NULL, Undefined, eUndefined = Undefined, Session, comUNDEFINED, NA, Custom, nullLoginCommunity, ULC, ctCommunity1 = Local,
             // 025 names the local and the remote site so too (the values after them are kept).
-            ctCommunity2 = P2pRemoteWrite, Public_Site2 = P2pRemoteWrite, Public_Site1 = Local, ELeft = Local, ERight = P2pRemoteWrite, Both = ULC + 7, eBoth = Both, ODUAir1 = Local, ODUAir2 = P2pRemoteWrite, UNKNOW_COMM = Both + 3, MASTER_SITE = Local, SLAVE_SITE = P2pRemoteWrite,
+            ctCommunity2 = P2pRemoteWrite, Public_Site2 = P2pRemoteWrite, Public_Site1 = Local, ELeft = Local, ERight = P2pRemoteWrite, Both = NONE, eBoth = Both, ODUAir1 = Local, ODUAir2 = P2pRemoteWrite, UNKNOW_COMM = ULC + 10, MASTER_SITE = Local, SLAVE_SITE = P2pRemoteWrite,
             CommunityA = Local, CommunityB = P2pRemoteWrite, ePublic = UNKNOW_COMM + 5, communityPublic = ePublic, evpNone,
             Subscriber = evpNone + 2, Agent, Misc, ODU, CommunityAll, community_all = CommunityAll, Administrator, Configuration,
             ReadOnlyCommunity, Community_1, Community_2, eGet_Set, cmtyPM, cmtyODU1, eLinkOdu, Unit, Radio, GSR_RT, eMILRT, GOLD_COMMUNITY,

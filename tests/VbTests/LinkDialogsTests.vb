@@ -43,6 +43,7 @@ Public Class LinkDialogsTests
                     script.TimeoutMs = 30000
                     script.Start()
                     qos.ShowDialog()
+                    qos.Dispose()
                     Report(script)
                 End Using
                 Using script As New UiScript()
@@ -56,11 +57,83 @@ Public Class LinkDialogsTests
                     script.TimeoutMs = 30000
                     script.Start()
                     ring.ShowDialog()
+                    ring.Dispose()
                     Report(script)
                 End Using
             End Sub, 90000)
         Assert.Equal(CInt(GlobalConsts.eQoSMode.DiffServ), CInt(mode))
         Assert.Equal(2, CInt(ringMode))
+    End Sub
+
+    ''' <summary>
+    ''' The unit has two sub-bands (LinkFixture): 019 reads them for the local site (the band menu's condition), the
+    ''' band dialog lists them, and choosing the other one and confirming sets it on the unit.
+    ''' </summary>
+    <Fact>
+    Public Sub ComboBandDialogChangesTheUnitsBand()
+        Assert.True(m_link.LinkUp, LinkFixture.LinkDownMessage)
+        ' The dialog changes the band of a link with an SSID only.
+        If m_link.Unit.Get("winlink1000OduAirSSID") = "" Then m_link.Unit.Set("winlink1000OduAirSSID", "LINK2027")
+        Assert.True(LinkFixture.Eventually(Function() Link.LocalSiteReflector.SubBandNumber = 2 AndAlso Link.BasicDataObj.Details.SSID <> "" AndAlso
+                    Link.LocalSiteReflector.AntennaParamsObj IsNot Nothing AndAlso Link.RemoteSiteReflector.AntennaParamsObj IsNot Nothing), "019 read the local site's sub-bands")
+        Dim rows As Integer
+        UiScript.RunOnUiThread(
+            Sub()
+                Using script As New UiScript()
+                    Dim dialog As New frmComboConfig(False, False)
+                    Dim list As ListView = Field(Of ListView)(dialog, "lstComboInfo")
+                    script.Add(Function()
+                                   rows = list.Items.Count
+                                   Return rows = 2 AndAlso Field(Of Button)(dialog, "btnOK").Enabled
+                               End Function)
+                    script.Do(Sub()
+                                  DirectCast(DirectCast(list, CListViewRadio).GetEmbeddedControl(0, 1), RadioButton).Checked = True
+                                  script.MessageAnswer = DialogResult.Yes
+                                  Field(Of Button)(dialog, "btnOK").PerformClick()
+                              End Sub)
+                    script.Add(Function() m_link.Unit.Get("winlink1000OduAirComboSwitchSubBand") = "2")
+                    ' The stand-in does not restart on the new band: the dialog (disabled while it waits) is closed.
+                    script.Do(Sub()
+                                  Field(Of ComponentModel.BackgroundWorker)(dialog, "m_worker").CancelAsync()
+                                  dialog.Enabled = True
+                                  Field(Of Button)(dialog, "btnCancel").PerformClick()
+                              End Sub)
+                    script.TimeoutMs = 40000
+                    script.Start()
+                    dialog.ShowDialog()
+                    dialog.Dispose()
+                    Report(script)
+                End Using
+            End Sub, 90000)
+        Assert.Equal(2, rows)
+        Assert.Equal("2", m_link.Unit.Get("winlink1000OduAirComboSwitchSubBand"))
+    End Sub
+
+    ''' <summary>
+    ''' The forgotten link password: the entry takes the code made from the unit's MAC address (its
+    ''' ifPhysAddress, read by 019), encrypted as frmMDI encrypts it for the wizards.
+    ''' </summary>
+    <Fact>
+    Public Sub ForgottenPasswordEntryTakesTheCodeOfTheUnitsMac()
+        Assert.True(m_link.LinkUp, LinkFixture.LinkDownMessage)
+        Assert.True(LinkFixture.Eventually(Function() Link.LocalSiteReflector.ODUObj.ODUMacAddress <> ""), "019 read the unit's MAC address")
+        Dim accepted As Boolean
+        UiScript.RunOnUiThread(
+            Sub()
+                Using script As New UiScript()
+                    Dim entry As New WmuxWizard.frmAlternativeLinkPassword(GlobalConsts.eCommunityType.LOCAL, "Site A", CAESCrypto.EncryptString(Link.LocalSiteReflector.ODUObj.ODUMacAddress), False)
+                    script.Do(Sub()
+                                  entry.txtAlternativeLinkPassword.Text = CAESCrypto.EncryptString("00 20 A6 12 34 56")
+                                  entry.btnOK.PerformClick()
+                              End Sub)
+                    script.Start()
+                    entry.ShowDialog()
+                    accepted = entry.ChangedSuccessfully
+                    Report(script)
+                    entry.Dispose()
+                End Using
+            End Sub, 60000)
+        Assert.True(accepted)
     End Sub
 
     Private Sub Report(ByVal script As UiScript)

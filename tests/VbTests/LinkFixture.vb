@@ -49,6 +49,18 @@ Public NotInheritable Class LinkFixture
         Unit.Set("winlink1000OduAirSesState", CInt(GlobalConsts.eLinkStatus.eRadioActive).ToString())
         Unit.Set("winlink1000OduAirRxPower", "-55")
         Unit.Set("sysLocation", "Site A")
+        ' Read once at the login: the unit's MAC address and its two sub-bands (the band dialog's list).
+        Unit.Set("ifPhysAddress.1", "0x0020A6123456")
+        Unit.Set("winlink1000OduAirComboNumberOfSubBands", "2")
+        Unit.Set("winlink1000OduAirComboSwitchSubBand", "1")
+        For band As Integer = 0 To 1
+            Unit.Set("winlink1000OduAirComboSubBandId." & band, (band + 1).ToString())
+            Unit.Set("winlink1000OduAirComboFrequencyBandId." & band, (band + 1).ToString())
+            Unit.Set("winlink1000OduAirComboSubBandDescription." & band, "Band " & (band + 1))
+            Unit.Set("winlink1000OduAirComboSubBandInstallFreq." & band, (5800 - 400 * band).ToString())
+            Unit.Set("winlink1000OduAirComboSubBandAdminState." & band, "1")
+            Unit.Set("winlink1000OduAirComboSubBandInstallationAllowed." & band, "1")
+        Next
         Unit.Start()
 
         Settings = FakeOf.Create(Of IRuntimeSettings)()
