@@ -78,7 +78,7 @@ namespace WmuxCommonCS
         public enum eBinaryDataVals { Enabled }
         public enum eBLInterruptTypes { oduGetQosData = HQOS, RequestRings = GET_RING_CONFIGURATION, EBLInterrupt_StartSpectrumAnalysis = 2, EBLInterrupt_GetSpectrumData,
             ComboBandOperationsIntr = COMBO_INFO, OduConfigurationAndStatus = 5, SPECTRUM_ANALYSIS, PORT_CONNECTION_QUERY, CODUReflWorkingModeIfNotCached,
-            CODUReflTaggingModeIfNotCached, SET_PREFERRED_CHANNELS_QUERY, HssEthernetDiscover, RetrieveHsmMonitorData, HssDiscovery, QUERY_ETH_SYNC,
+            CODUReflTaggingModeIfNotCached, SET_PREFERRED_CHANNELS_QUERY, HssEthernetDiscover = SITE_DISCOVERY_PROCESS, RetrieveHsmMonitorData = SET_PREFERRED_CHANNELS_QUERY + 2, HssDiscovery, QUERY_ETH_SYNC,
             eIntChannelStateChange, GetODUData, AvailableChannelsChanged, WaitTimerError, NoActivity, ltRefreshCurrentBus,
             GeneralUpdated, SYNCHRONIZATION_LOSS_THRESHOLD, GetDeviceReflector, TerminteServices, RING_DETECTED,
             eBLInterruptTypes_AraBandWidthPercentmodified, eWizardInitialized, eInterruptServices, StopServices, ServicesUpdated,
@@ -424,7 +424,7 @@ namespace WmuxCommonCS
             PerffMonCompressed, PreSiteConfigValues, AlarmsGet, Keepalive, eSTATICVARIABLES, NA, NetStatusNextGet, NextScannedNetworkTableGet,
             NextPPPTunnelInfoTableGet, PerformanceTableGet, WinTraxDataExtenderNextGet, WinTraxDataMonitoringNextGet, Unknown, oduGetQosData = GET_QOS_DATA,
             RingParameters = RingData, ESpectrum = Unknown + 3, BLComboBands = InstallationWizardQuery, GetODUData = Unknown + 5, OduConfigurationAndStatus, OduVlanConfiguration, SPECTRUM_ANALYSIS, QUERY_COMPLETE,
-            GettPortStateConfig, OutgoingMPLSLink, SET_PREFERRED_CHANNELS_QUERY, HSS_MONITOR_IS_STATUS, Basic_Complet, Extended_Success,
+            GettPortStateConfig, OutgoingMPLSLink, SET_PREFERRED_CHANNELS_QUERY = GET_PREFERED_CHANNELS, HSS_MONITOR_IS_STATUS = OutgoingMPLSLink + 2, Basic_Complet, Extended_Success,
             StatusUpdate, RetrieveHssEthernetSyncStatus, RetrieveHssEthernetEhsTableStatus, RetrieveHssEthernetDomainIdTableStatus,
             QUERY_ODU_BRAIN_READBACK_STATE_HSS, QUERY_ODU_BRAN_BRAIN_LOGIC_VERSION, eProxyRegistration, PROXY_REGISTRATION = eProxyRegistration,
             eQueryStagesNone, BasicData, ExtraPrefData, EventDetails, SaveData, CompleteFirstTime, WrapperCurrentLock, GetupdateCurrentpacket, SetCM,

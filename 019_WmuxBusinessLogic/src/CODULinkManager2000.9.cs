@@ -156,6 +156,16 @@ namespace WmuxBusinessLogic
                         StartHssDiscoveryProcess(isLocal, p_data);
                         break;
 
+                    // The HSS dialog's Ethernet sync panel: the site's sync protocols and its associated units.
+                    case GlobalConsts.eBLInterruptTypes.QUERY_ETH_SYNC:
+                        SetRepairItem(GlobalConsts.eQueryStages.SiteConfigData, isLocal);
+                        SetRepairItem(GlobalConsts.eQueryStages.GET_PRE_ASSOCIATED_HSS_DATA, isLocal);
+                        break;
+
+                    case GlobalConsts.eBLInterruptTypes.SET_PREFERRED_CHANNELS_QUERY:
+                        SetRepairItem(GlobalConsts.eQueryStages.GET_PREFERED_CHANNELS, isLocal);
+                        break;
+
                     case GlobalConsts.eBLInterruptTypes.linkStateRestart:
                         SetRepairItem(GlobalConsts.eQueryStages.linkStateRestarts, isLocal);
 

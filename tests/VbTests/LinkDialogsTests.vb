@@ -136,6 +136,31 @@ Public Class LinkDialogsTests
         Assert.True(accepted)
     End Sub
 
+    ''' <summary>The alert 011's site configuration adds for a channel around the ETSI radar band is prompted.</summary>
+    <Fact>
+    Public Sub AlertThatTheSiteConfigurationAddsIsPrompted()
+        Dim prompted As Boolean
+        UiScript.RunOnUiThread(
+            Sub()
+                Using script As New UiScript(), owner As New Form With {.Text = "Site A"}
+                    script.Add(Function()
+                                   Dim alert As Form = Application.OpenForms.OfType(Of frmMultAlert)().FirstOrDefault(Function(f) f.Visible)
+                                   If alert Is Nothing Then Return False
+                                   prompted = True
+                                   alert.Close()
+                                   Return True
+                               End Function)
+                    script.TimeoutMs = 15000
+                    owner.Show()
+                    script.Start()
+                    AlertsManager.AddAlert(AlertsManager.eSenders.eConfigSiteApply, GlobalConsts.eAlertIds.ChannelBandWidthAroundFreqCentralChannelNotAllowedInEtsiCntry)
+                    AlertsManager.PromptAlerts(AlertsManager.eSenders.eConfigSiteApply, owner)
+                    Report(script)
+                End Using
+            End Sub, 30000)
+        Assert.True(prompted)
+    End Sub
+
     Private Sub Report(ByVal script As UiScript)
         If script.Messages.Count > 0 Then m_out.WriteLine("messages: " & String.Join(" | ", script.Messages))
         If script.StepError IsNot Nothing Then m_out.WriteLine(script.StepError.ToString())

@@ -1,0 +1,50 @@
+Imports System.Reflection
+Imports WmuxBusinessLogic
+Imports WmuxCommonCS
+Imports Xunit
+
+''' <summary>
+''' The older (1000-series) link on frmMDI (issue 27): its installation states and quick install, and the
+''' chat, against the unit stand-in
+''' (SeltaVelLink).
+''' </summary>
+<Collection("SeltaVel link")>
+Public Class OlderLineTests
+    Private ReadOnly m_link As SeltaVelLink
+
+    Public Sub New(ByVal link As SeltaVelLink)
+        m_link = link
+        link.UseServices()
+    End Sub
+
+    ''' <summary>
+    ''' The unit in TrunkConfigured reaches the link as that state (LinkWiz's installation
+    ''' condition); in installation mode frmMDI offers quick Active, and the button sets the unit's
+    ''' service mode to Active.
+    ''' </summary>
+    <Fact>
+    Public Sub TrunkConfiguredReachesTheWizardAndQuickInstallSwitchesToActive()
+        Try
+            m_link.Unit.Set("winlink1000OduAirSesState", CInt(GlobalConsts.eLinkStatus.TrunkConfigured).ToString())
+            Assert.True(m_link.WaitFor(Function() Link.BasicDataObj.LinkStatus = GlobalConsts.eLinkStatus.TrunkConfigured), "the link took TrunkConfigured")
+
+            m_link.Unit.Set("winlink1000OduSrvMode", "1")
+            m_link.Unit.Set("winlink1000OduAirSesState", CInt(GlobalConsts.eLinkStatus.InstallMode).ToString())
+            Assert.True(m_link.WaitFor(Function() m_link.Screen.QuickInstall.Text = GlobalResource.frmMDITxt_mnuBtnQuickActive), "quick install offers Active")
+            m_link.Messages.Clear()
+            m_link.Post(Sub()
+                            Dim toolbar As ToolBar = DirectCast(m_link.Screen.Controls.Find("MainToolb", True)(0), ToolBar)
+                            GetType(ToolBar).GetMethod("OnButtonClick", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(toolbar, {New ToolBarButtonClickEventArgs(m_link.Screen.QuickInstall)})
+                        End Sub)
+            ' Its question (025's MessageBoxEx) is answered OK.
+            Assert.True(m_link.WaitFor(Function()
+                                           Dim question As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.GetType().Name = "MessageBoxExForm" AndAlso f.Visible)
+                                           If question IsNot Nothing Then DirectCast(question.Controls.Find("btnOK", True)(0), Button).PerformClick()
+                                           Return question IsNot Nothing
+                                       End Function), "quick install asks")
+            Assert.True(m_link.WaitFor(Function() m_link.Unit.Get("winlink1000OduSrvMode") = "2"), String.Join(" | ", m_link.Messages))
+        Finally
+            m_link.Unit.Set("winlink1000OduAirSesState", CInt(GlobalConsts.eLinkStatus.eRadioActive).ToString())
+        End Try
+    End Sub
+End Class
