@@ -452,7 +452,7 @@ namespace WmuxCommonCS
             eQoSConfigurationRetrieved, RetrieveQoSConfig = GET_QOS_DATA, OduVlanConfig = eQoSConfigurationRetrieved + 2, IduVlanMembershipConfig, GetHssLocalAssociatedNum,
             GetHssRemoteDiscoveryTable, EthernetPortsConfig, RetrieveBridgeCollection, RetrieveRadioTxState, RetrieveRadioTxState2, CrcErrors,
             TransmitDrops, RetrieveEthernetPortsStatus, linkStateRestarts, CMI_MESSAGES, RetrieveScanEnv, ARA_SERVICES_LIST_LABEL_STATE, UPDATE_OS,
-            UPGRADE_DATA, PERF_ALARMS, ADVANCED_ALARMS, ODU_SPECIFIC_ATTRIBUTES_INITIAL, eQEssentialData = AgentVersionQuery, eQEth = ODU_SPECIFIC_ATTRIBUTES_INITIAL + 2, eQTDM, eDiagnostics, MIB_GENERAL,
+            UPGRADE_DATA, PERF_ALARMS, ADVANCED_ALARMS, ODU_SPECIFIC_ATTRIBUTES_INITIAL, eQEssentialData, eQEth, eQTDM, eDiagnostics, MIB_GENERAL,
             MAX_TX_POWER, TDM_BACKUP, LAN_INFO, SFP_INFO, MIB_SEMI_COMPLEX_1, TDM_LINES, MILLIWATT_MIB, CPM_MANAGER, GET_TABLE_CPM,
             GET_PM, SET_THRESHOLDS_APM, APM_MANAGER, GetActiveAlarmsTable, SetSignalQuality, ePreSpectrumData, eSpectrumData, Stage0_Q,
             Stage102_Q, CpeRemoteStaticIp, eQueryStage5, eQueryStage7, eQueryStageIdle,
