@@ -241,6 +241,11 @@ namespace WmuxDALImpl {
 
         protected override void GetDataRequestSwitch(BLConsts.eMPBLInterrupts type, out int queriesCounter) {
             switch (type) {
+                case BLConsts.eMPBLInterrupts.onDataBts:
+                    // The configuration pages: the general configuration read (CommonConfig, then SiteConfig).
+                    InsertQueryToQueue(GlobalConsts.eQueryStages.CommonConfig, SessionId, GlobalConsts.eBusinessLogicTypes.eSNMP_TYPE);
+                    queriesCounter = 2;
+                    break;
                 case BLConsts.eMPBLInterrupts.upQoSCpe:
                     InsertQueryToQueue(GlobalConsts.eQueryStages.daQosCPE, SessionId);
                     queriesCounter = 1;

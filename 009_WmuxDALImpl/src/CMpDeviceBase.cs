@@ -693,7 +693,7 @@ namespace WmuxDALImpl
 							UpdatePreSiteConfigValues();
 							// Site configuration is queued only after its indices have been
 							// adjusted by UpdatePreSiteConfigValues.
-							InsertQueryToQueue(QueryStages.SiteConfig, SessionId);
+							InsertQueryToQueue(QueryStages.SiteConfig, SessionId, e.BLType);
 							break;
 						}
 					case QueryStages.InterfacesTable:

@@ -1,0 +1,157 @@
+using System;
+using System.Collections.Generic;
+using System.IO;
+using System.Threading;
+using Caliburn.Micro;
+using LogoFX.Async;
+using LogoFX.Data;
+using SnmpUnit;
+using WmuxBusinessLogic;
+using WmuxBusinessLogicCS.Utilites;
+using WmuxCommonCS;
+using WmuxDALIntefaces;
+using WmuxDALIntefaces.DebugTools;
+using WmuxDALIntefaces.Interfaces;
+using Xunit;
+
+namespace UnitTests
+{
+    /// <summary>
+    /// The main program's dialogs on a sector base unit (issue 24): each dialog's own request (016's
+    /// view models and 009's managers) against stubs/SnmpUnit (oduHBSIntegratedAntenna), through the data
+    /// layer that 019's CBLController creates at login, set up as in LoginFlowTests.
+    /// </summary>
+    [Collection("Caliburn IoC")]
+    public class BaseUnitDialogsTests : IDisposable
+    {
+        private const int Wait = 30000;
+        private readonly Dictionary<Type, object> _services = new Dictionary<Type, object>();
+        private readonly Func<Type, string, object> _previousGetInstance = IoC.GetInstance;
+        private readonly IRuntimeSettings _settings = BusinessLogicTests.Fake.Of<IRuntimeSettings>();
+        private readonly CBLController _controller = new CBLController();
+        private readonly UnitAgent _unit;
+
+        public BaseUnitDialogsTests()
+        {
+            _unit = new UnitAgent(new UnitOptions
+            {
+                Port = 0,
+                MibFile = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Files", "Mib.txt"),
+                Product = "oduHBSIntegratedAntenna",
+                Verbose = Environment.GetEnvironmentVariable("UNIT_VERBOSE") != null
+            });
+            _unit.Set("MajorAgentVersion", "33");
+            _unit.Set("MinorAgentversion", "15");
+            _unit.Set("BtsState", "7");
+            _unit.Set("SysContact", "Mast 3");
+            _unit.Start();
+
+            var values = BusinessLogicTests.Fake.Get(_settings).Values;
+            values["RecentIpAddresses"] = new List<string> { "127.0.0.1" };
+            values["MonitorInterval"] = 2000;
+            values["Timeout"] = 2000;
+            values["SectorMonitorHeaders"] = new Dictionary<GlobalConsts.ColumnNames, IGridColumn>();
+            values["LinkMonitorHeaders"] = new Dictionary<GlobalConsts.ColumnNames, IGridColumn>();
+            string files = Path.Combine(System.Windows.Forms.Application.StartupPath, "Files");
+            Directory.CreateDirectory(files);
+            if (!File.Exists(Path.Combine(files, "info.dat")))
+                File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Files", "info.dat"), Path.Combine(files, "info.dat"));
+
+            _services[typeof(IRuntimeSettings)] = _settings;
+            _services[typeof(ISwuSettings)] = _settings;
+            _services[typeof(IDataAccess)] = _controller;
+            _services[typeof(IServiceLocator)] = new WmuxLogin.ServiceLocator();
+            _services[typeof(IDebugHsuMultiplier)] = new DebugHsuMultiplier();
+            IoC.GetInstance = (type, key) => _services.TryGetValue(type, out var service) ? service : null;
+
+            Assert.Null(Answer<IPreLoginResult>(done => _controller.InitApplication(new[] { "RENRELORManager.exe" }, new ResultCallback<IPreLoginResult>(done))).Error);
+            _settings.UserType = GlobalConsts.eUserType.OPERATOR;
+            _settings.LoginSnmpVersion = GlobalConsts.SnmpMode.V2;
+            Assert.Null(Answer<ILoginResult>(done => _controller.Login(new LoginParams
+            {
+                IpAddress = "127.0.0.1", OduEndPointPort = _unit.Port, ReadOnlyCommunity = "public", ReadWriteCommunity = "private",
+                UserType = GlobalConsts.eUserType.OPERATOR, LoginSnmpVersion = GlobalConsts.SnmpMode.V2
+            }, true, done)).Error);
+            Assert.True(Eventually(() => _controller.Sector.Bts != null && _controller.Sector.Bts.Status == BLConsts.eBtsStates.transceiving), "base unit read");
+            // The main screen is up once the unit's queries are built (its channel manager is read after them).
+            Assert.True(Eventually(() => ((ILocalDevice)Bts).ChannelManager != null), "base unit's queries");
+        }
+
+        public void Dispose()
+        {
+            _controller.Logout();
+            _unit.Dispose();
+            IoC.GetInstance = _previousGetInstance;
+        }
+
+        private IBts Bts => _controller.Sector.Bts;
+
+        /// <summary>
+        /// 016 ConfigurationViewModel.SendDataRequest: its pages come from the unit; a page's Apply (the
+        /// device's SetAttributeData and SetDataRequest) sets the value on the unit.
+        /// </summary>
+        [Fact]
+        public void ConfigurationDialogLoadsItsPagesAndAppliesAValue()
+        {
+            var pages = (Dictionary<BLConsts.eConfigPages, IModel>)Load(BLConsts.eMPBLInterrupts.START_CONFIGURATION_MONITOR);
+
+            Assert.Equal("Mast 3", ((ISystem)pages[BLConsts.eConfigPages.SystemInfo]).SysContact);
+            Assert.True(pages.ContainsKey(BLConsts.eConfigPages.IpParams));
+
+            Bts.SetAttributeData(MibAttributes.SysContact, "Mast 4");
+            Assert.Null(Answer<IUIResponse>(done => Bts.SetDataRequest(BLConsts.eMPBLInterrupts.BASIC_SET, new ResultCallback<IUIResponse>(done))).Error);
+            Assert.Equal("Mast 4", _unit.Get("SysContact"));
+        }
+
+        /// <summary>A dialog's load: its request comes back without error, with the data object.</summary>
+        private object Load(BLConsts.eMPBLInterrupts interrupt, int index = 0)
+        {
+            AsyncResponceEventArgs<IUIResponse> answer = Request(Bts, interrupt, index);
+            Assert.Null(answer.Error);
+            Assert.Equal(GlobalConsts.ErrorStatusSNMP.ERR_NO_ERROR, answer.Responce.ErrorStatus);
+            Assert.NotNull(answer.Responce.DataObject);
+            return answer.Responce.DataObject;
+        }
+
+        /// <summary>A dialog's GetDataRequest, answered.</summary>
+        private static AsyncResponceEventArgs<IUIResponse> Request(IDeviceBase device, BLConsts.eMPBLInterrupts interrupt, int index = 0)
+        {
+            return Answer<IUIResponse>(done => device.GetDataRequest(interrupt, new ResultCallback<IUIResponse>(done), index));
+        }
+
+        private static AsyncResponceEventArgs<T> Answer<T>(Action<Action<AsyncResponceEventArgs<T>>> call)
+        {
+            AsyncResponceEventArgs<T> answer = null;
+            var answered = new ManualResetEvent(false);
+            SynchronizationContext runner = SynchronizationContext.Current;
+            SynchronizationContext.SetSynchronizationContext(null);
+            try
+            {
+                call(e => { answer = e; answered.Set(); });
+            }
+            finally
+            {
+                SynchronizationContext.SetSynchronizationContext(runner);
+            }
+            Assert.True(answered.WaitOne(Wait), "answered within " + Wait + " ms");
+            return answer;
+        }
+
+        private static bool Eventually(Func<bool> condition)
+        {
+            DateTime end = DateTime.UtcNow.AddMilliseconds(Wait);
+            while (DateTime.UtcNow < end)
+            {
+                try
+                {
+                    if (condition()) return true;
+                }
+                catch (NullReferenceException)
+                {
+                }
+                Thread.Sleep(100);
+            }
+            return false;
+        }
+    }
+}
