@@ -82,6 +82,18 @@ namespace WmuxDALImpl
                     InsertQueryToQueue(GlobalConsts.eQueryStages.S0521AutoRealignmentConfigurationTable, SessionId, GlobalConsts.eBusinessLogicTypes.GeneralConfigurationBL);
                     queriesCounter = 1;
                     break;
+                case BLConsts.eMPBLInterrupts.ConnectionConf:
+                    InsertQueryToQueue(GlobalConsts.eQueryStages.GET_INIT_ESTABLISH_ACTIVATION_VALUES, SessionId, GlobalConsts.eBusinessLogicTypes.GeneralConfigurationBL);
+                    queriesCounter = 1;
+                    break;
+                case BLConsts.eMPBLInterrupts.BridgeTableEntriesCounter:
+                    InsertQueryToQueue(GlobalConsts.eQueryStages.GET_BRIDGE_TABLE_COUNTER, SessionId, GlobalConsts.eBusinessLogicTypes.GeneralConfigurationBL);
+                    queriesCounter = 1;
+                    break;
+                case BLConsts.eMPBLInterrupts.BridgeTable:
+                    InsertQueryToQueue(GlobalConsts.eQueryStages.GET_BRIDGE_TABLE_DATA, SessionId, GlobalConsts.eBusinessLogicTypes.GeneralConfigurationBL);
+                    queriesCounter = 1;
+                    break;
                 case BLConsts.eMPBLInterrupts.Default:
                     InsertQueryToQueue(GlobalConsts.eQueryStages.S0104DefaultValues, SessionId, GlobalConsts.eBusinessLogicTypes.GeneralConfigurationBL);
                     // The counter is 3 when Link32 is supported and 2 otherwise, even though only

@@ -247,11 +247,11 @@ namespace WmuxDALImpl {
                     queriesCounter = 2;
                     break;
                 case BLConsts.eMPBLInterrupts.upQoSCpe:
-                    InsertQueryToQueue(GlobalConsts.eQueryStages.daQosCPE, SessionId);
+                    InsertQueryToQueue(GlobalConsts.eQueryStages.daQosCPE, SessionId, GlobalConsts.eBusinessLogicTypes.eSNMP_TYPE);
                     queriesCounter = 1;
                     break;
                 case BLConsts.eMPBLInterrupts.upServiceCategoriesData:
-                    InsertQueryToQueue(GlobalConsts.eQueryStages.daServiceCategoriesData, SessionId);
+                    InsertQueryToQueue(GlobalConsts.eQueryStages.daServiceCategoriesData, SessionId, GlobalConsts.eBusinessLogicTypes.eSNMP_TYPE);
                     queriesCounter = 1;
                     break;
                 case BLConsts.eMPBLInterrupts.upMembershipConnections:

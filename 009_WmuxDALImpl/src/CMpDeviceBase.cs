@@ -423,8 +423,22 @@ namespace WmuxDALImpl
 					queriesCounter = 1;
 					break;
 				case BLConsts.eMPBLInterrupts.eRadiusAuthenticationData:
-					InsertQueryToQueue(QueryStages.RadiusAuthenticationData, SessionId);
+					InsertQueryToQueue(QueryStages.RadiusAuthenticationData, SessionId, GlobalConsts.eBusinessLogicTypes.eSNMP_TYPE);
 					queriesCounter = 1;
+					break;
+				// The recent events and active alarms dialogs: the events and alarms follow the interfaces
+				// table, in the kind of the request.
+				case BLConsts.eMPBLInterrupts.eHistoryEventsDataCounter:
+					InsertQueryToQueue(QueryStages.RecentEventsCounter, SessionId, GlobalConsts.eBusinessLogicTypes.eSNMP_TYPE);
+					queriesCounter = 1;
+					break;
+				case BLConsts.eMPBLInterrupts.eHistoryEventsData:
+					InsertQueryToQueue(QueryStages.InterfacesTable, SessionId, GlobalConsts.eBusinessLogicTypes.eSNMP_TYPE);
+					queriesCounter = 2;
+					break;
+				case BLConsts.eMPBLInterrupts.iActiveAlarms:
+					InsertQueryToQueue(QueryStages.ActiveAlarmsPre, SessionId, GlobalConsts.eBusinessLogicTypes.eSNMP_TYPE);
+					queriesCounter = 3;
 					break;
 				case BLConsts.eMPBLInterrupts.iGetSysUpTime:
 					InsertQueryToQueue(QueryStages.SysUpTimeQuery, SessionId);
@@ -703,12 +717,12 @@ namespace WmuxDALImpl
 						// interrupt that started the chain.
 						if (interrupType == BLConsts.eMPBLInterrupts.eHistoryEventsData)
 						{
-							InsertQueryToQueue(QueryStages.RecentEvents, SessionId);
+							InsertQueryToQueue(QueryStages.RecentEvents, SessionId, e.BLType);
 						}
 
 						if (interrupType == BLConsts.eMPBLInterrupts.iActiveAlarms)
 						{
-							InsertQueryToQueue(QueryStages.ActiveAlarms, SessionId);
+							InsertQueryToQueue(QueryStages.ActiveAlarms, SessionId, e.BLType);
 						}
 						break;
 					case QueryStages.RecentEventsCounter:
@@ -770,7 +784,7 @@ namespace WmuxDALImpl
 						// the alarms are not queried, and the error status is set on the event.
 						if (((ResponseTableEventArgs<Dictionary<int, SNMPVariables>>)e).MessageData.Count > 0)
 						{
-							InsertQueryToQueue(QueryStages.InterfacesTable, SessionId);
+							InsertQueryToQueue(QueryStages.InterfacesTable, SessionId, e.BLType);
 						}
 						else
 						{

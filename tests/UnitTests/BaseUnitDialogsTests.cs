@@ -103,6 +103,40 @@ namespace UnitTests
             Assert.Equal("Mast 4", _unit.Get("SysContact"));
         }
 
+        /// <summary>
+        /// The loads of 016's dialogs on the base unit (activation wizard, VLAN, QoS, service categories,
+        /// RADIUS user authentication, automatic realignment, bridge table, HSS discovery, recent events
+        /// counter), each with its own request and index, return the unit's data.
+        /// </summary>
+        [Fact]
+        public void DialogLoadsReturnTheUnitsData()
+        {
+            _unit.Set(MibAttributes.HbsBridgeUnicastTableSize, "2");
+            _unit.Set(MibAttributes.HssNumOfDiscoveredOdus, "2");
+            _unit.Set(MibAttributes.RecentEventsCounter, "5");
+            _unit.Set(MibAttributes.AutoRealignmentConfiguration + ".1", "1,30,0,0,0,");
+            _unit.Set(MibAttributes.IPv6DefaultGateway, "::");
+            for (int row = 1; row <= 2; row++)
+            {
+                _unit.Set(MibAttributes.HbsBridgeUnicastTableInterfaceID + "." + row, "1");
+                _unit.Set(MibAttributes.HbsBridgeUnicastTableMACAddress + "." + row, "0x00A0B0C0D00" + row);
+                _unit.Set(MibAttributes.HssDiscoverOduDescription + "." + row, "Site,10.0.0." + row + ",,,,,Roof,,0,0,HBS-" + row);
+            }
+
+            var wizard = (Dictionary<BLConsts.eConfigPages, IModel>)Load(BLConsts.eMPBLInterrupts.GetRadioParams);
+            Assert.True(wizard.ContainsKey(BLConsts.eConfigPages.License) && wizard.ContainsKey(BLConsts.eConfigPages.IpParams));
+            Assert.NotEmpty(((IVlanConfig)Load(BLConsts.eMPBLInterrupts.DeviceGetVlanConfig)).VlanPorts);
+            Assert.IsAssignableFrom<IQosCpeData>(Load(BLConsts.eMPBLInterrupts.qosCPEGetData, 1));
+            Assert.IsAssignableFrom<IHsuCategories>(Load(BLConsts.eMPBLInterrupts.HsuCategories));
+            Assert.IsAssignableFrom<IRadiusAuthentication>(Load(BLConsts.eMPBLInterrupts.MPBL_CALL_FLOW_USER_AUTHENTICATION_CONFIG_INIT));
+            Assert.StartsWith("1,30,", Load(BLConsts.eMPBLInterrupts.EVT_SYS_MON_GET_AUTOREALIGNMENT, 1).ToString());
+            Assert.Equal(2, (int)Load(BLConsts.eMPBLInterrupts.GET_BTS_BRIDGE_TABLE_CNT_REQ));
+            Assert.Equal(2, ((System.Collections.ICollection)Load(BLConsts.eMPBLInterrupts.GET_BTS_BRIDGE_TABLE_RECORD_REQ)).Count);
+            Assert.Equal(2, (int)Load(BLConsts.eMPBLInterrupts.emmGetHssDiscoveryTableCounter));
+            Assert.Equal(2, ((System.Collections.ICollection)Load(BLConsts.eMPBLInterrupts.emmGetHssDiscoveryTable)).Count);
+            Assert.Equal(5, (int)Load(BLConsts.eMPBLInterrupts.RECENT_EVENTS_COUNTER));
+        }
+
         /// <summary>A dialog's load: its request comes back without error, with the data object.</summary>
         private object Load(BLConsts.eMPBLInterrupts interrupt, int index = 0)
         {
