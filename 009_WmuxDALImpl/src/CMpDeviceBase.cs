@@ -426,6 +426,11 @@ namespace WmuxDALImpl
 					InsertQueryToQueue(QueryStages.RadiusAuthenticationData, SessionId, GlobalConsts.eBusinessLogicTypes.eSNMP_TYPE);
 					queriesCounter = 1;
 					break;
+				// The bands (change band): the combo stage, then the bands' data and the bands.
+				case BLConsts.eMPBLInterrupts.eComboBandData:
+					InsertQueryToQueue(QueryStages.Combo, SessionId, GlobalConsts.eBusinessLogicTypes.eSNMP_TYPE);
+					queriesCounter = Support.Link32Supported ? 3 : 2;
+					break;
 				// The recent events and active alarms dialogs: the events and alarms follow the interfaces
 				// table, in the kind of the request.
 				case BLConsts.eMPBLInterrupts.eHistoryEventsDataCounter:
@@ -741,7 +746,7 @@ namespace WmuxDALImpl
 							{
 								// Link32 devices fetch the band data first, and that stage then
 								// queues ComboBands.
-								InsertQueryToQueue(Support.Link32Supported ? QueryStages.ComboBandsData : QueryStages.ComboBands, SessionId);
+								InsertQueryToQueue(Support.Link32Supported ? QueryStages.ComboBandsData : QueryStages.ComboBands, SessionId, e.BLType);
 							}
 							if (interrupType == BLConsts.eMPBLInterrupts.eComboBandsValidationData)
 							{
@@ -754,7 +759,7 @@ namespace WmuxDALImpl
 							break;
 						}
 					case QueryStages.ComboBandsData:
-						InsertQueryToQueue(QueryStages.ComboBands, SessionId);
+						InsertQueryToQueue(QueryStages.ComboBands, SessionId, e.BLType);
 						break;
 					case QueryStages.ComboBands:
 						UpdateComboBandsList();

@@ -1,6 +1,7 @@
 using System;
 using System.Collections.Generic;
 using System.IO;
+using System.Linq;
 using System.Threading;
 using Caliburn.Micro;
 using LogoFX.Async;
@@ -113,7 +114,7 @@ namespace UnitTests
         {
             _unit.Set(MibAttributes.HbsBridgeUnicastTableSize, "2");
             _unit.Set(MibAttributes.HssNumOfDiscoveredOdus, "2");
-            _unit.Set(MibAttributes.RecentEventsCounter, "5");
+            _unit.Set(MibAttributes.RecentEventsCounter, "2");
             _unit.Set(MibAttributes.AutoRealignmentConfiguration + ".1", "1,30,0,0,0,");
             _unit.Set(MibAttributes.IPv6DefaultGateway, "::");
             for (int row = 1; row <= 2; row++)
@@ -134,7 +135,24 @@ namespace UnitTests
             Assert.Equal(2, ((System.Collections.ICollection)Load(BLConsts.eMPBLInterrupts.GET_BTS_BRIDGE_TABLE_RECORD_REQ)).Count);
             Assert.Equal(2, (int)Load(BLConsts.eMPBLInterrupts.emmGetHssDiscoveryTableCounter));
             Assert.Equal(2, ((System.Collections.ICollection)Load(BLConsts.eMPBLInterrupts.emmGetHssDiscoveryTable)).Count);
-            Assert.Equal(5, (int)Load(BLConsts.eMPBLInterrupts.RECENT_EVENTS_COUNTER));
+            Assert.Equal(2, (int)Load(BLConsts.eMPBLInterrupts.RECENT_EVENTS_COUNTER));
+        }
+
+        /// <summary>Change band (009 ChangeBandOperationServiceBase.GetDeviceBands on the base unit): the unit's bands.</summary>
+        [Fact]
+        public void ChangeBandListsTheUnitsBands()
+        {
+            _unit.Set(MibAttributes.ComboBandNumber, "2");
+            for (int row = 0; row < 2; row++)
+            {
+                _unit.Set(MibAttributes.ComboBandId + "." + row, "B" + row);
+                _unit.Set(MibAttributes.ComboBandAdminState + "." + row, "1");
+            }
+
+            AsyncResponceEventArgs<IList<IBand>> bands = Answer<IList<IBand>>(done => new WmuxDALImpl.AdvancedChangeBandOperationService().GetDeviceBands(Bts, done));
+
+            Assert.Null(bands.Error);
+            Assert.Equal(new[] { "B0", "B1" }, bands.Responce.Select(band => band.BandId));
         }
 
         /// <summary>A dialog's load: its request comes back without error, with the data object.</summary>
