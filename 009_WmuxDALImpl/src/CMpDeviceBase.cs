@@ -426,6 +426,11 @@ namespace WmuxDALImpl
 					InsertQueryToQueue(QueryStages.RadiusAuthenticationData, SessionId, GlobalConsts.eBusinessLogicTypes.eSNMP_TYPE);
 					queriesCounter = 1;
 					break;
+				// The licence key read back after an activation (009 CDataLayerBase.ActivateDevice).
+				case BLConsts.eMPBLInterrupts.eGetDeviceActivationKey:
+					InsertQueryToQueue(QueryStages.GetActivationKey, SessionId, GlobalConsts.eBusinessLogicTypes.eSNMP_TYPE);
+					queriesCounter = 1;
+					break;
 				// The bands (change band): the combo stage, then the bands' data and the bands.
 				case BLConsts.eMPBLInterrupts.eComboBandData:
 					InsertQueryToQueue(QueryStages.Combo, SessionId, GlobalConsts.eBusinessLogicTypes.eSNMP_TYPE);

@@ -155,6 +155,23 @@ namespace UnitTests
             Assert.Equal(new[] { "B0", "B1" }, bands.Responce.Select(band => band.BandId));
         }
 
+        /// <summary>Licences (009 CDataLayerBase.ActivateDevice): the key is set on the unit and its summary is read back.</summary>
+        [Fact]
+        public void ALicenceKeyShowsItsSummary()
+        {
+            // The summary also goes to the event log, whose entries hold WPF brushes (not under Mono).
+            var layer = (WmuxDALImpl.CDataLayerBase)_controller.DataLayer;
+            IDataAccess dataAccess = BusinessLogicTests.Fake.Of<IDataAccess>();
+            BusinessLogicTests.Fake.Get(dataAccess).Values["MpTrapCatcherManager"] = BusinessLogicTests.Fake.Of<IMpTrapCollection>();
+            _services[typeof(IDataAccess)] = dataAccess;
+
+            AsyncResponceEventArgs<IActivationData> activation = Answer<IActivationData>(done => layer.ActivateDevice(Bts, "K-1234", done));
+
+            Assert.Equal("K-1234", _unit.Get(MibAttributes.ActivationKey));
+            Assert.Equal("K-1234", activation.Responce.Status);
+            Assert.True(activation.Responce.IsActivated);
+        }
+
         /// <summary>A dialog's load: its request comes back without error, with the data object.</summary>
         private object Load(BLConsts.eMPBLInterrupts interrupt, int index = 0)
         {
