@@ -426,6 +426,11 @@ namespace WmuxDALImpl
 					InsertQueryToQueue(QueryStages.RadiusAuthenticationData, SessionId, GlobalConsts.eBusinessLogicTypes.eSNMP_TYPE);
 					queriesCounter = 1;
 					break;
+				// The unit's models for the check for updates (009 WebUpdatesManager).
+				case BLConsts.eMPBLInterrupts.eModelUpdated:
+					InsertQueryToQueue(QueryStages.CheckUpdateGeneral, SessionId, GlobalConsts.eBusinessLogicTypes.eSNMP_TYPE);
+					queriesCounter = 1;
+					break;
 				// The licence key read back after an activation (009 CDataLayerBase.ActivateDevice).
 				case BLConsts.eMPBLInterrupts.eGetDeviceActivationKey:
 					InsertQueryToQueue(QueryStages.GetActivationKey, SessionId, GlobalConsts.eBusinessLogicTypes.eSNMP_TYPE);

@@ -402,7 +402,7 @@ namespace WmuxDALImpl
                                           
                 }
                 
-                if(haveResponse && ReadHttpWebConnectionResponce(response))
+                if(haveResponse && response.StatusCode == HttpStatusCode.Redirect)
                 {
                     ErrorLogger.addToLog("WebUpdatesManager request was redirected to %s ", response.ResponseUri.ToString(), LogLevel.Trace);
                     _settings.UrlAddress = response.Headers.Get("Location") + "?";
@@ -455,8 +455,6 @@ namespace WmuxDALImpl
                     _updatesData.Clear();
                     ErrorLogger.addToLog("WebUpdatesManager IsAddressValid _responceDataList.Count < 3", _responceDataList.Count.ToString(), LogLevel.Trace);
                 }
-
-                _updatesData.Clear();
 
                 response.Close();
                 return haveResponse;

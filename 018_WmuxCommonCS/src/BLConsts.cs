@@ -1082,7 +1082,7 @@ namespace WmuxCommonCS
                 EVT_SYS_MON_GET_AUTOREALIGNMENT = AutomaticRealignment, EVT_SYS_MON_SET_AUTOREALIGNMENT = 236, FaGetBandMismatch = 237,
                 FaGetCpeGeoLocationInBts = 238, FaGetCpeQosConfiguration = 239, FaGetGeoInformation = 240, FaGetVLANConfiguration = 241,
                 FaSetsnmpCmDataCmd = 242, FaSetsnmpInterfaceResetSectorData = 243, FaSetsnmpInterfaceResetSystemData = 244,
-                FaUpdateSwDownloadStatus = 245, FLASH_UPCONVERTER = 246, ForceDownload = 247, FTA_CBW_First_Config_Request = GET_ANTENNA_ALIGNMENT_INIT_DATA,
+                FaUpdateSwDownloadStatus = eModelUpdated, FLASH_UPCONVERTER = 246, ForceDownload = 247, FTA_CBW_First_Config_Request = GET_ANTENNA_ALIGNMENT_INIT_DATA,
                 GC_BGND_GENERAL = 249, GENERAL_SET = 250, GenInd = 251, GeographicalCoordinatesMessage = 252, GeoInformationData = 253,
                 GET_ANTENNA_ALIGNMENT_ELECTRICAL_ANGLE = 254, GET_ANTENNA_ALIGNMENT_FINAL_REPORT = 255, GET_ANTENNA_ALIGNMENT_INIT_DATA = 256,
                 GET_ANTENNA_ALIGNMENT_POLLING_DATA = 257, GET_BAND_MISSMATCH = 258, GET_BTS_BRIDGE_TABLE_CNT_REQ = BridgeTableEntriesCounter,

@@ -172,6 +172,39 @@ namespace UnitTests
             Assert.True(activation.Responce.IsActivated);
         }
 
+        /// <summary>
+        /// Check for updates (009 CDataLayerBase's scheduled check, WebUpdatesManager): the unit's models
+        /// are posted to the server that the setting UrlAddress names (a listener on this machine), and
+        /// its answer is kept for the dialog.
+        /// </summary>
+        [Fact]
+        public void TheUpdateCheckPostsToTheServerAndShowsItsAnswer()
+        {
+            var free = new System.Net.Sockets.TcpListener(System.Net.IPAddress.Loopback, 0);
+            free.Start();
+            int port = ((System.Net.IPEndPoint)free.LocalEndpoint).Port;
+            free.Stop();
+            using (var server = new System.Net.HttpListener())
+            {
+                server.Prefixes.Add("http://127.0.0.1:" + port + "/");
+                server.Start();
+                _settings.UrlAddress = "http://127.0.0.1:" + port + "/updates?";
+                var layer = (WmuxDALImpl.CDataLayerBase)_controller.DataLayer;
+                layer.AddUpdatesToScheduler();
+
+                IAsyncResult pending = server.BeginGetContext(null, null);
+                Assert.True(pending.AsyncWaitHandle.WaitOne(Wait), "posted within " + Wait + " ms");
+                System.Net.HttpListenerContext request = server.EndGetContext(pending);
+                Assert.Equal("POST", request.Request.HttpMethod);
+                byte[] answer = System.Text.Encoding.ASCII.GetBytes("LatestManager=9.9\r\nLatestManagerURL=http://127.0.0.1/m\r\nLatestManagerNotify=yes\r\n");
+                request.Response.OutputStream.Write(answer, 0, answer.Length);
+                request.Response.Close();
+
+                Assert.True(Eventually(() => layer.WebUpdatesMngr.UpdatesData.ManagerVersion == "9.9"), "answer kept");
+                Assert.True(layer.WebUpdatesMngr.UpdatesData.Notify);
+            }
+        }
+
         /// <summary>A dialog's load: its request comes back without error, with the data object.</summary>
         private object Load(BLConsts.eMPBLInterrupts interrupt, int index = 0)
         {
