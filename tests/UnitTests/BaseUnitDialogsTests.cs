@@ -205,6 +205,28 @@ namespace UnitTests
             }
         }
 
+        /// <summary>Bulk configuration (009 BulkConfigurationProcessController): a file's values are set on the unit.</summary>
+        [Fact]
+        public void ABulkConfigurationFileSetsItsValuesOnTheUnit()
+        {
+            string file = Path.GetTempFileName();
+            File.WriteAllText(file, "<ConfigHolder><Location>Roof 9</Location><RadioName>HBS-9</RadioName></ConfigHolder>");
+            var bulk = new WmuxDALImpl.BulkConfig.BulkConfigurationProcessController(Bts);
+            bool? parsed = null, finished = null;
+            bulk.ConfigFileParsingFinished += (valid, message) => parsed = valid;
+            bulk.BulkConfigurationFinished += success => finished = success;
+
+            bulk.ReadConfigurationFile(file);
+            Assert.True(parsed);
+            bulk.StartConfigurating();
+
+            Assert.True(Eventually(() => finished.HasValue), "configured");
+            Assert.True(finished);
+            Assert.Equal("Roof 9", _unit.Get(MibAttributes.SysLocation));
+            Assert.Equal("HBS-9", _unit.Get(MibAttributes.SysName));
+            File.Delete(file);
+        }
+
         /// <summary>A dialog's load: its request comes back without error, with the data object.</summary>
         private object Load(BLConsts.eMPBLInterrupts interrupt, int index = 0)
         {

@@ -12,14 +12,15 @@ namespace WmuxDALIntefaces.Interfaces
         Registration = 4,
         Service = 5,
         Disconnection = 6,
-        DefaultUserSet,
-        First,
-        IpAddress,
-        RegistrationCancel,
-        SnmpUser,
-        SnmpUsers,
-        TrapUserAndPassword,
-        UiOnly,
+        // The names 009's bulk configuration (the builders and the process controller) gives them.
+        DefaultUserSet = Basic,
+        First = Basic,
+        IpAddress = Disconnection,
+        RegistrationCancel = 7,
+        SnmpUser = SnmpV3Users,
+        SnmpUsers = SnmpV3Users,
+        TrapUserAndPassword = TrapUsersAndPassword,
+        UiOnly = TrapUsersAndPassword,
     }
 
     /// <summary>

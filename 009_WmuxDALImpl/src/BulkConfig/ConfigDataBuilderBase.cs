@@ -159,7 +159,7 @@ namespace WmuxDALImpl.BulkConfig
         private List<ConfigSetOrder> ButifyOrders(List<ConfigSetOrder> orders)
         {
             List<ConfigSetOrder> result = new List<ConfigSetOrder>();
-            foreach (object enumVal in Enum.GetValues(typeof(SetPrioritys)))
+            foreach (object enumVal in Enum.GetValues(typeof(SetPrioritys)).Cast<object>().Distinct())
             {
                 result.AddRange(orders.Where(a => a.SetPriority == (SetPrioritys)enumVal));
             }
