@@ -2182,7 +2182,7 @@ namespace WmuxCommonCS
             Fixed_ULC = 16, Highways = 17, Hub = 18, Hybrid39 = 19, Hybrid39_20Mhz = 20, InvalidMinorType = 21, InvalidType = 22, Master = 23,
             MGM = 24, MobileCpeMode = 25, MOBILITY = 26, mobility = MOBILITY, MobilityType_Fixed = 27, MobilityType_Mobile = 28,
             MobilityType_Nomadic = 29, MultiMode = 30, NOMADIC = Nomadic, Normal = 31, NotApplicable = 32, PIAA = 33, Portable = 34,
-            Professional = 35, Regular = 36, Remote = 37, Reserved = 38, ResidentialHsu = 39, RR = 40, S1SA = 41, S2SA = 42, Slave = 43,
+            Professional = 35, Regular = 36, Remote = 37, Reserved = 38, ResidentialHsu = 39, RR = 40, S1SA = Mobile, S2SA = Residential, Slave = 43,
             Vehicular = 44, WirelessResidential = 45
         }
 

@@ -69,7 +69,9 @@ namespace WmuxCommonCS
         public enum eAntennaTxMode { NONE, None = NONE, eNone = NONE, Unknown, UNKNOWN = Unknown, sInvalidTxMode, DIVERSITY, Diversity = DIVERSITY,
             eAntennaTxDiversity = DIVERSITY, eDiversity = DIVERSITY, eAntennaDiversityTx = DIVERSITY, MIMO, eMimo = MIMO, AUTO, Omni,
             eAntennaTxMultiCode, eAntennaTxSimmultaneous, SingleAntenna, DualAntennaForced, eSectorized, eAutoSelection,
-            AutoSelection = eAutoSelection, SpatialMultiplexing, eAntennaClosedLoopTx, eATddMaster, eAntModeNone, eAntModeMimo, eAntModeDiversity }
+            AutoSelection = eAutoSelection, SpatialMultiplexing, eAntennaClosedLoopTx, eATddMaster, eAntModeNone, eAntModeMimo, eAntModeDiversity,
+            // The mode of a mobility level that no unit holds (009 LevelSettings), as the mobility settings file keeps it.
+            NotSet = -1 }
         // no aliases: CRSSNotifier builds unique keys from Enum.GetValues names
         public enum eAntennaType { NONE, Single, SINGLE, single, Integral, Unknown, SINGLE_ANTENNA, DUAL_ANTENNA, etDualAntenna, DualPol, Internal,
             ePredefined, INT224_03_18, DUAL, RadomeElectronicNeg12DB, DualTx, eAntennaDual, eAntennaDiversity, External, EXTERNAL, triple, NotValid,

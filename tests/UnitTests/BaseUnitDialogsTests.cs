@@ -227,6 +227,25 @@ namespace UnitTests
             File.Delete(file);
         }
 
+        /// <summary>Mobility settings (009 SectorDataLayer): collected from the sector, saved to a file and read back.</summary>
+        [Fact]
+        public void MobilitySettingsSaveAndReadBack()
+        {
+            var layer = (WmuxDALImpl.SectorDataLayer)_controller.DataLayer;
+            IMobilitySettings collected = null;
+            layer.CollectMobilitySettings(settings => collected = settings);
+            Assert.True(Eventually(() => collected != null), "collected");
+            string file = Path.GetTempFileName();
+
+            collected.WriteToEncryptedFile(file);
+            IMobilitySettings read = layer.GetMobilitySettingsFromEncryptedFile(file);
+
+            Assert.Equal(33, read.MajorAgentVersion);
+            Assert.Equal(4, read.MobilityTypeSettings[BLConsts.MobilityTypes.Residential].Count);
+            Assert.Equal(4, read.MobilityTypeSettings[BLConsts.MobilityTypes.Mobile].Count);
+            File.Delete(file);
+        }
+
         /// <summary>A dialog's load: its request comes back without error, with the data object.</summary>
         private object Load(BLConsts.eMPBLInterrupts interrupt, int index = 0)
         {
