@@ -24,11 +24,14 @@ namespace WmuxCommonCS
             RxTxRatesLan1, RxTxRatesLan2, Type, Level, Range, TimeSlotsDl, TimeSlotsUl, GpsStatus, BsaAzimuth, SyncePerformanceHbs,
             SyncePerformanceHsu, TcPerformanceHsu, ServiceCategoryId }
         public enum CpeOperation { CpeDeregistration, CpeRegistrationGen3, CpeRegistrationGen2, Create, CreateCpe = Create, Add, Register,
-            RegisterCpe = Register, EnterTputMode, ExecTptTest, Evaluation, EVALUATION = Evaluation, StopEvaluation,
-            STOP_EVALUATION = StopEvaluation, AcsSetParam, AuthenticateNow, CGO_ADD_SM_EX_WITH_PAYLOAD, CGO_ADD_OR_SET, ConfirmInstallation,
-            CGO_UNREGISTER, eCauseAuthenticNow, StartEvaluation, Suspend, SUSPEND = Suspend, UnRegister, eChangeMobilityProperties,
-            OPERATION_ESTIMATED_TPUT, CpeReplacement, TurnOff, Replace, SCAN_FREQ, LOCAL_SPECTRUM, REMOTE_SPECTRUM, EvaluationStart, EvaluationStop,
-            EstimateTput, Registration, RegistrationGen4, LinkSuspend, SpectrumStart, SpectrumStop, SpectrumStartSingle, CpeRegistrationMobile,
+            RegisterCpe = Register, EnterTputMode, ExecTptTest, AcsSetParam, AuthenticateNow, CGO_ADD_SM_EX_WITH_PAYLOAD, CGO_ADD_OR_SET, ConfirmInstallation,
+            CGO_UNREGISTER, eCauseAuthenticNow, Suspend, SUSPEND = Suspend, UnRegister, eChangeMobilityProperties,
+            CpeReplacement, TurnOff, Replace, SCAN_FREQ, LOCAL_SPECTRUM, REMOTE_SPECTRUM,
+            // The names 016's dialogs (speed test, estimate throughput, registration) and 009's site survey give the
+            // commands that BLConsts.CpeOperationCmd.ToString formats.
+            EvaluationStart, StartEvaluation = EvaluationStart, Evaluation = EvaluationStart, EVALUATION = EvaluationStart,
+            EvaluationStop, StopEvaluation = EvaluationStop, STOP_EVALUATION = EvaluationStop,
+            EstimateTput, OPERATION_ESTIMATED_TPUT = EstimateTput, Registration, RegistrationGen4, LinkSuspend, SpectrumStart, SpectrumStop, SpectrumStartSingle, CpeRegistrationMobile,
             CpeRegistrationMobileGen4, StartSiteWalkTputTest, StopSiteWalkTputTest, AuthorizateNow, UnRegisterAndSuspend, EvaluationStartRemote,
             EvaluationStopRemote, DfsAndAcsDisable, HsuInstallationConfirmation, UpdateResources,
             RegisterWithHsuDelaySensitivityAndHsuResourceType, ChangeHsuParameters }

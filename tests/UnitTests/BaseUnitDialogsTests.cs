@@ -246,6 +246,21 @@ namespace UnitTests
             File.Delete(file);
         }
 
+        /// <summary>
+        /// Estimate throughput (016 EstimateTputViewModel.OkCommand through DeviceMonitorViewModelBase.SetOperation:
+        /// the command's text as the service command, then CPE_OPERATION): the unit gets the command text.
+        /// </summary>
+        [Fact]
+        public void EstimateThroughputSendsItsCommandText()
+        {
+            var command = new BLConsts.CpeOperationCmd { Operation = GlobalConsts.CpeOperation.OPERATION_ESTIMATED_TPUT, MacAddress = "00A0B0C0D0E0", Parameter = 3, Time = 60 };
+
+            Bts.SetAttributeData(MibAttributes.ServiceCommandStr, command.ToString());
+            Assert.Null(Answer<IUIResponse>(done => Bts.SetDataRequest(BLConsts.eMPBLInterrupts.CPE_OPERATION, new ResultCallback<IUIResponse>(done))).Error);
+
+            Assert.Equal("1,1,00A0B0C0D0E0,3,60", _unit.Get(MibAttributes.ServiceCommandStr));
+        }
+
         /// <summary>A dialog's load: its request comes back without error, with the data object.</summary>
         private object Load(BLConsts.eMPBLInterrupts interrupt, int index = 0)
         {
