@@ -64,6 +64,7 @@ namespace WmuxDALImpl
                     break;
                 case BLConsts.eBtsStates.STATE_DISABLED:
                 case BLConsts.eBtsStates.STATE_NONCERTIFIED:
+                case BLConsts.eBtsStates.STATE_OPERATIONAL:
                     _diagnosticItems = new System.Collections.Generic.List<IDiagnosticItem>
                     {
                         new SystemDiagnosticItem(),

@@ -84,6 +84,7 @@ namespace WmuxDALImpl
                     // sections are added only when the station reports support for them.
                     case BLConsts.eBtsStates.STATE_DISABLED:
                     case BLConsts.eBtsStates.STATE_NONCERTIFIED:
+                    case BLConsts.eBtsStates.STATE_OPERATIONAL:
                         _diagnosticItems = new System.Collections.Generic.List<IDiagnosticItem>
                         {
                             new SystemDiagnosticItem(),

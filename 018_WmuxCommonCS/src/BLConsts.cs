@@ -930,14 +930,14 @@ namespace WmuxCommonCS
                 BtsServiceUp = 26, BwitchInFlightState = 27, CommonActivation = 28, Connected = 29, CpeSearching = 30, CpeServing = 31,
                 Deactivate = 32, DISCONNECTED = 33, eBDown = 34, eBInactive = 35, enDSOper_DeviceConfigure = 36,
                 enDSOper_DeviceConnectionLost = 37, enDSOper_DeviceInitializing = 38, enDSOper_DeviceLoading = 39, enDSOper_DeviceMaintenance = 40,
-                enDSOper_DeviceOperational = 41, enDSOper_DeviceStarting = 42, enDSOper_DeviceSynchronizing = 43, enDSOper_Installation = 44,
+                enDSOper_DeviceOperational = transceiving, enDSOper_DeviceStarting = 42, enDSOper_DeviceSynchronizing = 43, enDSOper_Installation = 44,
                 FAILED = 45, Failed = FAILED, IN_REGISTRATION = 46, INACTIVE = inactive, Inactive = inactive, Initialization = 47, InService = 48,
                 InternalError = 49, LICENSE_VIOLATION_BTS_ON_AIR = 50, LinkUp = 51, LOCKED = 52, Maintenance = 53, MaintenanceActive = 54,
                 ManualAcceptPending = 55, NegotiationComplete = 56, NegotiationNotReady = 57, NegotiationPending = 58, NegotiationReady = 59,
                 NetworkEntry = 60, NOT_ACCESSIBLE = 61, NotActive = 62, Off = 63, On = 64, Operational = 65, OutOfService = 66, Pending = 67,
                 RadarFound = 68, RECOVERY = 69, SectorOobeSended = 70, ServiceActive = 71, StandAlone = 72, Standby = standby,
                 STATE_ALIGNMENT = 73, STATE_BOOT_MASTER = 74, STATE_BOOT_SLAVE = 75, STATE_BOOT_STANDALONE = 76, STATE_DISABLED = 77,
-                STATE_INSTALL = 78, STATE_NONCERTIFIED = 79, STATE_OPERATIONAL = 80, STATE_SERVICE = 81, STATE_SPECTRUM = 82, STATUS_NON = 83,
+                STATE_INSTALL = 78, STATE_NONCERTIFIED = 79, STATE_OPERATIONAL = transceiving, STATE_SERVICE = 81, STATE_SPECTRUM = 82, STATUS_NON = 83,
                 STATUS_UPDATE = 84, stLocalFlash = 85, stNoCommunication = 86, SwitchFrequencyInProgress = 87, Transmitting = transceiving, TX_ON = 89,
                 Unconfigured = 90, Unknown = 91, Up = 92, Upgrade = 93
             }

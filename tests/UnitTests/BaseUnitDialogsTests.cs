@@ -261,6 +261,26 @@ namespace UnitTests
             Assert.Equal("1,1,00A0B0C0D0E0,3,60", _unit.Get(MibAttributes.ServiceCommandStr));
         }
 
+        /// <summary>Diagnostics (009 SectorDiagnosticManager): the on-air unit gets its items, and the report is written.</summary>
+        [Fact]
+        public void DiagnosticsWritesAReport()
+        {
+            IDiagnosticManager diagnostics = ((WmuxDALImpl.CDataLayerBase)_controller.DataLayer).DiagnosticMngr;
+            IDiagnosticData data = Answer<IDiagnosticData>(done => diagnostics.CreateDiagnosticData(new ResultCallback<IDiagnosticData>(done))).Responce;
+            Assert.True(data.DiagnosticItems.Count > 3, "the on-air unit's items");
+            foreach (IDiagnosticItem item in data.DiagnosticItems)
+                item.IsSelected = item == data.DiagnosticItems[0];
+            string file = Path.GetTempFileName();
+            _settings.DiagnosticsFilePath = file;
+
+            diagnostics.StartCollectData();
+
+            Assert.True(Eventually(() => !diagnostics.IsCollectDataInProcess), "collected");
+            Assert.Equal("OK", data.DiagnosticItems[0].Status);
+            Assert.NotEmpty(File.ReadAllText(file));
+            File.Delete(file);
+        }
+
         /// <summary>A dialog's load: its request comes back without error, with the data object.</summary>
         private object Load(BLConsts.eMPBLInterrupts interrupt, int index = 0)
         {
