@@ -281,6 +281,16 @@ namespace UnitTests
             File.Delete(file);
         }
 
+        /// <summary>009's MobilityTypeConverter (the monitor files' mobility column) prints the declared name, not an alias.</summary>
+        [Fact]
+        public void MobilityTypeConverterPrintsTheDeclaredName()
+        {
+            var converter = new MobilityTypeConverter();
+
+            Assert.Equal("Mobile", converter.Convert(BLConsts.MobilityTypes.Mobile, null, null, null));
+            Assert.Equal("Nomadic", converter.Convert(BLConsts.MobilityTypes.Nomadic, null, null, null));
+        }
+
         /// <summary>A dialog's load: its request comes back without error, with the data object.</summary>
         private object Load(BLConsts.eMPBLInterrupts interrupt, int index = 0)
         {

@@ -1,5 +1,7 @@
 using System;
 using System.Globalization;
+using System.Linq;
+using System.Reflection;
 using System.Windows.Data;
 using WmuxDALCommon;
 
@@ -80,6 +82,9 @@ namespace WmuxCommonCS
                 return string.Empty;
             if (value is BLConsts.MobilityTypes && (BLConsts.MobilityTypes)value == BLConsts.MobilityTypes.Unknown)
                 return "N/A";
+            // A type with alias names (eMobile for Mobile) is shown by its first declared name.
+            if (value is BLConsts.MobilityTypes)
+                return typeof(BLConsts.MobilityTypes).GetFields(BindingFlags.Public | BindingFlags.Static).First(field => field.GetValue(null).Equals(value)).Name;
             return value.ToString();
         }
 
