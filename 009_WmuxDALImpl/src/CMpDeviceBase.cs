@@ -426,6 +426,11 @@ namespace WmuxDALImpl
 					InsertQueryToQueue(QueryStages.RadiusAuthenticationData, SessionId, GlobalConsts.eBusinessLogicTypes.eSNMP_TYPE);
 					queriesCounter = 1;
 					break;
+				// The performance monitor's thresholds (009 PerfMonitorManagerBase).
+				case BLConsts.eMPBLInterrupts.iGetPerfMonThreshold:
+					InsertQueryToQueue(QueryStages.AgtPdmPmTresh, SessionId, GlobalConsts.eBusinessLogicTypes.eSNMP_TYPE);
+					queriesCounter = 1;
+					break;
 				// The unit's models for the check for updates (009 WebUpdatesManager).
 				case BLConsts.eMPBLInterrupts.eModelUpdated:
 					InsertQueryToQueue(QueryStages.CheckUpdateGeneral, SessionId, GlobalConsts.eBusinessLogicTypes.eSNMP_TYPE);

@@ -1091,7 +1091,7 @@ namespace WmuxCommonCS
                 GET_VLAN_CONFIG_DATA = 268, GETALL = 269, GetAutoReAlignmentData = 270, GetBandMismatch = 271, GetChangesCounterValue = 272,
                 GetConfigData = 273, GetDeviceVersion = 274, GetDiscoveryTableLength = 275, GetHssAcquisitionData = 276,
                 GetLinkDetectionHBSData = 277, GetNumberOfResources = 278, GETPERFMONDATA_DAILY_I = 279, GETPERFMONDATA_DAILY_III = 280,
-                GETPERFMONDATA_DAILY_IV = 281, GETPERFMONDATA_DAILY_LE = 282, GETPERFMONDATA_II_THRSHLD = 283, GETPERFMONDATA_II_THRSHLD_LE = 284,
+                GETPERFMONDATA_DAILY_IV = 281, GETPERFMONDATA_DAILY_LE = 282, GETPERFMONDATA_II_THRSHLD = iGetPerfMonThreshold, GETPERFMONDATA_II_THRSHLD_LE = 284,
                 GETPERFMONDATA_OVERALL_I = 285, GETPERFMONDATA_OVERALL_III = 286, GETPERFMONDATA_OVERALL_LE = 287, GETPERFMONDATA_OVERALL_V = 288,
                 GETPERFMONDATA_PC_I = 289, GETPERFMONDATA_PC_III = 290, GETPERFMONDATA_PC_LE = 291, GETPERFMONDATA_PC_V = 292,
                 GetQoSConfigData = 293, GetRadioParams = ConnectionConf, GetRadiusAuthenticationData = 295, GetRegistrationTimeOut = 296, GetRemoteData = 297,

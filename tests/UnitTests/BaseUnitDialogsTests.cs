@@ -291,6 +291,18 @@ namespace UnitTests
             Assert.Equal("Nomadic", converter.Convert(BLConsts.MobilityTypes.Nomadic, null, null, null));
         }
 
+        /// <summary>The performance monitor of the base unit (009 SectorPerfMonitorManager): its thresholds come from the unit.</summary>
+        [Fact]
+        public void PerformanceMonitorThresholdsComeFromTheUnit()
+        {
+            _unit.Set(MibAttributes.PerfMonHighTrafficThreshKbps, "2500");
+            IPerfMonitorManager monitor = ((WmuxDALImpl.CDataLayerBase)_controller.DataLayer).GetPerfMonitorManager(Bts);
+
+            AsyncResponceEventArgs<IThresholds> thresholds = Answer<IThresholds>(done => monitor.GetThresholds(new ResultCallback<IThresholds>(done)));
+
+            Assert.Equal("2500", thresholds.Responce.TrafficThresh);
+        }
+
         /// <summary>A dialog's load: its request comes back without error, with the data object.</summary>
         private object Load(BLConsts.eMPBLInterrupts interrupt, int index = 0)
         {
