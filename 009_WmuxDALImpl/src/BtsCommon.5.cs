@@ -30,14 +30,21 @@ namespace WmuxDALImpl
                     InsertQueryToQueue(GlobalConsts.eQueryStages.S0102SMRegistrationTimeout, SessionId, GlobalConsts.eBusinessLogicTypes.GeneralConfigurationBL);
                     queriesCounter = 1;
                     break;
+                // The base unit's own LAN (index 1) and air (index 2) performance data.
+                case BLConsts.eMPBLInterrupts.ThresholdsPerfMonCurrentIndex:
+                case BLConsts.eMPBLInterrupts.ThresholdsPerfMonCurrentIndex1:
                 case BLConsts.eMPBLInterrupts.ThresholdsPerfMon:
                     InsertQueryToQueue(GlobalConsts.eQueryStages.S0205ThresholdsPerfMonCurrent, SessionId, GlobalConsts.eBusinessLogicTypes.GeneralConfigurationBL);
                     queriesCounter = 1;
                     break;
+                case BLConsts.eMPBLInterrupts.ThresholdsPerfMonDayIndex:
+                case BLConsts.eMPBLInterrupts.ThresholdsPerfMonDayIndex1:
                 case BLConsts.eMPBLInterrupts.ThresholdsPerfMonDay:
                     InsertQueryToQueue(GlobalConsts.eQueryStages.S0207ThresholdsPerfMon15MinutesIntervalDay, SessionId, GlobalConsts.eBusinessLogicTypes.GeneralConfigurationBL);
                     queriesCounter = 1;
                     break;
+                case BLConsts.eMPBLInterrupts.ThresholdsPerfMon15MinutesIntervalIndex:
+                case BLConsts.eMPBLInterrupts.ThresholdsPerfMon15MinutesIntervalIndex1:
                 case BLConsts.eMPBLInterrupts.ThresholdsPerfMon15Minutes:
                     InsertQueryToQueue(GlobalConsts.eQueryStages.S0206ThresholdsPerfMon15MinutesInterval, SessionId, GlobalConsts.eBusinessLogicTypes.GeneralConfigurationBL);
                     queriesCounter = 1;

@@ -516,6 +516,12 @@ namespace WmuxDALImpl
 				case BLConsts.eMPBLInterrupts.iInitPerfMon:
 				case BLConsts.eMPBLInterrupts.iGetPerfMonRefresh:
 				case BLConsts.eMPBLInterrupts.iGetPerfMonData:
+				case BLConsts.eMPBLInterrupts.wm_OnMpPerformanceCurrentReadyLocal:
+				case BLConsts.eMPBLInterrupts.wm_OnMpPerformanceCurrentReadyLocalRf:
+				case BLConsts.eMPBLInterrupts.wm_OnMpPerformanceDayReadyLocal:
+				case BLConsts.eMPBLInterrupts.wm_OnMpPerformanceDayReadyLocalRf:
+				case BLConsts.eMPBLInterrupts.wm_OnMpPerformanceReadyLocal:
+				case BLConsts.eMPBLInterrupts.wm_OnMpPerformanceReadyLocalRf:
 					res = m_perfMonData;
 					break;
 				case BLConsts.eMPBLInterrupts.iPerfMonTreshold:

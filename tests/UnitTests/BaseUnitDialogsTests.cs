@@ -291,16 +291,31 @@ namespace UnitTests
             Assert.Equal("Nomadic", converter.Convert(BLConsts.MobilityTypes.Nomadic, null, null, null));
         }
 
-        /// <summary>The performance monitor of the base unit (009 SectorPerfMonitorManager): its thresholds come from the unit.</summary>
+        /// <summary>
+        /// The performance monitor of the base unit (009 SectorPerfMonitorManager, its air site): the
+        /// thresholds and the current record come from the unit and are saved to a file.
+        /// </summary>
         [Fact]
-        public void PerformanceMonitorThresholdsComeFromTheUnit()
+        public void PerformanceDataAndThresholdsComeBackAndSaveToAFile()
         {
             _unit.Set(MibAttributes.PerfMonHighTrafficThreshKbps, "2500");
+            var record = new byte[37];
+            record[3] = 42;
+            _unit.Set(MibAttributes.PerfMonCurrent + ".2", "0x" + BitConverter.ToString(record).Replace("-", string.Empty));
             IPerfMonitorManager monitor = ((WmuxDALImpl.CDataLayerBase)_controller.DataLayer).GetPerfMonitorManager(Bts);
+            monitor.Interval = PmInterval.Current;
+            monitor.MonitorSite = PerfMonSite.RfSystemIn;
 
             AsyncResponceEventArgs<IThresholds> thresholds = Answer<IThresholds>(done => monitor.GetThresholds(new ResultCallback<IThresholds>(done)));
+            AsyncResponceEventArgs<ITableDataList<IPerformanceData>> data = Answer<ITableDataList<IPerformanceData>>(done => monitor.GetRawData(new ResultCallback<ITableDataList<IPerformanceData>>(done)));
+            string file = Path.GetTempFileName();
+            monitor.SaveToFile(file);
 
             Assert.Equal("2500", thresholds.Responce.TrafficThresh);
+            Assert.Single(data.Responce);
+            Assert.Equal(2, File.ReadAllLines(file).Length);
+            Assert.Contains("\t42\t", File.ReadAllLines(file)[1]);
+            File.Delete(file);
         }
 
         /// <summary>A dialog's load: its request comes back without error, with the data object.</summary>
