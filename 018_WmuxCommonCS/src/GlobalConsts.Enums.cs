@@ -337,8 +337,8 @@ namespace WmuxCommonCS
             PRIORITY_HQCS, PRIORITY_LQ, PRIORITY_ABE }
         public enum eQueryStages { NONE, None = NONE, MinMaxSpectrumFreqStage, eConfigDataVlanStage, VlanConfigData = eConfigDataVlanStage, GET_VLAN_CONFIGURATION = eConfigDataVlanStage, S0402BVlanTableSupported = eConfigDataVlanStage, eGeoInformationStage,
             GeoInformation = eGeoInformationStage, GeoInformationStage = eGeoInformationStage, eTimmiComponentUpDownStage, eConfigDataQosStage, daQosCPE = eConfigDataQosStage,
-            eConfigDataPtpQosStage, eMobilityLevelsStructureStage, MobilityLevelsStructure = eMobilityLevelsStructureStage, eHssPreAssociatedStage,
-            HSS_PreAssociated = eHssPreAssociatedStage, eHssAssociatedStage, HSS_Associated = eHssAssociatedStage, eHssPreDiscoveryStage, GET_HSS_DISCOVERY_INDICIES = eHssPreDiscoveryStage, S0509HssDiscoverOdu = eHssPreDiscoveryStage,
+            eConfigDataPtpQosStage, eMobilityLevelsStructureStage, MobilityLevelsStructure = eMobilityLevelsStructureStage, eHssPreAssociatedStage, GET_HSS_ASSOCIATED_HSCS_INDICIES = eHssPreAssociatedStage, S0511HssAssosiatedCU = eHssPreAssociatedStage,
+            HSS_PreAssociated = eHssPreAssociatedStage, eHssAssociatedStage, GET_HSS_ASSOCIATED_HSCS_DATA = eHssAssociatedStage, S0510HssAssosiatedCUDescription = eHssAssociatedStage, HSS_Associated = eHssAssociatedStage, eHssPreDiscoveryStage, GET_HSS_DISCOVERY_INDICIES = eHssPreDiscoveryStage, S0509HssDiscoverOdu = eHssPreDiscoveryStage,
             HSS_PreDiscovery = eHssPreDiscoveryStage, eHssDiscoveryStage, GET_HSS_DISCOVERY_DATA = eHssDiscoveryStage, S0512HssDiscoverOduDescription = eHssDiscoveryStage, HSS_Discovery = eHssDiscoveryStage, HssDiscoveryQuery = eHssDiscoveryStage,
             // The stages that 008's query catalogue fills (MonitorQuery, AgentQuery, ...) under the names that
             // 009's device models ask for, answer and pass on (sector and point-to-point data layers).
@@ -407,12 +407,11 @@ namespace WmuxCommonCS
             ReadCpeDataAndResource, ReadBtsStatus, StartTxPower, StartRSL, ReadGreenField, SRV_SYNC, BTS_LINK_CONFIG, BTS_GPS_MONITOR, CRP_REG_CONIG,
             CPE_BIT_FAILED, PRE_TILT, CHANNEL_ADMIN_STATE, ChannelAdminState = CHANNEL_ADMIN_STATE, ComboPage, S0101ConfigCounter,
             S0102SMRegistrationTimeout, S0209ThresholdsRemotePerfMonThreshold, S0519CpeGeoLocationsInfo,
-            S0508HssUpaIpTable, S0507HssMonitor, S0511HssAssosiatedCU, S0510HssAssosiatedCUDescription, S0104DefaultValues, StMoThresholds, ComboBandCfgValidation,
+            S0508HssUpaIpTable, S0507HssMonitor, S0104DefaultValues, StMoThresholds, ComboBandCfgValidation,
             QosSyncStatus, ReadComplete, BTSUploadMethod, TestMethod, BTSUploadMethod2, BtsGetConfAllMethod, BTSGetCurrStationMethod,
             BtsGetStationLevelMethod, SetDataMethod, GET_REGISTERED_CPES_INIT_DATA, GET_CPE_REGISTER_CONFIG,
             GET_INITIAL_VALUES, GET_COUNTER_VALUES, GET_CPES_VALUES, GET_CPE_REGISTER_PARAMS,
-            GET_PERFMON_THRESH, GET_REGISTERED_INDICIES, GET_MOBILITY_LEVELS_STRUCTURE, GET_HSS_ASSOCIATED_HSCS_INDICIES,
-            GET_HSS_ASSOCIATED_HSCS_DATA, GET_CHANNEL_ADMIN_STATE, GET_CHANGE_BAND_INDEXES_LIST, GET_CHANGE_BAND_DETAILS, GET_EXTEND_BAND_DATA, GET_CPE_INCOMING_CONFIRMATION, HssMonitorInfo, FrequencyInfo, ChannelInfo, ChannelInfo2,
+            GET_PERFMON_THRESH, GET_REGISTERED_INDICIES, GET_MOBILITY_LEVELS_STRUCTURE, GET_CHANNEL_ADMIN_STATE, GET_CHANGE_BAND_INDEXES_LIST, GET_CHANGE_BAND_DETAILS, GET_EXTEND_BAND_DATA, GET_CPE_INCOMING_CONFIRMATION, HssMonitorInfo, FrequencyInfo, ChannelInfo, ChannelInfo2,
             CpeQosConfigurationValues, StartReadPtPConfigServ, BTSRemoteChanges_RMC, PTP_RemoteInitData, PTP_RemoteGetInterruptStatus,
             StartRead8021pPolicyCfg, BTSMonitor_MRC, PTP_RemoteServiceGroupRedundancy, ReadEnableSncGmt, ReadUlcSwStatus, ReadUlcSwError,
             ReadUlcSwMetadata, StartBTSMonitor, CPE_EMS, Cpe_EMS_SuppFutureSupport, CPE_MONITOR_CHANNELS_BANDS, CPE_RADIO_STATE_MACHINE,

@@ -107,13 +107,14 @@ namespace UnitTests
         /// <summary>
         /// The loads of 016's dialogs on the base unit (activation wizard, VLAN, QoS, service categories,
         /// RADIUS user authentication, automatic realignment, bridge table, HSS discovery, recent events
-        /// counter), each with its own request and index, return the unit's data.
+        /// counter, HSS monitor), each with its own request and index, return the unit's data.
         /// </summary>
         [Fact]
         public void DialogLoadsReturnTheUnitsData()
         {
             _unit.Set(MibAttributes.HbsBridgeUnicastTableSize, "2");
             _unit.Set(MibAttributes.HssNumOfDiscoveredOdus, "2");
+            _unit.Set(MibAttributes.HssNumOfAssociatedCU, "2");
             _unit.Set(MibAttributes.RecentEventsCounter, "2");
             _unit.Set(MibAttributes.AutoRealignmentConfiguration + ".1", "1,30,0,0,0,");
             _unit.Set(MibAttributes.IPv6DefaultGateway, "::");
@@ -122,6 +123,7 @@ namespace UnitTests
                 _unit.Set(MibAttributes.HbsBridgeUnicastTableInterfaceID + "." + row, "1");
                 _unit.Set(MibAttributes.HbsBridgeUnicastTableMACAddress + "." + row, "0x00A0B0C0D00" + row);
                 _unit.Set(MibAttributes.HssDiscoverOduDescription + "." + row, "Site,10.0.0." + row + ",,,,,Roof,,0,0,HBS-" + row);
+                _unit.Set(MibAttributes.HssAssosiatedCUDescription + "." + row, "10.0.1." + row + ",,,,,,,,,HSC-" + row);
             }
 
             var wizard = (Dictionary<BLConsts.eConfigPages, IModel>)Load(BLConsts.eMPBLInterrupts.GetRadioParams);
@@ -135,6 +137,8 @@ namespace UnitTests
             Assert.Equal(2, ((System.Collections.ICollection)Load(BLConsts.eMPBLInterrupts.GET_BTS_BRIDGE_TABLE_RECORD_REQ)).Count);
             Assert.Equal(2, (int)Load(BLConsts.eMPBLInterrupts.emmGetHssDiscoveryTableCounter));
             Assert.Equal(2, ((System.Collections.ICollection)Load(BLConsts.eMPBLInterrupts.emmGetHssDiscoveryTable)).Count);
+            Assert.Equal(2, (int)Load(BLConsts.eMPBLInterrupts.emmGetHscMonitorCount));
+            Assert.Equal(2, ((System.Collections.ICollection)Load(BLConsts.eMPBLInterrupts.emmGetHscMonitorTable)).Count);
             Assert.Equal(2, (int)Load(BLConsts.eMPBLInterrupts.RECENT_EVENTS_COUNTER));
         }
 

@@ -194,7 +194,7 @@ namespace UnitTests
                     posted = new string(body);
                     string content = "LatestManager=9.9\r\nLatestManagerURL=http://127.0.0.1/get\r\n";
                     var answer = System.Text.Encoding.ASCII.GetBytes(
-                        "HTTP/1.1 302 Found\r\nLocation: http://127.0.0.1:" + port + "/next\r\nContent-Length: " + content.Length +
+                        "HTTP/1.1 200 OK\r\nContent-Length: " + content.Length +
                         "\r\nConnection: close\r\n\r\n" + content);
                     stream.Write(answer, 0, answer.Length);
                 }
