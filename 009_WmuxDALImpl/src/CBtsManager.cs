@@ -258,7 +258,7 @@ namespace WmuxDALImpl {
                     // Nothing is queued when no CPE is active, and queriesCounter = 0 tells the
                     // caller not to wait for a reply.
                     if (UpdatePortConnectionsTableIndicies()) {
-                        InsertQueryToQueue(GlobalConsts.eQueryStages.daPortConnectionTableInit, SessionId);
+                        InsertQueryToQueue(GlobalConsts.eQueryStages.daPortConnectionTableInit, SessionId, GlobalConsts.eBusinessLogicTypes.eSNMP_TYPE);
                         queriesCounter = 1;
                     } else {
                         queriesCounter = 0;
