@@ -98,8 +98,16 @@ namespace WmuxDALImpl
                     queriesCounter = 1;
                     break;
                 case BLConsts.eMPBLInterrupts.BridgeTable:
-                    InsertQueryToQueue(GlobalConsts.eQueryStages.GET_BRIDGE_TABLE_DATA, SessionId, GlobalConsts.eBusinessLogicTypes.GeneralConfigurationBL);
-                    queriesCounter = 1;
+                    // An empty table has no rows to read: nothing is queued and the caller is not kept waiting.
+                    if (m_bridgeTableCounter > 0)
+                    {
+                        InsertQueryToQueue(GlobalConsts.eQueryStages.GET_BRIDGE_TABLE_DATA, SessionId, GlobalConsts.eBusinessLogicTypes.GeneralConfigurationBL);
+                        queriesCounter = 1;
+                    }
+                    else
+                    {
+                        queriesCounter = 0;
+                    }
                     break;
                 case BLConsts.eMPBLInterrupts.Default:
                     InsertQueryToQueue(GlobalConsts.eQueryStages.S0104DefaultValues, SessionId, GlobalConsts.eBusinessLogicTypes.GeneralConfigurationBL);

@@ -446,19 +446,10 @@ namespace WmuxDALImpl
 					InsertQueryToQueue(QueryStages.Combo, SessionId, GlobalConsts.eBusinessLogicTypes.eSNMP_TYPE);
 					queriesCounter = Support.Link32Supported ? 3 : 2;
 					break;
-				// The recent events and active alarms dialogs: the events and alarms follow the interfaces
-				// table, in the kind of the request.
+				// The recent events dialog's counter.
 				case BLConsts.eMPBLInterrupts.eHistoryEventsDataCounter:
 					InsertQueryToQueue(QueryStages.RecentEventsCounter, SessionId, GlobalConsts.eBusinessLogicTypes.eSNMP_TYPE);
 					queriesCounter = 1;
-					break;
-				case BLConsts.eMPBLInterrupts.eHistoryEventsData:
-					InsertQueryToQueue(QueryStages.InterfacesTable, SessionId, GlobalConsts.eBusinessLogicTypes.eSNMP_TYPE);
-					queriesCounter = 2;
-					break;
-				case BLConsts.eMPBLInterrupts.iActiveAlarms:
-					InsertQueryToQueue(QueryStages.ActiveAlarmsPre, SessionId, GlobalConsts.eBusinessLogicTypes.eSNMP_TYPE);
-					queriesCounter = 3;
 					break;
 				case BLConsts.eMPBLInterrupts.iGetSysUpTime:
 					InsertQueryToQueue(QueryStages.SysUpTimeQuery, SessionId);
@@ -743,12 +734,12 @@ namespace WmuxDALImpl
 						// interrupt that started the chain.
 						if (interrupType == BLConsts.eMPBLInterrupts.eHistoryEventsData)
 						{
-							InsertQueryToQueue(QueryStages.RecentEvents, SessionId, e.BLType);
+							InsertQueryToQueue(QueryStages.RecentEvents, SessionId);
 						}
 
 						if (interrupType == BLConsts.eMPBLInterrupts.iActiveAlarms)
 						{
-							InsertQueryToQueue(QueryStages.ActiveAlarms, SessionId, e.BLType);
+							InsertQueryToQueue(QueryStages.ActiveAlarms, SessionId);
 						}
 						break;
 					case QueryStages.RecentEventsCounter:
@@ -810,7 +801,7 @@ namespace WmuxDALImpl
 						// the alarms are not queried, and the error status is set on the event.
 						if (((ResponseTableEventArgs<Dictionary<int, SNMPVariables>>)e).MessageData.Count > 0)
 						{
-							InsertQueryToQueue(QueryStages.InterfacesTable, SessionId, e.BLType);
+							InsertQueryToQueue(QueryStages.InterfacesTable, SessionId);
 						}
 						else
 						{
