@@ -30,14 +30,21 @@ namespace WmuxDALImpl
                     InsertQueryToQueue(GlobalConsts.eQueryStages.S0102SMRegistrationTimeout, SessionId, GlobalConsts.eBusinessLogicTypes.GeneralConfigurationBL);
                     queriesCounter = 1;
                     break;
+                // The base unit's own LAN (index 1) and air (index 2) performance data.
+                case BLConsts.eMPBLInterrupts.ThresholdsPerfMonCurrentIndex:
+                case BLConsts.eMPBLInterrupts.ThresholdsPerfMonCurrentIndex1:
                 case BLConsts.eMPBLInterrupts.ThresholdsPerfMon:
                     InsertQueryToQueue(GlobalConsts.eQueryStages.S0205ThresholdsPerfMonCurrent, SessionId, GlobalConsts.eBusinessLogicTypes.GeneralConfigurationBL);
                     queriesCounter = 1;
                     break;
+                case BLConsts.eMPBLInterrupts.ThresholdsPerfMonDayIndex:
+                case BLConsts.eMPBLInterrupts.ThresholdsPerfMonDayIndex1:
                 case BLConsts.eMPBLInterrupts.ThresholdsPerfMonDay:
                     InsertQueryToQueue(GlobalConsts.eQueryStages.S0207ThresholdsPerfMon15MinutesIntervalDay, SessionId, GlobalConsts.eBusinessLogicTypes.GeneralConfigurationBL);
                     queriesCounter = 1;
                     break;
+                case BLConsts.eMPBLInterrupts.ThresholdsPerfMon15MinutesIntervalIndex:
+                case BLConsts.eMPBLInterrupts.ThresholdsPerfMon15MinutesIntervalIndex1:
                 case BLConsts.eMPBLInterrupts.ThresholdsPerfMon15Minutes:
                     InsertQueryToQueue(GlobalConsts.eQueryStages.S0206ThresholdsPerfMon15MinutesInterval, SessionId, GlobalConsts.eBusinessLogicTypes.GeneralConfigurationBL);
                     queriesCounter = 1;
@@ -81,6 +88,26 @@ namespace WmuxDALImpl
                 case BLConsts.eMPBLInterrupts.AutoRealignmentConfigurationTable:
                     InsertQueryToQueue(GlobalConsts.eQueryStages.S0521AutoRealignmentConfigurationTable, SessionId, GlobalConsts.eBusinessLogicTypes.GeneralConfigurationBL);
                     queriesCounter = 1;
+                    break;
+                case BLConsts.eMPBLInterrupts.ConnectionConf:
+                    InsertQueryToQueue(GlobalConsts.eQueryStages.GET_INIT_ESTABLISH_ACTIVATION_VALUES, SessionId, GlobalConsts.eBusinessLogicTypes.GeneralConfigurationBL);
+                    queriesCounter = 1;
+                    break;
+                case BLConsts.eMPBLInterrupts.BridgeTableEntriesCounter:
+                    InsertQueryToQueue(GlobalConsts.eQueryStages.GET_BRIDGE_TABLE_COUNTER, SessionId, GlobalConsts.eBusinessLogicTypes.GeneralConfigurationBL);
+                    queriesCounter = 1;
+                    break;
+                case BLConsts.eMPBLInterrupts.BridgeTable:
+                    // An empty table has no rows to read: nothing is queued and the caller is not kept waiting.
+                    if (m_bridgeTableCounter > 0)
+                    {
+                        InsertQueryToQueue(GlobalConsts.eQueryStages.GET_BRIDGE_TABLE_DATA, SessionId, GlobalConsts.eBusinessLogicTypes.GeneralConfigurationBL);
+                        queriesCounter = 1;
+                    }
+                    else
+                    {
+                        queriesCounter = 0;
+                    }
                     break;
                 case BLConsts.eMPBLInterrupts.Default:
                     InsertQueryToQueue(GlobalConsts.eQueryStages.S0104DefaultValues, SessionId, GlobalConsts.eBusinessLogicTypes.GeneralConfigurationBL);

@@ -241,19 +241,24 @@ namespace WmuxDALImpl {
 
         protected override void GetDataRequestSwitch(BLConsts.eMPBLInterrupts type, out int queriesCounter) {
             switch (type) {
+                case BLConsts.eMPBLInterrupts.onDataBts:
+                    // The configuration pages: the general configuration read (CommonConfig, then SiteConfig).
+                    InsertQueryToQueue(GlobalConsts.eQueryStages.CommonConfig, SessionId, GlobalConsts.eBusinessLogicTypes.eSNMP_TYPE);
+                    queriesCounter = 2;
+                    break;
                 case BLConsts.eMPBLInterrupts.upQoSCpe:
-                    InsertQueryToQueue(GlobalConsts.eQueryStages.daQosCPE, SessionId);
+                    InsertQueryToQueue(GlobalConsts.eQueryStages.daQosCPE, SessionId, GlobalConsts.eBusinessLogicTypes.eSNMP_TYPE);
                     queriesCounter = 1;
                     break;
                 case BLConsts.eMPBLInterrupts.upServiceCategoriesData:
-                    InsertQueryToQueue(GlobalConsts.eQueryStages.daServiceCategoriesData, SessionId);
+                    InsertQueryToQueue(GlobalConsts.eQueryStages.daServiceCategoriesData, SessionId, GlobalConsts.eBusinessLogicTypes.eSNMP_TYPE);
                     queriesCounter = 1;
                     break;
                 case BLConsts.eMPBLInterrupts.upMembershipConnections:
                     // Nothing is queued when no CPE is active, and queriesCounter = 0 tells the
                     // caller not to wait for a reply.
                     if (UpdatePortConnectionsTableIndicies()) {
-                        InsertQueryToQueue(GlobalConsts.eQueryStages.daPortConnectionTableInit, SessionId);
+                        InsertQueryToQueue(GlobalConsts.eQueryStages.daPortConnectionTableInit, SessionId, GlobalConsts.eBusinessLogicTypes.eSNMP_TYPE);
                         queriesCounter = 1;
                     } else {
                         queriesCounter = 0;

@@ -423,7 +423,32 @@ namespace WmuxDALImpl
 					queriesCounter = 1;
 					break;
 				case BLConsts.eMPBLInterrupts.eRadiusAuthenticationData:
-					InsertQueryToQueue(QueryStages.RadiusAuthenticationData, SessionId);
+					InsertQueryToQueue(QueryStages.RadiusAuthenticationData, SessionId, GlobalConsts.eBusinessLogicTypes.eSNMP_TYPE);
+					queriesCounter = 1;
+					break;
+				// The performance monitor's thresholds (009 PerfMonitorManagerBase).
+				case BLConsts.eMPBLInterrupts.iGetPerfMonThreshold:
+					InsertQueryToQueue(QueryStages.AgtPdmPmTresh, SessionId, GlobalConsts.eBusinessLogicTypes.eSNMP_TYPE);
+					queriesCounter = 1;
+					break;
+				// The unit's models for the check for updates (009 WebUpdatesManager).
+				case BLConsts.eMPBLInterrupts.eModelUpdated:
+					InsertQueryToQueue(QueryStages.CheckUpdateGeneral, SessionId, GlobalConsts.eBusinessLogicTypes.eSNMP_TYPE);
+					queriesCounter = 1;
+					break;
+				// The licence key read back after an activation (009 CDataLayerBase.ActivateDevice).
+				case BLConsts.eMPBLInterrupts.eGetDeviceActivationKey:
+					InsertQueryToQueue(QueryStages.GetActivationKey, SessionId, GlobalConsts.eBusinessLogicTypes.eSNMP_TYPE);
+					queriesCounter = 1;
+					break;
+				// The bands (change band): the combo stage, then the bands' data and the bands.
+				case BLConsts.eMPBLInterrupts.eComboBandData:
+					InsertQueryToQueue(QueryStages.Combo, SessionId, GlobalConsts.eBusinessLogicTypes.eSNMP_TYPE);
+					queriesCounter = Support.Link32Supported ? 3 : 2;
+					break;
+				// The recent events dialog's counter.
+				case BLConsts.eMPBLInterrupts.eHistoryEventsDataCounter:
+					InsertQueryToQueue(QueryStages.RecentEventsCounter, SessionId, GlobalConsts.eBusinessLogicTypes.eSNMP_TYPE);
 					queriesCounter = 1;
 					break;
 				case BLConsts.eMPBLInterrupts.iGetSysUpTime:
@@ -482,6 +507,12 @@ namespace WmuxDALImpl
 				case BLConsts.eMPBLInterrupts.iInitPerfMon:
 				case BLConsts.eMPBLInterrupts.iGetPerfMonRefresh:
 				case BLConsts.eMPBLInterrupts.iGetPerfMonData:
+				case BLConsts.eMPBLInterrupts.wm_OnMpPerformanceCurrentReadyLocal:
+				case BLConsts.eMPBLInterrupts.wm_OnMpPerformanceCurrentReadyLocalRf:
+				case BLConsts.eMPBLInterrupts.wm_OnMpPerformanceDayReadyLocal:
+				case BLConsts.eMPBLInterrupts.wm_OnMpPerformanceDayReadyLocalRf:
+				case BLConsts.eMPBLInterrupts.wm_OnMpPerformanceReadyLocal:
+				case BLConsts.eMPBLInterrupts.wm_OnMpPerformanceReadyLocalRf:
 					res = m_perfMonData;
 					break;
 				case BLConsts.eMPBLInterrupts.iPerfMonTreshold:
@@ -693,7 +724,7 @@ namespace WmuxDALImpl
 							UpdatePreSiteConfigValues();
 							// Site configuration is queued only after its indices have been
 							// adjusted by UpdatePreSiteConfigValues.
-							InsertQueryToQueue(QueryStages.SiteConfig, SessionId);
+							InsertQueryToQueue(QueryStages.SiteConfig, SessionId, e.BLType);
 							break;
 						}
 					case QueryStages.InterfacesTable:
@@ -727,7 +758,7 @@ namespace WmuxDALImpl
 							{
 								// Link32 devices fetch the band data first, and that stage then
 								// queues ComboBands.
-								InsertQueryToQueue(Support.Link32Supported ? QueryStages.ComboBandsData : QueryStages.ComboBands, SessionId);
+								InsertQueryToQueue(Support.Link32Supported ? QueryStages.ComboBandsData : QueryStages.ComboBands, SessionId, e.BLType);
 							}
 							if (interrupType == BLConsts.eMPBLInterrupts.eComboBandsValidationData)
 							{
@@ -740,7 +771,7 @@ namespace WmuxDALImpl
 							break;
 						}
 					case QueryStages.ComboBandsData:
-						InsertQueryToQueue(QueryStages.ComboBands, SessionId);
+						InsertQueryToQueue(QueryStages.ComboBands, SessionId, e.BLType);
 						break;
 					case QueryStages.ComboBands:
 						UpdateComboBandsList();
