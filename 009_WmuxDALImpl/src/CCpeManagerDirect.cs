@@ -1351,6 +1351,12 @@ namespace WmuxDALImpl
                     InsertQueryToQueue(eQueryStages.ALIGNMENT_FINAL, SessionId, eBusinessLogicTypes.MIB);
                     queriesCounter = 1;
                     break;
+                case BLConsts.eMPBLInterrupts.START_CONFIGURATION_MONITOR:
+                    // The configuration dialog's load: the pre-site stage, then the site configuration
+                    // it queues; answered with the device data's pages.
+                    InsertQueryToQueue(eQueryStages.CommonConfig, SessionId, eBusinessLogicTypes.MIB);
+                    queriesCounter = 2;
+                    break;
                 default:
                     base.GetDataRequestSwitch(type, out queriesCounter);
                     break;
@@ -1363,6 +1369,7 @@ namespace WmuxDALImpl
             switch (dataType)
             {
                 case BLConsts.eMPBLInterrupts.GET_DEVICE_DATA:
+                case BLConsts.eMPBLInterrupts.START_CONFIGURATION_MONITOR:
                     // Models are cloned so the UI can edit its copies without changing the live
                     // data. Optional pages are added only when the unit supports them.
                     Dictionary<BLConsts.eConfigPages, IModel> modelsCol = new Dictionary<BLConsts.eConfigPages, IModel>();

@@ -692,8 +692,9 @@ namespace WmuxDALImpl
 						{
 							UpdatePreSiteConfigValues();
 							// Site configuration is queued only after its indices have been
-							// adjusted by UpdatePreSiteConfigValues.
-							InsertQueryToQueue(QueryStages.SiteConfig, SessionId);
+							// adjusted by UpdatePreSiteConfigValues; it is answered where the
+							// request that queued CommonConfig waits.
+							InsertQueryToQueue(QueryStages.SiteConfig, SessionId, e.BLType);
 							break;
 						}
 					case QueryStages.InterfacesTable:
@@ -2423,7 +2424,10 @@ namespace WmuxDALImpl
 				          MibAttributes.WifiTxPower,
 				          MibAttributes.ulcWifiMaxTxPower
 			          };
-			_queriesHelper.UpdateActivation(QueryStages.SiteConfig, res, isActive);
+			// As the monitor's activation below: only once the site stage is filled (the HSU's init
+			// values arrive before its catalogue is).
+			if (_queries.ContainsKey(QueryStages.SiteConfig))
+				_queriesHelper.UpdateActivation(QueryStages.SiteConfig, res, isActive);
 
 			GlobalMethods.Log("WiFi configuration is " + (isActive ? "Enabled" : "Disabled"));
 		}

@@ -1,0 +1,151 @@
+using System;
+using System.Collections.Generic;
+using System.IO;
+using System.Threading;
+using Caliburn.Micro;
+using LogoFX.Async;
+using LogoFX.Data;
+using SnmpUnit;
+using WmuxBusinessLogic;
+using WmuxBusinessLogicCS.Utilites;
+using WmuxCommonCS;
+using WmuxDALIntefaces;
+using WmuxDALIntefaces.DebugTools;
+using WmuxDALIntefaces.Interfaces;
+using Xunit;
+
+namespace UnitTests
+{
+    /// <summary>
+    /// The HSU-direct, point-to-point HSU and sync unit layers read their stages from the query
+    /// catalogue (008) under the names that 009's device classes ask for, after 019's login
+    /// (CBLController, as LoginFlowTests runs it) against stubs/SnmpUnit.
+    /// </summary>
+    [Collection("Caliburn IoC")]
+    public class HsuSyncDataTests : IDisposable
+    {
+        private const int Wait = 30000;
+        private readonly Dictionary<Type, object> _services = new Dictionary<Type, object>();
+        private readonly Func<Type, string, object> _previousGetInstance = IoC.GetInstance;
+        private readonly IRuntimeSettings _settings = BusinessLogicTests.Fake.Of<IRuntimeSettings>();
+        private readonly CBLController _controller = new CBLController();
+        private UnitAgent _unit;
+
+        public void Dispose()
+        {
+            _controller.Logout();
+            _unit?.Dispose();
+            IoC.GetInstance = _previousGetInstance;
+        }
+
+        [Fact]
+        public void HsuDirectLayerFillsItsCountersSiteAndMonitorAndADialogsSetReachesTheUnit()
+        {
+            LogIn("oduHSUIntegratedAntenna", "MajorAgentVersion=33", "MinorAgentversion=15", "SysLocation=Roof", "SysContact=Ops", "ChannelBW=20000");
+            Assert.True(Eventually(() => _controller.CpeDataLayer.CpeDirect != null), "HSU-direct device");
+            ICpeDirectSector cpe = _controller.CpeDataLayer.CpeDirect;
+
+            // Counters (COUNTERS_UPDATE), then the configuration dialog's load: the pre-site and site stages.
+            Assert.True(Eventually(() => cpe.Location == "Roof"), "counters read");
+            var pages = (Dictionary<BLConsts.eConfigPages, IModel>)Request(cpe, BLConsts.eMPBLInterrupts.START_CONFIGURATION_MONITOR).Responce.DataObject;
+            Assert.Equal("Ops", ((ISystem)pages[BLConsts.eConfigPages.SYSTEM]).SysContact);
+
+            // The system page's Apply (016 SystemViewModel): the model's values, then the set.
+            cpe.SetAttributeData(MibAttributes.SysLocation, "Mast");
+            Assert.Null(Set(cpe, BLConsts.eMPBLInterrupts.eConfigChanged).Error);
+            Assert.Equal("Mast", _unit.Get("SysLocation"));
+        }
+
+        private void LogIn(string product, params string[] values)
+        {
+            System.Diagnostics.Trace.Listeners.Add(new System.Diagnostics.TextWriterTraceListener("/tmp/t25trace.log")); System.Diagnostics.Trace.AutoFlush = true; //DEBUG
+            _unit = new UnitAgent(new UnitOptions
+            {
+                Port = 0,
+                MibFile = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Files", "Mib.txt"),
+                Product = product,
+                Verbose = Environment.GetEnvironmentVariable("UNIT_VERBOSE") != null
+            });
+            foreach (string value in values)
+                _unit.Set(value.Substring(0, value.IndexOf('=')), value.Substring(value.IndexOf('=') + 1));
+            _unit.Start();
+
+            var settings = BusinessLogicTests.Fake.Get(_settings).Values;
+            settings["RecentIpAddresses"] = new List<string> { "127.0.0.1" };
+            settings["MonitorInterval"] = 1000;
+            settings["Timeout"] = 2000;
+            settings["SectorMonitorHeaders"] = new Dictionary<GlobalConsts.ColumnNames, IGridColumn>();
+            settings["LinkMonitorHeaders"] = new Dictionary<GlobalConsts.ColumnNames, IGridColumn>();
+            string files = Path.Combine(System.Windows.Forms.Application.StartupPath, "Files");
+            Directory.CreateDirectory(files);
+            if (!File.Exists(Path.Combine(files, "info.dat")))
+                File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Files", "info.dat"), Path.Combine(files, "info.dat"));
+            _services[typeof(IRuntimeSettings)] = _settings;
+            _services[typeof(ISwuSettings)] = _settings;
+            _services[typeof(IDataAccess)] = _controller;
+            _services[typeof(IServiceLocator)] = new WmuxLogin.ServiceLocator();
+            _services[typeof(IDebugHsuMultiplier)] = new DebugHsuMultiplier();
+            IoC.GetInstance = (type, key) => _services.TryGetValue(type, out var service) ? service : null;
+
+            Assert.Null(Answer<IPreLoginResult>(done => _controller.InitApplication(new[] { "RENRELORManager.exe" }, new ResultCallback<IPreLoginResult>(done))).Error);
+            _settings.UserType = GlobalConsts.eUserType.OPERATOR;
+            _settings.LoginSnmpVersion = GlobalConsts.SnmpMode.V2;
+            var login = new LoginParams
+            {
+                IpAddress = "127.0.0.1", OduEndPointPort = _unit.Port, ReadOnlyCommunity = "public", ReadWriteCommunity = "private",
+                UserType = GlobalConsts.eUserType.OPERATOR, LoginSnmpVersion = GlobalConsts.SnmpMode.V2
+            };
+            Assert.Null(Answer<ILoginResult>(done => _controller.Login(login, true, done)).Error);
+        }
+
+        private static AsyncResponceEventArgs<IUIResponse> Request(IDeviceBase device, BLConsts.eMPBLInterrupts request)
+        {
+            return Answer<IUIResponse>(done => device.GetDataRequest(request, new ResultCallback<IUIResponse>(done)));
+        }
+
+        private static AsyncResponceEventArgs<IUIResponse> Set(IDeviceBase device, BLConsts.eMPBLInterrupts request)
+        {
+            return Answer<IUIResponse>(done => device.SetDataRequest(request, new ResultCallback<IUIResponse>(done)));
+        }
+
+        private static AsyncResponceEventArgs<T> Answer<T>(Action<Action<AsyncResponceEventArgs<T>>> call)
+        {
+            AsyncResponceEventArgs<T> answer = null;
+            var answered = new ManualResetEvent(false);
+            // Without the runner's synchronization context (see LoginFlowTests.Answer).
+            SynchronizationContext runner = SynchronizationContext.Current;
+            SynchronizationContext.SetSynchronizationContext(null);
+            try
+            {
+                call(e =>
+                {
+                    answer = e;
+                    answered.Set();
+                });
+            }
+            finally
+            {
+                SynchronizationContext.SetSynchronizationContext(runner);
+            }
+            Assert.True(answered.WaitOne(Wait), "answered within " + Wait + " ms");
+            return answer;
+        }
+
+        private static bool Eventually(Func<bool> condition)
+        {
+            DateTime end = DateTime.UtcNow.AddMilliseconds(Wait);
+            while (DateTime.UtcNow < end)
+            {
+                try
+                {
+                    if (condition()) return true;
+                }
+                catch (NullReferenceException)
+                {
+                }
+                Thread.Sleep(100);
+            }
+            return false;
+        }
+    }
+}
