@@ -121,7 +121,9 @@ namespace WmuxCommonCS
             RemoteEthernetModem = P2pRemoteWrite, et_RemoteSite = P2pRemoteWrite, REMOTE_200 = P2pRemoteWrite, RemoteCommunity = P2pRemoteWrite,
             ctrRemote = P2pRemoteWrite, REMOTE_A = P2pRemoteWrite, ctRemote = P2pRemoteWrite, eSNMPRemote = P2pRemoteWrite,
             community_remote = P2pRemoteWrite, eRemoteMember = P2pRemoteWrite, eCommunityTypeRemote = P2pRemoteWrite, MP = Local, BtsUploadConfiguration = Local,
-            read_write = eCommunityTypeRemote + 3, ReadWriteCommunity = read_write, eReadWrite = read_write, eCommunityTypeUsrPtpMonitor, eCommunityTypeUsrPtpLink, NotValid,
+            read_write = eCommunityTypeRemote + 3, ReadWriteCommunity = read_write, eReadWrite = read_write,
+            // The point-to-point HSU's (009 CpePointToPoint) local link and its monitored remote: the local and remote site.
+            eCommunityTypeUsrPtpMonitor = P2pRemoteWrite, eCommunityTypeUsrPtpLink = Local, NotValid = read_write + 3,
             NULL, COMMUNITY_NULL = NULL, Undefined, eUndefined = Undefined, Session, comUNDEFINED, NA, Custom, nullLoginCommunity, ULC, ctCommunity1 = Local,
             // 025 names the local and the remote site so too (the values after them are kept).
             ctCommunity2 = P2pRemoteWrite, Public_Site2 = P2pRemoteWrite, Public_Site1 = Local, ELeft = Local, ERight = P2pRemoteWrite, Both = ULC + 7, eBoth = Both, ODUAir1 = Local, ODUAir2 = P2pRemoteWrite, UNKNOW_COMM = Both + 3, MASTER_SITE = Local, SLAVE_SITE = P2pRemoteWrite,

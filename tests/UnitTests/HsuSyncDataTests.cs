@@ -41,18 +41,34 @@ namespace UnitTests
         [Fact]
         public void HsuDirectLayerFillsItsCountersSiteAndMonitorAndADialogsSetReachesTheUnit()
         {
-            LogIn("oduHSUIntegratedAntenna", "MajorAgentVersion=33", "MinorAgentversion=15", "SysLocation=Roof", "SysContact=Ops", "ChannelBW=20000");
+            LogIn("oduHSUIntegratedAntenna");
             Assert.True(Eventually(() => _controller.CpeDataLayer.CpeDirect != null), "HSU-direct device");
-            ICpeDirectSector cpe = _controller.CpeDataLayer.CpeDirect;
+            ReadsAndSets(_controller.CpeDataLayer.CpeDirect);
+        }
 
-            // Counters (COUNTERS_UPDATE), then the configuration dialog's load: the pre-site and site stages.
-            Assert.True(Eventually(() => cpe.Location == "Roof"), "counters read");
-            var pages = (Dictionary<BLConsts.eConfigPages, IModel>)Request(cpe, BLConsts.eMPBLInterrupts.START_CONFIGURATION_MONITOR).Responce.DataObject;
+        [Fact]
+        public void PointToPointHsuLayerFillsItsCountersSiteAndMonitorAndADialogsSetReachesTheUnit()
+        {
+            // The detector reads the sub-project (point-to-point) on a linked unit of agent 33.15.
+            LogIn("oduHSUIntegratedAntenna", "ActualConnectMode=2");
+            Assert.Equal(GlobalConsts.SubProjectTypes.PTP_CpeProjectType, _settings.SubProjectType);
+            Assert.True(Eventually(() => _controller.PtpDataLayer.LocalDevice != null), "point-to-point HSU");
+            ReadsAndSets(_controller.PtpDataLayer.LocalDevice);
+        }
+
+        /// <summary>
+        /// The HSU's counters (COUNTERS_UPDATE) and monitor, the configuration dialog's load (the pre-site
+        /// and site stages), and the system page's Apply (016 SystemViewModel: the value, then the set).
+        /// </summary>
+        private void ReadsAndSets(ILocalDevice hsu)
+        {
+            Assert.True(Eventually(() => hsu.Location == "Roof"), "counters read");
+            Assert.True(Eventually(() => hsu.Status == BLConsts.eBtsStates.transceiving), "monitor read");
+            var pages = (Dictionary<BLConsts.eConfigPages, IModel>)Request(hsu, BLConsts.eMPBLInterrupts.START_CONFIGURATION_MONITOR).Responce.DataObject;
             Assert.Equal("Ops", ((ISystem)pages[BLConsts.eConfigPages.SYSTEM]).SysContact);
 
-            // The system page's Apply (016 SystemViewModel): the model's values, then the set.
-            cpe.SetAttributeData(MibAttributes.SysLocation, "Mast");
-            Assert.Null(Set(cpe, BLConsts.eMPBLInterrupts.eConfigChanged).Error);
+            hsu.SetAttributeData(MibAttributes.SysLocation, "Mast");
+            Assert.Null(Set(hsu, BLConsts.eMPBLInterrupts.eConfigChanged).Error);
             Assert.Equal("Mast", _unit.Get("SysLocation"));
         }
 
@@ -66,6 +82,8 @@ namespace UnitTests
                 Product = product,
                 Verbose = Environment.GetEnvironmentVariable("UNIT_VERBOSE") != null
             });
+            foreach (string value in new[] { "MajorAgentVersion=33", "MinorAgentversion=15", "SysLocation=Roof", "SysContact=Ops", "CpeStateDirect=7" })
+                _unit.Set(value.Substring(0, value.IndexOf('=')), value.Substring(value.IndexOf('=') + 1));
             foreach (string value in values)
                 _unit.Set(value.Substring(0, value.IndexOf('=')), value.Substring(value.IndexOf('=') + 1));
             _unit.Start();
