@@ -192,9 +192,16 @@ namespace WmuxSnmpMng
 
                 if (e.IsAsynch)
                 {
-                    // Only these query stages are treated as table walks; any other asynchronous
-                    // stage falls through to routing by business-logic type.
+                    // Only these query stages (the ones GetSubTreeAsynch's callers walk with) are
+                    // treated as table walks; any other asynchronous stage falls through to routing
+                    // by business-logic type.
                     if (e.QueryStage == GlobalConsts.eQueryStages.NetStatusNextGet ||
+                        e.QueryStage == GlobalConsts.eQueryStages.GET_TABLE_CPM ||
+                        e.QueryStage == GlobalConsts.eQueryStages.eActiveAlarmsDataUpdated ||
+                        e.QueryStage == GlobalConsts.eQueryStages.GET_ACTIVE_ALARMS ||
+                        e.QueryStage == GlobalConsts.eQueryStages.GetRFInfoNetworksListPerSub ||
+                        e.QueryStage == GlobalConsts.eQueryStages.GetRFInfoNetworksListPerBand ||
+                        e.QueryStage == GlobalConsts.eQueryStages.GetBlackList_D2D ||
                         e.QueryStage == GlobalConsts.eQueryStages.NextScannedNetworkTableGet ||
                         e.QueryStage == GlobalConsts.eQueryStages.NextPPPTunnelInfoTableGet ||
                         e.QueryStage == GlobalConsts.eQueryStages.PerformanceTableGet ||
@@ -317,9 +324,9 @@ namespace WmuxSnmpMng
                 {
                     // ignore ex
                 }
-                // Minor failures report a missing response; major failures report the community
-                // and endpoint so listeners can treat the target as lost. Other severities raise
-                // nothing.
+                // Minor failures report a missing response; major failures, and the keep-alive
+                // failures the manager reports as Response, report the community and endpoint so
+                // listeners can treat the target as lost. Other severities raise nothing.
                 switch (e.Severity)
 					 {
 						 case GlobalConsts.eFails.EMinor:
@@ -329,6 +336,7 @@ namespace WmuxSnmpMng
                                      e.RemoteIPEndPoint, e.CommunityString, e.Id, e.SessionID, e.SnmpUserName, e.SnmpPassword) { SnmpMode = e.SnmpMode });
 							 }
 							 break;
+						 case GlobalConsts.eFails.Response:
 						 case GlobalConsts.eFails.EMajor:
 							 if (BLMajorFailure != null)
 							 {

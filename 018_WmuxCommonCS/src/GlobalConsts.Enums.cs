@@ -95,7 +95,9 @@ namespace WmuxCommonCS
             BLUpdateOnce, blInit, Init, UI, GeneralConfigurationBL, SNMPGet, SNMPSet, eBLT_WMUX_CLIENT, Utility, Configuration, SERVICE_BL,
             CONFIG_BL, UI_REQUEST, ALWAYS_REQUEST, MPMainBL, StatusMsgs, Changes, Other, Undefined, SWU, eSWULogic = SWU, MultiGetType, Unknown,
             eUnknown = Unknown, Device, NOT_KNOWN, CLEAR_LOOPBACK, Wmux, Rtc, Status, DO_NOT_LOG, SystemSelection, BL_GET_REQUEST,
-            BL_auto_manual, eDiagnostics, BLTypeCPM, BLTypeAPM,
+            BL_auto_manual, eDiagnostics,
+            // 019's performance monitor: its counters are a multi-request, its thresholds are answered as the UI's.
+            BLTypeCPM = MultiGetType, BLTypeAPM = UI,
             // The set that 019's detector waits on (the SNMP service answers the UI kind with UISetResponseArrived).
             BL_SET_REQUEST = BLUI,
             // The requests that wait for their answer (008 DeviceBase's gets and sets, 009 CCpeManagerDirect's
@@ -302,8 +304,9 @@ namespace WmuxCommonCS
             TypeISU = eIsu, eWave1, eAp5, eCpe, Cpe = eCpe, CPE = eCpe, TypeCPE = eCpe, eBeacon, eRdu, eRdths, eRu, GC_PROJECT_TYPE_HSU, Isu_Bts,
             DuoULC_Bts, Ulc_Bts, NotKnown, JalnoVia, UlcHsu, Unrecognized, BTS, TypeBTS = BTS, Cmts, Nvg300Hsu, Radius, EClr, bdApp, sbu,
             GC_PROJECT_TYPE_ODU, eBaseStationSW, Gss, GSS = Gss, TypeGSS = Gss, eGSS = Gss, PT_NA, PT_HALO2K, PT_NEPTUNE, PT_ORION, PT_VENUS,
-            PT_URANUS_3K, PT_URANUS, PT_SEC, HubBaseStation, BANDIT, CPE_ULC, WMUX_GSU, WMUX_ISU, MP, TypeUGS, Type2K, _2K = Type2K, TypeCPE_SLAVE,
-            TypeCPEt, MANAGER, VSAT, Satellite, TDMA, PTP, PMP, eptSingleSiteSmall, eptSingleSiteLarge, eptSingleSiteMedium, ePT7000,
+            PT_URANUS_3K, PT_URANUS, PT_SEC, HubBaseStation, BANDIT, CPE_ULC, WMUX_GSU, WMUX_ISU, MP, TypeUGS, Type2K, _2K = Type2K,
+            // 012's detection names the HSUs whose product id ends in .3 (and the maker's other ids) apart.
+            TypeCPE_SLAVE = eCpe, TypeCPEt = eCpe, MANAGER = Type2K + 3, VSAT, Satellite, TDMA, PTP, PMP, eptSingleSiteSmall, eptSingleSiteLarge, eptSingleSiteMedium, ePT7000,
             ePT9000E7_MD1_BandD, ePT9000E3, SLink, DLink, ETSI, HUBEVAL, IUEVAL, HarmonyCPE,
             // 013's upgrade factory names the package types that 013's package reader sets (swu.xml
             // project_type); GPS keeps the value it had after them.
@@ -312,7 +315,9 @@ namespace WmuxCommonCS
             Gs_600, S40_sway_620, SNMPc, ptMobile, Safran, SKYEDGE_II, PTP25600, TORLALIO, BRS, Fibber,
             DualLink, Hub, RADWINGSS, RENRELOR5000BS, RENRELOR5000SS, WMUX5000_GPS, WMUX5000, UNIT_UNKNOWN, WMUX4000, WMUX3000, ePTP800G20, ePMP450m, ePTP450, ePTP600, ePTP40G, BH_TDD_V2, BTS_FDD, EVNELIA_5378_BTS, BTS_UNKNOWN,
             CPE_WOD, ULC_HIGH, ULC_MIDDLE, ULC_LOW, EVNELIA_5250, BH_EVNELIA_5100, eSA, WCT2KA, WCT1K03, e800, BS, BS2K,
-            Asn, Asn2K, SyncUnit, GeoSynchronizationUnit, eSite1000, Sync, RpCpeRpCpe, RpCpes, BalancedRpCpeRpCpe, BalancedRpCpes, PtpLink,
+            Asn, Asn2K,
+            // 019's controller picks the sync data layer by these names for the units 012 detects as TypeISU / TypeGSU.
+            SyncUnit = eIsu, GeoSynchronizationUnit = eGsu, eSite1000 = Asn2K + 3, Sync, RpCpeRpCpe, RpCpes, BalancedRpCpeRpCpe, BalancedRpCpes, PtpLink,
             // One product family under the names its parts give it (012 detection, 009 detectors, 019 Link,
             // 011/013/017): the 2000 series point-to-point unit, and the 1000 series one.
             e2000FlexX = Type2K, e2000 = Type2K, prjMilRT2000 = Type2K, WMUX2000 = Type2K, RENRELOR2000 = Type2K, BH_TDD = Type2K,
@@ -376,7 +381,8 @@ namespace WmuxCommonCS
             CheckUpdatesValidation = CheckUpdates, PerfMonThresholds = FreqIdSubBandData + 2, SpectrumNumberOfChannels, SpectrumViewPreData, eQS_GET_COMBO_FREQ_BAND_ID,
             HISTORYCOUNTER_TABLE, EQS_Inventory, SetModeStage, SET_MODE = SetModeStage, eQS_UPDATE_UPTIME_FOR_SWU_BACKUP_RESTORE, eQS_LQD_REPORT,
             ACTIVEALARM_ROOT_TABLE, eQS_GET_COMBO_BAND, ACTIVEALARMS_TABLE, ActiveAlarmsTableQuery = ACTIVEALARMS_TABLE,
-            eQueryStage_ActiveAlarmsTable = ACTIVEALARMS_TABLE, SoftwareUpgrade_SwuVxWorks2Linux, ConnectionTypeStage,
+            // 011's active-alarms form waits for the walk that 019's CActiveAlarmsModel starts.
+            eQueryStage_ActiveAlarmsTable = eActiveAlarmsDataUpdated, SoftwareUpgrade_SwuVxWorks2Linux = ACTIVEALARMS_TABLE + 1, ConnectionTypeStage,
             CONNECTION_TYPE = ConnectionTypeStage, AlignmentAngleStage, MacAddressStage, MAC_ADDRESS = MacAddressStage, MacAddress = MacAddressStage,
             SERVICE_CHANGED_REMOTE_BTS, IpAddressStage, IP_ADDRESS = IpAddressStage, HISTORYEVENTS_TABLE, CookieStage,
             PRE_COMBO, DetectionStage, DETECTION = DetectionStage, e_Init_Sync, e_Init_BTS, e_Init_CPE,
@@ -544,8 +550,9 @@ namespace WmuxCommonCS
             SNMPERR_NoError = ERR_NO_ERROR, eSNMP_OK = ERR_NO_ERROR, NO_ERROR = ERR_NO_ERROR, eOK = ERR_NO_ERROR, None = ERR_NO_ERROR,
             SNMP_NO_ERROR = ERR_NO_ERROR, Succeed = ERR_NO_ERROR, eNoError = ERR_NO_ERROR, NO_SNMP_ERROR = ERR_NO_ERROR, NoSuchNameError = 2,
             NO_SUCH_NAME = NoSuchNameError, BadValue, SNMP_READONLY, ReadOnlyValue = SNMP_READONLY, READ_ONLY = SNMP_READONLY, GeneralError,
-            SNMPERR_GeneralError = GeneralError, GenErr = GeneralError, ERROR_STATUS_GEN = GeneralError, NOREPLY = 100, SNMPERR_NoResponse = NOREPLY,
-            ERR_ALL_QUERIES_FAILED, ERR_ITEM_NO_INSTANCES, CONNECTION_BROKEN, AcessToTunnelDenied, SNMP_TIMEOUT, Timeout = SNMP_TIMEOUT,
+            SNMPERR_GeneralError = GeneralError, GenErr = GeneralError, ERROR_STATUS_GEN = GeneralError, NOREPLY = 100,
+            // 012's adapter reports a request that timed out as SNMPERR_NoResponse; 009's devices read it as a timeout.
+            SNMPERR_NoResponse = SNMP_TIMEOUT, ERR_ALL_QUERIES_FAILED = NOREPLY + 1, ERR_ITEM_NO_INSTANCES, CONNECTION_BROKEN, AcessToTunnelDenied, SNMP_TIMEOUT, Timeout = SNMP_TIMEOUT,
             RequestTimeout = SNMP_TIMEOUT, ZeroString, ExpectedValuesMissing, InvalidResponse, NoCommunity, WrongOperationMode, MacSecurityInvalid,
             ProgramError, SNMPOperations, Response, UnknownErr }
         public enum eSavedMessages { OtaConnectDialogResult }
