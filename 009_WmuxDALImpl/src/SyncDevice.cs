@@ -1821,6 +1821,7 @@ namespace WmuxDALImpl
                     result = m_activeAlarms;
                     break;
                 case BLConsts.eMPBLInterrupts.AllConfig:
+                case BLConsts.eMPBLInterrupts.START_CONFIGURATION_MONITOR:
                     var bag = new Dictionary<BLConsts.eConfigPages, IModel>();
                     bag.Add(BLConsts.eConfigPages.SystemConfig, m_system.Clone() as IModel);
 
@@ -1857,15 +1858,19 @@ namespace WmuxDALImpl
                     result = bag;
                     break;
                 case BLConsts.eMPBLInterrupts.NumOfAssocHscs:
+                case BLConsts.eMPBLInterrupts.emmGetHscMonitorCount:
                     result = m_hssData.NumberOfAssociatedHscs;
                     break;
                 case BLConsts.eMPBLInterrupts.EthernetHscs:
+                case BLConsts.eMPBLInterrupts.emmGetHscMonitorTable:
                     result = m_hssData.EthernetHSCes;
                     break;
                 case BLConsts.eMPBLInterrupts.NumOfDiscoveredOdu:
+                case BLConsts.eMPBLInterrupts.emmGetHssDiscoveryTableCounter:
                     result = m_hssData.NumberOfDiscoveredOdus;
                     break;
                 case BLConsts.eMPBLInterrupts.HssDiscoveryData:
+                case BLConsts.eMPBLInterrupts.emmGetHssDiscoveryTable:
                     result = m_hssData.HssDiscoveryData;
                     break;
                 case BLConsts.eMPBLInterrupts.GeoInformationData:
@@ -1884,6 +1889,7 @@ namespace WmuxDALImpl
             switch (type)
             {
                 case BLConsts.eMPBLInterrupts.AllConfig:
+                case BLConsts.eMPBLInterrupts.START_CONFIGURATION_MONITOR:
                     InsertQueryToQueue(GlobalConsts.eQueryStages.PreSiteConfigQuery, SessionId, GlobalConsts.eBusinessLogicTypes.UI_REQUEST);
                     // Two queries answer AllConfig, because PreSiteConfigQuery queues
                     // MonitorSiteConfigQuery when it completes.
@@ -1894,18 +1900,22 @@ namespace WmuxDALImpl
                     queriesCounter = 1;
                     return;
                 case BLConsts.eMPBLInterrupts.NumOfAssocHscs:
+                case BLConsts.eMPBLInterrupts.emmGetHscMonitorCount:
                     InsertQueryToQueue(GlobalConsts.eQueryStages.PreHssAssociatedHscNumberQuery, SessionId, GlobalConsts.eBusinessLogicTypes.UI_REQUEST);
                     queriesCounter = 1;
                     return;
                 case BLConsts.eMPBLInterrupts.EthernetHscs:
+                case BLConsts.eMPBLInterrupts.emmGetHscMonitorTable:
                     InsertQueryToQueue(GlobalConsts.eQueryStages.HssAssociatedHscQuery, SessionId, GlobalConsts.eBusinessLogicTypes.UI_REQUEST);
                     queriesCounter = 1;
                     return;
                 case BLConsts.eMPBLInterrupts.NumOfDiscoveredOdu:
+                case BLConsts.eMPBLInterrupts.emmGetHssDiscoveryTableCounter:
                     InsertQueryToQueue(GlobalConsts.eQueryStages.HssDiscoveredOdusNumber, SessionId, GlobalConsts.eBusinessLogicTypes.UI_REQUEST);
                     queriesCounter = 1;
                     return;
 				case BLConsts.eMPBLInterrupts.HssDiscoveryData:
+				case BLConsts.eMPBLInterrupts.emmGetHssDiscoveryTable:
                     InsertQueryToQueue(GlobalConsts.eQueryStages.HssDiscoveryQuery, SessionId, GlobalConsts.eBusinessLogicTypes.UI_REQUEST);
                     queriesCounter = 1;
                     return;

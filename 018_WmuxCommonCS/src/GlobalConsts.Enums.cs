@@ -93,7 +93,8 @@ namespace WmuxCommonCS
         public enum eBusinessLogicTypes { eNone, none = eNone, eNORMAL_TYPE, BLUI, eSingle, eMulti, SwuPrimaryNmsMode,
             SwuReceiveHardwareManufacturingList, MULTIPLE_ATTR_GET, SIMPLE_GET, PERIODIC_ATTR_SET, HBS, Data, SoftwareUpgrade, BLMQueryResponse,
             BLUpdateOnce, blInit, Init, UI, GeneralConfigurationBL, SNMPGet, SNMPSet, eBLT_WMUX_CLIENT, Utility, Configuration, SERVICE_BL,
-            CONFIG_BL, UI_REQUEST, ALWAYS_REQUEST, MPMainBL, StatusMsgs, Changes, Other, Undefined, SWU, eSWULogic = SWU, MultiGetType, Unknown,
+            // The requests of the HSU's, the sync device's and the HSU-direct's dialogs (009 CCpeManagerRemote, SyncDevice, CCpeManager) wait for their answer as the UI's.
+            CONFIG_BL = BLUI, UI_REQUEST = BLUI, ALWAYS_REQUEST = SERVICE_BL + 3, MPMainBL, StatusMsgs, Changes = BLUI, Other = StatusMsgs + 2, Undefined, SWU, eSWULogic = SWU, MultiGetType, Unknown,
             eUnknown = Unknown, Device, NOT_KNOWN, CLEAR_LOOPBACK, Wmux, Rtc, Status, DO_NOT_LOG, SystemSelection, BL_GET_REQUEST,
             BL_auto_manual, eDiagnostics,
             // 019's performance monitor: its counters are a multi-request, its thresholds are answered as the UI's.
@@ -123,9 +124,10 @@ namespace WmuxCommonCS
             RemoteEthernetModem = P2pRemoteWrite, et_RemoteSite = P2pRemoteWrite, REMOTE_200 = P2pRemoteWrite, RemoteCommunity = P2pRemoteWrite,
             ctrRemote = P2pRemoteWrite, REMOTE_A = P2pRemoteWrite, ctRemote = P2pRemoteWrite, eSNMPRemote = P2pRemoteWrite,
             community_remote = P2pRemoteWrite, eRemoteMember = P2pRemoteWrite, eCommunityTypeRemote = P2pRemoteWrite, MP = Local, BtsUploadConfiguration = Local,
-            read_write = eCommunityTypeRemote + 3, ReadWriteCommunity = read_write, eReadWrite = read_write,
-            // The point-to-point HSU's (009 CpePointToPoint) local link and its monitored remote: the local and remote site.
-            eCommunityTypeUsrPtpMonitor = P2pRemoteWrite, eCommunityTypeUsrPtpLink = Local, NotValid = read_write + 3,
+            // The sync unit's community (009 SyncDevice) is the local site's, as the point-to-point HSU's (009 CpePointToPoint)
+            // local link; its monitored remote is the remote site.
+            read_write = Local, ReadWriteCommunity = read_write, eReadWrite = read_write,
+            eCommunityTypeUsrPtpMonitor = P2pRemoteWrite, eCommunityTypeUsrPtpLink = Local, NotValid = eCommunityTypeRemote + 6,
             NULL, COMMUNITY_NULL = NULL, Undefined, eUndefined = Undefined, Session, comUNDEFINED, NA, Custom, nullLoginCommunity, ULC, ctCommunity1 = Local,
             // 025 names the local and the remote site so too (the values after them are kept).
             ctCommunity2 = P2pRemoteWrite, Public_Site2 = P2pRemoteWrite, Public_Site1 = Local, ELeft = Local, ERight = P2pRemoteWrite, Both = ULC + 7, eBoth = Both, ODUAir1 = Local, ODUAir2 = P2pRemoteWrite, UNKNOW_COMM = Both + 3, MASTER_SITE = Local, SLAVE_SITE = P2pRemoteWrite,

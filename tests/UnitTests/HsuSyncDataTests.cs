@@ -56,6 +56,34 @@ namespace UnitTests
             ReadsAndSets(_controller.PtpDataLayer.LocalDevice);
         }
 
+        [Fact]
+        public void SyncUnitLayerFillsItsCountersSiteInterfacesAndHssTablesAndADialogsSetReachesTheUnit()
+        {
+            // An ISU with two associated HSCs and two discovered units.
+            LogIn("hssISU", "SubnetMask=255.255.0.0", "HssNumOfAssociatedCU=2",
+                "HssAssosiatedCUDescription.1=10.0.0.1,None,1,33.333 Mbps,0%,HSC_A,Synched,220,1,60",
+                "HssAssosiatedCUDescription.2=10.0.0.2,None,1,33.333 Mbps,0%,HSC_B,Synched,220,1,60", "HssNumOfDiscoveredOdus=2",
+                "HssDiscoverOduDescription.1=7,10.0.1.1,1,1,1,1,Roof,1,0,0,ODU_A", "HssDiscoverOduDescription.2=7,10.0.1.2,1,1,1,1,Roof,1,0,0,ODU_B");
+            Assert.True(Eventually(() => _controller.SyncDataLayer.SyncDevice != null), "sync device");
+            ISyncDevice isu = _controller.SyncDataLayer.SyncDevice;
+
+            // Counters (MonitorCountersQuery) and the monitor's associated HSCs (HssAssociatedHscQuery), as the main screen shows them.
+            Assert.True(Eventually(() => isu.IpParams.SubnetMask == "255.255.0.0"), "counters read");
+            Assert.True(Eventually(() => isu.HssData.EthernetHSCes.Count == 2 && isu.HssData.EthernetHSCes[1].Name == "HSC_B"), "associated HSCs");
+
+            // The configuration dialog's load (pre-site, then site configuration) and the interfaces table.
+            var pages = (Dictionary<BLConsts.eConfigPages, IModel>)Request(isu, BLConsts.eMPBLInterrupts.START_CONFIGURATION_MONITOR).Responce.DataObject;
+            Assert.Equal("Ops", ((ISystem)pages[BLConsts.eConfigPages.SystemConfig]).SysContact);
+            Assert.Null(Request(isu, BLConsts.eMPBLInterrupts.InterfaceTable).Error);
+
+            // The HSS discovery dialog: it starts the unit's discovery, then reads the count and the table.
+            isu.SetAttributeData(MibAttributes.HssDiscover, 1);
+            Assert.Null(Set(isu, BLConsts.eMPBLInterrupts.emmReSyncHssDiscover).Error);
+            Assert.Equal("1", _unit.Get("HssDiscover"));
+            Assert.Equal(2, (int)Request(isu, BLConsts.eMPBLInterrupts.emmGetHssDiscoveryTableCounter).Responce.DataObject);
+            Assert.Equal("ODU_B", ((ITableDataList<IHssDiscoveryItem>)Request(isu, BLConsts.eMPBLInterrupts.emmGetHssDiscoveryTable).Responce.DataObject)[1].DeviceName);
+        }
+
         /// <summary>
         /// The HSU's counters (COUNTERS_UPDATE) and monitor, the configuration dialog's load (the pre-site
         /// and site stages), and the system page's Apply (016 SystemViewModel: the value, then the set).
@@ -74,7 +102,6 @@ namespace UnitTests
 
         private void LogIn(string product, params string[] values)
         {
-            System.Diagnostics.Trace.Listeners.Add(new System.Diagnostics.TextWriterTraceListener("/tmp/t25trace.log")); System.Diagnostics.Trace.AutoFlush = true; //DEBUG
             _unit = new UnitAgent(new UnitOptions
             {
                 Port = 0,
