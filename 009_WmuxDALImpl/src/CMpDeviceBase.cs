@@ -423,8 +423,42 @@ namespace WmuxDALImpl
 					queriesCounter = 1;
 					break;
 				case BLConsts.eMPBLInterrupts.eRadiusAuthenticationData:
-					InsertQueryToQueue(QueryStages.RadiusAuthenticationData, SessionId);
+					InsertQueryToQueue(QueryStages.RadiusAuthenticationData, SessionId, GlobalConsts.eBusinessLogicTypes.eSNMP_TYPE);
 					queriesCounter = 1;
+					break;
+				// The performance monitor's thresholds (009 PerfMonitorManagerBase).
+				case BLConsts.eMPBLInterrupts.iGetPerfMonThreshold:
+					InsertQueryToQueue(QueryStages.AgtPdmPmTresh, SessionId, GlobalConsts.eBusinessLogicTypes.eSNMP_TYPE);
+					queriesCounter = 1;
+					break;
+				// The unit's models for the check for updates (009 WebUpdatesManager).
+				case BLConsts.eMPBLInterrupts.eModelUpdated:
+					InsertQueryToQueue(QueryStages.CheckUpdateGeneral, SessionId, GlobalConsts.eBusinessLogicTypes.eSNMP_TYPE);
+					queriesCounter = 1;
+					break;
+				// The licence key read back after an activation (009 CDataLayerBase.ActivateDevice).
+				case BLConsts.eMPBLInterrupts.eGetDeviceActivationKey:
+					InsertQueryToQueue(QueryStages.GetActivationKey, SessionId, GlobalConsts.eBusinessLogicTypes.eSNMP_TYPE);
+					queriesCounter = 1;
+					break;
+				// The bands (change band): the combo stage, then the bands' data and the bands.
+				case BLConsts.eMPBLInterrupts.eComboBandData:
+					InsertQueryToQueue(QueryStages.Combo, SessionId, GlobalConsts.eBusinessLogicTypes.eSNMP_TYPE);
+					queriesCounter = Support.Link32Supported ? 3 : 2;
+					break;
+				// The recent events and active alarms dialogs: the events and alarms follow the interfaces
+				// table, in the kind of the request.
+				case BLConsts.eMPBLInterrupts.eHistoryEventsDataCounter:
+					InsertQueryToQueue(QueryStages.RecentEventsCounter, SessionId, GlobalConsts.eBusinessLogicTypes.eSNMP_TYPE);
+					queriesCounter = 1;
+					break;
+				case BLConsts.eMPBLInterrupts.eHistoryEventsData:
+					InsertQueryToQueue(QueryStages.InterfacesTable, SessionId, GlobalConsts.eBusinessLogicTypes.eSNMP_TYPE);
+					queriesCounter = 2;
+					break;
+				case BLConsts.eMPBLInterrupts.iActiveAlarms:
+					InsertQueryToQueue(QueryStages.ActiveAlarmsPre, SessionId, GlobalConsts.eBusinessLogicTypes.eSNMP_TYPE);
+					queriesCounter = 3;
 					break;
 				case BLConsts.eMPBLInterrupts.iGetSysUpTime:
 					InsertQueryToQueue(QueryStages.SysUpTimeQuery, SessionId);
@@ -692,8 +726,7 @@ namespace WmuxDALImpl
 						{
 							UpdatePreSiteConfigValues();
 							// Site configuration is queued only after its indices have been
-							// adjusted by UpdatePreSiteConfigValues; it is answered where the
-							// request that queued CommonConfig waits.
+							// adjusted by UpdatePreSiteConfigValues.
 							InsertQueryToQueue(QueryStages.SiteConfig, SessionId, e.BLType);
 							break;
 						}
@@ -704,12 +737,12 @@ namespace WmuxDALImpl
 						// interrupt that started the chain.
 						if (interrupType == BLConsts.eMPBLInterrupts.eHistoryEventsData)
 						{
-							InsertQueryToQueue(QueryStages.RecentEvents, SessionId);
+							InsertQueryToQueue(QueryStages.RecentEvents, SessionId, e.BLType);
 						}
 
 						if (interrupType == BLConsts.eMPBLInterrupts.iActiveAlarms)
 						{
-							InsertQueryToQueue(QueryStages.ActiveAlarms, SessionId);
+							InsertQueryToQueue(QueryStages.ActiveAlarms, SessionId, e.BLType);
 						}
 						break;
 					case QueryStages.RecentEventsCounter:
@@ -728,7 +761,7 @@ namespace WmuxDALImpl
 							{
 								// Link32 devices fetch the band data first, and that stage then
 								// queues ComboBands.
-								InsertQueryToQueue(Support.Link32Supported ? QueryStages.ComboBandsData : QueryStages.ComboBands, SessionId);
+								InsertQueryToQueue(Support.Link32Supported ? QueryStages.ComboBandsData : QueryStages.ComboBands, SessionId, e.BLType);
 							}
 							if (interrupType == BLConsts.eMPBLInterrupts.eComboBandsValidationData)
 							{
@@ -741,7 +774,7 @@ namespace WmuxDALImpl
 							break;
 						}
 					case QueryStages.ComboBandsData:
-						InsertQueryToQueue(QueryStages.ComboBands, SessionId);
+						InsertQueryToQueue(QueryStages.ComboBands, SessionId, e.BLType);
 						break;
 					case QueryStages.ComboBands:
 						UpdateComboBandsList();
@@ -771,7 +804,7 @@ namespace WmuxDALImpl
 						// the alarms are not queried, and the error status is set on the event.
 						if (((ResponseTableEventArgs<Dictionary<int, SNMPVariables>>)e).MessageData.Count > 0)
 						{
-							InsertQueryToQueue(QueryStages.InterfacesTable, SessionId);
+							InsertQueryToQueue(QueryStages.InterfacesTable, SessionId, e.BLType);
 						}
 						else
 						{

@@ -1,0 +1,357 @@
+using System;
+using System.Collections.Generic;
+using System.IO;
+using System.Linq;
+using System.Threading;
+using Caliburn.Micro;
+using LogoFX.Async;
+using LogoFX.Data;
+using SnmpUnit;
+using WmuxBusinessLogic;
+using WmuxBusinessLogicCS.Utilites;
+using WmuxCommonCS;
+using WmuxDALIntefaces;
+using WmuxDALIntefaces.DebugTools;
+using WmuxDALIntefaces.Interfaces;
+using Xunit;
+
+namespace UnitTests
+{
+    /// <summary>
+    /// The main program's dialogs on a sector base unit (issue 24): each dialog's own request (016's
+    /// view models and 009's managers) against stubs/SnmpUnit (oduHBSIntegratedAntenna), through the data
+    /// layer that 019's CBLController creates at login, set up as in LoginFlowTests.
+    /// </summary>
+    [Collection("Caliburn IoC")]
+    public class BaseUnitDialogsTests : IDisposable
+    {
+        private const int Wait = 30000;
+        private readonly Dictionary<Type, object> _services = new Dictionary<Type, object>();
+        private readonly Func<Type, string, object> _previousGetInstance = IoC.GetInstance;
+        private readonly IRuntimeSettings _settings = BusinessLogicTests.Fake.Of<IRuntimeSettings>();
+        private readonly CBLController _controller = new CBLController();
+        private readonly UnitAgent _unit;
+
+        public BaseUnitDialogsTests()
+        {
+            _unit = new UnitAgent(new UnitOptions
+            {
+                Port = 0,
+                MibFile = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Files", "Mib.txt"),
+                Product = "oduHBSIntegratedAntenna",
+                Verbose = Environment.GetEnvironmentVariable("UNIT_VERBOSE") != null
+            });
+            _unit.Set("MajorAgentVersion", "33");
+            _unit.Set("MinorAgentversion", "15");
+            _unit.Set("BtsState", "7");
+            _unit.Set("SysContact", "Mast 3");
+            _unit.Start();
+
+            var values = BusinessLogicTests.Fake.Get(_settings).Values;
+            values["RecentIpAddresses"] = new List<string> { "127.0.0.1" };
+            values["MonitorInterval"] = 2000;
+            values["Timeout"] = 2000;
+            values["SectorMonitorHeaders"] = new Dictionary<GlobalConsts.ColumnNames, IGridColumn>();
+            values["LinkMonitorHeaders"] = new Dictionary<GlobalConsts.ColumnNames, IGridColumn>();
+            string files = Path.Combine(System.Windows.Forms.Application.StartupPath, "Files");
+            Directory.CreateDirectory(files);
+            if (!File.Exists(Path.Combine(files, "info.dat")))
+                File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Files", "info.dat"), Path.Combine(files, "info.dat"));
+
+            _services[typeof(IRuntimeSettings)] = _settings;
+            _services[typeof(ISwuSettings)] = _settings;
+            _services[typeof(IDataAccess)] = _controller;
+            _services[typeof(IServiceLocator)] = new WmuxLogin.ServiceLocator();
+            _services[typeof(IDebugHsuMultiplier)] = new DebugHsuMultiplier();
+            IoC.GetInstance = (type, key) => _services.TryGetValue(type, out var service) ? service : null;
+
+            Assert.Null(Answer<IPreLoginResult>(done => _controller.InitApplication(new[] { "RENRELORManager.exe" }, new ResultCallback<IPreLoginResult>(done))).Error);
+            _settings.UserType = GlobalConsts.eUserType.OPERATOR;
+            _settings.LoginSnmpVersion = GlobalConsts.SnmpMode.V2;
+            Assert.Null(Answer<ILoginResult>(done => _controller.Login(new LoginParams
+            {
+                IpAddress = "127.0.0.1", OduEndPointPort = _unit.Port, ReadOnlyCommunity = "public", ReadWriteCommunity = "private",
+                UserType = GlobalConsts.eUserType.OPERATOR, LoginSnmpVersion = GlobalConsts.SnmpMode.V2
+            }, true, done)).Error);
+            Assert.True(Eventually(() => _controller.Sector.Bts != null && _controller.Sector.Bts.Status == BLConsts.eBtsStates.transceiving), "base unit read");
+            // The main screen is up once the unit's queries are built (its channel manager is read after them).
+            Assert.True(Eventually(() => ((ILocalDevice)Bts).ChannelManager != null), "base unit's queries");
+        }
+
+        public void Dispose()
+        {
+            _controller.Logout();
+            _unit.Dispose();
+            IoC.GetInstance = _previousGetInstance;
+        }
+
+        private IBts Bts => _controller.Sector.Bts;
+
+        /// <summary>
+        /// 016 ConfigurationViewModel.SendDataRequest: its pages come from the unit; a page's Apply (the
+        /// device's SetAttributeData and SetDataRequest) sets the value on the unit.
+        /// </summary>
+        [Fact]
+        public void ConfigurationDialogLoadsItsPagesAndAppliesAValue()
+        {
+            var pages = (Dictionary<BLConsts.eConfigPages, IModel>)Load(BLConsts.eMPBLInterrupts.START_CONFIGURATION_MONITOR);
+
+            Assert.Equal("Mast 3", ((ISystem)pages[BLConsts.eConfigPages.SystemInfo]).SysContact);
+            Assert.True(pages.ContainsKey(BLConsts.eConfigPages.IpParams));
+
+            Bts.SetAttributeData(MibAttributes.SysContact, "Mast 4");
+            Assert.Null(Answer<IUIResponse>(done => Bts.SetDataRequest(BLConsts.eMPBLInterrupts.BASIC_SET, new ResultCallback<IUIResponse>(done))).Error);
+            Assert.Equal("Mast 4", _unit.Get("SysContact"));
+        }
+
+        /// <summary>
+        /// The loads of 016's dialogs on the base unit (activation wizard, VLAN, QoS, service categories,
+        /// RADIUS user authentication, automatic realignment, bridge table, HSS discovery, recent events
+        /// counter), each with its own request and index, return the unit's data.
+        /// </summary>
+        [Fact]
+        public void DialogLoadsReturnTheUnitsData()
+        {
+            _unit.Set(MibAttributes.HbsBridgeUnicastTableSize, "2");
+            _unit.Set(MibAttributes.HssNumOfDiscoveredOdus, "2");
+            _unit.Set(MibAttributes.RecentEventsCounter, "2");
+            _unit.Set(MibAttributes.AutoRealignmentConfiguration + ".1", "1,30,0,0,0,");
+            _unit.Set(MibAttributes.IPv6DefaultGateway, "::");
+            for (int row = 1; row <= 2; row++)
+            {
+                _unit.Set(MibAttributes.HbsBridgeUnicastTableInterfaceID + "." + row, "1");
+                _unit.Set(MibAttributes.HbsBridgeUnicastTableMACAddress + "." + row, "0x00A0B0C0D00" + row);
+                _unit.Set(MibAttributes.HssDiscoverOduDescription + "." + row, "Site,10.0.0." + row + ",,,,,Roof,,0,0,HBS-" + row);
+            }
+
+            var wizard = (Dictionary<BLConsts.eConfigPages, IModel>)Load(BLConsts.eMPBLInterrupts.GetRadioParams);
+            Assert.True(wizard.ContainsKey(BLConsts.eConfigPages.License) && wizard.ContainsKey(BLConsts.eConfigPages.IpParams));
+            Assert.NotEmpty(((IVlanConfig)Load(BLConsts.eMPBLInterrupts.DeviceGetVlanConfig)).VlanPorts);
+            Assert.IsAssignableFrom<IQosCpeData>(Load(BLConsts.eMPBLInterrupts.qosCPEGetData, 1));
+            Assert.IsAssignableFrom<IHsuCategories>(Load(BLConsts.eMPBLInterrupts.HsuCategories));
+            Assert.IsAssignableFrom<IRadiusAuthentication>(Load(BLConsts.eMPBLInterrupts.MPBL_CALL_FLOW_USER_AUTHENTICATION_CONFIG_INIT));
+            Assert.StartsWith("1,30,", Load(BLConsts.eMPBLInterrupts.EVT_SYS_MON_GET_AUTOREALIGNMENT, 1).ToString());
+            Assert.Equal(2, (int)Load(BLConsts.eMPBLInterrupts.GET_BTS_BRIDGE_TABLE_CNT_REQ));
+            Assert.Equal(2, ((System.Collections.ICollection)Load(BLConsts.eMPBLInterrupts.GET_BTS_BRIDGE_TABLE_RECORD_REQ)).Count);
+            Assert.Equal(2, (int)Load(BLConsts.eMPBLInterrupts.emmGetHssDiscoveryTableCounter));
+            Assert.Equal(2, ((System.Collections.ICollection)Load(BLConsts.eMPBLInterrupts.emmGetHssDiscoveryTable)).Count);
+            Assert.Equal(2, (int)Load(BLConsts.eMPBLInterrupts.RECENT_EVENTS_COUNTER));
+        }
+
+        /// <summary>Change band (009 ChangeBandOperationServiceBase.GetDeviceBands on the base unit): the unit's bands.</summary>
+        [Fact]
+        public void ChangeBandListsTheUnitsBands()
+        {
+            _unit.Set(MibAttributes.ComboBandNumber, "2");
+            for (int row = 0; row < 2; row++)
+            {
+                _unit.Set(MibAttributes.ComboBandId + "." + row, "B" + row);
+                _unit.Set(MibAttributes.ComboBandAdminState + "." + row, "1");
+            }
+
+            AsyncResponceEventArgs<IList<IBand>> bands = Answer<IList<IBand>>(done => new WmuxDALImpl.AdvancedChangeBandOperationService().GetDeviceBands(Bts, done));
+
+            Assert.Null(bands.Error);
+            Assert.Equal(new[] { "B0", "B1" }, bands.Responce.Select(band => band.BandId));
+        }
+
+        /// <summary>Licences (009 CDataLayerBase.ActivateDevice): the key is set on the unit and its summary is read back.</summary>
+        [Fact]
+        public void ALicenceKeyShowsItsSummary()
+        {
+            // The summary also goes to the event log, whose entries hold WPF brushes (not under Mono).
+            var layer = (WmuxDALImpl.CDataLayerBase)_controller.DataLayer;
+            IDataAccess dataAccess = BusinessLogicTests.Fake.Of<IDataAccess>();
+            BusinessLogicTests.Fake.Get(dataAccess).Values["MpTrapCatcherManager"] = BusinessLogicTests.Fake.Of<IMpTrapCollection>();
+            _services[typeof(IDataAccess)] = dataAccess;
+
+            AsyncResponceEventArgs<IActivationData> activation = Answer<IActivationData>(done => layer.ActivateDevice(Bts, "K-1234", done));
+
+            Assert.Equal("K-1234", _unit.Get(MibAttributes.ActivationKey));
+            Assert.Equal("K-1234", activation.Responce.Status);
+            Assert.True(activation.Responce.IsActivated);
+        }
+
+        /// <summary>
+        /// Check for updates (009 CDataLayerBase's scheduled check, WebUpdatesManager): the unit's models
+        /// are posted to the server that the setting UrlAddress names (a listener on this machine), and
+        /// its answer is kept for the dialog.
+        /// </summary>
+        [Fact]
+        public void TheUpdateCheckPostsToTheServerAndShowsItsAnswer()
+        {
+            var free = new System.Net.Sockets.TcpListener(System.Net.IPAddress.Loopback, 0);
+            free.Start();
+            int port = ((System.Net.IPEndPoint)free.LocalEndpoint).Port;
+            free.Stop();
+            using (var server = new System.Net.HttpListener())
+            {
+                server.Prefixes.Add("http://127.0.0.1:" + port + "/");
+                server.Start();
+                _settings.UrlAddress = "http://127.0.0.1:" + port + "/updates?";
+                var layer = (WmuxDALImpl.CDataLayerBase)_controller.DataLayer;
+                layer.AddUpdatesToScheduler();
+
+                IAsyncResult pending = server.BeginGetContext(null, null);
+                Assert.True(pending.AsyncWaitHandle.WaitOne(Wait), "posted within " + Wait + " ms");
+                System.Net.HttpListenerContext request = server.EndGetContext(pending);
+                Assert.Equal("POST", request.Request.HttpMethod);
+                byte[] answer = System.Text.Encoding.ASCII.GetBytes("LatestManager=9.9\r\nLatestManagerURL=http://127.0.0.1/m\r\nLatestManagerNotify=yes\r\n");
+                request.Response.OutputStream.Write(answer, 0, answer.Length);
+                request.Response.Close();
+
+                Assert.True(Eventually(() => layer.WebUpdatesMngr.UpdatesData.ManagerVersion == "9.9"), "answer kept");
+                Assert.True(layer.WebUpdatesMngr.UpdatesData.Notify);
+            }
+        }
+
+        /// <summary>Bulk configuration (009 BulkConfigurationProcessController): a file's values are set on the unit.</summary>
+        [Fact]
+        public void ABulkConfigurationFileSetsItsValuesOnTheUnit()
+        {
+            string file = Path.GetTempFileName();
+            File.WriteAllText(file, "<ConfigHolder><Location>Roof 9</Location><RadioName>HBS-9</RadioName></ConfigHolder>");
+            var bulk = new WmuxDALImpl.BulkConfig.BulkConfigurationProcessController(Bts);
+            bool? parsed = null, finished = null;
+            bulk.ConfigFileParsingFinished += (valid, message) => parsed = valid;
+            bulk.BulkConfigurationFinished += success => finished = success;
+
+            bulk.ReadConfigurationFile(file);
+            Assert.True(parsed);
+            bulk.StartConfigurating();
+
+            Assert.True(Eventually(() => finished.HasValue), "configured");
+            Assert.True(finished);
+            Assert.Equal("Roof 9", _unit.Get(MibAttributes.SysLocation));
+            Assert.Equal("HBS-9", _unit.Get(MibAttributes.SysName));
+            File.Delete(file);
+        }
+
+        /// <summary>Mobility settings (009 SectorDataLayer): collected from the sector, saved to a file and read back.</summary>
+        [Fact]
+        public void MobilitySettingsSaveAndReadBack()
+        {
+            var layer = (WmuxDALImpl.SectorDataLayer)_controller.DataLayer;
+            IMobilitySettings collected = null;
+            layer.CollectMobilitySettings(settings => collected = settings);
+            Assert.True(Eventually(() => collected != null), "collected");
+            string file = Path.GetTempFileName();
+
+            collected.WriteToEncryptedFile(file);
+            IMobilitySettings read = layer.GetMobilitySettingsFromEncryptedFile(file);
+
+            Assert.Equal(33, read.MajorAgentVersion);
+            Assert.Equal(4, read.MobilityTypeSettings[BLConsts.MobilityTypes.Residential].Count);
+            Assert.Equal(4, read.MobilityTypeSettings[BLConsts.MobilityTypes.Mobile].Count);
+            File.Delete(file);
+        }
+
+        /// <summary>
+        /// Estimate throughput (016 EstimateTputViewModel.OkCommand through DeviceMonitorViewModelBase.SetOperation:
+        /// the command's text as the service command, then CPE_OPERATION): the unit gets the command text.
+        /// </summary>
+        [Fact]
+        public void EstimateThroughputSendsItsCommandText()
+        {
+            var command = new BLConsts.CpeOperationCmd { Operation = GlobalConsts.CpeOperation.OPERATION_ESTIMATED_TPUT, MacAddress = "00A0B0C0D0E0", Parameter = 3, Time = 60 };
+
+            Bts.SetAttributeData(MibAttributes.ServiceCommandStr, command.ToString());
+            Assert.Null(Answer<IUIResponse>(done => Bts.SetDataRequest(BLConsts.eMPBLInterrupts.CPE_OPERATION, new ResultCallback<IUIResponse>(done))).Error);
+
+            Assert.Equal("1,1,00A0B0C0D0E0,3,60", _unit.Get(MibAttributes.ServiceCommandStr));
+        }
+
+        /// <summary>Diagnostics (009 SectorDiagnosticManager): the on-air unit gets its items, and the report is written.</summary>
+        [Fact]
+        public void DiagnosticsWritesAReport()
+        {
+            IDiagnosticManager diagnostics = ((WmuxDALImpl.CDataLayerBase)_controller.DataLayer).DiagnosticMngr;
+            IDiagnosticData data = Answer<IDiagnosticData>(done => diagnostics.CreateDiagnosticData(new ResultCallback<IDiagnosticData>(done))).Responce;
+            Assert.True(data.DiagnosticItems.Count > 3, "the on-air unit's items");
+            foreach (IDiagnosticItem item in data.DiagnosticItems)
+                item.IsSelected = item == data.DiagnosticItems[0];
+            string file = Path.GetTempFileName();
+            _settings.DiagnosticsFilePath = file;
+
+            diagnostics.StartCollectData();
+
+            Assert.True(Eventually(() => !diagnostics.IsCollectDataInProcess), "collected");
+            Assert.Equal("OK", data.DiagnosticItems[0].Status);
+            Assert.NotEmpty(File.ReadAllText(file));
+            File.Delete(file);
+        }
+
+        /// <summary>009's MobilityTypeConverter (the monitor files' mobility column) prints the declared name, not an alias.</summary>
+        [Fact]
+        public void MobilityTypeConverterPrintsTheDeclaredName()
+        {
+            var converter = new MobilityTypeConverter();
+
+            Assert.Equal("Mobile", converter.Convert(BLConsts.MobilityTypes.Mobile, null, null, null));
+            Assert.Equal("Nomadic", converter.Convert(BLConsts.MobilityTypes.Nomadic, null, null, null));
+        }
+
+        /// <summary>The performance monitor of the base unit (009 SectorPerfMonitorManager): its thresholds come from the unit.</summary>
+        [Fact]
+        public void PerformanceMonitorThresholdsComeFromTheUnit()
+        {
+            _unit.Set(MibAttributes.PerfMonHighTrafficThreshKbps, "2500");
+            IPerfMonitorManager monitor = ((WmuxDALImpl.CDataLayerBase)_controller.DataLayer).GetPerfMonitorManager(Bts);
+
+            AsyncResponceEventArgs<IThresholds> thresholds = Answer<IThresholds>(done => monitor.GetThresholds(new ResultCallback<IThresholds>(done)));
+
+            Assert.Equal("2500", thresholds.Responce.TrafficThresh);
+        }
+
+        /// <summary>A dialog's load: its request comes back without error, with the data object.</summary>
+        private object Load(BLConsts.eMPBLInterrupts interrupt, int index = 0)
+        {
+            AsyncResponceEventArgs<IUIResponse> answer = Request(Bts, interrupt, index);
+            Assert.Null(answer.Error);
+            Assert.Equal(GlobalConsts.ErrorStatusSNMP.ERR_NO_ERROR, answer.Responce.ErrorStatus);
+            Assert.NotNull(answer.Responce.DataObject);
+            return answer.Responce.DataObject;
+        }
+
+        /// <summary>A dialog's GetDataRequest, answered.</summary>
+        private static AsyncResponceEventArgs<IUIResponse> Request(IDeviceBase device, BLConsts.eMPBLInterrupts interrupt, int index = 0)
+        {
+            return Answer<IUIResponse>(done => device.GetDataRequest(interrupt, new ResultCallback<IUIResponse>(done), index));
+        }
+
+        private static AsyncResponceEventArgs<T> Answer<T>(Action<Action<AsyncResponceEventArgs<T>>> call)
+        {
+            AsyncResponceEventArgs<T> answer = null;
+            var answered = new ManualResetEvent(false);
+            SynchronizationContext runner = SynchronizationContext.Current;
+            SynchronizationContext.SetSynchronizationContext(null);
+            try
+            {
+                call(e => { answer = e; answered.Set(); });
+            }
+            finally
+            {
+                SynchronizationContext.SetSynchronizationContext(runner);
+            }
+            Assert.True(answered.WaitOne(Wait), "answered within " + Wait + " ms");
+            return answer;
+        }
+
+        private static bool Eventually(Func<bool> condition)
+        {
+            DateTime end = DateTime.UtcNow.AddMilliseconds(Wait);
+            while (DateTime.UtcNow < end)
+            {
+                try
+                {
+                    if (condition()) return true;
+                }
+                catch (NullReferenceException)
+                {
+                }
+                Thread.Sleep(100);
+            }
+            return false;
+        }
+    }
+}
