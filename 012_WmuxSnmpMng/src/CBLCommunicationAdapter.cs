@@ -202,6 +202,7 @@ namespace WmuxSnmpMng
                         e.QueryStage == GlobalConsts.eQueryStages.GetRFInfoNetworksListPerSub ||
                         e.QueryStage == GlobalConsts.eQueryStages.GetRFInfoNetworksListPerBand ||
                         e.QueryStage == GlobalConsts.eQueryStages.GetBlackList_D2D ||
+                        e.QueryStage == GlobalConsts.eQueryStages.INTERFACE ||
                         e.QueryStage == GlobalConsts.eQueryStages.NextScannedNetworkTableGet ||
                         e.QueryStage == GlobalConsts.eQueryStages.NextPPPTunnelInfoTableGet ||
                         e.QueryStage == GlobalConsts.eQueryStages.PerformanceTableGet ||

@@ -62,7 +62,7 @@ namespace UnitTests
             // An ISU with two associated HSCs and two discovered units.
             LogIn("hssISU", "SubnetMask=255.255.0.0", "HssNumOfAssociatedCU=2",
                 "HssAssosiatedCUDescription.1=10.0.0.1,None,1,33.333 Mbps,0%,HSC_A,Synched,220,1,60",
-                "HssAssosiatedCUDescription.2=10.0.0.2,None,1,33.333 Mbps,0%,HSC_B,Synched,220,1,60", "HssNumOfDiscoveredOdus=2",
+                "HssAssosiatedCUDescription.2=10.0.0.2,None,1,33.333 Mbps,0%,HSC_B,Synched,220,1,60", "HssNumOfDiscoveredOdus=2", "InterfaceDescription.2=LAN2",
                 "HssDiscoverOduDescription.1=7,10.0.1.1,1,1,1,1,Roof,1,0,0,ODU_A", "HssDiscoverOduDescription.2=7,10.0.1.2,1,1,1,1,Roof,1,0,0,ODU_B");
             Assert.True(Eventually(() => _controller.SyncDataLayer.SyncDevice != null), "sync device");
             ISyncDevice isu = _controller.SyncDataLayer.SyncDevice;
@@ -75,6 +75,8 @@ namespace UnitTests
             var pages = (Dictionary<BLConsts.eConfigPages, IModel>)Request(isu, BLConsts.eMPBLInterrupts.START_CONFIGURATION_MONITOR).Responce.DataObject;
             Assert.Equal("Ops", ((ISystem)pages[BLConsts.eConfigPages.SystemConfig]).SysContact);
             Assert.Null(Request(isu, BLConsts.eMPBLInterrupts.InterfaceTable).Error);
+            var interfaces = (Dictionary<int, string>)isu.GetType().GetField("m_interfaces", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance).GetValue(isu);
+            Assert.Equal("LAN2", interfaces[2]);
 
             // The HSS discovery dialog: it starts the unit's discovery, then reads the count and the table.
             isu.SetAttributeData(MibAttributes.HssDiscover, 1);

@@ -211,6 +211,8 @@ namespace WmuxDALCommon
                         case GlobalConsts.eQueryStages.GetRFInfoNetworksListPerSub:
                         case GlobalConsts.eQueryStages.GetRFInfoNetworksListPerBand:
                         case GlobalConsts.eQueryStages.GetBlackList_D2D:
+                        // The devices' interfaces table (009 CMpDeviceBase, SyncDevice: InterfacesTable), read as a table.
+                        case GlobalConsts.eQueryStages.INTERFACE:
                             {
                                 _snmpAdapter.GetSubTreeAsynch(communication);
                                 break;
@@ -549,7 +551,8 @@ namespace WmuxDALCommon
         {
             if (e.QueryStage == GlobalConsts.eQueryStages.GetRFInfoNetworksListPerSub
                 || e.QueryStage == GlobalConsts.eQueryStages.GetRFInfoNetworksListPerBand
-                || e.QueryStage == GlobalConsts.eQueryStages.GetBlackList_D2D)
+                || e.QueryStage == GlobalConsts.eQueryStages.GetBlackList_D2D
+                || e.QueryStage == GlobalConsts.eQueryStages.INTERFACE)
             {
                 AnalyzeTableQueryResults(e);    
             }
