@@ -557,7 +557,7 @@ namespace WmuxDALImpl
                         // The interface table is loaded before events or alarms are requested, so
                         // their ifIndex values can be turned into interface names.
                         UpdateInterfacesTable((e as ResponseTableEventArgs<Dictionary<int, SNMPVariables>>).MessageData);
-                        if (interrupType == BLConsts.eMPBLInterrupts.RecentEventsTable)
+                        if (interrupType == BLConsts.eMPBLInterrupts.RecentEventsTable || interrupType == BLConsts.eMPBLInterrupts.RECENT_EVENTS_TABLE)
                         {
                             InsertQueryToQueue(GlobalConsts.eQueryStages.HistEventsQuery, SessionId, GlobalConsts.eBusinessLogicTypes.UI_REQUEST);
                         }
@@ -1809,9 +1809,11 @@ namespace WmuxDALImpl
             switch (dataType)
             {
                 case BLConsts.eMPBLInterrupts.RecentEventCounter:
+                case BLConsts.eMPBLInterrupts.RECENT_EVENTS_COUNTER:
                     result = m_recentEventsCounter;
                     break;
                 case BLConsts.eMPBLInterrupts.RecentEventsTable:
+                case BLConsts.eMPBLInterrupts.RECENT_EVENTS_TABLE:
                     result = m_recentEvents;
                     break;
                 case BLConsts.eMPBLInterrupts.UpdatesTable:
@@ -1893,6 +1895,17 @@ namespace WmuxDALImpl
                     InsertQueryToQueue(GlobalConsts.eQueryStages.PreSiteConfigQuery, SessionId, GlobalConsts.eBusinessLogicTypes.UI_REQUEST);
                     // Two queries answer AllConfig, because PreSiteConfigQuery queues
                     // MonitorSiteConfigQuery when it completes.
+                    queriesCounter = 2;
+                    return;
+                // The recent events dialog: the events' count, then the interfaces table and the events.
+                case BLConsts.eMPBLInterrupts.RecentEventCounter:
+                case BLConsts.eMPBLInterrupts.RECENT_EVENTS_COUNTER:
+                    InsertQueryToQueue(GlobalConsts.eQueryStages.HistEventCountQuery, SessionId, GlobalConsts.eBusinessLogicTypes.UI_REQUEST);
+                    queriesCounter = 1;
+                    return;
+                case BLConsts.eMPBLInterrupts.RecentEventsTable:
+                case BLConsts.eMPBLInterrupts.RECENT_EVENTS_TABLE:
+                    InsertQueryToQueue(GlobalConsts.eQueryStages.InterfacesTableQuery, SessionId, GlobalConsts.eBusinessLogicTypes.UI_REQUEST);
                     queriesCounter = 2;
                     return;
                 case BLConsts.eMPBLInterrupts.InterfaceTable:

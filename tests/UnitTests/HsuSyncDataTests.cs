@@ -62,7 +62,8 @@ namespace UnitTests
             // An ISU with two associated HSCs and two discovered units.
             LogIn("hssISU", "SubnetMask=255.255.0.0", "HssNumOfAssociatedCU=2",
                 "HssAssosiatedCUDescription.1=10.0.0.1,None,1,33.333 Mbps,0%,HSC_A,Synched,220,1,60",
-                "HssAssosiatedCUDescription.2=10.0.0.2,None,1,33.333 Mbps,0%,HSC_B,Synched,220,1,60", "HssNumOfDiscoveredOdus=2", "InterfaceDescription.2=LAN2",
+                "HssAssosiatedCUDescription.2=10.0.0.2,None,1,33.333 Mbps,0%,HSC_B,Synched,220,1,60", "HssNumOfDiscoveredOdus=2", "InterfaceDescription.2=LAN2", "RecentEventsCounter=2",
+                "RecentEventsText.1=Link up", "RecentEventsTime.1=100", "RecentEventsSeverity.1=1", "RecentEventsIfIndex.1=2",
                 "HssDiscoverOduDescription.1=7,10.0.1.1,1,1,1,1,Roof,1,0,0,ODU_A", "HssDiscoverOduDescription.2=7,10.0.1.2,1,1,1,1,Roof,1,0,0,ODU_B");
             Assert.True(Eventually(() => _controller.SyncDataLayer.SyncDevice != null), "sync device");
             ISyncDevice isu = _controller.SyncDataLayer.SyncDevice;
@@ -77,6 +78,11 @@ namespace UnitTests
             Assert.Null(Request(isu, BLConsts.eMPBLInterrupts.InterfaceTable).Error);
             var interfaces = (Dictionary<int, string>)isu.GetType().GetField("m_interfaces", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance).GetValue(isu);
             Assert.Equal("LAN2", interfaces[2]);
+
+            // The recent events dialog: the count, then the events with their interfaces' names.
+            Assert.Equal(2, (int)Request(isu, BLConsts.eMPBLInterrupts.RECENT_EVENTS_COUNTER).Responce.DataObject);
+            var events = (ITableDataList<IRecentEventItem>)Request(isu, BLConsts.eMPBLInterrupts.RECENT_EVENTS_TABLE).Responce.DataObject;
+            Assert.Contains(events, e => e.Interface == "LAN2");
 
             // The HSS discovery dialog: it starts the unit's discovery, then reads the count and the table.
             isu.SetAttributeData(MibAttributes.HssDiscover, 1);
