@@ -1357,6 +1357,12 @@ namespace WmuxDALImpl
                     InsertQueryToQueue(eQueryStages.CommonConfig, SessionId, eBusinessLogicTypes.MIB);
                     queriesCounter = 2;
                     break;
+                // The coordinates dialog (the point-to-point HSU's names it LOCATION_CHANGE_REQUEST): the unit's location.
+                case BLConsts.eMPBLInterrupts.GeographicalCoordinatesMessage:
+                case BLConsts.eMPBLInterrupts.LOCATION_CHANGE_REQUEST:
+                    InsertQueryToQueue(eQueryStages.GeoInformation, SessionId, eBusinessLogicTypes.MIB);
+                    queriesCounter = 1;
+                    break;
                 default:
                     base.GetDataRequestSwitch(type, out queriesCounter);
                     break;
@@ -1406,6 +1412,10 @@ namespace WmuxDALImpl
                         modelsCol.Add(BLConsts.eConfigPages.SECURITY, (IModel)_security.Clone());
                     }
                     result = modelsCol;
+                    break;
+                case BLConsts.eMPBLInterrupts.GeographicalCoordinatesMessage:
+                case BLConsts.eMPBLInterrupts.LOCATION_CHANGE_REQUEST:
+                    result = GeoInformation;
                     break;
                 case BLConsts.eMPBLInterrupts.GET_ANTENNA_ALIGNMENT_INIT_DATA:
                     result = true;

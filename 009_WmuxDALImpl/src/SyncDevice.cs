@@ -1876,6 +1876,7 @@ namespace WmuxDALImpl
                     result = m_hssData.HssDiscoveryData;
                     break;
                 case BLConsts.eMPBLInterrupts.GeoInformationData:
+                case BLConsts.eMPBLInterrupts.GeographicalCoordinatesMessage:
                     result = GeoInformation;
                     break;
                 case BLConsts.eMPBLInterrupts.CookieRequest:
@@ -1896,6 +1897,11 @@ namespace WmuxDALImpl
                     // Two queries answer AllConfig, because PreSiteConfigQuery queues
                     // MonitorSiteConfigQuery when it completes.
                     queriesCounter = 2;
+                    return;
+                // The coordinates dialog: the unit's location.
+                case BLConsts.eMPBLInterrupts.GeographicalCoordinatesMessage:
+                    InsertQueryToQueue(GlobalConsts.eQueryStages.GeoInformation, SessionId, GlobalConsts.eBusinessLogicTypes.UI_REQUEST);
+                    queriesCounter = 1;
                     return;
                 // The recent events dialog: the events' count, then the interfaces table and the events.
                 case BLConsts.eMPBLInterrupts.RecentEventCounter:

@@ -43,7 +43,7 @@ namespace UnitTests
         {
             LogIn("oduHSUIntegratedAntenna");
             Assert.True(Eventually(() => _controller.CpeDataLayer.CpeDirect != null), "HSU-direct device");
-            ReadsAndSets(_controller.CpeDataLayer.CpeDirect);
+            ReadsAndSets(_controller.CpeDataLayer.CpeDirect, BLConsts.eMPBLInterrupts.GeographicalCoordinatesMessage);
         }
 
         [Fact]
@@ -53,7 +53,7 @@ namespace UnitTests
             LogIn("oduHSUIntegratedAntenna", "ActualConnectMode=2");
             Assert.Equal(GlobalConsts.SubProjectTypes.PTP_CpeProjectType, _settings.SubProjectType);
             Assert.True(Eventually(() => _controller.PtpDataLayer.LocalDevice != null), "point-to-point HSU");
-            ReadsAndSets(_controller.PtpDataLayer.LocalDevice);
+            ReadsAndSets(_controller.PtpDataLayer.LocalDevice, BLConsts.eMPBLInterrupts.LOCATION_CHANGE_REQUEST);
         }
 
         [Fact]
@@ -94,14 +94,15 @@ namespace UnitTests
 
         /// <summary>
         /// The HSU's counters (COUNTERS_UPDATE) and monitor, the configuration dialog's load (the pre-site
-        /// and site stages), and the system page's Apply (016 SystemViewModel: the value, then the set).
+        /// and site stages), the coordinates dialog's load, and the system page's Apply (016 SystemViewModel: the value, then the set).
         /// </summary>
-        private void ReadsAndSets(ILocalDevice hsu)
+        private void ReadsAndSets(ILocalDevice hsu, BLConsts.eMPBLInterrupts coordinates)
         {
             Assert.True(Eventually(() => hsu.Location == "Roof"), "counters read");
             Assert.True(Eventually(() => hsu.Status == BLConsts.eBtsStates.transceiving), "monitor read");
             var pages = (Dictionary<BLConsts.eConfigPages, IModel>)Request(hsu, BLConsts.eMPBLInterrupts.START_CONFIGURATION_MONITOR).Responce.DataObject;
             Assert.Equal("Ops", ((ISystem)pages[BLConsts.eConfigPages.SYSTEM]).SysContact);
+            Assert.Equal(32.5, ((IGeoInformation)Request(hsu, coordinates).Responce.DataObject).DeviceLatitude);
 
             hsu.SetAttributeData(MibAttributes.SysLocation, "Mast");
             Assert.Null(Set(hsu, BLConsts.eMPBLInterrupts.eConfigChanged).Error);
@@ -117,7 +118,7 @@ namespace UnitTests
                 Product = product,
                 Verbose = Environment.GetEnvironmentVariable("UNIT_VERBOSE") != null
             });
-            foreach (string value in new[] { "MajorAgentVersion=33", "MinorAgentversion=15", "SysLocation=Roof", "SysContact=Ops", "CpeStateDirect=7" })
+            foreach (string value in new[] { "MajorAgentVersion=33", "MinorAgentversion=15", "SysLocation=Roof", "SysContact=Ops", "CpeStateDirect=7", "GeoLocation=32.5,34.8" })
                 _unit.Set(value.Substring(0, value.IndexOf('=')), value.Substring(value.IndexOf('=') + 1));
             foreach (string value in values)
                 _unit.Set(value.Substring(0, value.IndexOf('=')), value.Substring(value.IndexOf('=') + 1));
