@@ -432,11 +432,11 @@ namespace WmuxDALImpl
                     // config. This chain must match the count set in GetDataRequestSwitch.
                     InsertQueryToQueue(m_productObj.IsHighResolution ?
                         GlobalConsts.eQueryStages.CPE_SITE_CONFIG : GlobalConsts.eQueryStages.CPE_MONITOR_CHANNELS_BANDS,
-                    SessionId, GlobalConsts.eBusinessLogicTypes.CONFIG_BL);
+                    SessionId, e.BLType);
                     break;
                 case GlobalConsts.eQueryStages.CPE_MONITOR_CHANNELS_BANDS:
                     UpdateChannelAdminState();
-                    InsertQueryToQueue(GlobalConsts.eQueryStages.CPE_SITE_CONFIG, SessionId, GlobalConsts.eBusinessLogicTypes.CONFIG_BL);
+                    InsertQueryToQueue(GlobalConsts.eQueryStages.CPE_SITE_CONFIG, SessionId, e.BLType);
                     break;
                 default:
                     base.UpdateInternalData(e, ref counter, interrupType, index);
