@@ -2454,7 +2454,10 @@ namespace WmuxDALImpl
 				          MibAttributes.WifiTxPower,
 				          MibAttributes.ulcWifiMaxTxPower
 			          };
-			_queriesHelper.UpdateActivation(QueryStages.SiteConfig, res, isActive);
+			// As the monitor's activation below: only once the site stage is filled (the HSU's init
+			// values arrive before its catalogue is).
+			if (_queries.ContainsKey(QueryStages.SiteConfig))
+				_queriesHelper.UpdateActivation(QueryStages.SiteConfig, res, isActive);
 
 			GlobalMethods.Log("WiFi configuration is " + (isActive ? "Enabled" : "Disabled"));
 		}

@@ -557,7 +557,7 @@ namespace WmuxDALImpl
                         // The interface table is loaded before events or alarms are requested, so
                         // their ifIndex values can be turned into interface names.
                         UpdateInterfacesTable((e as ResponseTableEventArgs<Dictionary<int, SNMPVariables>>).MessageData);
-                        if (interrupType == BLConsts.eMPBLInterrupts.RecentEventsTable)
+                        if (interrupType == BLConsts.eMPBLInterrupts.RecentEventsTable || interrupType == BLConsts.eMPBLInterrupts.RECENT_EVENTS_TABLE)
                         {
                             InsertQueryToQueue(GlobalConsts.eQueryStages.HistEventsQuery, SessionId, GlobalConsts.eBusinessLogicTypes.UI_REQUEST);
                         }
@@ -1809,9 +1809,11 @@ namespace WmuxDALImpl
             switch (dataType)
             {
                 case BLConsts.eMPBLInterrupts.RecentEventCounter:
+                case BLConsts.eMPBLInterrupts.RECENT_EVENTS_COUNTER:
                     result = m_recentEventsCounter;
                     break;
                 case BLConsts.eMPBLInterrupts.RecentEventsTable:
+                case BLConsts.eMPBLInterrupts.RECENT_EVENTS_TABLE:
                     result = m_recentEvents;
                     break;
                 case BLConsts.eMPBLInterrupts.UpdatesTable:
@@ -1821,6 +1823,7 @@ namespace WmuxDALImpl
                     result = m_activeAlarms;
                     break;
                 case BLConsts.eMPBLInterrupts.AllConfig:
+                case BLConsts.eMPBLInterrupts.START_CONFIGURATION_MONITOR:
                     var bag = new Dictionary<BLConsts.eConfigPages, IModel>();
                     bag.Add(BLConsts.eConfigPages.SystemConfig, m_system.Clone() as IModel);
 
@@ -1857,18 +1860,23 @@ namespace WmuxDALImpl
                     result = bag;
                     break;
                 case BLConsts.eMPBLInterrupts.NumOfAssocHscs:
+                case BLConsts.eMPBLInterrupts.emmGetHscMonitorCount:
                     result = m_hssData.NumberOfAssociatedHscs;
                     break;
                 case BLConsts.eMPBLInterrupts.EthernetHscs:
+                case BLConsts.eMPBLInterrupts.emmGetHscMonitorTable:
                     result = m_hssData.EthernetHSCes;
                     break;
                 case BLConsts.eMPBLInterrupts.NumOfDiscoveredOdu:
+                case BLConsts.eMPBLInterrupts.emmGetHssDiscoveryTableCounter:
                     result = m_hssData.NumberOfDiscoveredOdus;
                     break;
                 case BLConsts.eMPBLInterrupts.HssDiscoveryData:
+                case BLConsts.eMPBLInterrupts.emmGetHssDiscoveryTable:
                     result = m_hssData.HssDiscoveryData;
                     break;
                 case BLConsts.eMPBLInterrupts.GeoInformationData:
+                case BLConsts.eMPBLInterrupts.GeographicalCoordinatesMessage:
                     result = GeoInformation;
                     break;
                 case BLConsts.eMPBLInterrupts.CookieRequest:
@@ -1884,9 +1892,26 @@ namespace WmuxDALImpl
             switch (type)
             {
                 case BLConsts.eMPBLInterrupts.AllConfig:
+                case BLConsts.eMPBLInterrupts.START_CONFIGURATION_MONITOR:
                     InsertQueryToQueue(GlobalConsts.eQueryStages.PreSiteConfigQuery, SessionId, GlobalConsts.eBusinessLogicTypes.UI_REQUEST);
                     // Two queries answer AllConfig, because PreSiteConfigQuery queues
                     // MonitorSiteConfigQuery when it completes.
+                    queriesCounter = 2;
+                    return;
+                // The coordinates dialog: the unit's location.
+                case BLConsts.eMPBLInterrupts.GeographicalCoordinatesMessage:
+                    InsertQueryToQueue(GlobalConsts.eQueryStages.GeoInformation, SessionId, GlobalConsts.eBusinessLogicTypes.UI_REQUEST);
+                    queriesCounter = 1;
+                    return;
+                // The recent events dialog: the events' count, then the interfaces table and the events.
+                case BLConsts.eMPBLInterrupts.RecentEventCounter:
+                case BLConsts.eMPBLInterrupts.RECENT_EVENTS_COUNTER:
+                    InsertQueryToQueue(GlobalConsts.eQueryStages.HistEventCountQuery, SessionId, GlobalConsts.eBusinessLogicTypes.UI_REQUEST);
+                    queriesCounter = 1;
+                    return;
+                case BLConsts.eMPBLInterrupts.RecentEventsTable:
+                case BLConsts.eMPBLInterrupts.RECENT_EVENTS_TABLE:
+                    InsertQueryToQueue(GlobalConsts.eQueryStages.InterfacesTableQuery, SessionId, GlobalConsts.eBusinessLogicTypes.UI_REQUEST);
                     queriesCounter = 2;
                     return;
                 case BLConsts.eMPBLInterrupts.InterfaceTable:
@@ -1894,18 +1919,22 @@ namespace WmuxDALImpl
                     queriesCounter = 1;
                     return;
                 case BLConsts.eMPBLInterrupts.NumOfAssocHscs:
+                case BLConsts.eMPBLInterrupts.emmGetHscMonitorCount:
                     InsertQueryToQueue(GlobalConsts.eQueryStages.PreHssAssociatedHscNumberQuery, SessionId, GlobalConsts.eBusinessLogicTypes.UI_REQUEST);
                     queriesCounter = 1;
                     return;
                 case BLConsts.eMPBLInterrupts.EthernetHscs:
+                case BLConsts.eMPBLInterrupts.emmGetHscMonitorTable:
                     InsertQueryToQueue(GlobalConsts.eQueryStages.HssAssociatedHscQuery, SessionId, GlobalConsts.eBusinessLogicTypes.UI_REQUEST);
                     queriesCounter = 1;
                     return;
                 case BLConsts.eMPBLInterrupts.NumOfDiscoveredOdu:
+                case BLConsts.eMPBLInterrupts.emmGetHssDiscoveryTableCounter:
                     InsertQueryToQueue(GlobalConsts.eQueryStages.HssDiscoveredOdusNumber, SessionId, GlobalConsts.eBusinessLogicTypes.UI_REQUEST);
                     queriesCounter = 1;
                     return;
 				case BLConsts.eMPBLInterrupts.HssDiscoveryData:
+				case BLConsts.eMPBLInterrupts.emmGetHssDiscoveryTable:
                     InsertQueryToQueue(GlobalConsts.eQueryStages.HssDiscoveryQuery, SessionId, GlobalConsts.eBusinessLogicTypes.UI_REQUEST);
                     queriesCounter = 1;
                     return;
