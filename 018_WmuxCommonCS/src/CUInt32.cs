@@ -165,6 +165,8 @@ namespace WmuxCommonCS
 		/// <returns></returns>
 		public static bool operator ==(CUInt32 x, CUInt32 y)
 		{
+			if (ReferenceEquals(x, null) || ReferenceEquals(y, null))
+				return ReferenceEquals(x, y);
 			return (x.Val == y.Val);
 		}
 

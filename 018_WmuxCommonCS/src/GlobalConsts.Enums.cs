@@ -301,7 +301,7 @@ namespace WmuxCommonCS
             DuoULC_Bts, Ulc_Bts, NotKnown, JalnoVia, UlcHsu, Unrecognized, BTS, TypeBTS = BTS, Cmts, Nvg300Hsu, Radius, EClr, bdApp, sbu,
             GC_PROJECT_TYPE_ODU, eBaseStationSW, Gss, GSS = Gss, TypeGSS = Gss, eGSS = Gss, PT_NA, PT_HALO2K, PT_NEPTUNE, PT_ORION, PT_VENUS,
             PT_URANUS_3K, PT_URANUS, PT_SEC, HubBaseStation, BANDIT, CPE_ULC, WMUX_GSU, WMUX_ISU, MP, TypeUGS, Type2K, _2K = Type2K, TypeCPE_SLAVE,
-            TypeCPEt, MANAGER, VSAT, Satellite, TDMA, PTP, PMP, eptSingleSiteSmall, eptSingleSiteLarge, eptSingleSiteMedium, ePT7000,
+            TypeCPEt, MANAGER, VSAT = Type2K, Satellite = TypeUGS, TDMA = MANAGER + 3, PTP, PMP, eptSingleSiteSmall, eptSingleSiteLarge, eptSingleSiteMedium, ePT7000,
             ePT9000E7_MD1_BandD, ePT9000E3, SLink, DLink, ETSI, HUBEVAL, IUEVAL, HarmonyCPE,
             // 013's upgrade factory names the package types that 013's package reader sets (swu.xml
             // project_type); GPS keeps the value it had after them.
@@ -423,12 +423,12 @@ namespace WmuxCommonCS
             stMpCpeRegsiterConfig, Changes, SwuGetUlcStatus, SwuGetUlcError, SwuGetUlcMetadata, PerffMonCurr, PerffMonInt, PerffMonHist,
             PerffMonCompressed, PreSiteConfigValues, AlarmsGet, Keepalive, eSTATICVARIABLES, NA, NetStatusNextGet, NextScannedNetworkTableGet,
             NextPPPTunnelInfoTableGet, PerformanceTableGet, WinTraxDataExtenderNextGet, WinTraxDataMonitoringNextGet, Unknown, oduGetQosData,
-            RingParameters, ESpectrum, BLComboBands, GetODUData, OduConfigurationAndStatus, OduVlanConfiguration, SPECTRUM_ANALYSIS, QUERY_COMPLETE,
+            RingParameters, ESpectrum = GET_SPECTRUM_DATA, BLComboBands = RingParameters + 2, GetODUData, OduConfigurationAndStatus = OduVlanConfig, OduVlanConfiguration = OduVlanConfig, SPECTRUM_ANALYSIS = GetODUData + 3, QUERY_COMPLETE,
             GettPortStateConfig, OutgoingMPLSLink, SET_PREFERRED_CHANNELS_QUERY, HSS_MONITOR_IS_STATUS, Basic_Complet, Extended_Success,
             StatusUpdate, RetrieveHssEthernetSyncStatus, RetrieveHssEthernetEhsTableStatus, RetrieveHssEthernetDomainIdTableStatus,
             QUERY_ODU_BRAIN_READBACK_STATE_HSS, QUERY_ODU_BRAN_BRAIN_LOGIC_VERSION, eProxyRegistration, PROXY_REGISTRATION = eProxyRegistration,
-            eQueryStagesNone, BasicData, ExtraPrefData, EventDetails, SaveData, CompleteFirstTime, WrapperCurrentLock, GetupdateCurrentpacket, SetCM,
-            PVGet, gotVersion, gotAPModes2, gotGpsJustSWU, gotLicenseKey, gotIduVlan, gotOduCnt, gotAPModes, getMgmtAccess, gotSerialID,
+            eQueryStagesNone, BasicData, ExtraPrefData, EventDetails, SaveData, CompleteFirstTime = IDUConfigQuery, WrapperCurrentLock = SaveData + 2, GetupdateCurrentpacket, SetCM,
+            PVGet, gotVersion, gotAPModes2, gotGpsJustSWU, gotLicenseKey, gotIduVlan = VLANTaggingData, gotOduCnt = gotLicenseKey + 2, gotAPModes = InitialQuery, getMgmtAccess = gotOduCnt + 2, gotSerialID,
             gotODUModeSelection, gotEthernet_2, getMib2, gotRFDate, gotNMForeignAddress, gotOrganizationNum, gotAcm, gotIDUInterfaceModel,
             gotRealTimeClock, GET_ACTIVE_ALARMS, QUERY_RETURN_CRITERIA, SET_BTF, DTC, QE_CMD_BACK_TO_FACTORY_SETTING, QueryStage_SlaveIDU_Complete,
             QueryStage_MasterODU_Complete, QueryStage_MasterIDU_failed, QueryStage_SlaveIDU_failed, ReadIDU, Completed, Background, Query_DeviceType,
@@ -436,7 +436,7 @@ namespace WmuxCommonCS
             // 019's site configuration monitor is one stage: StartConfigMonitor queues CONFIG_IN_WORK, its attributes are
             // read under siteMonitor_stage and their results are handled as MonitorConfigQuery (the values after them are kept).
             CHANNELS_STATE, CHANNELS_AVAIL_STATE, CHANNELS_DEFAULT, IDU_CONFIG, IDUConfigQuery = IDU_CONFIG, CONFIG_IN_WORK = MONITOR_CONFIG, SERVICES = IDU_CONFIG + 2,
-            ServicesQuery = SERVICES, CBASIC_DATA, AIR_RSL_RADIO, AIR_ECC_RADIO, CONFIG_VLANTAGGING, CONFIG_RING, siteMonitor_stage = MONITOR_CONFIG, eActiveAlarmsDataUpdated = CONFIG_RING + 2, GET_PRE_SPECTRUM_DATA, GET_SPECTRUM_DATA,
+            ServicesQuery = SERVICES, CBASIC_DATA, AIR_RSL_RADIO, AIR_ECC_RADIO, CONFIG_VLANTAGGING = VLANTaggingData, CONFIG_RING = AIR_ECC_RADIO + 2, siteMonitor_stage = MONITOR_CONFIG, eActiveAlarmsDataUpdated = eQueryStage_ActiveAlarmsTable, GET_PRE_SPECTRUM_DATA = CONFIG_RING + 3, GET_SPECTRUM_DATA,
             GET_QOS_DATA, PortConfig, EhssConfig, EhssMembershipConfig, GET_SYNC_LOSS_THRESHOLD, GET_PREFERED_CHANNELS, GetCrcError,
             GetSpectrumTimeout, GET_PRE_ASSOCIATED_HSS_DATA, GET_ASSOCIATED_HSS_DATA, GET_PRE_HSS_DISCOVERY, GET_HSS_DISCOVERY, GetVlanTaggingConfig,
             // 019's ODU managers register the attributes that AirQuery's updaters read (bandwidths, Tx power, MIR,
@@ -454,7 +454,7 @@ namespace WmuxCommonCS
             TransmitDrops, RetrieveEthernetPortsStatus, linkStateRestarts, CMI_MESSAGES, RetrieveScanEnv, ARA_SERVICES_LIST_LABEL_STATE, UPDATE_OS,
             UPGRADE_DATA, PERF_ALARMS, ADVANCED_ALARMS, ODU_SPECIFIC_ATTRIBUTES_INITIAL, eQEssentialData, eQEth, eQTDM, eDiagnostics, MIB_GENERAL,
             MAX_TX_POWER, TDM_BACKUP, LAN_INFO, SFP_INFO, MIB_SEMI_COMPLEX_1, TDM_LINES, MILLIWATT_MIB, CPM_MANAGER, GET_TABLE_CPM,
-            GET_PM, SET_THRESHOLDS_APM, APM_MANAGER, GetActiveAlarmsTable, SetSignalQuality, ePreSpectrumData, eSpectrumData, Stage0_Q,
+            GET_PM, SET_THRESHOLDS_APM, APM_MANAGER, GetActiveAlarmsTable, SetSignalQuality, ePreSpectrumData = GET_PRE_SPECTRUM_DATA, eSpectrumData = GET_SPECTRUM_DATA, Stage0_Q = SetSignalQuality + 3,
             Stage102_Q, CpeRemoteStaticIp, eQueryStage5, eQueryStage7, eQueryStageIdle,
             eQueryStageBATCH_SET_DONE, eQueryStageBATCH_GET_DONE, eQueryStageGeneveRing, eQueryStageEX8, eQueryStageEX4, eQueryStage8,
             eQueryStageStatus, eChatMessageUpdate,

@@ -696,7 +696,7 @@ namespace WmuxBusinessLogic
                 ActivateSpectrumAttributes(p_communityType);
 
                 int l_bufer;
-                if (int.TryParse(m_localAttributesValues[ATTR_ODU_ETH_GBESUPPORTED].ToString(), out l_bufer))
+                if (this.GetProductId(true) != null && int.TryParse(m_localAttributesValues[ATTR_ODU_ETH_GBESUPPORTED].ToString(), out l_bufer))
                 {
                     // Gigabit Ethernet support is set only when the value parses; otherwise the
                     // product ID keeps its previous setting.
@@ -724,7 +724,7 @@ namespace WmuxBusinessLogic
                 ActivateSpectrumAttributes(p_communityType);
 
                 int l_bufer;               
-                if (int.TryParse(m_remoteAttributesValues[ATTR_ODU_ETH_GBESUPPORTED].ToString(), out l_bufer))
+                if (this.GetProductId(false) != null && int.TryParse(m_remoteAttributesValues[ATTR_ODU_ETH_GBESUPPORTED].ToString(), out l_bufer))
                 {
                     this.GetProductId(false).OduGbeSupported = l_bufer == (int)GlobalConsts.eGBESupport.eEnabled;
                 }

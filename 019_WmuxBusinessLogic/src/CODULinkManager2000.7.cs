@@ -147,7 +147,7 @@ namespace WmuxBusinessLogic
             if (p_communityType == GlobalConsts.eCommunityType.eLocal)
             {
                 //chat
-                bool chatIsNotSupported = ((CSupportedFeatures2000)m_localSupportedFeaturesObj).IsFeatureSupported(CSupportedFeatures2000.eSupportedFeatures.eNotSupported);
+                bool chatIsNotSupported = (m_localSupportedFeaturesObj as CSupportedFeatures2000)?.IsFeatureSupported(CSupportedFeatures2000.eSupportedFeatures.eNotSupported) == true;
                 // When this flag is reported, the chat model is reset and chatting is disabled for
                 // both sides.
                 if (chatIsNotSupported)
@@ -158,7 +158,7 @@ namespace WmuxBusinessLogic
                 }
 
                 //DAA
-                bool syncActivate = ((CSupportedFeatures2000)m_localSupportedFeaturesObj).IsFeatureSupported(CSupportedFeatures2000.eSupportedFeatures.eSyncLossThreshold);
+                bool syncActivate = (m_localSupportedFeaturesObj as CSupportedFeatures2000)?.IsFeatureSupported(CSupportedFeatures2000.eSupportedFeatures.eSyncLossThreshold) == true;
                 // When the sync-loss threshold feature is reported, these fields are deactivated
                 // on the local side only.
                 if (syncActivate)
@@ -181,7 +181,7 @@ namespace WmuxBusinessLogic
             else
             {
                 //DAA
-                bool syncActivate = ((CSupportedFeatures2000)m_remoteSupportedFeaturesObj).IsFeatureSupported(CSupportedFeatures2000.eSupportedFeatures.eSyncLossThreshold);
+                bool syncActivate = (m_remoteSupportedFeaturesObj as CSupportedFeatures2000)?.IsFeatureSupported(CSupportedFeatures2000.eSupportedFeatures.eSyncLossThreshold) == true;
                 // The same fields are deactivated, on the remote side only.
                 if (syncActivate)
                 {
@@ -212,7 +212,7 @@ namespace WmuxBusinessLogic
             if (p_communityType == GlobalConsts.eCommunityType.eLocal)
             {
                 // If spectrum is not supported on this side, no RFP table is built at all.
-                if (!((CSupportedFeatures2000)m_localSupportedFeaturesObj).IsFeatureSupported(CSupportedFeatures2000.eSupportedFeatures.eSpectrumSupported))
+                if ((m_localSupportedFeaturesObj as CSupportedFeatures2000)?.IsFeatureSupported(CSupportedFeatures2000.eSupportedFeatures.eSpectrumSupported) != true)
                 {
                     return;
                 }
@@ -223,7 +223,7 @@ namespace WmuxBusinessLogic
             }
             else
             {
-                if (!((CSupportedFeatures2000)m_remoteSupportedFeaturesObj).IsFeatureSupported(CSupportedFeatures2000.eSupportedFeatures.eSpectrumSupported))
+                if ((m_remoteSupportedFeaturesObj as CSupportedFeatures2000)?.IsFeatureSupported(CSupportedFeatures2000.eSupportedFeatures.eSpectrumSupported) != true)
                 {
                     return;
                 }

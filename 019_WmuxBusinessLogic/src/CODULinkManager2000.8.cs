@@ -797,12 +797,11 @@ namespace WmuxBusinessLogic
 
         internal CProductID2000 GetProductId(bool isLocal)
         {
-            // The cast assumes the stored product id is a CProductID2000. Any other type makes it
-            // throw.
+            // A 1000-series link (CODULinkManager1000) holds a CProductID1000: null then.
             if (!isLocal)
-                return (CProductID2000)m_remoteProductIDRef;
+                return m_remoteProductIDRef as CProductID2000;
             else
-                return (CProductID2000)m_localProductIDRef;
+                return m_localProductIDRef as CProductID2000;
         }
 
         internal override System.Collections.Generic.Dictionary<int, CTDMBackupState> TDMBackupStates

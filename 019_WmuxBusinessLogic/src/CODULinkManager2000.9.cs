@@ -105,6 +105,7 @@ namespace WmuxBusinessLogic
                 switch (p_BLInterruptType)
                 {
                     case GlobalConsts.eBLInterruptTypes.PRE_SPECTRUM:
+                    case GlobalConsts.eBLInterruptTypes.EBLInterrupt_GetSpectrumData:
                         RetrievePreSpectrumData(p_communityType);
                         break;
 
@@ -117,6 +118,7 @@ namespace WmuxBusinessLogic
                         break;
 
                     case GlobalConsts.eBLInterruptTypes.ODU_PORT_VLAN_CONFIGURATIONS:
+                    case GlobalConsts.eBLInterruptTypes.OduConfigurationAndStatus:
                         RetrieveOduVlanConfiguration(p_communityType);
                         break;
 
@@ -164,6 +166,17 @@ namespace WmuxBusinessLogic
                     case GlobalConsts.eBLInterruptTypes.CMI_MESSAGES:
                         SetRepairItem(GlobalConsts.eQueryStages.CMI_MESSAGES, isLocal);
 
+                        break;
+
+                    // The configuration dialog's backup and restore wait for the side's data to be read again.
+                    case GlobalConsts.eBLInterruptTypes.WaitTimerError:
+                        SetRepairItem(GlobalConsts.eQueryStages.gotAPModes, isLocal);
+                        break;
+
+                    // The loopback dialog waits for both sides' IDU configuration (their loopback tables).
+                    case GlobalConsts.eBLInterruptTypes.GetODUData:
+                        SetRepairItem(GlobalConsts.eQueryStages.CompleteFirstTime, true);
+                        SetRepairItem(GlobalConsts.eQueryStages.CompleteFirstTime, false);
                         break;
 
 

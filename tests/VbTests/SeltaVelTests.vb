@@ -347,7 +347,7 @@ End Class
 ''' a UI thread of its own for the collection. Message boxes the code shows are answered Yes/OK
 ''' and their texts kept.
 ''' </summary>
-Public NotInheritable Class SeltaVelLink
+Public Class SeltaVelLink
     Implements IDisposable
 
     Public Unit As UnitAgent
@@ -361,21 +361,26 @@ Public NotInheritable Class SeltaVelLink
     Private ReadOnly m_services As New Dictionary(Of Type, Object)
 
     Public Sub New()
+        Me.New("oduIntegratedAntenna", "7", "95", "192.0.2.10")
+    End Sub
+
+    ''' <summary>A link of another product and release (its unit's own address given).</summary>
+    Protected Sub New(ByVal product As String, ByVal version As String, ByVal minorVersion As String, ByVal address As String)
         WpfTypesForMono.Offer()
-        Start()
+        Start(product, version, minorVersion, address)
     End Sub
 
     <MethodImpl(MethodImplOptions.NoInlining)>
-    Private Sub Start()
+    Private Sub Start(ByVal product As String, ByVal version As String, ByVal minorVersion As String, ByVal address As String)
         Unit = New UnitAgent(New UnitOptions With {
             .Port = 0,
             .MibFile = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Files", "Mib.txt"),
-            .Product = "oduIntegratedAntenna",
+            .Product = product,
             .Rows = 3})
         ' A unit of release 7.95, the first with central-frequency channel lists: the site configuration
         ' takes its channels from the unit's channel table and checks the chosen one against it on Apply.
-        Unit.Set("winlink1000OduAdmSnmpAgentVersion", "7")
-        Unit.Set("winlink1000OduAdmSnmpAgentMinorVersion", "95")
+        Unit.Set("winlink1000OduAdmSnmpAgentVersion", version)
+        Unit.Set("winlink1000OduAdmSnmpAgentMinorVersion", minorVersion)
         ' The table: three channels from 5.740 GHz in steps of 5 MHz, all operating, available and
         ' default; the unit works on the second.
         Unit.Set("winlink1000OduAirMinFrequency", "5740")
@@ -394,7 +399,7 @@ Public NotInheritable Class SeltaVelLink
         Unit.Set("winlink1000OduAirSSID", "LINK0007")
         Unit.Set("winlink1000OduAdmLinkName", "Link 7")
         ' The unit's own configured addresses (documentation range; never contacted).
-        Unit.Set("winlink1000OduAdmAddres", "192.0.2.10")
+        Unit.Set("winlink1000OduAdmAddres", address)
         Unit.Set("winlink1000OduAdmMask", "255.255.255.0")
         Unit.Set("winlink1000OduAdmGateway", "192.0.2.1")
         Unit.Set("winlink1000OduAgnNTPCfgTimeServerIP", "192.0.2.1")
