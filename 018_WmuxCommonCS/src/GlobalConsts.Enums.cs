@@ -455,7 +455,7 @@ namespace WmuxCommonCS
             SetCommand, General, SetCommandAsync, VLANAdjustedParams, eGetActAlarmSiteDesc, eGetHistoryEvents, GetHistoryEvents = eGetHistoryEvents,
             eSpectrumBinListRetrieved, eGetIduVlanData, eGetOduSfpPortsData, eOduHubBridgeModeRetrieved, ePortConnectionRetrieved,
             eAfterSyncLossThreshold, eSnmpDiscovery, eHssDiscoveryData, eRetrieveCrcData, eAfterCrcConfiguration, eRingConfigurationRetrieved,
-            eQoSConfigurationRetrieved, RetrieveQoSConfig = GET_QOS_DATA, OduVlanConfig = eQoSConfigurationRetrieved + 2, IduVlanMembershipConfig, GetHssLocalAssociatedNum,
+            eQoSConfigurationRetrieved, RetrieveQoSConfig = GET_QOS_DATA, OduVlanConfig = EhssConfig, IduVlanMembershipConfig = eQoSConfigurationRetrieved + 3, GetHssLocalAssociatedNum,
             GetHssRemoteDiscoveryTable, EthernetPortsConfig, RetrieveBridgeCollection, RetrieveRadioTxState, RetrieveRadioTxState2, CrcErrors,
             TransmitDrops, RetrieveEthernetPortsStatus, linkStateRestarts, CMI_MESSAGES, RetrieveScanEnv, ARA_SERVICES_LIST_LABEL_STATE, UPDATE_OS,
             UPGRADE_DATA, PERF_ALARMS, ADVANCED_ALARMS, ODU_SPECIFIC_ATTRIBUTES_INITIAL, eQEssentialData = AgentVersionQuery, eQEth = ODU_SPECIFIC_ATTRIBUTES_INITIAL + 2, eQTDM, eDiagnostics, MIB_GENERAL,

@@ -5,6 +5,7 @@ Imports BraveRo
 Imports SeltaVel
 Imports WmuxBusinessLogic
 Imports WmuxCommonCS
+Imports WmuxDALIntefaces
 Imports Xunit
 
 ''' <summary>
@@ -50,12 +51,71 @@ Public Class LinkSeries2000Tests
                                        If Not Application.OpenForms.Cast(Of Form)().Any(Function(f) f.Visible AndAlso f.GetType().Name = "DialogForm") Then Return False
                                        file = Path.Combine(Path.GetTempPath(), "link2000.backup")
                                        IO.File.Delete(file)
-                                       save.FileName = file
+                                       Member(Of ComboBox)(save, "fileNameComboBox").Text = file
                                        Member(Of Button)(save, "openSaveButton").PerformClick()
                                        Return True
                                    End Function))
         Assert.True(m_link.WaitFor(Function() IO.File.Exists(file), 90), String.Join(" | ", m_link.Messages))
         m_link.CloseDialogs()
+    End Sub
+
+    ''' <summary>Active Alarms lists the alarms of the unit's current-alarm table.</summary>
+    <Fact>
+    Public Sub ActiveAlarmsListsTheUnitsAlarms()
+        Dim alarms As frmActiveAlarms = m_link.OpenFromMenu(Of frmActiveAlarms)(Function() Member(Of ToolStripMenuItem)(m_link.Screen, "mnuLocalActiveAlarms"))
+        Assert.True(m_link.WaitFor(Function() alarms.lstActiveAlarms.Items.Count = 3, 60), m_link.Ui(Function() alarms.lstActiveAlarms.Items.Count.ToString()))
+        Assert.Contains("Alarm 2", m_link.Ui(Function() String.Join("|", alarms.lstActiveAlarms.Items.Cast(Of ListViewItem)().SelectMany(Function(i) i.SubItems.Cast(Of ListViewItem.ListViewSubItem)()).Select(Function(i) i.Text))))
+        m_link.CloseDialogs()
+    End Sub
+
+    ''' <summary>The performance monitor's Get shows the unit's interface rows.</summary>
+    <Fact>
+    Public Sub PerformanceMonitorShowsTheUnitsInterfaces()
+        Dim monitor As frmPerformanceMonitor2000 = m_link.OpenFromMenu(Of frmPerformanceMonitor2000)(Function() Member(Of ToolStripMenuItem)(m_link.Screen, "mnuToolsPM"))
+        Assert.True(m_link.WaitFor(Function() monitor.tbbUpload.Enabled, 60))
+        m_link.Post(Sub() monitor.tbbUpload.PerformClick())
+        Assert.True(m_link.WaitFor(Function() monitor.LvwPM.Items.Count > 0, 60))
+        m_link.CloseDialogs()
+    End Sub
+
+    ''' <summary>Get Diagnostics builds its step list for the link (its Get stops at the model's
+    ''' eRetrieve* interrupts, which 019 does not handle).</summary>
+    <Fact>
+    Public Sub DiagnosticsListsTheLinksSteps()
+        Dim diagnostics As frmGetDiagnostics = m_link.OpenFromMenu(Of frmGetDiagnostics)(Function() Member(Of ToolStripMenuItem)(m_link.Screen, "mnuHelpInfo"))
+        Try
+            Assert.True(m_link.WaitFor(Function() Member(Of ListView)(diagnostics, "lvwCollect").Items.Count > 0))
+        Finally
+            m_link.CloseDialogs()
+        End Try
+    End Sub
+
+    ''' <summary>The ODU VLAN dialog loads the unit's port configuration and OK applies the egress mode chosen.</summary>
+    <Fact>
+    Public Sub OduVlanDialogLoadsAndApplies()
+        Dim vlan As frmOduVlanConfiguration = Nothing
+        m_link.Post(Sub()
+                        vlan = New frmOduVlanConfiguration(GlobalConsts.eCommunityType.LOCAL, False)
+                        vlan.ShowDialog()
+                    End Sub)
+        Dim egress As ComboBox = Nothing
+        Assert.True(m_link.WaitFor(Function()
+                                       egress = Member(Of ComboBox)(vlan, "cbxEgressPort")
+                                       Return egress.SelectedValue IsNot Nothing
+                                   End Function, 60), String.Join(" | ", m_link.Messages))
+        Dim mode As Integer
+        m_link.Ui(Sub()
+                      egress.SelectedIndex = 1
+                      mode = CInt(egress.SelectedValue)
+                      Member(Of NumericalTextBox)(vlan, "m_EgressVLANId").Value = 100
+                      Member(Of NumericalTextBox)(vlan, "m_EgressVLANPriority").Value = 3
+                  End Sub)
+        m_link.Post(Sub() Member(Of Button)(vlan, "btSave").PerformClick())
+        Try
+            Assert.True(m_link.WaitFor(Function() m_link.Unit.Get("winlink1000OduSrvVlanEgressMode") = mode.ToString(), 30), String.Join(" | ", m_link.Messages))
+        Finally
+            m_link.CloseDialogs()
+        End Try
     End Sub
 
     ''' <summary>A control, menu item or field that a form keeps private.</summary>
@@ -76,11 +136,34 @@ Public NotInheritable Class SeltaVelLink2000
     Inherits SeltaVelLink
 
     Public Sub New()
-        MyBase.New("odu2KIntegratedAntenna", "20", "97", "127.0.0.1")
+        MyBase.New("odu2KIntegratedAntenna", "20", "97", "127.0.0.1",
+                   "winlink1000OduAirComboNumberOfSubBands=2", "winlink1000OduAirComboSwitchSubBand=1",
+                   "winlink1000OduAirComboSubBandId.0=1", "winlink1000OduAirComboSubBandDescription.0=5.8 GHz", "winlink1000OduAirComboSubBandInstallFreq.0=5745",
+                   "winlink1000OduAirComboSubBandAdminState.0=1", "winlink1000OduAirComboSubBandInstallationAllowed.0=1",
+                   "winlink1000OduAirComboSubBandId.1=2", "winlink1000OduAirComboSubBandDescription.1=5.4 GHz", "winlink1000OduAirComboSubBandInstallFreq.1=5480",
+                   "winlink1000OduAirComboSubBandAdminState.1=0", "winlink1000OduAirComboSubBandInstallationAllowed.1=1",
+                   "winlink1000OduAgnCurrAlarmText.1=Alarm 1", "winlink1000OduAgnCurrAlarmText.2=Alarm 2", "winlink1000OduAgnCurrAlarmText.3=Alarm 3")
     End Sub
 End Class
 
 <CollectionDefinition("SeltaVel link 2000")>
 Public Class SeltaVelLink2000Collection
     Implements ICollectionFixture(Of SeltaVelLink2000)
+End Class
+
+''' <summary>The singleton services the dialogs' backup asks the host for (016's factory holds 008's FTP logger).</summary>
+Friend NotInheritable Class FtpLoggerFactory
+    Implements ISingletoneServiceFactory
+
+    Private ReadOnly m_logger As New WmuxDALCommon.FtpLoggerService()
+
+    Public Function Service(Of T As {Class, ISingletoneService})() As T Implements ISingletoneServiceFactory.Service
+        Return TryCast(m_logger, T)
+    End Function
+
+    Public Sub RemoveAllServices() Implements ISingletoneServiceFactory.RemoveAllServices
+    End Sub
+
+    Public Sub RemoveService(Of T As ISingletoneService)() Implements ISingletoneServiceFactory.RemoveService
+    End Sub
 End Class

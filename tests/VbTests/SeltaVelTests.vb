@@ -364,14 +364,14 @@ Public Class SeltaVelLink
         Me.New("oduIntegratedAntenna", "7", "95", "192.0.2.10")
     End Sub
 
-    ''' <summary>A link of another product and release (its unit's own address given).</summary>
-    Protected Sub New(ByVal product As String, ByVal version As String, ByVal minorVersion As String, ByVal address As String)
+    ''' <summary>A link of another product and release (its unit's own address and further values, NAME=VALUE, given).</summary>
+    Protected Sub New(ByVal product As String, ByVal version As String, ByVal minorVersion As String, ByVal address As String, ByVal ParamArray unitValues As String())
         WpfTypesForMono.Offer()
-        Start(product, version, minorVersion, address)
+        Start(product, version, minorVersion, address, unitValues)
     End Sub
 
     <MethodImpl(MethodImplOptions.NoInlining)>
-    Private Sub Start(ByVal product As String, ByVal version As String, ByVal minorVersion As String, ByVal address As String)
+    Private Sub Start(ByVal product As String, ByVal version As String, ByVal minorVersion As String, ByVal address As String, ByVal unitValues As String())
         Unit = New UnitAgent(New UnitOptions With {
             .Port = 0,
             .MibFile = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Files", "Mib.txt"),
@@ -403,6 +403,9 @@ Public Class SeltaVelLink
         Unit.Set("winlink1000OduAdmMask", "255.255.255.0")
         Unit.Set("winlink1000OduAdmGateway", "192.0.2.1")
         Unit.Set("winlink1000OduAgnNTPCfgTimeServerIP", "192.0.2.1")
+        For Each value As String In unitValues
+            Unit.Set(value.Split("="c)(0), value.Substring(value.IndexOf("="c) + 1))
+        Next
         Unit.Start()
 
         Settings = FakeSettings.Create()
@@ -563,9 +566,10 @@ Public Class SeltaVelLink
         Implements IServiceLocator
 
         Private ReadOnly m_administration As New AppAdministrationService()
+        Private ReadOnly m_singletons As New FtpLoggerFactory()
 
         Public Function ServiceFactory(Of T As {Class, IServiceFactory})() As T Implements IServiceLocator.ServiceFactory
-            Return TryCast(m_administration, T)
+            Return If(TryCast(m_administration, T), TryCast(m_singletons, T))
         End Function
     End Class
 End Class
