@@ -55,27 +55,36 @@ Public Class LinkSeries2000Tests
                                        Member(Of Button)(save, "openSaveButton").PerformClick()
                                        Return True
                                    End Function))
-        Assert.True(m_link.WaitFor(Function() IO.File.Exists(file), 90), String.Join(" | ", m_link.Messages))
-        m_link.CloseDialogs()
+        Try
+            Assert.True(m_link.WaitFor(Function() IO.File.Exists(file), 90), String.Join(" | ", m_link.Messages))
+        Finally
+            m_link.CloseDialogs()
+        End Try
     End Sub
 
     ''' <summary>Active Alarms lists the alarms of the unit's current-alarm table.</summary>
     <Fact>
     Public Sub ActiveAlarmsListsTheUnitsAlarms()
         Dim alarms As frmActiveAlarms = m_link.OpenFromMenu(Of frmActiveAlarms)(Function() Member(Of ToolStripMenuItem)(m_link.Screen, "mnuLocalActiveAlarms"))
-        Assert.True(m_link.WaitFor(Function() alarms.lstActiveAlarms.Items.Count = 3, 60), m_link.Ui(Function() alarms.lstActiveAlarms.Items.Count.ToString()))
-        Assert.Contains("Alarm 2", m_link.Ui(Function() String.Join("|", alarms.lstActiveAlarms.Items.Cast(Of ListViewItem)().SelectMany(Function(i) i.SubItems.Cast(Of ListViewItem.ListViewSubItem)()).Select(Function(i) i.Text))))
-        m_link.CloseDialogs()
+        Try
+            Assert.True(m_link.WaitFor(Function() alarms.lstActiveAlarms.Items.Count = 3, 60), m_link.Ui(Function() alarms.lstActiveAlarms.Items.Count.ToString()))
+            Assert.Contains("Alarm 2", m_link.Ui(Function() String.Join("|", alarms.lstActiveAlarms.Items.Cast(Of ListViewItem)().SelectMany(Function(i) i.SubItems.Cast(Of ListViewItem.ListViewSubItem)()).Select(Function(i) i.Text))))
+        Finally
+            m_link.CloseDialogs()
+        End Try
     End Sub
 
     ''' <summary>The performance monitor's Get shows the unit's interface rows.</summary>
     <Fact>
     Public Sub PerformanceMonitorShowsTheUnitsInterfaces()
         Dim monitor As frmPerformanceMonitor2000 = m_link.OpenFromMenu(Of frmPerformanceMonitor2000)(Function() Member(Of ToolStripMenuItem)(m_link.Screen, "mnuToolsPM"))
-        Assert.True(m_link.WaitFor(Function() monitor.tbbUpload.Enabled, 60))
-        m_link.Post(Sub() monitor.tbbUpload.PerformClick())
-        Assert.True(m_link.WaitFor(Function() monitor.LvwPM.Items.Count > 0, 60))
-        m_link.CloseDialogs()
+        Try
+            Assert.True(m_link.WaitFor(Function() monitor.tbbUpload.Enabled, 60), "Get enabled")
+            m_link.Post(Sub() monitor.tbbUpload.PerformClick())
+            Assert.True(m_link.WaitFor(Function() monitor.LvwPM.Items.Count > 0, 60), String.Join(" | ", m_link.Messages))
+        Finally
+            m_link.CloseDialogs()
+        End Try
     End Sub
 
     ''' <summary>Get Diagnostics builds its step list for the link (its Get stops at the model's
