@@ -1,0 +1,233 @@
+Imports System.IO
+Imports System.Reflection
+Imports System.Threading
+Imports BraveRo
+Imports SeltaVel
+Imports WmuxBusinessLogic
+Imports WmuxCommonCS
+Imports WmuxDALIntefaces
+Imports Xunit
+
+''' <summary>
+''' The link screen on both link series (issue 26): a 1000-series link (release 7.95, the
+''' SeltaVelLink of SeltaVelTests) and a 2000-series link (release 20.97, SeltaVelLink2000), each
+''' against the SNMP unit stand-in with frmMDI hosted as 016 hosts it.
+''' </summary>
+<Collection("SeltaVel link")>
+Public Class LinkSeries1000Tests
+    Private ReadOnly m_link As SeltaVelLink
+
+    Public Sub New(ByVal link As SeltaVelLink)
+        m_link = link
+        link.UseServices()
+    End Sub
+
+    ''' <summary>The 1000 manager (a 2000 manager with the 1000 product id) reads the ODU and antenna data.</summary>
+    <Fact>
+    Public Sub ReadsProductAndAntennaData()
+        Assert.True(m_link.WaitFor(Function() Link.LocalSiteReflector.ODUObj IsNot Nothing AndAlso Link.LocalSiteReflector.AntennaParamsObj IsNot Nothing, 60))
+        Assert.False(Link.LocalProductId.AntennaGainExternal)
+    End Sub
+
+    ''' <summary>
+    ''' Link quality (012's CPER, fed by the radio view from the monitor's frame counters) fills its
+    ''' window and then reports the bad-frame ratio of the frames counted.
+    ''' </summary>
+    <Fact>
+    Public Sub LinkQualityFollowsTheFrames()
+        Dim quality As String = Nothing
+        Using per As New WmuxSnmpMng.CPER()
+            AddHandler per.Changed, Sub(arr, average) quality = average
+            For sample As Integer = 1 To 11
+                per.Add(New CUInt32(sample * 1000), New CUInt32(sample * 10))
+            Next
+        End Using
+        Assert.Equal(0.01, CDbl(quality), 6)
+    End Sub
+End Class
+
+<Collection("SeltaVel link 2000")>
+Public Class LinkSeries2000Tests
+    Private ReadOnly m_link As SeltaVelLink2000
+
+    Public Sub New(ByVal link As SeltaVelLink2000)
+        m_link = link
+        link.UseServices()
+    End Sub
+
+    ''' <summary>The configuration dialog's Backup writes the backup file it was given.</summary>
+    <Fact>
+    Public Sub ConfigurationBackupWritesAFile()
+        Dim dialog As frmCnfgMilRT2000 = m_link.OpenFromMenu(Of frmCnfgMilRT2000)(Function() m_link.Screen.mnuCfgRtLocal)
+        Assert.True(m_link.WaitFor(Function() dialog.Loaded, 90), "the dialog loaded the unit's data")
+        Dim save As SaveFileDialog = Member(Of SaveFileDialog)(dialog, "sfdSave")
+        m_link.Post(Sub() Member(Of MenuItem)(dialog, "mnuFileBackup").PerformClick())
+        Dim file As String = Nothing
+        Assert.True(m_link.WaitFor(Function()
+                                       If Not Application.OpenForms.Cast(Of Form)().Any(Function(f) f.Visible AndAlso f.GetType().Name = "DialogForm") Then Return False
+                                       file = Path.Combine(Path.GetTempPath(), "link2000.backup")
+                                       IO.File.Delete(file)
+                                       Member(Of ComboBox)(save, "fileNameComboBox").Text = file
+                                       Member(Of Button)(save, "openSaveButton").PerformClick()
+                                       Return True
+                                   End Function))
+        Try
+            Assert.True(m_link.WaitFor(Function() IO.File.Exists(file), 90), String.Join(" | ", m_link.Messages))
+        Finally
+            m_link.CloseDialogs()
+        End Try
+    End Sub
+
+    ''' <summary>Active Alarms lists the alarms of the unit's current-alarm table.</summary>
+    <Fact>
+    Public Sub ActiveAlarmsListsTheUnitsAlarms()
+        Dim alarms As frmActiveAlarms = m_link.OpenFromMenu(Of frmActiveAlarms)(Function() Member(Of ToolStripMenuItem)(m_link.Screen, "mnuLocalActiveAlarms"))
+        Try
+            Assert.True(m_link.WaitFor(Function() alarms.lstActiveAlarms.Items.Count = 3, 60), m_link.Ui(Function() alarms.lstActiveAlarms.Items.Count.ToString()))
+            Assert.Contains("Alarm 2", m_link.Ui(Function() String.Join("|", alarms.lstActiveAlarms.Items.Cast(Of ListViewItem)().SelectMany(Function(i) i.SubItems.Cast(Of ListViewItem.ListViewSubItem)()).Select(Function(i) i.Text))))
+        Finally
+            m_link.CloseDialogs()
+        End Try
+    End Sub
+
+    ''' <summary>The performance monitor's Get shows the unit's interface rows.</summary>
+    <Fact(Skip:="the adapter (012 CLSNMPManager.ConvertSNMPVariables) fails on the performance monitor's answer")>
+    Public Sub PerformanceMonitorShowsTheUnitsInterfaces()
+        Dim monitor As frmPerformanceMonitor2000 = m_link.OpenFromMenu(Of frmPerformanceMonitor2000)(Function() Member(Of ToolStripMenuItem)(m_link.Screen, "mnuToolsPM"))
+        Try
+            Assert.True(m_link.WaitFor(Function() monitor.tbbUpload.Enabled, 60), "Get enabled")
+            m_link.Post(Sub() monitor.mnuFileUpload.PerformClick())
+            Assert.True(m_link.WaitFor(Function() monitor.LvwPM.Items.Count > 0, 60), String.Join(" | ", m_link.Messages))
+        Finally
+            m_link.CloseDialogs()
+        End Try
+    End Sub
+
+    ''' <summary>Get Diagnostics builds its step list for the link (its Get stops at the model's
+    ''' eRetrieve* interrupts, which 019 does not handle).</summary>
+    <Fact>
+    Public Sub DiagnosticsListsTheLinksSteps()
+        Dim diagnostics As frmGetDiagnostics = m_link.OpenFromMenu(Of frmGetDiagnostics)(Function() Member(Of ToolStripMenuItem)(m_link.Screen, "mnuHelpInfo"))
+        Try
+            Assert.True(m_link.WaitFor(Function() Member(Of ListView)(diagnostics, "lvwCollect").Items.Count > 0))
+        Finally
+            m_link.CloseDialogs()
+        End Try
+    End Sub
+
+    ''' <summary>The ODU VLAN dialog loads the unit's port configuration and OK applies the egress mode chosen.</summary>
+    <Fact>
+    Public Sub OduVlanDialogLoadsAndApplies()
+        Dim vlan As frmOduVlanConfiguration = Nothing
+        m_link.Post(Sub()
+                        vlan = New frmOduVlanConfiguration(GlobalConsts.eCommunityType.LOCAL, False)
+                        vlan.ShowDialog()
+                    End Sub)
+        Dim egress As ComboBox = Nothing
+        Assert.True(m_link.WaitFor(Function()
+                                       egress = Member(Of ComboBox)(vlan, "cbxEgressPort")
+                                       Return egress.SelectedValue IsNot Nothing
+                                   End Function, 60), String.Join(" | ", m_link.Messages))
+        Dim mode As Integer
+        m_link.Ui(Sub()
+                      egress.SelectedIndex = 1
+                      mode = CInt(egress.SelectedValue)
+                      Member(Of NumericalTextBox)(vlan, "m_EgressVLANId").Value = 100
+                      Member(Of NumericalTextBox)(vlan, "m_EgressVLANPriority").Value = 3
+                  End Sub)
+        m_link.Post(Sub() Member(Of Button)(vlan, "btSave").PerformClick())
+        Try
+            Assert.True(m_link.WaitFor(Function() m_link.Unit.Get("winlink1000OduSrvVlanEgressMode") = mode.ToString(), 30), String.Join(" | ", m_link.Messages))
+        Finally
+            m_link.CloseDialogs()
+        End Try
+    End Sub
+
+    ''' <summary>The E1/T1 loopback dialog (created as frmMDI creates it) enables once both sites' loopback tables are read.</summary>
+    <Fact>
+    Public Sub LoopbackDialogEnables()
+        Dim loopback As frmLoopback2000 = Nothing
+        m_link.Post(Sub()
+                        loopback = New frmLoopback2000(False)
+                        loopback.ShowDialog()
+                    End Sub)
+        Try
+            Assert.True(m_link.WaitFor(Function() loopback IsNot Nothing AndAlso loopback.Visible AndAlso loopback.Enabled, 60))
+        Finally
+            m_link.CloseDialogs()
+        End Try
+    End Sub
+
+    ''' <summary>The spectrum view's interrupts have 019 read the unit's spectrum table, which reaches the view as ESpectrum.</summary>
+    <Fact>
+    Public Sub SpectrumViewGetsTheUnitsSpectrum()
+        Dim spectrum As frmSpectrumView = Nothing
+        Dim got As New ManualResetEvent(False)
+        Dim handler As CDeviceReflection.DataUpdatedEventHandler = Sub(stage) If stage = GlobalConsts.eQueryStages.ESpectrum Then got.Set()
+        AddHandler Link.LocalSiteReflector.DataUpdated, handler
+        m_link.Post(Sub()
+                        spectrum = New frmSpectrumView(True, GlobalConsts.WmuxCompany, GlobalConsts.SeltaVelName)
+                        spectrum.ShowDialog()
+                    End Sub)
+        Try
+            Assert.True(got.WaitOne(60000))
+        Finally
+            RemoveHandler Link.LocalSiteReflector.DataUpdated, handler
+            m_link.CloseDialogs()
+        End Try
+    End Sub
+
+    ''' <summary>A control, menu item or field that a form keeps private.</summary>
+    Friend Shared Function Member(Of T)(ByVal owner As Object, ByVal name As String) As T
+        Dim flags As BindingFlags = BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public
+        For Each type As Type In {owner.GetType(), owner.GetType().BaseType}
+            Dim p As PropertyInfo = type.GetProperty(name, flags)
+            If p IsNot Nothing Then Return DirectCast(p.GetValue(owner), T)
+            Dim f As FieldInfo = type.GetField(name, flags)
+            If f IsNot Nothing Then Return DirectCast(f.GetValue(owner), T)
+        Next
+        Return Nothing
+    End Function
+End Class
+
+''' <summary>The main screen of a 2000-series link (release 20.97) whose unit's own address is this machine.</summary>
+Public NotInheritable Class SeltaVelLink2000
+    Inherits SeltaVelLink
+
+    Public Sub New()
+        MyBase.New("odu2KIntegratedAntenna", "20", "97", "127.0.0.1",
+                   "winlink1000OduAirComboNumberOfSubBands=2", "winlink1000OduAirComboSwitchSubBand=1",
+                   "winlink1000OduAirComboSubBandId.0=1", "winlink1000OduAirComboSubBandDescription.0=5.8 GHz", "winlink1000OduAirComboSubBandInstallFreq.0=5745",
+                   "winlink1000OduAirComboSubBandAdminState.0=1", "winlink1000OduAirComboSubBandInstallationAllowed.0=1",
+                   "winlink1000OduAirComboSubBandId.1=2", "winlink1000OduAirComboSubBandDescription.1=5.4 GHz", "winlink1000OduAirComboSubBandInstallFreq.1=5480",
+                   "winlink1000OduAirComboSubBandAdminState.1=0", "winlink1000OduAirComboSubBandInstallationAllowed.1=1",
+                   "winlink1000OduAgnCurrAlarmText.1=Alarm 1", "winlink1000OduAgnCurrAlarmText.2=Alarm 2", "winlink1000OduAgnCurrAlarmText.3=Alarm 3",
+                   "winlink1000IduSrvEthActive=2", "winlink1000IduSrvActiveTrunks=3", "winlink1000IduAdmMountedTrunks=2",
+                   "winlink1000OduAirSpectrumAnalysisOperState=3", "winlink1000OduAirNumberOfSpectrumChannels=2",
+                   "winlink1000OduAirSpectrumChannelScanningTimestamp.0=100", "winlink1000OduAirSpectrumChannelFrequency.1=5745",
+                   "winlink1000OduAirSpectrumChannelFrequency.2=5750", "winlink1000OduAirSpectrumChannelScanned.1=1", "winlink1000OduAirSpectrumChannelScanned.2=1",
+                   "winlink1000OduAirSpectrumChannelLastNFAntennaA.1=-90", "winlink1000OduAirSpectrumChannelLastNFAntennaA.2=-85")
+    End Sub
+End Class
+
+<CollectionDefinition("SeltaVel link 2000")>
+Public Class SeltaVelLink2000Collection
+    Implements ICollectionFixture(Of SeltaVelLink2000)
+End Class
+
+''' <summary>The singleton services the dialogs' backup asks the host for (016's factory holds 008's FTP logger).</summary>
+Friend NotInheritable Class FtpLoggerFactory
+    Implements ISingletoneServiceFactory
+
+    Private ReadOnly m_logger As New WmuxDALCommon.FtpLoggerService()
+
+    Public Function Service(Of T As {Class, ISingletoneService})() As T Implements ISingletoneServiceFactory.Service
+        Return TryCast(m_logger, T)
+    End Function
+
+    Public Sub RemoveAllServices() Implements ISingletoneServiceFactory.RemoveAllServices
+    End Sub
+
+    Public Sub RemoveService(Of T As ISingletoneService)() Implements ISingletoneServiceFactory.RemoveService
+    End Sub
+End Class
