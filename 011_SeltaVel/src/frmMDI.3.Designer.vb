@@ -112,6 +112,7 @@ Partial Public Class frmMDI
         Me.mnuClearCounters = New System.Windows.Forms.ToolStripMenuItem()
         Me.mnuLoopback = New System.Windows.Forms.ToolStripMenuItem()
         Me.mnuEstimateEthernet = New System.Windows.Forms.ToolStripMenuItem()
+        Me.mnuChat = New System.Windows.Forms.ToolStripMenuItem()
         Me.ToolStripSeparator5 = New System.Windows.Forms.ToolStripSeparator()
         Me.mnuReset = New System.Windows.Forms.ToolStripMenuItem()
         Me.mnuResetLocalRT = New WmuxCommonCS.CMenuStripItem(Me.components)
@@ -977,7 +978,7 @@ Partial Public Class frmMDI
         '
         'mnuTools
         '
-        Me.mnuTools.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.mnuToolsPM, Me.mnuActiveAlarms, Me.mnuHistoryEvents, Me.mnuSoftwareUpgrade, Me.mnuComboConfiguration, Me.mnuSpectrumView, Me.ToolStripSeparator3, Me.mnuPassword, Me.mnuEvtLog, Me.ToolStripSeparator4, Me.mnuPreferences})
+        Me.mnuTools.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.mnuToolsPM, Me.mnuActiveAlarms, Me.mnuHistoryEvents, Me.mnuSoftwareUpgrade, Me.mnuComboConfiguration, Me.mnuSpectrumView, Me.ToolStripSeparator3, Me.mnuPassword, Me.mnuEvtLog, Me.ToolStripSeparator4, Me.mnuPreferences, Me.mnuChat})
         Me.mnuTools.Name = "mnuTools"
         Me.mnuTools.Size = New System.Drawing.Size(48, 20)
         Me.mnuTools.Text = "&Tools"
@@ -1115,6 +1116,12 @@ Partial Public Class frmMDI
         Me.mnuLoopback.Size = New System.Drawing.Size(209, 22)
         Me.mnuLoopback.Tag = "frmMDITxt_mnuLoopback"
         Me.mnuLoopback.Text = "&Loopbacks..."
+        '
+        'mnuChat
+        '
+        Me.mnuChat.Name = "mnuChat"
+        Me.mnuChat.Size = New System.Drawing.Size(209, 22)
+        Me.mnuChat.Text = "&Chat"
         '
         'mnuEstimateEthernet
         '

@@ -449,7 +449,16 @@ Partial Public Class frmMDI
         End If
     End Sub
 
+    ' The chat of the 2000 link: 019 holds its model when the unit supports chat, and 023's
+    ' controller joins it to the chat form (one window at a time).
     Private Sub RunChat()
+        If DeviceManager Is Nothing OrElse DeviceManager.ChatDataModel Is Nothing OrElse WmuxMVCControllers.CChatDataController.IsOpened Then Exit Sub
+        Dim l_chat As New frmChat()
+        l_chat.SetController(New WmuxMVCControllers.CChatDataController(DeviceManager.ChatDataModel, l_chat))
+    End Sub
+
+    Private Sub mnuChat_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuChat.Click
+        RunChat()
     End Sub
 
 #End Region

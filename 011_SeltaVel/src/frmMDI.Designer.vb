@@ -54,6 +54,7 @@ Partial Class frmMDI
     Friend WithEvents mnuClearCounters As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents mnuLoopback As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents mnuEstimateEthernet As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuChat As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents ToolStripSeparator5 As System.Windows.Forms.ToolStripSeparator
     Friend WithEvents mnuReset As System.Windows.Forms.ToolStripMenuItem
 End Class

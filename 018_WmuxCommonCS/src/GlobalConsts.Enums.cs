@@ -89,7 +89,7 @@ namespace WmuxCommonCS
             eRetrieveIduVlanMembership, eRetrievePortConnection, eRetrieveOduVlan, eRetrieveOduVlanSfpPorts, eRetrieveOduHubBridgeMode,
             eRetrieveHssEthDiscovery, eRetrieveSnmpDiscoveryOperMode, PRE_SPECTRUM, HQOS, BRIDGE_COLLECTION, ODU_PORT_VLAN_CONFIGURATIONS,
             IDU_PORT_VLAN_MEMBERSHIP, RADIO_TX_STATE, RADIO_TX_STATE2, CRC_ERRORS, TRANSMIT_DROPS, ETHERNET_PORTS_STATUS, SITE_DISCOVERY_PROCESS,
-            linkStateRestart, CMI_MESSAGES, LoadEventsLog, UpdateLinkStatus, eSendChat }
+            linkStateRestart, CMI_MESSAGES, LoadEventsLog, UpdateLinkStatus, eSendChat = GET_CHAT_DATA }
         public enum eBusinessLogicTypes { eNone, none = eNone, eNORMAL_TYPE, BLUI, eSingle, eMulti, SwuPrimaryNmsMode,
             SwuReceiveHardwareManufacturingList, MULTIPLE_ATTR_GET, SIMPLE_GET, PERIODIC_ATTR_SET, HBS, Data, SoftwareUpgrade, BLMQueryResponse,
             BLUpdateOnce, blInit, Init, UI, GeneralConfigurationBL, SNMPGet, SNMPSet, eBLT_WMUX_CLIENT, Utility, Configuration, SERVICE_BL,
@@ -463,10 +463,10 @@ namespace WmuxCommonCS
             GET_PM, SET_THRESHOLDS_APM, APM_MANAGER, GetActiveAlarmsTable, SetSignalQuality, ePreSpectrumData, eSpectrumData, Stage0_Q,
             Stage102_Q, CpeRemoteStaticIp, eQueryStage5, eQueryStage7, eQueryStageIdle,
             eQueryStageBATCH_SET_DONE, eQueryStageBATCH_GET_DONE, eQueryStageGeneveRing, eQueryStageEX8, eQueryStageEX4, eQueryStage8,
-            eQueryStageStatus, eChatMessageUpdate,
+            eQueryStageStatus, eChatMessageUpdate = ChatData,
             // The SNMP adapter's (012) own detection read, answered through its DetectionResponse
             // event; a stage apart from the data layer's DetectionStage, whose answers go to the service.
-            Detection,
+            Detection = eQueryStageStatus + 2,
             // The agent version read that the point-to-point manager (019) calls "Connected".
             Connected = eQUERY_AGENT_VERSION,
             // The detection stages under the names 019's ProjectDetector gives them; the query catalogue

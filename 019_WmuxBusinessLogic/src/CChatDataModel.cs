@@ -159,9 +159,7 @@ namespace WmuxBusinessLogic
             get
             {
                 ICollection<CChatMessage> listOfValues = m_messages.Values;
-                // The dictionary's value collection is not a List<string>, so this cast throws
-                // InvalidCastException on every call.
-                return (List<string>)listOfValues;
+                return new List<CChatMessage>(listOfValues).ConvertAll(l_msg => l_msg.ToString());
             }
         }
 

@@ -53,8 +53,7 @@ namespace WmuxBusinessLogic
                 // through m_CbwLocalMIBAttrIndices and m_CbwRemoteMIBAttrIndices. Entries that
                 // pass null have only the one index table given.
                 m_OIDMappingTable.Add(BLConsts.eObjFields.eFCHANNELS_FreqAdminState, new AttributeWrapper(GlobalConsts.eQueryStages.Stage2_Q, ATTR_CHANNELS_FREQ_ADMIN_STATE, m_CbwLocalMIBAttrIndices, m_CbwRemoteMIBAttrIndices, 2L));
-                // Only a local index table is given here. The chat output entry further down uses
-                // the same local channels table but also adds m_ChannelsRemoteMIBAttrIndices.
+                // Only a local index table is given here.
                 m_OIDMappingTable.Add(BLConsts.eObjFields.eFCHANNELS_FreqDefault, new AttributeWrapper(GlobalConsts.eQueryStages.Stage9_Q, ATTR_CHANNELS_FREQ_DEFAULT, m_ChannelsLocalMIBAttrIndices, null, 2L));
                 m_OIDMappingTable.Add(BLConsts.eObjFields.eFProductName, new AttributeWrapper(GlobalConsts.eQueryStages.Stage1_Q, ATTR_PRODUCT_NAME, m_BasicMIBAttrIndices, null, 2L));
                 m_OIDMappingTable.Add(BLConsts.eObjFields.eFDfsType, new AttributeWrapper(GlobalConsts.eQueryStages.Stage1_Q, ATTR_DFS_TYPE, m_BasicMIBAttrIndices, null, 4L));
@@ -127,9 +126,10 @@ namespace WmuxBusinessLogic
                 m_OIDMappingTable.Add(BLConsts.eObjFields.eFODUCBW_ATDDConflict, new AttributeWrapper(GlobalConsts.eQueryStages.Stage2_Q, ATTR_ODU_CBW_ATDD_CONFLICT, m_CbwLocalMIBAttrIndices, m_CbwRemoteMIBAttrIndices, 64L));
                 // Chat input and output share the 262144L level but not the stage or index tables.
                 // Input is on Stage0_Q with basic indices. Output is on Stage50_Q with the local
-                // and remote channels tables.
+                // and remote chat row tables.
                 m_OIDMappingTable.Add(BLConsts.eObjFields.eFODUChatInputData, new AttributeWrapper(GlobalConsts.eQueryStages.Stage0_Q, ATTR_ODU_CHAT_INPUT_DATA, m_BasicMIBAttrIndices, null, 262144L));
-                m_OIDMappingTable.Add(BLConsts.eObjFields.eFODUChatOutputData, new AttributeWrapper(GlobalConsts.eQueryStages.Stage50_Q, ATTR_ODU_CHAT_OUTPUT_DATA, m_ChannelsLocalMIBAttrIndices, m_ChannelsRemoteMIBAttrIndices, 262144L));
+                m_OIDMappingTable.Add(BLConsts.eObjFields.TYPING_IN_PROCESS, new AttributeWrapper(GlobalConsts.eQueryStages.Stage0_Q, ATTR_ODU_CHAT_TYPING_IN_PROGRESS, m_BasicMIBAttrIndices, null, 262144L));
+                m_OIDMappingTable.Add(BLConsts.eObjFields.eFODUChatOutputData, new AttributeWrapper(GlobalConsts.eQueryStages.Stage50_Q, ATTR_ODU_CHAT_OUTPUT_DATA, m_chatDataLocalMIBAttrIndices, m_chatDataRemoteMIBAttrIndices, 262144L));
 
                 m_OIDMappingTable.Add(BLConsts.eObjFields.eFRINGSUPPORT, new AttributeWrapper(GlobalConsts.eQueryStages.Stage1_Q, ATTR_RING_SUPPORT, m_BasicMIBAttrIndices, null, 256L));
                 m_OIDMappingTable.Add(BLConsts.eObjFields.eFHUBMODE, new AttributeWrapper(GlobalConsts.eQueryStages.Stage1_Q, ATTR_HUB_MODE, m_BasicMIBAttrIndices, null, 1L));

@@ -433,6 +433,8 @@ namespace WmuxBusinessLogic
                 m_ARAServicesMIBAttrIndices = new List<string>();
                 m_ChannelsLocalMIBAttrIndices = new List<string>();
                 m_ChannelsRemoteMIBAttrIndices = new List<string>();
+                m_chatDataLocalMIBAttrIndices = new List<string>();
+                m_chatDataRemoteMIBAttrIndices = new List<string>();
 
                 m_TDMTxClockLoopbackMIBAttrIndices = new List<string>();
 

@@ -352,18 +352,19 @@ namespace WmuxBusinessLogic
 
         /// <summary>
         /// Stores the chat row indices for one side and schedules a repeat ChatData query for that
-        /// side. The list is kept by reference, so later changes by the caller are visible here.
-        /// Any type other than COMM_MASTER is treated as remote.
+        /// side (the rows that the ChatData stage reads). Any type other than COMM_MASTER is treated as remote.
         /// </summary>
         private void RetrieveChatData(GlobalConsts.eCommunityType p_communityType, List<string> p_indicesList)
         {
             if(p_communityType == GlobalConsts.eCommunityType.COMM_MASTER)
             {
-                m_chatDataLocalMIBAttrIndices = p_indicesList;
+                m_chatDataLocalMIBAttrIndices.Clear();
+                m_chatDataLocalMIBAttrIndices.AddRange(p_indicesList);
             }
             else
             {
-                m_chatDataRemoteMIBAttrIndices = p_indicesList;
+                m_chatDataRemoteMIBAttrIndices.Clear();
+                m_chatDataRemoteMIBAttrIndices.AddRange(p_indicesList);
             }
 
             SetRepairItem(GlobalConsts.eQueryStages.ChatData, (p_communityType == GlobalConsts.eCommunityType.COMM_MASTER));
@@ -430,12 +431,9 @@ namespace WmuxBusinessLogic
                     incompleteData = true;
                 }
 
-                // The loop runs up to the count of indices, but each position is kept only if the
-                // list contains that position as a string. For example, the list {"0","2"} has a
-                // count of 2, so position 1 is missing and marks the data incomplete.
                 for (int i = 0; i < chatDataMIBAttrIndices.Count; ++i)
                 {
-                    if (chatDataMIBAttrIndices.Contains(i.ToString()) &&
+                    if (attributeValues.ContainsKey(ATTR_ODU_CHAT_OUTPUT_DATA + chatDataMIBAttrIndices[i]) &&
                         !string.IsNullOrEmpty(attributeValues[ATTR_ODU_CHAT_OUTPUT_DATA + chatDataMIBAttrIndices[i]].ToString()))
                     {
                         chatDataValue = attributeValues[ATTR_ODU_CHAT_OUTPUT_DATA + chatDataMIBAttrIndices[i]].ToString();
