@@ -446,10 +446,19 @@ namespace WmuxDALImpl
 					InsertQueryToQueue(QueryStages.Combo, SessionId, GlobalConsts.eBusinessLogicTypes.eSNMP_TYPE);
 					queriesCounter = Support.Link32Supported ? 3 : 2;
 					break;
-				// The recent events dialog's counter.
+				// The recent events and active alarms dialogs: the events and alarms follow the interfaces
+				// table, in the kind of the request.
 				case BLConsts.eMPBLInterrupts.eHistoryEventsDataCounter:
 					InsertQueryToQueue(QueryStages.RecentEventsCounter, SessionId, GlobalConsts.eBusinessLogicTypes.eSNMP_TYPE);
 					queriesCounter = 1;
+					break;
+				case BLConsts.eMPBLInterrupts.eHistoryEventsData:
+					InsertQueryToQueue(QueryStages.InterfacesTable, SessionId, GlobalConsts.eBusinessLogicTypes.eSNMP_TYPE);
+					queriesCounter = 2;
+					break;
+				case BLConsts.eMPBLInterrupts.iActiveAlarms:
+					InsertQueryToQueue(QueryStages.ActiveAlarmsPre, SessionId, GlobalConsts.eBusinessLogicTypes.eSNMP_TYPE);
+					queriesCounter = 3;
 					break;
 				case BLConsts.eMPBLInterrupts.iGetSysUpTime:
 					InsertQueryToQueue(QueryStages.SysUpTimeQuery, SessionId);
@@ -734,12 +743,12 @@ namespace WmuxDALImpl
 						// interrupt that started the chain.
 						if (interrupType == BLConsts.eMPBLInterrupts.eHistoryEventsData)
 						{
-							InsertQueryToQueue(QueryStages.RecentEvents, SessionId);
+							InsertQueryToQueue(QueryStages.RecentEvents, SessionId, e.BLType);
 						}
 
 						if (interrupType == BLConsts.eMPBLInterrupts.iActiveAlarms)
 						{
-							InsertQueryToQueue(QueryStages.ActiveAlarms, SessionId);
+							InsertQueryToQueue(QueryStages.ActiveAlarms, SessionId, e.BLType);
 						}
 						break;
 					case QueryStages.RecentEventsCounter:
@@ -801,7 +810,7 @@ namespace WmuxDALImpl
 						// the alarms are not queried, and the error status is set on the event.
 						if (((ResponseTableEventArgs<Dictionary<int, SNMPVariables>>)e).MessageData.Count > 0)
 						{
-							InsertQueryToQueue(QueryStages.InterfacesTable, SessionId);
+							InsertQueryToQueue(QueryStages.InterfacesTable, SessionId, e.BLType);
 						}
 						else
 						{

@@ -23,7 +23,7 @@ namespace UnitTests
     /// layer that 019's CBLController creates at login, set up as in LoginFlowTests.
     /// </summary>
     [Collection("Caliburn IoC")]
-    public class BaseUnitDialogsTests : IDisposable
+    public partial class BaseUnitDialogsTests : IDisposable
     {
         private const int Wait = 30000;
         private readonly Dictionary<Type, object> _services = new Dictionary<Type, object>();
