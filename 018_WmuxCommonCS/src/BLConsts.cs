@@ -1099,7 +1099,7 @@ namespace WmuxCommonCS
                 HSS_ACT_NAME = 303, HssAssosiatedCU = 304, HssAssosiatedCUDescriptionIndex = 305, HSSChange = 306, HssDiscoverOdu = 307,
                 HssDiscoverOduDescriptionIndex = 308, HssDiscoveryData = 309, HssMonitor = 310, HssUpaIp = 311, HSU_CMD = 312,
                 HsuCategoriesSet = 313, HsuConnectionTable_Get = 314, HsuDiscoveryStatus = HssDiscoverOduDescriptionIndex, HsuParams = 316, iActiveAlarms = 317,
-                iAlignmentFinalData = 318, iAlignmentMeasuringStatus = 319, iGetGeneral = 320, iGetGeoInformation = 321, iGetGlobal = 322,
+                iAlignmentFinalData = ANTENNA_ALIGNMENT_FINAL_DATA, iAlignmentMeasuringStatus = ANTENNA_ALIGNMENT_LAST_REPORT, iGetGeneral = 320, iGetGeoInformation = 321, iGetGlobal = 322,
                 iGetLicenes = 323, iGetNumberOfLicenses = 324, iGetPerfMonBack = 325, iGetPerfMonData = 326, iGetPerfMonRefresh = 327,
                 iGetPerfMonThreshold = 328, iGetRadiusAthenticationAccessResponse = 329, iGetSysUpTime = 330, IGMPSet = 331, iInitPerfMon = 332,
                 iMPBL_GetActiveAlarms = 333, INITIAL_HANDSHAKING = 334, InitWorkingQueue = onDataBts, iNoInterrupt = 336,
@@ -2278,7 +2278,7 @@ namespace WmuxCommonCS
             RegisteredResuming = 102, RegisteredSuspending = 103, REGISTRATION = 104, RegistrationInProcess = 105, RegistrationPassive = 106,
             RegNotPermitted = 107, Relinking = 108, REREGISTERED = 109, RestaringRf = 110, RF_SWEEP = 111, RfOff = 112, SCAN = 113,
             ScanOrLinkUp = 114, Service = 115, ServiceDown = 116, ServiceOff = 117, ServiceUp = 118, Shutdown = 119, STATE_ACTIVATED = 120,
-            StgRegistered = 121, stHBS_IN_SERVICE = 122, stINITIALIZING = 123, stProvisioning = 124, stProvisioningFault = 125,
+            StgRegistered = 121, stHBS_IN_SERVICE = registered, stINITIALIZING = 123, stProvisioning = 124, stProvisioningFault = 125,
             Suspended = 126, SYNCH_START = 127, TDM_NO_REGIS = 128, TDM_RESET = 129, TestingRegistered = 130, TX_ON = 131, UnderReset = 132,
             UNREGISTERED = unregistered, Unregistered = unregistered, Up = eUp, WAIT_BTS_DATA = 133, WAIT_CPE_DATA = 134
         }

@@ -42,5 +42,35 @@ namespace UnitTests
             Assert.Equal(new[] { "Alarm 1", "Alarm 2" }, alarms.Select(item => item.Description));
             Assert.Equal("LAN", alarms[0].Interface);
         }
+
+        /// <summary>
+        /// 016 RestrictionTableViewModel's load (RESTRICTION_TABLE_INT) with two HSUs registered on the unit:
+        /// their ports, the management port and the LAN port.
+        /// </summary>
+        [Fact]
+        public void RestrictionTableListsTheRegisteredHsusPorts()
+        {
+            var record = new byte[84];
+            record[16] = 7;
+            record[22] = 2; // two links
+            _unit.Set("BtsMonitorComp", "0x" + System.BitConverter.ToString(record).Replace("-", string.Empty));
+            for (int link = 1; link <= 2; link++)
+            {
+                var row = new byte[62];
+                row[0] = (byte)BLConsts.eCpeStates.registered;
+                row[5] = (byte)(10 + link); // session id
+                row[35] = (byte)link;       // HSU id
+                _unit.Set("LinksMonitorComp." + link, "0x" + System.BitConverter.ToString(row).Replace("-", string.Empty));
+            }
+            var table = new byte[66 * 9]; // a 9-byte record per port
+            table[0] = 2;                 // port 1 (the first HSU) connected to port 2
+            _unit.Set(MibAttributes.HbsBridgeEntireRestrictionTable, "0x" + System.BitConverter.ToString(table).Replace("-", string.Empty));
+            Assert.True(Eventually(() => _controller.Sector.Cpes.Count == 2), "the two HSUs");
+
+            var ports = (IList<IPortConnections>)Load(BLConsts.eMPBLInterrupts.RESTRICTION_TABLE_INT);
+
+            Assert.Equal(new[] { 1, 2, 65, 66 }, ports.Select(port => port.Index));
+            Assert.Equal(new[] { false, true }, ports[0].Connections.Take(2));
+        }
     }
 }

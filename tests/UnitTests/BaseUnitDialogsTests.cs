@@ -45,6 +45,7 @@ namespace UnitTests
             _unit.Set("MinorAgentversion", "15");
             _unit.Set("BtsState", "7");
             _unit.Set("SysContact", "Mast 3");
+            _unit.Set("MaxNumOfHSUs", "16"); // read at login: the registered HSUs of BaseUnitDialogsMoreTests
             _unit.Start();
 
             var values = BusinessLogicTests.Fake.Get(_settings).Values;
