@@ -461,7 +461,12 @@ namespace WmuxDALImpl
 					queriesCounter = 3;
 					break;
 				case BLConsts.eMPBLInterrupts.iGetSysUpTime:
-					InsertQueryToQueue(QueryStages.SysUpTimeQuery, SessionId);
+					InsertQueryToQueue(QueryStages.SysUpTimeQuery, SessionId, GlobalConsts.eBusinessLogicTypes.eSNMP_TYPE);
+					queriesCounter = 1;
+					break;
+				// The coordinates dialog: the unit's location.
+				case BLConsts.eMPBLInterrupts.GeographicalCoordinatesMessage:
+					InsertQueryToQueue(QueryStages.GeoInformation, SessionId, GlobalConsts.eBusinessLogicTypes.eSNMP_TYPE);
 					queriesCounter = 1;
 					break;
 				case BLConsts.eMPBLInterrupts.iGetRadiusAthenticationAccessResponse:
@@ -538,6 +543,7 @@ namespace WmuxDALImpl
 					res = SpectrumData;
 					break;
 				case BLConsts.eMPBLInterrupts.iGetGeoInformation:
+				case BLConsts.eMPBLInterrupts.GeographicalCoordinatesMessage:
 					res = GeoInformation;
 					break;
 				case BLConsts.eMPBLInterrupts.eCookieUpdate:

@@ -1087,7 +1087,7 @@ namespace WmuxCommonCS
                 GET_ANTENNA_ALIGNMENT_ELECTRICAL_ANGLE = 254, GET_ANTENNA_ALIGNMENT_FINAL_REPORT = 255, GET_ANTENNA_ALIGNMENT_INIT_DATA = 256,
                 GET_ANTENNA_ALIGNMENT_POLLING_DATA = 257, GET_BAND_MISSMATCH = 258, GET_BTS_BRIDGE_TABLE_CNT_REQ = BridgeTableEntriesCounter,
                 GET_BTS_BRIDGE_TABLE_RECORD_REQ = BridgeTable, get_CaptureKeyFile = eGetDeviceActivationKey, GET_DEVICE_DATA = 261, GET_QOS_CONFIG_DATA = 262,
-                get_RxTraffic = 263, get_SwitchPortParams = 264, get_ToBts_Vlan = 265, get_TxPowerLinear = 266, GET_UP_TIME = 267,
+                get_RxTraffic = 263, get_SwitchPortParams = 264, get_ToBts_Vlan = 265, get_TxPowerLinear = 266, GET_UP_TIME = iGetSysUpTime,
                 GET_VLAN_CONFIG_DATA = 268, GETALL = 269, GetAutoReAlignmentData = 270, GetBandMismatch = 271, GetChangesCounterValue = 272,
                 GetConfigData = 273, GetDeviceVersion = 274, GetDiscoveryTableLength = 275, GetHssAcquisitionData = 276,
                 GetLinkDetectionHBSData = 277, GetNumberOfResources = 278, GETPERFMONDATA_DAILY_I = ThresholdsPerfMonDayIndex1, GETPERFMONDATA_DAILY_III = ThresholdsPerfMonDayIndex,

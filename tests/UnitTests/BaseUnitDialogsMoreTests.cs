@@ -1,7 +1,9 @@
 using System.Collections.Generic;
 using System.Linq;
+using LogoFX.Async;
 using WmuxCommonCS;
 using WmuxDALIntefaces;
+using WmuxDALIntefaces.Interfaces;
 using Xunit;
 
 namespace UnitTests
@@ -71,6 +73,26 @@ namespace UnitTests
 
             Assert.Equal(new[] { 1, 2, 65, 66 }, ports.Select(port => port.Index));
             Assert.Equal(new[] { false, true }, ports[0].Connections.Take(2));
+        }
+    
+        /// <summary>
+        /// 016 CoordinatesViewModel's load (GeographicalCoordinatesMessage) returns the unit's location, and
+        /// ConfigurationViewModel's uptime read before a backup or restore (GET_UP_TIME) comes back with the unit's uptime.
+        /// </summary>
+        [Fact]
+        public void CoordinatesAndUptimeComeFromTheUnit()
+        {
+            _unit.Set(MibAttributes.GeoLocation, "32.5,34.75");
+            _unit.Set(MibAttributes.HbsAzimuth, "120");
+
+            var location = (IGeoInformation)Load(BLConsts.eMPBLInterrupts.GeographicalCoordinatesMessage);
+            AsyncResponceEventArgs<IUIResponse> uptime = Request(Bts, BLConsts.eMPBLInterrupts.GET_UP_TIME);
+
+            Assert.Equal(120, ((IBtsGeoInformation)location).Azimuth);
+            Assert.Equal(32.5, location.DeviceLatitude);
+            Assert.Equal(34.75, location.DeviceLongitude);
+            Assert.Null(uptime.Error);
+            Assert.False(string.IsNullOrEmpty(Bts.SystemParams.SysUpTime));
         }
     }
 }

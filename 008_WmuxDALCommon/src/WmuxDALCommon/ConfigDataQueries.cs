@@ -99,14 +99,14 @@ namespace WmuxDALCommon
     {
         public override void FillQuery(Dictionary<GlobalConsts.eQueryStages, Dictionary<string, CMibAttribute>> queries)
         {
-            if (queries.ContainsKey(GlobalConsts.eQueryStages.eGeoInformationStage))
+            if (queries.ContainsKey(GlobalConsts.eQueryStages.GeoInformationAgent))
             {
                 return;
             }
 
             List<string> nulMibIndex = new List<string>() { "0" };
             List<CMibAttribute> attributes = new List<CMibAttribute>(){
-            new CMibAttribute(GlobalConsts.eQueryStages.eGeoInformationStage, MibAttributes.CpeGeoLocationInBts, nulMibIndex, 16,
+            new CMibAttribute(GlobalConsts.eQueryStages.GeoInformationAgent, MibAttributes.CpeGeoLocationInBts, nulMibIndex, 16,
                 MibDeviceTypes.BtsPtp | MibDeviceTypes.BtsSector)
         };
 
@@ -114,7 +114,7 @@ namespace WmuxDALCommon
 
             if (_attributes.Count > 0)
             {
-                queries.Add(GlobalConsts.eQueryStages.eGeoInformationStage, _attributes);
+                queries.Add(GlobalConsts.eQueryStages.GeoInformationAgent, _attributes);
             }
         }
     }
