@@ -415,11 +415,11 @@ namespace WmuxDALImpl
 					queriesCounter = 2;
 					break;
 				case BLConsts.eMPBLInterrupts.iGetNumberOfLicenses:
-					InsertQueryToQueue(QueryStages.LicencesIndicesQuery, SessionId);
+					InsertQueryToQueue(QueryStages.LicencesIndicesQuery, SessionId, GlobalConsts.eBusinessLogicTypes.eSNMP_TYPE);
 					queriesCounter = 1;
 					break;
 				case BLConsts.eMPBLInterrupts.iGetLicenes:
-					InsertQueryToQueue(QueryStages.LicencesTable, SessionId);
+					InsertQueryToQueue(QueryStages.LicencesTable, SessionId, GlobalConsts.eBusinessLogicTypes.eSNMP_TYPE);
 					queriesCounter = 1;
 					break;
 				case BLConsts.eMPBLInterrupts.eRadiusAuthenticationData:
@@ -922,7 +922,7 @@ namespace WmuxDALImpl
 		private void UpdateLicensesTableIndicies()
 		{
 			int numOfLicenses;
-			if (TryExtractIntVal(Results, MibAttributes.NumberOfLinks + "0", out numOfLicenses))
+			if (TryExtractIntVal(Results, MibAttributes.NumOfLicenses + "0", out numOfLicenses))
 			{
 				_numOfLicenses = numOfLicenses;
 

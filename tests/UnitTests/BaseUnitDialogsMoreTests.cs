@@ -94,5 +94,19 @@ namespace UnitTests
             Assert.Null(uptime.Error);
             Assert.False(string.IsNullOrEmpty(Bts.SystemParams.SysUpTime));
         }
+    
+        /// <summary>016 LicensesTableViewModel's load: the number of keys (readAllLicenseKeys), then the keys (licensesList).</summary>
+        [Fact]
+        public void LicencesTableListsTheUnitsKeys()
+        {
+            _unit.Set(MibAttributes.NumOfLicenses, "2");
+            _unit.Set(MibAttributes.LicensesRowData + ".1", "Capacity-K1");
+            _unit.Set(MibAttributes.LicensesRowData + ".2", "Band-K2");
+
+            Assert.Equal(2, (int)Load(BLConsts.eMPBLInterrupts.readAllLicenseKeys));
+            var keys = (List<LicenseKeyRow>)Load(BLConsts.eMPBLInterrupts.licensesList);
+
+            Assert.Equal(new[] { "Capacity:K1", "Band:K2" }, keys.Select(key => key.KeyType + ":" + key.Key));
+        }
     }
 }

@@ -60,6 +60,8 @@ namespace WmuxDALCommon
                              {GlobalConsts.eQueryStages.cOMMON_RestoreValidation, new RestoreValidationQuery()},
                              {GlobalConsts.eQueryStages.CheckUpdates, new CheckUpdatesQuery()},                             
                              {GlobalConsts.eQueryStages.License, new LicenseQuery()},
+                             {GlobalConsts.eQueryStages.LicensesTablePre, new LicensesTablePreQuery()},
+                             {GlobalConsts.eQueryStages.LicensesTable, new LicensesTableQuery()},
                              {GlobalConsts.eQueryStages.PerfMon_CurrentData, new PerfMonCurrentDataQuery()},
                              {GlobalConsts.eQueryStages.PerfMon_IntervalData, new PerfMonIntervalDataQuery()},
                              {GlobalConsts.eQueryStages.PerfMon_DayData, new PerfMonDayDataQuery()},
