@@ -1098,7 +1098,7 @@ namespace WmuxCommonCS
                 GetTableData = 298, GetUpdateFileData = 299, GetUpdatesSchedule = 300, GetVlanConfiguration = 301, GpsAntennaType_Set = 302,
                 HSS_ACT_NAME = 303, HssAssosiatedCU = 304, HssAssosiatedCUDescriptionIndex = 305, HSSChange = 306, HssDiscoverOdu = 307,
                 HssDiscoverOduDescriptionIndex = 308, HssDiscoveryData = 309, HssMonitor = 310, HssUpaIp = 311, HSU_CMD = 312,
-                HsuCategoriesSet = 313, HsuConnectionTable_Get = 314, HsuDiscoveryStatus = HssDiscoverOduDescriptionIndex, HsuParams = 316, iActiveAlarms = 317,
+                HsuCategoriesSet = 313, HsuConnectionTable_Get = upMembershipConnections, HsuDiscoveryStatus = HssDiscoverOduDescriptionIndex, HsuParams = 316, iActiveAlarms = 317,
                 iAlignmentFinalData = ANTENNA_ALIGNMENT_FINAL_DATA, iAlignmentMeasuringStatus = ANTENNA_ALIGNMENT_LAST_REPORT, iGetGeneral = 320, iGetGeoInformation = 321, iGetGlobal = 322,
                 iGetLicenes = 323, iGetNumberOfLicenses = 324, iGetPerfMonBack = 325, iGetPerfMonData = 326, iGetPerfMonRefresh = 327,
                 iGetPerfMonThreshold = 328, iGetRadiusAthenticationAccessResponse = 329, iGetSysUpTime = 330, IGMPSet = 331, iInitPerfMon = 332,

@@ -47,7 +47,7 @@ namespace UnitTests
 
         /// <summary>
         /// 016 RestrictionTableViewModel's load (RESTRICTION_TABLE_INT) with two HSUs registered on the unit:
-        /// their ports, the management port and the LAN port.
+        /// their ports, the management port and the LAN port; igmpViewModel's (HsuConnectionTable_Get) the same.
         /// </summary>
         [Fact]
         public void RestrictionTableListsTheRegisteredHsusPorts()
@@ -73,6 +73,8 @@ namespace UnitTests
 
             Assert.Equal(new[] { 1, 2, 65, 66 }, ports.Select(port => port.Index));
             Assert.Equal(new[] { false, true }, ports[0].Connections.Take(2));
+            // The IGMP page reads the same table.
+            Assert.Equal(4, ((IList<IPortConnections>)Load(BLConsts.eMPBLInterrupts.HsuConnectionTable_Get)).Count);
         }
     
         /// <summary>
