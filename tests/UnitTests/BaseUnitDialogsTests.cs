@@ -23,7 +23,7 @@ namespace UnitTests
     /// layer that 019's CBLController creates at login, set up as in LoginFlowTests.
     /// </summary>
     [Collection("Caliburn IoC")]
-    public class BaseUnitDialogsTests : IDisposable
+    public partial class BaseUnitDialogsTests : IDisposable
     {
         private const int Wait = 30000;
         private readonly Dictionary<Type, object> _services = new Dictionary<Type, object>();
@@ -45,6 +45,7 @@ namespace UnitTests
             _unit.Set("MinorAgentversion", "15");
             _unit.Set("BtsState", "7");
             _unit.Set("SysContact", "Mast 3");
+            _unit.Set("MaxNumOfHSUs", "16"); // read at login: the registered HSUs of BaseUnitDialogsMoreTests
             _unit.Start();
 
             var values = BusinessLogicTests.Fake.Get(_settings).Values;
