@@ -354,6 +354,12 @@ namespace WmuxDALImpl
 																			2;
 					return;
 
+				// The HSU-direct performance monitor's record (009 CpeDirectPerfMonitorManager, PerfMonitorManagerBase).
+				case BLConsts.eMPBLInterrupts.GETPERFMONDATA_PC_I:
+					InsertQueryToQueue(GlobalConsts.eQueryStages.PerffMonCurr, SessionId, GlobalConsts.eBusinessLogicTypes.eSNMP_TYPE);
+					queriesCounter = 1;
+					return;
+
 				case BLConsts.eMPBLInterrupts.GetBandMismatch:
 					InsertQueryToQueue(GlobalConsts.eQueryStages.BandMismatch, SessionId, GlobalConsts.eBusinessLogicTypes.Changes);
 					queriesCounter = 1;
@@ -375,6 +381,7 @@ namespace WmuxDALImpl
 				case BLConsts.eMPBLInterrupts.PerfMonCurrent:
 				case BLConsts.eMPBLInterrupts.PerfMonDay:
 				case BLConsts.eMPBLInterrupts.PerfMonInterval:
+				case BLConsts.eMPBLInterrupts.GETPERFMONDATA_PC_I:
 					majorIndex = 101;
 					break;
 				case BLConsts.eMPBLInterrupts.PerfMonCurrentIndex1:

@@ -27,9 +27,9 @@ namespace UnitTests
         private const int Wait = 30000;
         private readonly Dictionary<Type, object> _services = new Dictionary<Type, object>();
         private readonly Func<Type, string, object> _previousGetInstance = IoC.GetInstance;
-        private readonly IRuntimeSettings _settings = BusinessLogicTests.Fake.Of<IRuntimeSettings>();
-        private readonly CBLController _controller = new CBLController();
-        private UnitAgent _unit;
+        internal readonly IRuntimeSettings _settings = BusinessLogicTests.Fake.Of<IRuntimeSettings>();
+        internal readonly CBLController _controller = new CBLController();
+        internal UnitAgent _unit;
 
         public void Dispose()
         {
@@ -109,7 +109,7 @@ namespace UnitTests
             Assert.Equal("Mast", _unit.Get("SysLocation"));
         }
 
-        private void LogIn(string product, params string[] values)
+        internal void LogIn(string product, params string[] values)
         {
             _unit = new UnitAgent(new UnitOptions
             {
@@ -152,7 +152,7 @@ namespace UnitTests
             Assert.Null(Answer<ILoginResult>(done => _controller.Login(login, true, done)).Error);
         }
 
-        private static AsyncResponceEventArgs<IUIResponse> Request(IDeviceBase device, BLConsts.eMPBLInterrupts request)
+        internal static AsyncResponceEventArgs<IUIResponse> Request(IDeviceBase device, BLConsts.eMPBLInterrupts request)
         {
             return Answer<IUIResponse>(done => device.GetDataRequest(request, new ResultCallback<IUIResponse>(done)));
         }
@@ -162,7 +162,7 @@ namespace UnitTests
             return Answer<IUIResponse>(done => device.SetDataRequest(request, new ResultCallback<IUIResponse>(done)));
         }
 
-        private static AsyncResponceEventArgs<T> Answer<T>(Action<Action<AsyncResponceEventArgs<T>>> call)
+        internal static AsyncResponceEventArgs<T> Answer<T>(Action<Action<AsyncResponceEventArgs<T>>> call)
         {
             AsyncResponceEventArgs<T> answer = null;
             var answered = new ManualResetEvent(false);
@@ -185,7 +185,7 @@ namespace UnitTests
             return answer;
         }
 
-        private static bool Eventually(Func<bool> condition)
+        internal static bool Eventually(Func<bool> condition)
         {
             DateTime end = DateTime.UtcNow.AddMilliseconds(Wait);
             while (DateTime.UtcNow < end)

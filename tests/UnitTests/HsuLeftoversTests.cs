@@ -1,0 +1,41 @@
+using System;
+using LogoFX.Async;
+using WmuxCommonCS;
+using WmuxDALIntefaces;
+using Xunit;
+
+namespace UnitTests
+{
+    /// <summary>
+    /// Issues 23 and 25, the leftovers: the HSU-direct unit's dialogs, after a login as
+    /// HsuSyncDataTests runs it (its fixture).
+    /// </summary>
+    [Collection("Caliburn IoC")]
+    public class HsuLeftoversTests : IDisposable
+    {
+        private readonly HsuSyncDataTests _login = new HsuSyncDataTests();
+
+        public void Dispose()
+        {
+            _login.Dispose();
+        }
+
+        /// <summary>The HSU-direct performance monitor (009 CpeDirectPerfMonitorManager): thresholds and the current record.</summary>
+        [Fact]
+        public void HsuDirectPerformanceDataAndThresholdsComeBack()
+        {
+            var record = new byte[53];
+            record[3] = 42;
+            _login.LogIn("oduHSUIntegratedAntenna", MibAttributes.PerfMonHighTrafficThreshKbps + "=2500",
+                MibAttributes.PerfMonCurrent + ".101=0x" + BitConverter.ToString(record).Replace("-", string.Empty));
+            Assert.True(HsuSyncDataTests.Eventually(() => _login._controller.CpeDataLayer.CpeDirect.Location == "Roof"), "HSU-direct device read");
+            IPerfMonitorManager monitor = _login._controller.CpeDataLayer.GetPerfMonitorManager(_login._controller.CpeDataLayer.CpeDirect);
+            monitor.Init();
+            monitor.Interval = PmInterval.Current;
+
+            var data = HsuSyncDataTests.Answer<ITableDataList<IPerformanceData>>(done => monitor.GetRawData(new ResultCallback<ITableDataList<IPerformanceData>>(done)));
+            Assert.Equal("2500", monitor.Thresholds.TrafficThresh);
+            Assert.Equal("42", Assert.Single(data.Responce).UAS);
+        }
+    }
+}
