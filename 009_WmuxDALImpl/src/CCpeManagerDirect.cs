@@ -1344,10 +1344,13 @@ namespace WmuxDALImpl
                     queriesCounter = 1;
                     break;
                 case BLConsts.eMPBLInterrupts.GET_ANTENNA_ALIGNMENT_ELECTRICAL_ANGLE:
+                // The align antenna beams dialog's (016) poll and final report.
+                case BLConsts.eMPBLInterrupts.iAlignmentMeasuringStatus:
                     InsertQueryToQueue(eQueryStages.ALIGNMENT_LAST_REPORT, SessionId, eBusinessLogicTypes.MIB);
                     queriesCounter = 1;
                     break;
                 case BLConsts.eMPBLInterrupts.GET_ANTENNA_ALIGNMENT_FINAL_REPORT:
+                case BLConsts.eMPBLInterrupts.iAlignmentFinalData:
                     InsertQueryToQueue(eQueryStages.ALIGNMENT_FINAL, SessionId, eBusinessLogicTypes.MIB);
                     queriesCounter = 1;
                     break;
@@ -1424,9 +1427,11 @@ namespace WmuxDALImpl
                     result = _currentManualAngle;
                     break;
                 case BLConsts.eMPBLInterrupts.GET_ANTENNA_ALIGNMENT_ELECTRICAL_ANGLE:
+                case BLConsts.eMPBLInterrupts.iAlignmentMeasuringStatus:
                     result = _alignmentLastReportData;
                     break;
                 case BLConsts.eMPBLInterrupts.GET_ANTENNA_ALIGNMENT_FINAL_REPORT:
+                case BLConsts.eMPBLInterrupts.iAlignmentFinalData:
                     result = _alignmentFinalData;
                     break;
                 case BLConsts.eMPBLInterrupts.GET_BAND_MISSMATCH:

@@ -2,6 +2,7 @@ using System;
 using LogoFX.Async;
 using WmuxCommonCS;
 using WmuxDALIntefaces;
+using WmuxDALIntefaces.AntennaAlignment;
 using Xunit;
 
 namespace UnitTests
@@ -36,6 +37,19 @@ namespace UnitTests
             var data = HsuSyncDataTests.Answer<ITableDataList<IPerformanceData>>(done => monitor.GetRawData(new ResultCallback<ITableDataList<IPerformanceData>>(done)));
             Assert.Equal("2500", monitor.Thresholds.TrafficThresh);
             Assert.Equal("42", Assert.Single(data.Responce).UAS);
+        }
+
+        /// <summary>The align antenna beams dialog (016 AlignAntennaBeamsViewModel) on the HSU: its poll, then the final report.</summary>
+        [Fact]
+        public void HsuDirectAlignmentDialogGetsTheMeasuringStatusAndTheFinalData()
+        {
+            _login.LogIn("oduHSUIntegratedAntenna", MibAttributes.AlignmentLastReportState + "=1", MibAttributes.AlignmentLastReportUpTput + "=12345678");
+            Assert.True(HsuSyncDataTests.Eventually(() => _login._controller.CpeDataLayer.CpeDirect.Location == "Roof"), "HSU-direct device read");
+            IDeviceBase hsu = _login._controller.CpeDataLayer.CpeDirect;
+
+            var status = (IAlignmentPollingData)HsuSyncDataTests.Request(hsu, BLConsts.eMPBLInterrupts.iAlignmentMeasuringStatus).Responce.DataObject;
+            Assert.Equal(AlignmentReportStates.Sucess, status.ReportStat);
+            Assert.Equal(12.3, ((IAlignmentFinalData)HsuSyncDataTests.Request(hsu, BLConsts.eMPBLInterrupts.iAlignmentFinalData).Responce.DataObject).UplinkTput);
         }
     }
 }
