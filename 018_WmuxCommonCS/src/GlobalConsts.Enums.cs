@@ -145,7 +145,9 @@ namespace WmuxCommonCS
             Link, IDU1COMMunity, IDU2COMMunity, eCTSlave, eCTMaster, Farend, HSS, LSS, Unknown,
             SNMP_CONFIGURATION = Unknown + 2, CT_MODEM, CT_TRAFFIC_SWITCH, SMU, IDU_4E, ARA_SUPPLIER_POLICE, ARA_PIPELINE,
             eInvalidCommunity, INVALID = eInvalidCommunity, EthernetModem, NETMAN, TEST, ctManagedCommunity, ctProtectionCommunity, Transmitter,
-            COMMUNITY_GLOBAL_NEW, COMMUNITY_GLOBAL_OLD, eMasterCom, eCommunityType_101, eCommunityType_102, eSlaveCom, eSNMP_COMMUNITY_NAME_SET,
+            COMMUNITY_GLOBAL_NEW, COMMUNITY_GLOBAL_OLD, eMasterCom,
+            // The local and the remote site of the link's diagnostics (019 CGetDiagnosticsModel).
+            eCommunityType_101 = Local, eCommunityType_102 = P2pRemoteWrite, eSlaveCom = eMasterCom + 3, eSNMP_COMMUNITY_NAME_SET,
             eSNMP_COMMUNITY_NAME_SET2, eOtherCommunity, comOdu1, comOdu2, UNDEFINE, PvtIrus = UNDEFINE + 3, Write,
             communityPrivate, PRIVATE = communityPrivate, COMM_MASTER = Local, COMM_SLAVE = REMOTE, COMM_NA = communityPrivate + 3, wmPrivate, GENERAL, eCommunityTypeDevice, RemoteToSlave,
             // The detector's queries (019 ProjectDetector) go through the queue of the unit at the login
@@ -467,7 +469,9 @@ namespace WmuxCommonCS
             eQueryStageLicenseKey = LicenseKey, ChatData, SiteConfigData, CONFIG_SITE = SiteConfigData, VLANTaggingData, RingData, SetData, QueryAndSetData, AlarmQuery,
             AlarmHistoryQuery, RouterQuery, RSTEvaluationTestData, ETSIEvaluationTestData, QUERY_STAGE_ZERO,
             AccessSiteParametersState, InitialConfiguration, RecentEventsState, InterfaceTableQuery,
-            SetCommand, General, SetCommandAsync, VLANAdjustedParams, eGetActAlarmSiteDesc, eGetHistoryEvents, GetHistoryEvents = eGetHistoryEvents,
+            SetCommand, General, SetCommandAsync, VLANAdjustedParams,
+            // The diagnostics' (019 CGetDiagnosticsModel, CGetDiagnosticsModelGSS) active-alarms step: 019's walk (CActiveAlarmsModel).
+            eGetActAlarmSiteDesc = eActiveAlarmsDataUpdated, eGetHistoryEvents = VLANAdjustedParams + 2, GetHistoryEvents = eGetHistoryEvents,
             eSpectrumBinListRetrieved, eGetIduVlanData, eGetOduSfpPortsData, eOduHubBridgeModeRetrieved, ePortConnectionRetrieved,
             eAfterSyncLossThreshold, eSnmpDiscovery, eHssDiscoveryData, eRetrieveCrcData, eAfterCrcConfiguration, eRingConfigurationRetrieved,
             eQoSConfigurationRetrieved, RetrieveQoSConfig = GET_QOS_DATA, OduVlanConfig = eQoSConfigurationRetrieved + 2, IduVlanMembershipConfig, GetHssLocalAssociatedNum,
@@ -475,7 +479,7 @@ namespace WmuxCommonCS
             TransmitDrops, RetrieveEthernetPortsStatus, linkStateRestarts, CMI_MESSAGES, RetrieveScanEnv, ARA_SERVICES_LIST_LABEL_STATE, UPDATE_OS,
             UPGRADE_DATA, PERF_ALARMS, ADVANCED_ALARMS, ODU_SPECIFIC_ATTRIBUTES_INITIAL, eQEssentialData, eQEth, eQTDM, eDiagnostics, MIB_GENERAL,
             MAX_TX_POWER, TDM_BACKUP, LAN_INFO, SFP_INFO, MIB_SEMI_COMPLEX_1, TDM_LINES, MILLIWATT_MIB, CPM_MANAGER, GET_TABLE_CPM,
-            GET_PM, SET_THRESHOLDS_APM, APM_MANAGER, GetActiveAlarmsTable, SetSignalQuality, ePreSpectrumData, eSpectrumData, Stage0_Q,
+            GET_PM, SET_THRESHOLDS_APM, APM_MANAGER, GetActiveAlarmsTable = eActiveAlarmsDataUpdated, SetSignalQuality = APM_MANAGER + 2, ePreSpectrumData, eSpectrumData, Stage0_Q,
             Stage102_Q, CpeRemoteStaticIp = IpAddressInCpeStage, eQueryStage5 = Stage102_Q + 2, eQueryStage7, eQueryStageIdle,
             eQueryStageBATCH_SET_DONE, eQueryStageBATCH_GET_DONE, eQueryStageGeneveRing, eQueryStageEX8, eQueryStageEX4,
             // Stage 8, whose missing answer turns the point-to-point link's connection off (019 CODUReflectionManager): its monitor.

@@ -1,8 +1,14 @@
 using System;
+using System.ComponentModel;
+using System.Linq;
+using System.Text;
+using System.Threading;
 using LogoFX.Async;
 using WmuxCommonCS;
 using WmuxDALIntefaces;
 using WmuxDALIntefaces.AntennaAlignment;
+using WmuxBusinessLogic;
+using WmuxMVCInterfaces;
 using Xunit;
 
 namespace UnitTests
@@ -67,6 +73,41 @@ namespace UnitTests
             _login._unit.Dispose();
             _login._unit = null;
             Assert.True(HsuSyncDataTests.Eventually(() => (WmuxBusinessLogic.CBLStateMachine.StateID)manager.BLStateMachine.CurrentStateID == WmuxBusinessLogic.CBLStateMachine.StateID.SIDConnectionOff), "connection off");
+        }
+    }
+
+    /// <summary>
+    /// Issue 23: the diagnostics' active-alarms step (019 CGetDiagnosticsModel, as 025 frmGetDiagnostics
+    /// runs it) on a link login (BusinessLogicTests.LoggedIn, three rows a table).
+    /// </summary>
+    [Collection("Caliburn IoC")]
+    public class LinkDiagnosticsAlarmsTests : IClassFixture<BusinessLogicTests.LoggedIn>, IGetDiagnosticsModelAdapter
+    {
+        private readonly ManualResetEvent _answered = new ManualResetEvent(false);
+        private string _alarms;
+
+        public LinkDiagnosticsAlarmsTests(BusinessLogicTests.LoggedIn session)
+        {
+            session.UseServices();
+            Assert.Null(session.LoginError);
+        }
+
+        public void ResponseData(StringBuilder text, int step, bool succeeded)
+        {
+            if (step != (int)eSteps.ActiveAlarms) return;
+            _alarms = succeeded ? text.ToString() : null;
+            _answered.Set();
+        }
+
+        [Fact]
+        public void DiagnosticsAlarmStepGetsTheUnitsRows()
+        {
+            var diagnostics = new CGetDiagnosticsModel(BusinessLogicTests.Fake.Of<ISynchronizeInvoke>());
+            diagnostics.SetController(this);
+            diagnostics.ActiveAlarmsDataRequested();
+            Assert.True(_answered.WaitOne(30000), "alarm step answered");
+            Assert.NotNull(_alarms);
+            Assert.Equal(3, _alarms.Split('\n').Count(line => line.Contains("\t")));
         }
     }
 }
