@@ -561,7 +561,7 @@ namespace WmuxDALImpl
                         {
                             InsertQueryToQueue(GlobalConsts.eQueryStages.HistEventsQuery, SessionId, GlobalConsts.eBusinessLogicTypes.UI_REQUEST);
                         }
-                        if (interrupType == BLConsts.eMPBLInterrupts.ActiveAlarmTable)
+                        if (interrupType == BLConsts.eMPBLInterrupts.ActiveAlarmTable || interrupType == BLConsts.eMPBLInterrupts.iMPBL_GetActiveAlarms)
                         {
                             InsertQueryToQueue(GlobalConsts.eQueryStages.ActiveAlarmsTableQuery, SessionId, GlobalConsts.eBusinessLogicTypes.UI_REQUEST);
                         }
@@ -1820,6 +1820,7 @@ namespace WmuxDALImpl
                     result = m_updatesModels;
                     break;
                 case BLConsts.eMPBLInterrupts.ActiveAlarmTable:
+                case BLConsts.eMPBLInterrupts.iMPBL_GetActiveAlarms:
                     result = m_activeAlarms;
                     break;
                 case BLConsts.eMPBLInterrupts.AllConfig:
@@ -1913,6 +1914,12 @@ namespace WmuxDALImpl
                 case BLConsts.eMPBLInterrupts.RECENT_EVENTS_TABLE:
                     InsertQueryToQueue(GlobalConsts.eQueryStages.InterfacesTableQuery, SessionId, GlobalConsts.eBusinessLogicTypes.UI_REQUEST);
                     queriesCounter = 2;
+                    return;
+                // The diagnostics' active alarms (009 ActiveAlarmsDiagnosticItem): the alarms' count, the interfaces table, the alarms.
+                case BLConsts.eMPBLInterrupts.ActiveAlarmTable:
+                case BLConsts.eMPBLInterrupts.iMPBL_GetActiveAlarms:
+                    InsertQueryToQueue(GlobalConsts.eQueryStages.ActiveAlarmCountQuery, SessionId, GlobalConsts.eBusinessLogicTypes.UI_REQUEST);
+                    queriesCounter = 3;
                     return;
                 case BLConsts.eMPBLInterrupts.InterfaceTable:
                     InsertQueryToQueue(GlobalConsts.eQueryStages.PreInterfaceTableQuery, SessionId, GlobalConsts.eBusinessLogicTypes.UI_REQUEST);

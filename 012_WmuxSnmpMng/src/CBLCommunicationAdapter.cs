@@ -203,6 +203,8 @@ namespace WmuxSnmpMng
                         e.QueryStage == GlobalConsts.eQueryStages.GetRFInfoNetworksListPerBand ||
                         e.QueryStage == GlobalConsts.eQueryStages.GetBlackList_D2D ||
                         e.QueryStage == GlobalConsts.eQueryStages.INTERFACE ||
+                        e.QueryStage == GlobalConsts.eQueryStages.ACTIVEALARM_ROOT_TABLE ||
+                        e.QueryStage == GlobalConsts.eQueryStages.ACTIVEALARMS_TABLE ||
                         e.QueryStage == GlobalConsts.eQueryStages.NextScannedNetworkTableGet ||
                         e.QueryStage == GlobalConsts.eQueryStages.NextPPPTunnelInfoTableGet ||
                         e.QueryStage == GlobalConsts.eQueryStages.PerformanceTableGet ||

@@ -437,7 +437,7 @@ namespace WmuxCommonCS
             CPE_ANTENNA_ALIGNMENT_FINAL_DATA = AlignmentFinalDataStage, CPE_PRE_SITE_CONFIG = PreSiteConfig, CPE_SITE_CONFIG = BtsWizardConfiguration,
             WIFI_MONITOR = CONFIG_MONITOR, CPE_CONFIG_PAGE = PreSiteConfig, Cpe_EMS_QosSupport = StartBTSMonitor + 1,
             MonitorCountersQuery = EQS_ChangesCounterBtsWizard, MonitorSiteConfigQuery = BtsWizardConfiguration, HistEventsQuery = HISTORYEVENTS_TABLE,
-            HistEventCountQuery = HISTORYCOUNTER_TABLE, ActiveAlarmCountQuery = StartBTSMonitor + 3, HssAssociatedHscQuery = eHssAssociatedStage,
+            HistEventCountQuery = HISTORYCOUNTER_TABLE, ActiveAlarmCountQuery = ACTIVEALARM_ROOT_TABLE, HssAssociatedHscQuery = eHssAssociatedStage,
             HssDiscoveredOdusNumber = eHssPreDiscoveryStage, GeneralCookieQuery = StartBTSMonitor + 4, PreInterfaceTableQuery = INTERFACE,
             PreHssAssociatedHscNumberQuery = Monitor, eRemoteInitStage = Init_DeviceRemote, eRemoteDataStage = PtpRemoteData,
             eConfig = ChangesCounterLinkQuery, eQos = StartBTSMonitor + 5,

@@ -74,6 +74,17 @@ namespace UnitTests
             _login._unit = null;
             Assert.True(HsuSyncDataTests.Eventually(() => (WmuxBusinessLogic.CBLStateMachine.StateID)manager.BLStateMachine.CurrentStateID == WmuxBusinessLogic.CBLStateMachine.StateID.SIDConnectionOff), "connection off");
         }
+
+        /// <summary>The sync unit's active alarms, as its diagnostics (009 ActiveAlarmsDiagnosticItem) ask them: the alarms' count, the interfaces, the alarms.</summary>
+        [Fact]
+        public void SyncUnitsActiveAlarmsComeBackWithTheirInterfaces()
+        {
+            _login.LogIn("hssISU", "InterfaceDescription.2=LAN2", "ActiveAlarmCounter.1=1", "ActiveAlarmText.1=Link down", "ActiveAlarmIfIndex.1=2", "ActiveAlarmSeverity.1=1");
+            Assert.True(HsuSyncDataTests.Eventually(() => _login._controller.SyncDataLayer.SyncDevice.IpParams.SubnetMask != null), "sync device read");
+
+            var alarms = (ITableDataList<IActiveAlarmItem>)HsuSyncDataTests.Request(_login._controller.SyncDataLayer.SyncDevice, BLConsts.eMPBLInterrupts.iMPBL_GetActiveAlarms).Responce.DataObject;
+            Assert.Equal("LAN2", Assert.Single(alarms, a => a.Description == "Link down").Interface);
+        }
     }
 
     /// <summary>

@@ -213,6 +213,9 @@ namespace WmuxDALCommon
                         case GlobalConsts.eQueryStages.GetBlackList_D2D:
                         // The devices' interfaces table (009 CMpDeviceBase, SyncDevice: InterfacesTable), read as a table.
                         case GlobalConsts.eQueryStages.INTERFACE:
+                        // 009 CMpDeviceBase's active alarms (ActiveAlarmsPre, ActiveAlarms), read as tables.
+                        case GlobalConsts.eQueryStages.ACTIVEALARM_ROOT_TABLE:
+                        case GlobalConsts.eQueryStages.ACTIVEALARMS_TABLE:
                             {
                                 _snmpAdapter.GetSubTreeAsynch(communication);
                                 break;
@@ -552,7 +555,9 @@ namespace WmuxDALCommon
             if (e.QueryStage == GlobalConsts.eQueryStages.GetRFInfoNetworksListPerSub
                 || e.QueryStage == GlobalConsts.eQueryStages.GetRFInfoNetworksListPerBand
                 || e.QueryStage == GlobalConsts.eQueryStages.GetBlackList_D2D
-                || e.QueryStage == GlobalConsts.eQueryStages.INTERFACE)
+                || e.QueryStage == GlobalConsts.eQueryStages.INTERFACE
+                || e.QueryStage == GlobalConsts.eQueryStages.ACTIVEALARM_ROOT_TABLE
+                || e.QueryStage == GlobalConsts.eQueryStages.ACTIVEALARMS_TABLE)
             {
                 AnalyzeTableQueryResults(e);    
             }
