@@ -14,8 +14,8 @@ using Xunit;
 namespace UnitTests
 {
     /// <summary>
-    /// Issues 23 and 25, the leftovers: the HSU-direct unit's dialogs, after a login as
-    /// HsuSyncDataTests runs it (its fixture).
+    /// Issues 23 and 25, the leftovers: the HSU-direct and sync units' dialogs and a stopped
+    /// point-to-point link's unit, after a login as HsuSyncDataTests runs it (its fixture).
     /// </summary>
     [Collection("Caliburn IoC")]
     public class HsuLeftoversTests : IDisposable
