@@ -145,7 +145,9 @@ namespace WmuxCommonCS
             Link, IDU1COMMunity, IDU2COMMunity, eCTSlave, eCTMaster, Farend, HSS, LSS, Unknown,
             SNMP_CONFIGURATION = Unknown + 2, CT_MODEM, CT_TRAFFIC_SWITCH, SMU, IDU_4E, ARA_SUPPLIER_POLICE, ARA_PIPELINE,
             eInvalidCommunity, INVALID = eInvalidCommunity, EthernetModem, NETMAN, TEST, ctManagedCommunity, ctProtectionCommunity, Transmitter,
-            COMMUNITY_GLOBAL_NEW, COMMUNITY_GLOBAL_OLD, eMasterCom, eCommunityType_101, eCommunityType_102, eSlaveCom, eSNMP_COMMUNITY_NAME_SET,
+            COMMUNITY_GLOBAL_NEW, COMMUNITY_GLOBAL_OLD, eMasterCom,
+            // The local and the remote site of the link's diagnostics (019 CGetDiagnosticsModel).
+            eCommunityType_101 = Local, eCommunityType_102 = P2pRemoteWrite, eSlaveCom = eMasterCom + 3, eSNMP_COMMUNITY_NAME_SET,
             eSNMP_COMMUNITY_NAME_SET2, eOtherCommunity, comOdu1, comOdu2, UNDEFINE, PvtIrus = UNDEFINE + 3, Write,
             communityPrivate, PRIVATE = communityPrivate, COMM_MASTER = Local, COMM_SLAVE = REMOTE, COMM_NA = communityPrivate + 3, wmPrivate, GENERAL, eCommunityTypeDevice, RemoteToSlave,
             // The detector's queries (019 ProjectDetector) go through the queue of the unit at the login
@@ -435,7 +437,7 @@ namespace WmuxCommonCS
             CPE_ANTENNA_ALIGNMENT_FINAL_DATA = AlignmentFinalDataStage, CPE_PRE_SITE_CONFIG = PreSiteConfig, CPE_SITE_CONFIG = BtsWizardConfiguration,
             WIFI_MONITOR = CONFIG_MONITOR, CPE_CONFIG_PAGE = PreSiteConfig, Cpe_EMS_QosSupport = StartBTSMonitor + 1,
             MonitorCountersQuery = EQS_ChangesCounterBtsWizard, MonitorSiteConfigQuery = BtsWizardConfiguration, HistEventsQuery = HISTORYEVENTS_TABLE,
-            HistEventCountQuery = HISTORYCOUNTER_TABLE, ActiveAlarmCountQuery = StartBTSMonitor + 3, HssAssociatedHscQuery = eHssAssociatedStage,
+            HistEventCountQuery = HISTORYCOUNTER_TABLE, ActiveAlarmCountQuery = ACTIVEALARM_ROOT_TABLE, HssAssociatedHscQuery = eHssAssociatedStage,
             HssDiscoveredOdusNumber = eHssPreDiscoveryStage, GeneralCookieQuery = StartBTSMonitor + 4, PreInterfaceTableQuery = INTERFACE,
             PreHssAssociatedHscNumberQuery = Monitor, eRemoteInitStage = Init_DeviceRemote, eRemoteDataStage = PtpRemoteData,
             eConfig = ChangesCounterLinkQuery, eQos = StartBTSMonitor + 5,
@@ -467,7 +469,9 @@ namespace WmuxCommonCS
             eQueryStageLicenseKey = LicenseKey, ChatData, SiteConfigData, CONFIG_SITE = SiteConfigData, VLANTaggingData, RingData, SetData, QueryAndSetData, AlarmQuery,
             AlarmHistoryQuery, RouterQuery, RSTEvaluationTestData, ETSIEvaluationTestData, QUERY_STAGE_ZERO,
             AccessSiteParametersState, InitialConfiguration, RecentEventsState, InterfaceTableQuery,
-            SetCommand, General, SetCommandAsync, VLANAdjustedParams, eGetActAlarmSiteDesc, eGetHistoryEvents, GetHistoryEvents = eGetHistoryEvents,
+            SetCommand, General, SetCommandAsync, VLANAdjustedParams,
+            // The diagnostics' (019 CGetDiagnosticsModel, CGetDiagnosticsModelGSS) active-alarms step: 019's walk (CActiveAlarmsModel).
+            eGetActAlarmSiteDesc = eActiveAlarmsDataUpdated, eGetHistoryEvents = VLANAdjustedParams + 2, GetHistoryEvents = eGetHistoryEvents,
             eSpectrumBinListRetrieved, eGetIduVlanData, eGetOduSfpPortsData, eOduHubBridgeModeRetrieved, ePortConnectionRetrieved,
             eAfterSyncLossThreshold, eSnmpDiscovery, eHssDiscoveryData, eRetrieveCrcData, eAfterCrcConfiguration, eRingConfigurationRetrieved,
             eQoSConfigurationRetrieved, RetrieveQoSConfig = GET_QOS_DATA, OduVlanConfig = EhssConfig, IduVlanMembershipConfig = eQoSConfigurationRetrieved + 3, GetHssLocalAssociatedNum,
@@ -475,10 +479,12 @@ namespace WmuxCommonCS
             TransmitDrops, RetrieveEthernetPortsStatus, linkStateRestarts, CMI_MESSAGES, RetrieveScanEnv, ARA_SERVICES_LIST_LABEL_STATE, UPDATE_OS,
             UPGRADE_DATA, PERF_ALARMS, ADVANCED_ALARMS, ODU_SPECIFIC_ATTRIBUTES_INITIAL, eQEssentialData, eQEth, eQTDM, eDiagnostics, MIB_GENERAL,
             MAX_TX_POWER, TDM_BACKUP, LAN_INFO, SFP_INFO, MIB_SEMI_COMPLEX_1, TDM_LINES, MILLIWATT_MIB, CPM_MANAGER, GET_TABLE_CPM,
-            GET_PM, SET_THRESHOLDS_APM, APM_MANAGER, GetActiveAlarmsTable, SetSignalQuality, ePreSpectrumData = GET_PRE_SPECTRUM_DATA, eSpectrumData = GET_SPECTRUM_DATA, Stage0_Q = SetSignalQuality + 3,
+            GET_PM, SET_THRESHOLDS_APM, APM_MANAGER, GetActiveAlarmsTable = eActiveAlarmsDataUpdated, SetSignalQuality = APM_MANAGER + 2, ePreSpectrumData = GET_PRE_SPECTRUM_DATA, eSpectrumData = GET_SPECTRUM_DATA, Stage0_Q = SetSignalQuality + 3,
             Stage102_Q, CpeRemoteStaticIp = IpAddressInCpeStage, eQueryStage5 = Stage102_Q + 2, eQueryStage7, eQueryStageIdle,
-            eQueryStageBATCH_SET_DONE, eQueryStageBATCH_GET_DONE, eQueryStageGeneveRing, eQueryStageEX8, eQueryStageEX4, eQueryStage8,
-            eQueryStageStatus, eChatMessageUpdate = ChatData,
+            eQueryStageBATCH_SET_DONE, eQueryStageBATCH_GET_DONE, eQueryStageGeneveRing, eQueryStageEX8, eQueryStageEX4,
+            // Stage 8, whose missing answer turns the point-to-point link's connection off (019 CODUReflectionManager): its monitor.
+            eQueryStage8 = MonitorQuery,
+            eQueryStageStatus = eQueryStageEX4 + 2, eChatMessageUpdate = ChatData,
             // The SNMP adapter's (012) own detection read, answered through its DetectionResponse
             // event; a stage apart from the data layer's DetectionStage, whose answers go to the service.
             Detection = eQueryStageStatus + 2,

@@ -1,0 +1,124 @@
+using System;
+using System.ComponentModel;
+using System.Linq;
+using System.Text;
+using System.Threading;
+using LogoFX.Async;
+using WmuxCommonCS;
+using WmuxDALIntefaces;
+using WmuxDALIntefaces.AntennaAlignment;
+using WmuxBusinessLogic;
+using WmuxMVCInterfaces;
+using Xunit;
+
+namespace UnitTests
+{
+    /// <summary>
+    /// Issues 23 and 25, the leftovers: the HSU-direct and sync units' dialogs and a stopped
+    /// point-to-point link's unit, after a login as HsuSyncDataTests runs it (its fixture).
+    /// </summary>
+    [Collection("Caliburn IoC")]
+    public class HsuLeftoversTests : IDisposable
+    {
+        private readonly HsuSyncDataTests _login = new HsuSyncDataTests();
+
+        public void Dispose()
+        {
+            _login.Dispose();
+        }
+
+        /// <summary>The HSU-direct performance monitor (009 CpeDirectPerfMonitorManager): thresholds and the current record.</summary>
+        [Fact]
+        public void HsuDirectPerformanceDataAndThresholdsComeBack()
+        {
+            var record = new byte[53];
+            record[3] = 42;
+            _login.LogIn("oduHSUIntegratedAntenna", MibAttributes.PerfMonHighTrafficThreshKbps + "=2500",
+                MibAttributes.PerfMonCurrent + ".101=0x" + BitConverter.ToString(record).Replace("-", string.Empty));
+            Assert.True(HsuSyncDataTests.Eventually(() => _login._controller.CpeDataLayer.CpeDirect.Location == "Roof"), "HSU-direct device read");
+            IPerfMonitorManager monitor = _login._controller.CpeDataLayer.GetPerfMonitorManager(_login._controller.CpeDataLayer.CpeDirect);
+            monitor.Init();
+            monitor.Interval = PmInterval.Current;
+
+            var data = HsuSyncDataTests.Answer<ITableDataList<IPerformanceData>>(done => monitor.GetRawData(new ResultCallback<ITableDataList<IPerformanceData>>(done)));
+            Assert.Equal("2500", monitor.Thresholds.TrafficThresh);
+            Assert.Equal("42", Assert.Single(data.Responce).UAS);
+        }
+
+        /// <summary>The align antenna beams dialog (016 AlignAntennaBeamsViewModel) on the HSU: its poll, then the final report.</summary>
+        [Fact]
+        public void HsuDirectAlignmentDialogGetsTheMeasuringStatusAndTheFinalData()
+        {
+            _login.LogIn("oduHSUIntegratedAntenna", MibAttributes.AlignmentLastReportState + "=1", MibAttributes.AlignmentLastReportUpTput + "=12345678");
+            Assert.True(HsuSyncDataTests.Eventually(() => _login._controller.CpeDataLayer.CpeDirect.Location == "Roof"), "HSU-direct device read");
+            IDeviceBase hsu = _login._controller.CpeDataLayer.CpeDirect;
+
+            var status = (IAlignmentPollingData)HsuSyncDataTests.Request(hsu, BLConsts.eMPBLInterrupts.iAlignmentMeasuringStatus).Responce.DataObject;
+            Assert.Equal(AlignmentReportStates.Sucess, status.ReportStat);
+            Assert.Equal(12.3, ((IAlignmentFinalData)HsuSyncDataTests.Request(hsu, BLConsts.eMPBLInterrupts.iAlignmentFinalData).Responce.DataObject).UplinkTput);
+        }
+
+        /// <summary>
+        /// Issue 23: the point-to-point link (019 Link, CODUReflectionManager) with its unit stopped: the
+        /// manager's state machine turns the connection off, on which 011's CUIManager disconnects the link.
+        /// </summary>
+        [Fact]
+        public void StoppedUnitTurnsThePointToPointLinksConnectionOff()
+        {
+            _login.LogIn("odu2KIntegratedAntenna", "winlink1000OduAdmSnmpAgentVersion=20", "winlink1000OduAdmSnmpAgentMinorVersion=97",
+                "winlink1000OduAirSesState=" + (int)GlobalConsts.eLinkStatus.eRadioActive);
+            var manager = (WmuxBusinessLogic.CDeviceManagerBase)WmuxBusinessLogic.Link.DeviceManager;
+            manager.StartWork();
+            Assert.True(HsuSyncDataTests.Eventually(() => WmuxBusinessLogic.Link.BasicDataObj != null), "link read");
+            _login._unit.Dispose();
+            _login._unit = null;
+            Assert.True(HsuSyncDataTests.Eventually(() => (WmuxBusinessLogic.CBLStateMachine.StateID)manager.BLStateMachine.CurrentStateID == WmuxBusinessLogic.CBLStateMachine.StateID.SIDConnectionOff), "connection off");
+        }
+
+        /// <summary>The sync unit's active alarms, as its diagnostics (009 ActiveAlarmsDiagnosticItem) ask them: the alarms' count, the interfaces, the alarms.</summary>
+        [Fact]
+        public void SyncUnitsActiveAlarmsComeBackWithTheirInterfaces()
+        {
+            _login.LogIn("hssISU", "InterfaceDescription.2=LAN2", "ActiveAlarmCounter.1=1", "ActiveAlarmText.1=Link down", "ActiveAlarmIfIndex.1=2", "ActiveAlarmSeverity.1=1");
+            Assert.True(HsuSyncDataTests.Eventually(() => _login._controller.SyncDataLayer.SyncDevice.IpParams.SubnetMask != null), "sync device read");
+
+            var alarms = (ITableDataList<IActiveAlarmItem>)HsuSyncDataTests.Request(_login._controller.SyncDataLayer.SyncDevice, BLConsts.eMPBLInterrupts.iMPBL_GetActiveAlarms).Responce.DataObject;
+            Assert.Equal("LAN2", Assert.Single(alarms, a => a.Description == "Link down").Interface);
+        }
+    }
+
+    /// <summary>
+    /// Issue 23: the diagnostics' active-alarms step (019 CGetDiagnosticsModel, as 025 frmGetDiagnostics
+    /// runs it) on a link login (BusinessLogicTests.LoggedIn, three rows a table).
+    /// </summary>
+    [Collection("Caliburn IoC")]
+    public class LinkDiagnosticsAlarmsTests : IClassFixture<BusinessLogicTests.LoggedIn>, IGetDiagnosticsModelAdapter
+    {
+        private readonly ManualResetEvent _answered = new ManualResetEvent(false);
+        private string _alarms;
+
+        public LinkDiagnosticsAlarmsTests(BusinessLogicTests.LoggedIn session)
+        {
+            session.UseServices();
+            Assert.Null(session.LoginError);
+        }
+
+        public void ResponseData(StringBuilder text, int step, bool succeeded)
+        {
+            if (step != (int)eSteps.ActiveAlarms) return;
+            _alarms = succeeded ? text.ToString() : null;
+            _answered.Set();
+        }
+
+        [Fact]
+        public void DiagnosticsAlarmStepGetsTheUnitsRows()
+        {
+            var diagnostics = new CGetDiagnosticsModel(BusinessLogicTests.Fake.Of<ISynchronizeInvoke>());
+            diagnostics.SetController(this);
+            diagnostics.ActiveAlarmsDataRequested();
+            Assert.True(_answered.WaitOne(30000), "alarm step answered");
+            Assert.NotNull(_alarms);
+            Assert.Equal(3, _alarms.Split('\n').Count(line => line.Contains("\t")));
+        }
+    }
+}
