@@ -1,6 +1,7 @@
 Imports System.Reflection
 Imports BraveRo
 Imports WmuxBusinessLogic
+Imports WmuxCommonCS
 Imports WmuxMVCControllers
 Imports Xunit
 Imports Xunit.Abstractions
@@ -23,7 +24,9 @@ Public Class ChatTests
     ''' <summary>
     ''' The unit's line (its chat row 1) is shown in the form, and a line typed and sent is set on the unit.
     ''' 019 holds the chat model only for a unit whose agent reports the chat feature, which no agent version
-    ''' of CSupportedFeatures2000 does; the test gives the manager the model such a unit would get.
+    ''' of CSupportedFeatures2000 does; the test gives the manager the model such a unit would get, and the
+    ''' local support of the chat rows (mask 262144) that a link brought up after a connection-off takes
+    ''' from the unit's release mask.
     ''' </summary>
     <Fact>
     Public Sub ChatShowsTheUnitsLineAndSetsATypedLine()
@@ -33,6 +36,10 @@ Public Class ChatTests
         Dim modelField As FieldInfo = GetType(CDeviceManagerBase).GetField("m_chatDataModel", BindingFlags.Instance Or BindingFlags.NonPublic)
         Dim model As New CChatDataModel()
         modelField.SetValue(Link.DeviceManager, model)
+        Dim rows As Object = DirectCast(GetType(CDeviceManagerBase).GetField("m_OIDMappingTable", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(Link.DeviceManager), IDictionary)(BLConsts.eObjFields.eFODUChatOutputData)
+        Dim supportedLocal As PropertyInfo = GetType(AttributeWrapper).GetProperty("SupportedLocal", BindingFlags.Instance Or BindingFlags.NonPublic)
+        Dim wasSupported As Object = supportedLocal.GetValue(rows)
+        supportedLocal.SetValue(rows, True)
         Dim shown As String = Nothing
         Try
             Assert.True(LinkFixture.Eventually(Function() CInt(GetType(CChatDataModel).GetField("m_localCurrentIndex", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(model)) = 1), "019 read the unit's chat index")
@@ -59,6 +66,7 @@ Public Class ChatTests
                 End Sub, 60000)
         Finally
             modelField.SetValue(Link.DeviceManager, Nothing)
+            supportedLocal.SetValue(rows, wasSupported)
         End Try
         Assert.Contains("hello from the unit", shown)
         Assert.EndsWith("|hello from the manager", m_link.Unit.Get("winlink1000OduAdmChatInputData"))
