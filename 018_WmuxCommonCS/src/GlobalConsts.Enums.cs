@@ -481,10 +481,8 @@ namespace WmuxCommonCS
             MAX_TX_POWER, TDM_BACKUP, LAN_INFO, SFP_INFO, MIB_SEMI_COMPLEX_1, TDM_LINES, MILLIWATT_MIB, CPM_MANAGER, GET_TABLE_CPM,
             GET_PM, SET_THRESHOLDS_APM, APM_MANAGER, GetActiveAlarmsTable = eActiveAlarmsDataUpdated, SetSignalQuality = APM_MANAGER + 2, ePreSpectrumData = GET_PRE_SPECTRUM_DATA, eSpectrumData = GET_SPECTRUM_DATA, Stage0_Q = SetSignalQuality + 3,
             Stage102_Q, CpeRemoteStaticIp = IpAddressInCpeStage, eQueryStage5 = Stage102_Q + 2, eQueryStage7, eQueryStageIdle,
-            eQueryStageBATCH_SET_DONE, eQueryStageBATCH_GET_DONE, eQueryStageGeneveRing, eQueryStageEX8, eQueryStageEX4,
-            // Stage 8, whose missing answer turns the point-to-point link's connection off (019 CODUReflectionManager): its monitor.
-            eQueryStage8 = MonitorQuery,
-            eQueryStageStatus = eQueryStageEX4 + 2, eChatMessageUpdate = ChatData,
+            eQueryStageBATCH_SET_DONE, eQueryStageBATCH_GET_DONE, eQueryStageGeneveRing, eQueryStageEX8, eQueryStageEX4, eQueryStage8,
+            eQueryStageStatus, eChatMessageUpdate = ChatData,
             // The SNMP adapter's (012) own detection read, answered through its DetectionResponse
             // event; a stage apart from the data layer's DetectionStage, whose answers go to the service.
             Detection = eQueryStageStatus + 2,

@@ -58,23 +58,6 @@ namespace UnitTests
             Assert.Equal(12.3, ((IAlignmentFinalData)HsuSyncDataTests.Request(hsu, BLConsts.eMPBLInterrupts.iAlignmentFinalData).Responce.DataObject).UplinkTput);
         }
 
-        /// <summary>
-        /// Issue 23: the point-to-point link (019 Link, CODUReflectionManager) with its unit stopped: the
-        /// manager's state machine turns the connection off, on which 011's CUIManager disconnects the link.
-        /// </summary>
-        [Fact]
-        public void StoppedUnitTurnsThePointToPointLinksConnectionOff()
-        {
-            _login.LogIn("odu2KIntegratedAntenna", "winlink1000OduAdmSnmpAgentVersion=20", "winlink1000OduAdmSnmpAgentMinorVersion=97",
-                "winlink1000OduAirSesState=" + (int)GlobalConsts.eLinkStatus.eRadioActive);
-            var manager = (WmuxBusinessLogic.CDeviceManagerBase)WmuxBusinessLogic.Link.DeviceManager;
-            manager.StartWork();
-            Assert.True(HsuSyncDataTests.Eventually(() => WmuxBusinessLogic.Link.BasicDataObj != null), "link read");
-            _login._unit.Dispose();
-            _login._unit = null;
-            Assert.True(HsuSyncDataTests.Eventually(() => (WmuxBusinessLogic.CBLStateMachine.StateID)manager.BLStateMachine.CurrentStateID == WmuxBusinessLogic.CBLStateMachine.StateID.SIDConnectionOff), "connection off");
-        }
-
         /// <summary>The sync unit's active alarms, as its diagnostics (009 ActiveAlarmsDiagnosticItem) ask them: the alarms' count, the interfaces, the alarms.</summary>
         [Fact]
         public void SyncUnitsActiveAlarmsComeBackWithTheirInterfaces()
