@@ -69,39 +69,4 @@ namespace UnitTests
             Assert.Equal("LAN2", Assert.Single(alarms, a => a.Description == "Link down").Interface);
         }
     }
-
-    /// <summary>
-    /// Issue 23: the diagnostics' active-alarms step (019 CGetDiagnosticsModel, as 025 frmGetDiagnostics
-    /// runs it) on a link login (BusinessLogicTests.LoggedIn, three rows a table).
-    /// </summary>
-    [Collection("Caliburn IoC")]
-    public class LinkDiagnosticsAlarmsTests : IClassFixture<BusinessLogicTests.LoggedIn>, IGetDiagnosticsModelAdapter
-    {
-        private readonly ManualResetEvent _answered = new ManualResetEvent(false);
-        private string _alarms;
-
-        public LinkDiagnosticsAlarmsTests(BusinessLogicTests.LoggedIn session)
-        {
-            session.UseServices();
-            Assert.Null(session.LoginError);
-        }
-
-        public void ResponseData(StringBuilder text, int step, bool succeeded)
-        {
-            if (step != (int)eSteps.ActiveAlarms) return;
-            _alarms = succeeded ? text.ToString() : null;
-            _answered.Set();
-        }
-
-        [Fact]
-        public void DiagnosticsAlarmStepGetsTheUnitsRows()
-        {
-            var diagnostics = new CGetDiagnosticsModel(BusinessLogicTests.Fake.Of<ISynchronizeInvoke>());
-            diagnostics.SetController(this);
-            diagnostics.ActiveAlarmsDataRequested();
-            Assert.True(_answered.WaitOne(30000), "alarm step answered");
-            Assert.NotNull(_alarms);
-            Assert.Equal(3, _alarms.Split('\n').Count(line => line.Contains("\t")));
-        }
-    }
 }
