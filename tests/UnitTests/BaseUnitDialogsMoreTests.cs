@@ -67,7 +67,7 @@ namespace UnitTests
             var table = new byte[66 * 9]; // a 9-byte record per port
             table[0] = 2;                 // port 1 (the first HSU) connected to port 2
             _unit.Set(MibAttributes.HbsBridgeEntireRestrictionTable, "0x" + System.BitConverter.ToString(table).Replace("-", string.Empty));
-            Assert.True(Eventually(() => _controller.Sector.Cpes.Count == 2), "the two HSUs");
+            Assert.True(LoginFlowTests.Eventually(() => _controller.Sector.Cpes.Count == 2), "the two HSUs");
 
             var ports = (IList<IPortConnections>)Load(BLConsts.eMPBLInterrupts.RESTRICTION_TABLE_INT);
 

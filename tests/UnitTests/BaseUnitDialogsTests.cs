@@ -66,17 +66,17 @@ namespace UnitTests
             _services[typeof(IDebugHsuMultiplier)] = new DebugHsuMultiplier();
             IoC.GetInstance = (type, key) => _services.TryGetValue(type, out var service) ? service : null;
 
-            Assert.Null(Answer<IPreLoginResult>(done => _controller.InitApplication(new[] { "RENRELORManager.exe" }, new ResultCallback<IPreLoginResult>(done))).Error);
+            Assert.Null(LoginFlowTests.Answer<IPreLoginResult>(done => _controller.InitApplication(new[] { "RENRELORManager.exe" }, new ResultCallback<IPreLoginResult>(done))).Error);
             _settings.UserType = GlobalConsts.eUserType.OPERATOR;
             _settings.LoginSnmpVersion = GlobalConsts.SnmpMode.V2;
-            Assert.Null(Answer<ILoginResult>(done => _controller.Login(new LoginParams
+            Assert.Null(LoginFlowTests.Answer<ILoginResult>(done => _controller.Login(new LoginParams
             {
                 IpAddress = "127.0.0.1", OduEndPointPort = _unit.Port, ReadOnlyCommunity = "public", ReadWriteCommunity = "private",
                 UserType = GlobalConsts.eUserType.OPERATOR, LoginSnmpVersion = GlobalConsts.SnmpMode.V2
             }, true, done)).Error);
-            Assert.True(Eventually(() => _controller.Sector.Bts != null && _controller.Sector.Bts.Status == BLConsts.eBtsStates.transceiving), "base unit read");
+            Assert.True(LoginFlowTests.Eventually(() => _controller.Sector.Bts != null && _controller.Sector.Bts.Status == BLConsts.eBtsStates.transceiving), "base unit read");
             // The main screen is up once the unit's queries are built (its channel manager is read after them).
-            Assert.True(Eventually(() => ((ILocalDevice)Bts).ChannelManager != null), "base unit's queries");
+            Assert.True(LoginFlowTests.Eventually(() => ((ILocalDevice)Bts).ChannelManager != null), "base unit's queries");
         }
 
         public void Dispose()
@@ -101,7 +101,7 @@ namespace UnitTests
             Assert.True(pages.ContainsKey(BLConsts.eConfigPages.IpParams));
 
             Bts.SetAttributeData(MibAttributes.SysContact, "Mast 4");
-            Assert.Null(Answer<IUIResponse>(done => Bts.SetDataRequest(BLConsts.eMPBLInterrupts.BASIC_SET, new ResultCallback<IUIResponse>(done))).Error);
+            Assert.Null(LoginFlowTests.Answer<IUIResponse>(done => Bts.SetDataRequest(BLConsts.eMPBLInterrupts.BASIC_SET, new ResultCallback<IUIResponse>(done))).Error);
             Assert.Equal("Mast 4", _unit.Get("SysContact"));
         }
 
@@ -154,7 +154,7 @@ namespace UnitTests
                 _unit.Set(MibAttributes.ComboBandAdminState + "." + row, "1");
             }
 
-            AsyncResponceEventArgs<IList<IBand>> bands = Answer<IList<IBand>>(done => new WmuxDALImpl.AdvancedChangeBandOperationService().GetDeviceBands(Bts, done));
+            AsyncResponceEventArgs<IList<IBand>> bands = LoginFlowTests.Answer<IList<IBand>>(done => new WmuxDALImpl.AdvancedChangeBandOperationService().GetDeviceBands(Bts, done));
 
             Assert.Null(bands.Error);
             Assert.Equal(new[] { "B0", "B1" }, bands.Responce.Select(band => band.BandId));
@@ -170,7 +170,7 @@ namespace UnitTests
             BusinessLogicTests.Fake.Get(dataAccess).Values["MpTrapCatcherManager"] = BusinessLogicTests.Fake.Of<IMpTrapCollection>();
             _services[typeof(IDataAccess)] = dataAccess;
 
-            AsyncResponceEventArgs<IActivationData> activation = Answer<IActivationData>(done => layer.ActivateDevice(Bts, "K-1234", done));
+            AsyncResponceEventArgs<IActivationData> activation = LoginFlowTests.Answer<IActivationData>(done => layer.ActivateDevice(Bts, "K-1234", done));
 
             Assert.Equal("K-1234", _unit.Get(MibAttributes.ActivationKey));
             Assert.Equal("K-1234", activation.Responce.Status);
@@ -205,7 +205,7 @@ namespace UnitTests
                 request.Response.OutputStream.Write(answer, 0, answer.Length);
                 request.Response.Close();
 
-                Assert.True(Eventually(() => layer.WebUpdatesMngr.UpdatesData.ManagerVersion == "9.9"), "answer kept");
+                Assert.True(LoginFlowTests.Eventually(() => layer.WebUpdatesMngr.UpdatesData.ManagerVersion == "9.9"), "answer kept");
                 Assert.True(layer.WebUpdatesMngr.UpdatesData.Notify);
             }
         }
@@ -225,7 +225,7 @@ namespace UnitTests
             Assert.True(parsed);
             bulk.StartConfigurating();
 
-            Assert.True(Eventually(() => finished.HasValue), "configured");
+            Assert.True(LoginFlowTests.Eventually(() => finished.HasValue), "configured");
             Assert.True(finished);
             Assert.Equal("Roof 9", _unit.Get(MibAttributes.SysLocation));
             Assert.Equal("HBS-9", _unit.Get(MibAttributes.SysName));
@@ -239,7 +239,7 @@ namespace UnitTests
             var layer = (WmuxDALImpl.SectorDataLayer)_controller.DataLayer;
             IMobilitySettings collected = null;
             layer.CollectMobilitySettings(settings => collected = settings);
-            Assert.True(Eventually(() => collected != null), "collected");
+            Assert.True(LoginFlowTests.Eventually(() => collected != null), "collected");
             string file = Path.GetTempFileName();
 
             collected.WriteToEncryptedFile(file);
@@ -261,7 +261,7 @@ namespace UnitTests
             var command = new BLConsts.CpeOperationCmd { Operation = GlobalConsts.CpeOperation.OPERATION_ESTIMATED_TPUT, MacAddress = "00A0B0C0D0E0", Parameter = 3, Time = 60 };
 
             Bts.SetAttributeData(MibAttributes.ServiceCommandStr, command.ToString());
-            Assert.Null(Answer<IUIResponse>(done => Bts.SetDataRequest(BLConsts.eMPBLInterrupts.CPE_OPERATION, new ResultCallback<IUIResponse>(done))).Error);
+            Assert.Null(LoginFlowTests.Answer<IUIResponse>(done => Bts.SetDataRequest(BLConsts.eMPBLInterrupts.CPE_OPERATION, new ResultCallback<IUIResponse>(done))).Error);
 
             Assert.Equal("1,1,00A0B0C0D0E0,3,60", _unit.Get(MibAttributes.ServiceCommandStr));
         }
@@ -271,7 +271,7 @@ namespace UnitTests
         public void DiagnosticsWritesAReport()
         {
             IDiagnosticManager diagnostics = ((WmuxDALImpl.CDataLayerBase)_controller.DataLayer).DiagnosticMngr;
-            IDiagnosticData data = Answer<IDiagnosticData>(done => diagnostics.CreateDiagnosticData(new ResultCallback<IDiagnosticData>(done))).Responce;
+            IDiagnosticData data = LoginFlowTests.Answer<IDiagnosticData>(done => diagnostics.CreateDiagnosticData(new ResultCallback<IDiagnosticData>(done))).Responce;
             Assert.True(data.DiagnosticItems.Count > 3, "the on-air unit's items");
             foreach (IDiagnosticItem item in data.DiagnosticItems)
                 item.IsSelected = item == data.DiagnosticItems[0];
@@ -280,7 +280,7 @@ namespace UnitTests
 
             diagnostics.StartCollectData();
 
-            Assert.True(Eventually(() => !diagnostics.IsCollectDataInProcess), "collected");
+            Assert.True(LoginFlowTests.Eventually(() => !diagnostics.IsCollectDataInProcess), "collected");
             Assert.Equal("OK", data.DiagnosticItems[0].Status);
             Assert.NotEmpty(File.ReadAllText(file));
             File.Delete(file);
@@ -311,8 +311,8 @@ namespace UnitTests
             monitor.Interval = PmInterval.Current;
             monitor.MonitorSite = PerfMonSite.RfSystemIn;
 
-            AsyncResponceEventArgs<IThresholds> thresholds = Answer<IThresholds>(done => monitor.GetThresholds(new ResultCallback<IThresholds>(done)));
-            AsyncResponceEventArgs<ITableDataList<IPerformanceData>> data = Answer<ITableDataList<IPerformanceData>>(done => monitor.GetRawData(new ResultCallback<ITableDataList<IPerformanceData>>(done)));
+            AsyncResponceEventArgs<IThresholds> thresholds = LoginFlowTests.Answer<IThresholds>(done => monitor.GetThresholds(new ResultCallback<IThresholds>(done)));
+            AsyncResponceEventArgs<ITableDataList<IPerformanceData>> data = LoginFlowTests.Answer<ITableDataList<IPerformanceData>>(done => monitor.GetRawData(new ResultCallback<ITableDataList<IPerformanceData>>(done)));
             string file = Path.GetTempFileName();
             monitor.SaveToFile(file);
 
@@ -336,42 +336,7 @@ namespace UnitTests
         /// <summary>A dialog's GetDataRequest, answered.</summary>
         private static AsyncResponceEventArgs<IUIResponse> Request(IDeviceBase device, BLConsts.eMPBLInterrupts interrupt, int index = 0)
         {
-            return Answer<IUIResponse>(done => device.GetDataRequest(interrupt, new ResultCallback<IUIResponse>(done), index));
-        }
-
-        private static AsyncResponceEventArgs<T> Answer<T>(Action<Action<AsyncResponceEventArgs<T>>> call)
-        {
-            AsyncResponceEventArgs<T> answer = null;
-            var answered = new ManualResetEvent(false);
-            SynchronizationContext runner = SynchronizationContext.Current;
-            SynchronizationContext.SetSynchronizationContext(null);
-            try
-            {
-                call(e => { answer = e; answered.Set(); });
-            }
-            finally
-            {
-                SynchronizationContext.SetSynchronizationContext(runner);
-            }
-            Assert.True(answered.WaitOne(Wait), "answered within " + Wait + " ms");
-            return answer;
-        }
-
-        private static bool Eventually(Func<bool> condition)
-        {
-            DateTime end = DateTime.UtcNow.AddMilliseconds(Wait);
-            while (DateTime.UtcNow < end)
-            {
-                try
-                {
-                    if (condition()) return true;
-                }
-                catch (NullReferenceException)
-                {
-                }
-                Thread.Sleep(100);
-            }
-            return false;
+            return LoginFlowTests.Answer<IUIResponse>(done => device.GetDataRequest(interrupt, new ResultCallback<IUIResponse>(done), index));
         }
     }
 }

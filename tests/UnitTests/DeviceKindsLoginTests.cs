@@ -25,7 +25,6 @@ namespace UnitTests
     [Collection("Caliburn IoC")]
     public class DeviceKindsLoginTests : IDisposable
     {
-        private const int Wait = 30000;
         private readonly Dictionary<Type, object> _services = new Dictionary<Type, object>();
         private readonly Func<Type, string, object> _previousGetInstance = IoC.GetInstance;
         private readonly IRuntimeSettings _settings = BusinessLogicTests.Fake.Of<IRuntimeSettings>();
@@ -133,10 +132,10 @@ namespace UnitTests
             _services[typeof(IDebugHsuMultiplier)] = new DebugHsuMultiplier();
             IoC.GetInstance = (type, key) => _services.TryGetValue(type, out var service) ? service : null;
 
-            Assert.Null(Answer<IPreLoginResult>(done => _controller.InitApplication(new[] { "RENRELORManager.exe" }, new ResultCallback<IPreLoginResult>(done))).Error);
+            Assert.Null(LoginFlowTests.Answer<IPreLoginResult>(done => _controller.InitApplication(new[] { "RENRELORManager.exe" }, new ResultCallback<IPreLoginResult>(done))).Error);
             _settings.UserType = GlobalConsts.eUserType.OPERATOR;
             _settings.LoginSnmpVersion = GlobalConsts.SnmpMode.V2;
-            AsyncResponceEventArgs<ILoginResult> login = Answer<ILoginResult>(done => _controller.Login(new LoginParams
+            AsyncResponceEventArgs<ILoginResult> login = LoginFlowTests.Answer<ILoginResult>(done => _controller.Login(new LoginParams
             {
                 IpAddress = "127.0.0.1",
                 OduEndPointPort = _unit.Port,
@@ -149,28 +148,6 @@ namespace UnitTests
             }, true, done));
             Assert.Null(login.Error);
             return _controller.DataLayer;
-        }
-
-        internal static AsyncResponceEventArgs<T> Answer<T>(Action<Action<AsyncResponceEventArgs<T>>> call)
-        {
-            AsyncResponceEventArgs<T> answer = null;
-            var answered = new ManualResetEvent(false);
-            SynchronizationContext runner = SynchronizationContext.Current;
-            SynchronizationContext.SetSynchronizationContext(null);
-            try
-            {
-                call(e =>
-                {
-                    answer = e;
-                    answered.Set();
-                });
-            }
-            finally
-            {
-                SynchronizationContext.SetSynchronizationContext(runner);
-            }
-            Assert.True(answered.WaitOne(Wait), "answered within " + Wait + " ms");
-            return answer;
         }
     }
 }

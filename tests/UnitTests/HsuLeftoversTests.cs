@@ -35,12 +35,12 @@ namespace UnitTests
             record[3] = 42;
             _login.LogIn("oduHSUIntegratedAntenna", MibAttributes.PerfMonHighTrafficThreshKbps + "=2500",
                 MibAttributes.PerfMonCurrent + ".101=0x" + BitConverter.ToString(record).Replace("-", string.Empty));
-            Assert.True(HsuSyncDataTests.Eventually(() => _login._controller.CpeDataLayer.CpeDirect.Location == "Roof"), "HSU-direct device read");
+            Assert.True(LoginFlowTests.Eventually(() => _login._controller.CpeDataLayer.CpeDirect.Location == "Roof"), "HSU-direct device read");
             IPerfMonitorManager monitor = _login._controller.CpeDataLayer.GetPerfMonitorManager(_login._controller.CpeDataLayer.CpeDirect);
             monitor.Init();
             monitor.Interval = PmInterval.Current;
 
-            var data = HsuSyncDataTests.Answer<ITableDataList<IPerformanceData>>(done => monitor.GetRawData(new ResultCallback<ITableDataList<IPerformanceData>>(done)));
+            var data = LoginFlowTests.Answer<ITableDataList<IPerformanceData>>(done => monitor.GetRawData(new ResultCallback<ITableDataList<IPerformanceData>>(done)));
             Assert.Equal("2500", monitor.Thresholds.TrafficThresh);
             Assert.Equal("42", Assert.Single(data.Responce).UAS);
         }
@@ -50,7 +50,7 @@ namespace UnitTests
         public void HsuDirectAlignmentDialogGetsTheMeasuringStatusAndTheFinalData()
         {
             _login.LogIn("oduHSUIntegratedAntenna", MibAttributes.AlignmentLastReportState + "=1", MibAttributes.AlignmentLastReportUpTput + "=12345678");
-            Assert.True(HsuSyncDataTests.Eventually(() => _login._controller.CpeDataLayer.CpeDirect.Location == "Roof"), "HSU-direct device read");
+            Assert.True(LoginFlowTests.Eventually(() => _login._controller.CpeDataLayer.CpeDirect.Location == "Roof"), "HSU-direct device read");
             IDeviceBase hsu = _login._controller.CpeDataLayer.CpeDirect;
 
             var status = (IAlignmentPollingData)HsuSyncDataTests.Request(hsu, BLConsts.eMPBLInterrupts.iAlignmentMeasuringStatus).Responce.DataObject;
@@ -63,7 +63,7 @@ namespace UnitTests
         public void SyncUnitsActiveAlarmsComeBackWithTheirInterfaces()
         {
             _login.LogIn("hssISU", "InterfaceDescription.2=LAN2", "ActiveAlarmCounter.1=1", "ActiveAlarmText.1=Link down", "ActiveAlarmIfIndex.1=2", "ActiveAlarmSeverity.1=1");
-            Assert.True(HsuSyncDataTests.Eventually(() => _login._controller.SyncDataLayer.SyncDevice.IpParams.SubnetMask != null), "sync device read");
+            Assert.True(LoginFlowTests.Eventually(() => _login._controller.SyncDataLayer.SyncDevice.IpParams.SubnetMask != null), "sync device read");
 
             var alarms = (ITableDataList<IActiveAlarmItem>)HsuSyncDataTests.Request(_login._controller.SyncDataLayer.SyncDevice, BLConsts.eMPBLInterrupts.iMPBL_GetActiveAlarms).Responce.DataObject;
             Assert.Equal("LAN2", Assert.Single(alarms, a => a.Description == "Link down").Interface);

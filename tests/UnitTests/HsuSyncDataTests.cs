@@ -24,7 +24,6 @@ namespace UnitTests
     [Collection("Caliburn IoC")]
     public class HsuSyncDataTests : IDisposable
     {
-        private const int Wait = 30000;
         private readonly Dictionary<Type, object> _services = new Dictionary<Type, object>();
         private readonly Func<Type, string, object> _previousGetInstance = IoC.GetInstance;
         internal readonly IRuntimeSettings _settings = BusinessLogicTests.Fake.Of<IRuntimeSettings>();
@@ -42,7 +41,7 @@ namespace UnitTests
         public void HsuDirectLayerFillsItsCountersSiteAndMonitorAndADialogsSetReachesTheUnit()
         {
             LogIn("oduHSUIntegratedAntenna");
-            Assert.True(Eventually(() => _controller.CpeDataLayer.CpeDirect != null), "HSU-direct device");
+            Assert.True(LoginFlowTests.Eventually(() => _controller.CpeDataLayer.CpeDirect != null), "HSU-direct device");
             ReadsAndSets(_controller.CpeDataLayer.CpeDirect, BLConsts.eMPBLInterrupts.GeographicalCoordinatesMessage);
         }
 
@@ -52,7 +51,7 @@ namespace UnitTests
             // The detector reads the sub-project (point-to-point) on a linked unit of agent 33.15.
             LogIn("oduHSUIntegratedAntenna", "ActualConnectMode=2");
             Assert.Equal(GlobalConsts.SubProjectTypes.PTP_CpeProjectType, _settings.SubProjectType);
-            Assert.True(Eventually(() => _controller.PtpDataLayer.LocalDevice != null), "point-to-point HSU");
+            Assert.True(LoginFlowTests.Eventually(() => _controller.PtpDataLayer.LocalDevice != null), "point-to-point HSU");
             ReadsAndSets(_controller.PtpDataLayer.LocalDevice, BLConsts.eMPBLInterrupts.LOCATION_CHANGE_REQUEST);
         }
 
@@ -65,12 +64,12 @@ namespace UnitTests
                 "HssAssosiatedCUDescription.2=10.0.0.2,None,1,33.333 Mbps,0%,HSC_B,Synched,220,1,60", "HssNumOfDiscoveredOdus=2", "InterfaceDescription.2=LAN2", "RecentEventsCounter=2",
                 "RecentEventsText.1=Link up", "RecentEventsTime.1=100", "RecentEventsSeverity.1=1", "RecentEventsIfIndex.1=2",
                 "HssDiscoverOduDescription.1=7,10.0.1.1,1,1,1,1,Roof,1,0,0,ODU_A", "HssDiscoverOduDescription.2=7,10.0.1.2,1,1,1,1,Roof,1,0,0,ODU_B");
-            Assert.True(Eventually(() => _controller.SyncDataLayer.SyncDevice != null), "sync device");
+            Assert.True(LoginFlowTests.Eventually(() => _controller.SyncDataLayer.SyncDevice != null), "sync device");
             ISyncDevice isu = _controller.SyncDataLayer.SyncDevice;
 
             // Counters (MonitorCountersQuery) and the monitor's associated HSCs (HssAssociatedHscQuery), as the main screen shows them.
-            Assert.True(Eventually(() => isu.IpParams.SubnetMask == "255.255.0.0"), "counters read");
-            Assert.True(Eventually(() => isu.HssData.EthernetHSCes.Count == 2 && isu.HssData.EthernetHSCes[1].Name == "HSC_B"), "associated HSCs");
+            Assert.True(LoginFlowTests.Eventually(() => isu.IpParams.SubnetMask == "255.255.0.0"), "counters read");
+            Assert.True(LoginFlowTests.Eventually(() => isu.HssData.EthernetHSCes.Count == 2 && isu.HssData.EthernetHSCes[1].Name == "HSC_B"), "associated HSCs");
 
             // The configuration dialog's load (pre-site, then site configuration) and the interfaces table.
             var pages = (Dictionary<BLConsts.eConfigPages, IModel>)Request(isu, BLConsts.eMPBLInterrupts.START_CONFIGURATION_MONITOR).Responce.DataObject;
@@ -98,8 +97,8 @@ namespace UnitTests
         /// </summary>
         private void ReadsAndSets(ILocalDevice hsu, BLConsts.eMPBLInterrupts coordinates)
         {
-            Assert.True(Eventually(() => hsu.Location == "Roof"), "counters read");
-            Assert.True(Eventually(() => hsu.Status == BLConsts.eBtsStates.transceiving), "monitor read");
+            Assert.True(LoginFlowTests.Eventually(() => hsu.Location == "Roof"), "counters read");
+            Assert.True(LoginFlowTests.Eventually(() => hsu.Status == BLConsts.eBtsStates.transceiving), "monitor read");
             var pages = (Dictionary<BLConsts.eConfigPages, IModel>)Request(hsu, BLConsts.eMPBLInterrupts.START_CONFIGURATION_MONITOR).Responce.DataObject;
             Assert.Equal("Ops", ((ISystem)pages[BLConsts.eConfigPages.SYSTEM]).SysContact);
             Assert.Equal(32.5, ((IGeoInformation)Request(hsu, coordinates).Responce.DataObject).DeviceLatitude);
@@ -141,7 +140,7 @@ namespace UnitTests
             _services[typeof(IDebugHsuMultiplier)] = new DebugHsuMultiplier();
             IoC.GetInstance = (type, key) => _services.TryGetValue(type, out var service) ? service : null;
 
-            Assert.Null(Answer<IPreLoginResult>(done => _controller.InitApplication(new[] { "RENRELORManager.exe" }, new ResultCallback<IPreLoginResult>(done))).Error);
+            Assert.Null(LoginFlowTests.Answer<IPreLoginResult>(done => _controller.InitApplication(new[] { "RENRELORManager.exe" }, new ResultCallback<IPreLoginResult>(done))).Error);
             _settings.UserType = GlobalConsts.eUserType.OPERATOR;
             _settings.LoginSnmpVersion = GlobalConsts.SnmpMode.V2;
             var login = new LoginParams
@@ -149,57 +148,17 @@ namespace UnitTests
                 IpAddress = "127.0.0.1", OduEndPointPort = _unit.Port, ReadOnlyCommunity = "public", ReadWriteCommunity = "private",
                 UserType = GlobalConsts.eUserType.OPERATOR, LoginSnmpVersion = GlobalConsts.SnmpMode.V2
             };
-            Assert.Null(Answer<ILoginResult>(done => _controller.Login(login, true, done)).Error);
+            Assert.Null(LoginFlowTests.Answer<ILoginResult>(done => _controller.Login(login, true, done)).Error);
         }
 
         internal static AsyncResponceEventArgs<IUIResponse> Request(IDeviceBase device, BLConsts.eMPBLInterrupts request)
         {
-            return Answer<IUIResponse>(done => device.GetDataRequest(request, new ResultCallback<IUIResponse>(done)));
+            return LoginFlowTests.Answer<IUIResponse>(done => device.GetDataRequest(request, new ResultCallback<IUIResponse>(done)));
         }
 
         private static AsyncResponceEventArgs<IUIResponse> Set(IDeviceBase device, BLConsts.eMPBLInterrupts request)
         {
-            return Answer<IUIResponse>(done => device.SetDataRequest(request, new ResultCallback<IUIResponse>(done)));
-        }
-
-        internal static AsyncResponceEventArgs<T> Answer<T>(Action<Action<AsyncResponceEventArgs<T>>> call)
-        {
-            AsyncResponceEventArgs<T> answer = null;
-            var answered = new ManualResetEvent(false);
-            // Without the runner's synchronization context (see LoginFlowTests.Answer).
-            SynchronizationContext runner = SynchronizationContext.Current;
-            SynchronizationContext.SetSynchronizationContext(null);
-            try
-            {
-                call(e =>
-                {
-                    answer = e;
-                    answered.Set();
-                });
-            }
-            finally
-            {
-                SynchronizationContext.SetSynchronizationContext(runner);
-            }
-            Assert.True(answered.WaitOne(Wait), "answered within " + Wait + " ms");
-            return answer;
-        }
-
-        internal static bool Eventually(Func<bool> condition)
-        {
-            DateTime end = DateTime.UtcNow.AddMilliseconds(Wait);
-            while (DateTime.UtcNow < end)
-            {
-                try
-                {
-                    if (condition()) return true;
-                }
-                catch (NullReferenceException)
-                {
-                }
-                Thread.Sleep(100);
-            }
-            return false;
+            return LoginFlowTests.Answer<IUIResponse>(done => device.SetDataRequest(request, new ResultCallback<IUIResponse>(done)));
         }
     }
 }

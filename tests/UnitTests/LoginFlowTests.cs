@@ -136,7 +136,7 @@ namespace UnitTests
             };
         }
 
-        private static AsyncResponceEventArgs<T> Answer<T>(Action<Action<AsyncResponceEventArgs<T>>> call)
+        internal static AsyncResponceEventArgs<T> Answer<T>(Action<Action<AsyncResponceEventArgs<T>>> call)
         {
             AsyncResponceEventArgs<T> answer = null;
             var answered = new ManualResetEvent(false);
@@ -161,7 +161,7 @@ namespace UnitTests
             return answer;
         }
 
-        private static bool Eventually(Func<bool> condition)
+        internal static bool Eventually(Func<bool> condition)
         {
             DateTime end = DateTime.UtcNow.AddMilliseconds(Wait);
             while (DateTime.UtcNow < end)
