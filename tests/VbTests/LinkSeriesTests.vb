@@ -91,7 +91,7 @@ Public Class LinkSeries2000Tests
     End Sub
 
     ''' <summary>The performance monitor's Get shows the unit's interface rows.</summary>
-    <Fact(Skip:="the adapter (012 CLSNMPManager.ConvertSNMPVariables) fails on the performance monitor's answer")>
+    <Fact>
     Public Sub PerformanceMonitorShowsTheUnitsInterfaces()
         Dim monitor As frmPerformanceMonitor2000 = m_link.OpenFromMenu(Of frmPerformanceMonitor2000)(Function() Member(Of ToolStripMenuItem)(m_link.Screen, "mnuToolsPM"))
         Try
