@@ -717,7 +717,7 @@ namespace WmuxBusinessLogic
             }
         }
 
-        /// <summary>Each side's monitor cycle reads the monitor stage.</summary>
+        /// <summary>Each side's monitor cycle reads the monitor stage; the local side also the other stages of the monitor table (the 2000 site monitor).</summary>
         protected virtual void InitMonitorQueryStages()
         {
             if (m_localMonitorQueryStages == null)
@@ -729,6 +729,10 @@ namespace WmuxBusinessLogic
                 m_localMonitorQueryStages.Clear();
             }
             m_localMonitorQueryStages.Add(GlobalConsts.eQueryStages.MonitorQuery);
+            if (m_OIDMonitorTable != null)
+            {
+                m_localMonitorQueryStages.AddRange(m_OIDMonitorTable.Values.Select(w => w.QueryStage).Distinct().Where(s => s != GlobalConsts.eQueryStages.MonitorQuery));
+            }
 
             if (m_remoteMonitorQueryStages == null)
             {

@@ -418,6 +418,7 @@ namespace WmuxBusinessLogic
                 this.InitMIBIndicesArrays();
                 this.InitOIDMappingTable();
                 this.InitOIDMonitorTable();
+                this.InitMonitorQueryStages();
                 this.InitAttributesValuesTable();
                 this.InitMonitorConfigurationAttributesList();
                 // IDU and TDM monitor attributes start out inactive. They are switched on later,

@@ -53,6 +53,8 @@ Public NotInheritable Class LinkFixture
         Unit.Set("ifPhysAddress.1", "0x0020A6123456")
         Unit.Set("winlink1000OduAirComboNumberOfSubBands", "2")
         Unit.Set("winlink1000OduAirComboSwitchSubBand", "1")
+        ' The HSS RFP table (40 states) of the configuration dialog's HSS page.
+        Unit.Set("winlink1000OduAirHssRfpStr", String.Join(",", Enumerable.Repeat("1", 40)))
         For band As Integer = 0 To 1
             Unit.Set("winlink1000OduAirComboSubBandId." & band, (band + 1).ToString())
             Unit.Set("winlink1000OduAirComboFrequencyBandId." & band, (band + 1).ToString())
