@@ -1025,12 +1025,13 @@ Partial Public Class frmCnfgMilRT
                     handleInstallModeVisibility()
                     ApplyUserTypeRoles()
                     FillBuzzerAttr()
-                Case eQueryStages.gotAPModes2, eQueryStages.MonitorQuery
+                Case eQueryStages.gotAPModes2, eQueryStages.MonitorQuery, eQueryStages.SiteConfigData
                     ' 019's link manager reads the whole configuration at login and keeps it; the
-                    ' first monitor answer after the dialog opens is its data-retrieved signal.
+                    ' first monitor answer after the dialog opens is its data-retrieved signal. A
+                    ' refresh waits for the site configuration read that it asked for.
                     ' object is created only in case the user was logged into manager, otherwise the object is empty
 
-                    If (m_needToRefreshData = True) Then
+                    If (m_needToRefreshData = True) AndAlso (p_queryStage <> eQueryStages.MonitorQuery OrElse Not Me.Loaded) Then
                         RefreshODUReflectionData()
 
                         If (pbRetrievingData.Visible = True) AndAlso pbRetrievingData.Value < pbRetrievingData.Maximum - 3 Then
