@@ -41,7 +41,7 @@ namespace WmuxDALImpl
         internal CCpeManagerRemote(WmuxDALCommon.IBLService blService, ISupportBts supportBts, string sessionId = "-1")
             : base(blService, sessionId)
 		{
-            m_communityType = GlobalConsts.eCommunityType.REMOTE;
+            m_communityType = GlobalConsts.eCommunityType.RemoteToSlave;
             m_stateMachine = new CpeStateMachine(this);
             m_ethernet = new EthernetCpe();
             m_supportBts = supportBts;

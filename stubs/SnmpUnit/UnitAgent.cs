@@ -176,7 +176,8 @@ namespace SnmpUnit
             {
                 return !string.IsNullOrEmpty(request.Security.Username) && _agent.AuthoritativeEngine.Users.ContainsKey(request.Security.Username);
             }
-            Func<string, bool> matches = c => request.Community == c || request.Community == c + "-remote";
+            // NAME-remote is the far end; NAME-remote<session> an HSU that a base unit answers for.
+            Func<string, bool> matches = c => request.Community == c || request.Community.StartsWith(c + "-remote");
             return matches(_options.WriteCommunity) || (!write && matches(_options.ReadCommunity));
         }
 

@@ -613,8 +613,8 @@ namespace WmuxDALCommon
         #region IBLService
 
         /// <summary>
-        /// Adds a query to the BTS (local) queue or, for CPE and FAP_W_Multi, to the CPE (remote)
-        /// queue; the local and remote communities of the devices (Local, Remote and their other
+        /// Adds a query to the BTS (local) queue or, for CPE, a base unit's HSU (RemoteToSlave) and
+        /// FAP_W_Multi, to the CPE (remote) queue; the local and remote communities of the devices (Local, Remote and their other
         /// names) go to the same queues. Duplicates are found with Contains, which uses the query's
         /// equality. Any other community falls through to the "already in queue" log and is not
         /// queued.
@@ -626,7 +626,7 @@ namespace WmuxDALCommon
                 GlobalMethods.Log(string.Format("Added to Local queue - {0}", query.QueryType), true);
                 m_btsQueue.Enqueue(query);
             }
-            else if ((p_community == GlobalConsts.eCommunityType.CPE || p_community == GlobalConsts.eCommunityType.Remote) && !m_cpeQueue.Contains(query))
+            else if ((p_community == GlobalConsts.eCommunityType.CPE || p_community == GlobalConsts.eCommunityType.Remote || p_community == GlobalConsts.eCommunityType.RemoteToSlave) && !m_cpeQueue.Contains(query))
             {
                 GlobalMethods.Log(string.Format("Added to Remote queue - {0}", query.QueryType), true);
                 m_cpeQueue.Enqueue(query);

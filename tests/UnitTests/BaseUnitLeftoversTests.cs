@@ -1,0 +1,42 @@
+using LogoFX.Async;
+using WmuxCommonCS;
+using WmuxDALIntefaces;
+using WmuxDALIntefaces.Interfaces;
+using WmuxDALIntefaces.AntennaAlignment;
+using Xunit;
+
+namespace UnitTests
+{
+    /// <summary>The base unit's dialogs left after issue 24's joins, on BaseUnitDialogsTests' unit and login.</summary>
+    public partial class BaseUnitDialogsTests
+    {
+        /// <summary>
+        /// 016 AlignAntennaBeamsViewModel's final report (iAlignmentFinalData) on a registered HSU: the
+        /// answer, read through the base unit under the HSU's session, reaches the HSU.
+        /// </summary>
+        [Fact]
+        public void AlignmentFinalDataOfARegisteredHsuComesBack()
+        {
+            var record = new byte[84];
+            record[16] = 7;
+            record[22] = 1; // one link
+            _unit.Set("BtsMonitorComp", "0x" + System.BitConverter.ToString(record).Replace("-", string.Empty));
+            var row = new byte[62];
+            row[0] = (byte)BLConsts.eCpeStates.registered;
+            row[5] = 11; // session id
+            row[35] = 1; // HSU id
+            _unit.Set("LinksMonitorComp.1", "0x" + System.BitConverter.ToString(row).Replace("-", string.Empty));
+            _unit.Set(MibAttributes.AlignmentLastReportDownTput, "12345678");
+            _unit.Set(MibAttributes.GpsState, ((int)GpsStates.Acquired2D).ToString());
+            _unit.Set(MibAttributes.GpsAltitude, "123.5");
+            // The HSU's own monitor (its GPS stage) runs once its queries are built.
+            Assert.True(LoginFlowTests.Eventually(() => _controller.Sector.Cpes.Count == 1 && _controller.Sector.Cpes[0].GeoInformation.DeviceAltitude == 123.5), "the HSU read");
+
+            AsyncResponceEventArgs<IUIResponse> answer = Request(_controller.Sector.Cpes[0], BLConsts.eMPBLInterrupts.iAlignmentFinalData);
+
+            Assert.Null(answer.Error);
+            Assert.Equal(GlobalConsts.ErrorStatusSNMP.ERR_NO_ERROR, answer.Responce.ErrorStatus);
+            Assert.Equal(12.3, ((IAlignmentFinalData)answer.Responce.DataObject).DownlinkTput);
+        }
+    }
+}
