@@ -46,6 +46,7 @@ namespace UnitTests
             _unit.Set("BtsState", "7");
             _unit.Set("SysContact", "Mast 3");
             _unit.Set("MaxNumOfHSUs", "16"); // read at login: the registered HSUs of BaseUnitDialogsMoreTests
+            _unit.Set("SysName", "HBS-3"); _unit.Set("ProductName", "HBS 5200"); _unit.Set("IPv6Address", "::"); // read at login (BaseUnitLeftoversTests)
             _unit.Start();
 
             var values = BusinessLogicTests.Fake.Get(_settings).Values;

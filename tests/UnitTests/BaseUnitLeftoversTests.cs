@@ -17,15 +17,7 @@ namespace UnitTests
         [Fact]
         public void AlignmentFinalDataOfARegisteredHsuComesBack()
         {
-            var record = new byte[84];
-            record[16] = 7;
-            record[22] = 1; // one link
-            _unit.Set("BtsMonitorComp", "0x" + System.BitConverter.ToString(record).Replace("-", string.Empty));
-            var row = new byte[62];
-            row[0] = (byte)BLConsts.eCpeStates.registered;
-            row[5] = 11; // session id
-            row[35] = 1; // HSU id
-            _unit.Set("LinksMonitorComp.1", "0x" + System.BitConverter.ToString(row).Replace("-", string.Empty));
+            RegisterAnHsu();
             _unit.Set(MibAttributes.AlignmentLastReportDownTput, "12345678");
             _unit.Set(MibAttributes.GpsState, ((int)GpsStates.Acquired2D).ToString());
             _unit.Set(MibAttributes.GpsAltitude, "123.5");
@@ -37,6 +29,36 @@ namespace UnitTests
             Assert.Null(answer.Error);
             Assert.Equal(GlobalConsts.ErrorStatusSNMP.ERR_NO_ERROR, answer.Responce.ErrorStatus);
             Assert.Equal(12.3, ((IAlignmentFinalData)answer.Responce.DataObject).DownlinkTput);
+        }
+    
+        /// <summary>
+        /// The base unit's start-up reads (009 BtsCommon.UpdatePostAgentVersionValues): the hub information
+        /// (wm_BpmpMpP2pGetHubInfo, the catalogue's init stage) and the link statistics (the counters stage)
+        /// give the unit's product and name; a new HSU's link configuration (stMpToBtsDiffParams) its location.
+        /// </summary>
+        [Fact]
+        public void TheBaseUnitsStartupReadsAndTheLinkConfigurationAreAnswered()
+        {
+            _unit.Set(MibAttributes.LinksConfigComp + ".1", "b,0A000101,HSU-7,Roof 7,S1234567,00A0B0C0D0E1,1,10,20");
+            RegisterAnHsu();
+
+            Assert.True(LoginFlowTests.Eventually(() => _controller.Sector.Cpes.Count == 1 && _controller.Sector.Cpes[0].Location == "Roof 7"), "the HSU's link configuration");
+            Assert.Equal("HBS 5200", Bts.Product.ProductName);
+            Assert.Equal("HBS-3", Bts.Name);
+        }
+
+        /// <summary>One HSU registered on the unit, under session 11, as in RestrictionTableListsTheRegisteredHsusPorts.</summary>
+        private void RegisterAnHsu()
+        {
+            var record = new byte[84];
+            record[16] = 7;
+            record[22] = 1; // one link
+            _unit.Set("BtsMonitorComp", "0x" + System.BitConverter.ToString(record).Replace("-", string.Empty));
+            var row = new byte[62];
+            row[0] = (byte)BLConsts.eCpeStates.registered;
+            row[5] = 11; // session id
+            row[35] = 1; // HSU id
+            _unit.Set("LinksMonitorComp.1", "0x" + System.BitConverter.ToString(row).Replace("-", string.Empty));
         }
     }
 }
