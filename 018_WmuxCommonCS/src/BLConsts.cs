@@ -1121,7 +1121,7 @@ namespace WmuxCommonCS
                 NumberOfDiscoveredOdus = HssDiscoverOdu, NumOfAssocHscs = 394, NumOfDiscoveredOdu = 395, onDataBts = 396, OP_HBS_FALSE_RADAR = 397,
                 OperationCpe = 398, OtPassword = 399, PerfMonCurrent = 400, PerfMonCurrentIndex1 = 401, PerfMonCurrentIndex2 = 402,
                 PerfMonDay = 403, PerfMonDayIndex1 = 404, PerfMonDayIndex2 = 405, PerfMonInterval = 406, PerfMonIntervalIndex1 = 407,
-                PerfMonIntervalIndex2 = 408, PerfMonQueries = 409, PtP_Cnf = 410, QOS_CHANGE = 411, QOS_QUEUES_DATA = 412, qosCPEGetData = upQoSCpe,
+                PerfMonIntervalIndex2 = 408, PerfMonQueries = 409, PtP_Cnf = GetConfigData, QOS_CHANGE = 411, QOS_QUEUES_DATA = QosGetCurrData, qosCPEGetData = upQoSCpe,
                 qosCPESetData = 414, QosGetCurrData = 415, QosMaxCirDlStatus = 416, QosStatusComplete = 417, RADIUS_CPE_OPERATION = 418,
                 readAllLicenseKeys = iGetNumberOfLicenses, RECENT_EVENTS_COUNTER = eHistoryEventsDataCounter, RECENT_EVENTS_TABLE = eHistoryEventsData, RecentEventCounter = 422,
                 RecentEventsTable = 423, RegionalSettingsRestore = 424, REQ_USER = 425, ResetPasswordToken = 426, ReSetupRequest = 427,

@@ -97,7 +97,9 @@ namespace WmuxCommonCS
             linkStateRestart, CMI_MESSAGES, LoadEventsLog, UpdateLinkStatus, eSendChat = GET_CHAT_DATA }
         public enum eBusinessLogicTypes { eNone, none = eNone, eNORMAL_TYPE, BLUI, eSingle, eMulti, SwuPrimaryNmsMode,
             SwuReceiveHardwareManufacturingList, MULTIPLE_ATTR_GET, SIMPLE_GET, PERIODIC_ATTR_SET, HBS, Data, SoftwareUpgrade, BLMQueryResponse,
-            BLUpdateOnce, blInit, Init, UI, SNMPGet, SNMPSet, eBLT_WMUX_CLIENT, Utility, Configuration, SERVICE_BL,
+            BLUpdateOnce, blInit, Init, UI, SNMPGet, SNMPSet, eBLT_WMUX_CLIENT, Utility,
+            // The point-to-point base unit's dialog reads (009 BtsPointToPoint's GetDataRequestSwitch).
+            Configuration = BLUI, SERVICE_BL = Utility + 2,
             // The requests of the HSU's, the sync device's and the HSU-direct's dialogs (009 CCpeManagerRemote, SyncDevice, CCpeManager) wait for their answer as the UI's.
             CONFIG_BL = BLUI, UI_REQUEST = BLUI, ALWAYS_REQUEST = SERVICE_BL + 3, MPMainBL, StatusMsgs, Changes = BLUI, Other = StatusMsgs + 2, Undefined, SWU, eSWULogic = SWU, MultiGetType, Unknown,
             eUnknown = Unknown, Device, NOT_KNOWN, CLEAR_LOOPBACK, Wmux, Rtc, Status, DO_NOT_LOG, SystemSelection, BL_GET_REQUEST,
@@ -427,8 +429,8 @@ namespace WmuxCommonCS
             BtsGetStationLevelMethod, SetDataMethod, GET_REGISTERED_CPES_INIT_DATA, GET_CPE_REGISTER_CONFIG = EQS_LinksConfig,
             GET_INITIAL_VALUES = e_Init_BTS, GET_COUNTER_VALUES = EQS_ChangesCounterBtsWizard, GET_CPES_VALUES = GET_REGISTERED_CPES_INIT_DATA + 4, GET_CPE_REGISTER_PARAMS,
             GET_PERFMON_THRESH, GET_REGISTERED_INDICIES, GET_MOBILITY_LEVELS_STRUCTURE, GET_CHANNEL_ADMIN_STATE, GET_CHANGE_BAND_INDEXES_LIST, GET_CHANGE_BAND_DETAILS, GET_EXTEND_BAND_DATA, GET_CPE_INCOMING_CONFIRMATION, HssMonitorInfo, FrequencyInfo, ChannelInfo, ChannelInfo2,
-            CpeQosConfigurationValues, StartReadPtPConfigServ, BTSRemoteChanges_RMC, PTP_RemoteInitData, PTP_RemoteGetInterruptStatus,
-            StartRead8021pPolicyCfg, BTSMonitor_MRC, PTP_RemoteServiceGroupRedundancy, ReadEnableSncGmt, ReadUlcSwStatus, ReadUlcSwError,
+            CpeQosConfigurationValues, StartReadPtPConfigServ = PtpServiceConfiguration, BTSRemoteChanges_RMC = CpeQosConfigurationValues + 2, PTP_RemoteInitData, PTP_RemoteGetInterruptStatus,
+            StartRead8021pPolicyCfg = eConfigDataPtpQosStage, BTSMonitor_MRC = PTP_RemoteGetInterruptStatus + 2, PTP_RemoteServiceGroupRedundancy, ReadEnableSncGmt, ReadUlcSwStatus, ReadUlcSwError,
             ReadUlcSwMetadata, StartBTSMonitor,
             // The HSU's (009 CCpeManagerRemote, CpePointToPoint, CCpeManagerDirect) and the sync device's (009 SyncDevice)
             // stages, as the query catalogue (008 MpQueriesHelper, SyncQueriesHelper) builds them.

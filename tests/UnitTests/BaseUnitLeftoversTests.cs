@@ -61,4 +61,34 @@ namespace UnitTests
             _unit.Set("LinksMonitorComp.1", "0x" + System.BitConverter.ToString(row).Replace("-", string.Empty));
         }
     }
+
+    /// <summary>The point-to-point base unit's dialogs (issue 24), logged in as HsuSyncDataTests logs in.</summary>
+    [Collection("Caliburn IoC")]
+    public class BaseUnitPtpLeftoversTests : System.IDisposable
+    {
+        private readonly HsuSyncDataTests _login = new HsuSyncDataTests();
+
+        public void Dispose() => _login.Dispose();
+
+        /// <summary>
+        /// 016 PtpQosConfigurationDialogViewModel's load (QOS_QUEUES_DATA) returns the HSU's and the base
+        /// unit's QoS with the unit's mode; PtpServiceConfigurationViewModel's (PtP_Cnf) the configuration pages.
+        /// </summary>
+        [Fact]
+        public void PtpQosAndServiceConfigurationLoadsReturnTheUnitsData()
+        {
+            // The detector reads the sub-project (point-to-point) of a base unit.
+            _login.LogIn("oduHBSIntegratedAntenna", "ActualConnectMode=2", "SysName=HBS-1", "QosMode=2", "QosVlanPriorities=1,3,5,7", "QosDiffServPriorities=8,16,32,48");
+            IBtsPtp bts = _login._controller.PtpDataLayer.Bts;
+            // Its counters are read once its queries are built.
+            Assert.True(LoginFlowTests.Eventually(() => bts.Name == "HBS-1"), "base unit's counters");
+
+            var qos = (System.Collections.Generic.List<object>)HsuSyncDataTests.Request(bts, BLConsts.eMPBLInterrupts.QOS_QUEUES_DATA).Responce.DataObject;
+            var pages = (System.Collections.IDictionary)HsuSyncDataTests.Request(bts, BLConsts.eMPBLInterrupts.PtP_Cnf).Responce.DataObject;
+
+            Assert.Equal(GlobalConsts.eQoSMode.VLAN, ((IQosBtsData)qos[1]).Mode);
+            Assert.IsAssignableFrom<IQosCpeData>(qos[0]);
+            Assert.True(pages.Contains(BLConsts.eConfigPages.General));
+        }
+    }
 }
