@@ -47,6 +47,27 @@ namespace UnitTests
             Assert.Equal("HBS-3", Bts.Name);
         }
 
+        /// <summary>
+        /// 016 CoordinatesViewModel's load of a registered HSU through the base unit (CpeGeographicalCoordinatesMessageInBts,
+        /// the HSU's id as index) is answered, and the sector's geo update (009 SectorDataLayer, FaGetCpeGeoLocationInBts)
+        /// gives the HSU the location that the base unit holds for it, which the dialog shows.
+        /// </summary>
+        [Fact]
+        public void TheBaseUnitsLocationOfAnHsuReachesTheCoordinatesDialog()
+        {
+            _unit.Set(MibAttributes.CpeGeoLocationInBts + ".1", "32.5,34.75");
+            RegisterAnHsu();
+            Assert.True(LoginFlowTests.Eventually(() => _controller.Sector.Cpes.Count == 1 && _controller.Sector.Cpes[0].IsInitialized), "the HSU");
+            ICpeRemote hsu = _controller.Sector.Cpes[0];
+
+            AsyncResponceEventArgs<IUIResponse> load = Request(Bts, BLConsts.eMPBLInterrupts.CpeGeographicalCoordinatesMessageInBts, hsu.CpeId);
+            LoginFlowTests.Answer<bool>(done => ((WmuxDALImpl.SectorDataLayer)_controller.DataLayer).UpdateDeviceGeoInformation(hsu, new ResultCallback<bool>(done)));
+
+            Assert.Null(load.Error);
+            Assert.Equal(GlobalConsts.ErrorStatusSNMP.ERR_NO_ERROR, load.Responce.ErrorStatus);
+            Assert.Equal(32.5, hsu.GeoInformation.DeviceLatitude);
+        }
+
         /// <summary>One HSU registered on the unit, under session 11, as in RestrictionTableListsTheRegisteredHsusPorts.</summary>
         private void RegisterAnHsu()
         {
