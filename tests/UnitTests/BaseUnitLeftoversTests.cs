@@ -1,0 +1,115 @@
+using LogoFX.Async;
+using WmuxCommonCS;
+using WmuxDALIntefaces;
+using WmuxDALIntefaces.Interfaces;
+using WmuxDALIntefaces.AntennaAlignment;
+using Xunit;
+
+namespace UnitTests
+{
+    /// <summary>The base unit's dialogs left after issue 24's joins, on BaseUnitDialogsTests' unit and login.</summary>
+    public partial class BaseUnitDialogsTests
+    {
+        /// <summary>
+        /// 016 AlignAntennaBeamsViewModel's final report (iAlignmentFinalData) on a registered HSU: the
+        /// answer, read through the base unit under the HSU's session, reaches the HSU.
+        /// </summary>
+        [Fact]
+        public void AlignmentFinalDataOfARegisteredHsuComesBack()
+        {
+            RegisterAnHsu();
+            _unit.Set(MibAttributes.AlignmentLastReportDownTput, "12345678");
+            _unit.Set(MibAttributes.GpsState, ((int)GpsStates.Acquired2D).ToString());
+            _unit.Set(MibAttributes.GpsAltitude, "123.5");
+            // The HSU's own monitor (its GPS stage) runs once its queries are built.
+            Assert.True(LoginFlowTests.Eventually(() => _controller.Sector.Cpes.Count == 1 && _controller.Sector.Cpes[0].GeoInformation.DeviceAltitude == 123.5), "the HSU read");
+
+            AsyncResponceEventArgs<IUIResponse> answer = Request(_controller.Sector.Cpes[0], BLConsts.eMPBLInterrupts.iAlignmentFinalData);
+
+            Assert.Null(answer.Error);
+            Assert.Equal(GlobalConsts.ErrorStatusSNMP.ERR_NO_ERROR, answer.Responce.ErrorStatus);
+            Assert.Equal(12.3, ((IAlignmentFinalData)answer.Responce.DataObject).DownlinkTput);
+        }
+    
+        /// <summary>
+        /// The base unit's start-up reads (009 BtsCommon.UpdatePostAgentVersionValues): the hub information
+        /// (wm_BpmpMpP2pGetHubInfo, the catalogue's init stage) and the link statistics (the counters stage)
+        /// give the unit's product and name; a new HSU's link configuration (stMpToBtsDiffParams) its location.
+        /// </summary>
+        [Fact]
+        public void TheBaseUnitsStartupReadsAndTheLinkConfigurationAreAnswered()
+        {
+            _unit.Set(MibAttributes.LinksConfigComp + ".1", "b,0A000101,HSU-7,Roof 7,S1234567,00A0B0C0D0E1,1,10,20");
+            RegisterAnHsu();
+
+            Assert.True(LoginFlowTests.Eventually(() => _controller.Sector.Cpes.Count == 1 && _controller.Sector.Cpes[0].Location == "Roof 7"), "the HSU's link configuration");
+            Assert.Equal("HBS 5200", Bts.Product.ProductName);
+            Assert.Equal("HBS-3", Bts.Name);
+        }
+
+        /// <summary>
+        /// 016 CoordinatesViewModel's load of a registered HSU through the base unit (CpeGeographicalCoordinatesMessageInBts,
+        /// the HSU's id as index) is answered, and the sector's geo update (009 SectorDataLayer, FaGetCpeGeoLocationInBts)
+        /// gives the HSU the location that the base unit holds for it, which the dialog shows.
+        /// </summary>
+        [Fact]
+        public void TheBaseUnitsLocationOfAnHsuReachesTheCoordinatesDialog()
+        {
+            _unit.Set(MibAttributes.CpeGeoLocationInBts + ".1", "32.5,34.75");
+            RegisterAnHsu();
+            Assert.True(LoginFlowTests.Eventually(() => _controller.Sector.Cpes.Count == 1 && _controller.Sector.Cpes[0].IsInitialized), "the HSU");
+            ICpeRemote hsu = _controller.Sector.Cpes[0];
+
+            AsyncResponceEventArgs<IUIResponse> load = Request(Bts, BLConsts.eMPBLInterrupts.CpeGeographicalCoordinatesMessageInBts, hsu.CpeId);
+            LoginFlowTests.Answer<bool>(done => ((WmuxDALImpl.SectorDataLayer)_controller.DataLayer).UpdateDeviceGeoInformation(hsu, new ResultCallback<bool>(done)));
+
+            Assert.Null(load.Error);
+            Assert.Equal(GlobalConsts.ErrorStatusSNMP.ERR_NO_ERROR, load.Responce.ErrorStatus);
+            Assert.Equal(32.5, hsu.GeoInformation.DeviceLatitude);
+        }
+
+        /// <summary>One HSU registered on the unit, under session 11, as in RestrictionTableListsTheRegisteredHsusPorts.</summary>
+        private void RegisterAnHsu()
+        {
+            var record = new byte[84];
+            record[16] = 7;
+            record[22] = 1; // one link
+            _unit.Set("BtsMonitorComp", "0x" + System.BitConverter.ToString(record).Replace("-", string.Empty));
+            var row = new byte[62];
+            row[0] = (byte)BLConsts.eCpeStates.registered;
+            row[5] = 11; // session id
+            row[35] = 1; // HSU id
+            _unit.Set("LinksMonitorComp.1", "0x" + System.BitConverter.ToString(row).Replace("-", string.Empty));
+        }
+    }
+
+    /// <summary>The point-to-point base unit's dialogs (issue 24), logged in as HsuSyncDataTests logs in.</summary>
+    [Collection("Caliburn IoC")]
+    public class BaseUnitPtpLeftoversTests : System.IDisposable
+    {
+        private readonly HsuSyncDataTests _login = new HsuSyncDataTests();
+
+        public void Dispose() => _login.Dispose();
+
+        /// <summary>
+        /// 016 PtpQosConfigurationDialogViewModel's load (QOS_QUEUES_DATA) returns the HSU's and the base
+        /// unit's QoS with the unit's mode; PtpServiceConfigurationViewModel's (PtP_Cnf) the configuration pages.
+        /// </summary>
+        [Fact]
+        public void PtpQosAndServiceConfigurationLoadsReturnTheUnitsData()
+        {
+            // The detector reads the sub-project (point-to-point) of a base unit.
+            _login.LogIn("oduHBSIntegratedAntenna", "ActualConnectMode=2", "SysName=HBS-1", "QosMode=2", "QosVlanPriorities=1,3,5,7", "QosDiffServPriorities=8,16,32,48");
+            IBtsPtp bts = _login._controller.PtpDataLayer.Bts;
+            // Its counters are read once its queries are built.
+            Assert.True(LoginFlowTests.Eventually(() => bts.Name == "HBS-1"), "base unit's counters");
+
+            var qos = (System.Collections.Generic.List<object>)HsuSyncDataTests.Request(bts, BLConsts.eMPBLInterrupts.QOS_QUEUES_DATA).Responce.DataObject;
+            var pages = (System.Collections.IDictionary)HsuSyncDataTests.Request(bts, BLConsts.eMPBLInterrupts.PtP_Cnf).Responce.DataObject;
+
+            Assert.Equal(GlobalConsts.eQoSMode.VLAN, ((IQosBtsData)qos[1]).Mode);
+            Assert.IsAssignableFrom<IQosCpeData>(qos[0]);
+            Assert.True(pages.Contains(BLConsts.eConfigPages.General));
+        }
+    }
+}
