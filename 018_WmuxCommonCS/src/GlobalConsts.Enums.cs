@@ -139,7 +139,8 @@ namespace WmuxCommonCS
             // 025 names the local and the remote site so too (the values after them are kept).
             ctCommunity2 = P2pRemoteWrite, Public_Site2 = P2pRemoteWrite, Public_Site1 = Local, ELeft = Local, ERight = P2pRemoteWrite, Both = NONE, eBoth = Both, ODUAir1 = Local, ODUAir2 = P2pRemoteWrite, UNKNOW_COMM = ULC + 10, MASTER_SITE = Local, SLAVE_SITE = P2pRemoteWrite,
             CommunityA = Local, CommunityB = P2pRemoteWrite, ePublic = UNKNOW_COMM + 5, communityPublic = ePublic, evpNone,
-            Subscriber = evpNone + 2, Agent, Misc, ODU, CommunityAll, community_all = CommunityAll, Administrator, Configuration,
+            // 011's live monitor (ctlMonitor.Monitoring) takes the local site's monitor answers under this name.
+            Subscriber = evpNone + 2, Agent, Misc, ODU, CommunityAll = Local, community_all = ODU + 1, Administrator, Configuration,
             ReadOnlyCommunity, Community_1, Community_2, eGet_Set, cmtyPM, cmtyODU1, eLinkOdu, Unit, Radio, GSR_RT, eMILRT, GOLD_COMMUNITY = RemoteCommunity,
             READ_COMM = LocalCommunity, eCommunity1_Set = eMILRT + 3, ATPCMinimized, eCommL16000, eCommR1800, eCommPublicSite1, eCommPublicSite2, ideviceWriteCom, rwCMD, rwGET,
             Link, IDU1COMMunity, IDU2COMMunity, eCTSlave, eCTMaster, Farend, HSS, LSS, Unknown,
