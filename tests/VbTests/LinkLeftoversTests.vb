@@ -76,9 +76,20 @@ Public Class LinkLeftovers2000Tests
         link.UseServices()
     End Sub
 
-    ''' <summary>A line loopback chosen on the local site's first E1/T1 port is set on the unit by OK.</summary>
+    ''' <summary>
+    ''' A line loopback chosen on the local site's E1/T1 ports (Select Maximum, then Line) is set on
+    ''' the unit by OK. The unit is the link's master and offers Ethernet with its two active trunks.
+    ''' </summary>
     <Fact>
     Public Sub LoopbackChosenIsSetOnTheUnit()
+        m_link.Unit.Set("winlink1000OduAirMstrSlv", "1")
+        m_link.Unit.Set("winlink1000IduSrvEthAvailable", "2")
+        m_link.Unit.Set("winlink1000IduAdmProductType", "IDU_MC_2")
+        m_link.Unit.Set("winlink1000IduAdmHwRev", "1")
+        m_link.Unit.Set("winlink1000IduAdmSwRev", "2.1")
+        m_link.Unit.Set("winlink1000IduTdmLoopbackConfig.0", CInt(GlobalConsts.eLoopback.eLoopbackNormal).ToString())
+        m_link.Unit.Set("winlink1000IduTdmLoopbackConfig.1", CInt(GlobalConsts.eLoopback.eLoopbackNormal).ToString())
+        Assert.True(LinkFixture.Eventually(Function() Link.LocalSiteReflector.ActiveService IsNot Nothing AndAlso Link.LocalSiteReflector.LoopbackTable.Count = 2), "the active service is known")
         Dim loopback As frmLoopback2000 = Nothing
         m_link.Post(Sub()
                         loopback = New frmLoopback2000(False)
@@ -86,24 +97,12 @@ Public Class LinkLeftovers2000Tests
                     End Sub)
         Try
             Assert.True(m_link.WaitFor(Function() loopback IsNot Nothing AndAlso loopback.Visible AndAlso loopback.Enabled, 60))
-            Dim probe As String = m_link.Ui(Function()
-                                                Dim m As Object = Link.LinkManager
-                                                Dim f = Function(n As String)
-                                                            Dim t As Type = m.GetType()
-                                                            While t IsNot Nothing
-                                                                Dim fi = t.GetField(n, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public)
-                                                                If fi IsNot Nothing Then
-                                                                    Dim v = fi.GetValue(m)
-                                                                    If TypeOf v Is ICollection Then Return n & "=#" & DirectCast(v, ICollection).Count
-                                                                    Return n & "=" & If(v Is Nothing, "null", v.ToString())
-                                                                End If
-                                                                t = t.BaseType
-                                                            End While
-                                                            Return n & "?"
-                                                        End Function
-                                                Return String.Join(" ", {f("m_activeServiceObj"), f("m_ARAAvailableServices"), f("m_ARAPossibleServices"), f("m_activeTrunks"), f("m_ethAvailable"), f("m_localIDUObj"), f("m_masterCommunityType")})
-                                            End Function)
-            Assert.True(Link.LocalSiteReflector.ActiveService IsNot Nothing, probe)
+            m_link.Ui(Sub()
+                          LinkSeries2000Tests.Member(Of ToolStripMenuItem)(loopback, "tlsMnuItmSelectLocal").PerformClick()
+                          LinkSeries2000Tests.Member(Of ToolStripMenuItem)(loopback, "mnuItmLineLocal").PerformClick()
+                      End Sub)
+            m_link.Post(Sub() LinkSeries2000Tests.Member(Of Button)(loopback, "cmdOk").PerformClick())
+            Assert.True(m_link.WaitFor(Function() m_link.Unit.Get("winlink1000IduTdmLoopbackConfig.0") = CInt(GlobalConsts.eLoopback.line).ToString(), 30), String.Join(" | ", m_link.Messages))
         Finally
             m_link.CloseDialogs()
         End Try
