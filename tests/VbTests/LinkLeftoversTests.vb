@@ -105,6 +105,12 @@ Public Class LinkLeftovers2000Tests
             Assert.True(m_link.WaitFor(Function() m_link.Unit.Get("winlink1000IduTdmLoopbackConfig.0") = CInt(GlobalConsts.eLoopback.line).ToString(), 30), String.Join(" | ", m_link.Messages))
         Finally
             m_link.CloseDialogs()
+            ' The collection's other tests run on the unit as it was (a lone slave ODU).
+            For Each name As String In {"winlink1000OduAirMstrSlv", "winlink1000IduSrvEthAvailable", "winlink1000IduAdmProductType", "winlink1000IduTdmLoopbackConfig.0", "winlink1000IduTdmLoopbackConfig.1"}
+                m_link.Unit.Set(name, "0")
+            Next
+            m_link.Unit.Set("winlink1000IduAdmHwRev", "")
+            m_link.Unit.Set("winlink1000IduAdmSwRev", "")
         End Try
     End Sub
 End Class
