@@ -573,13 +573,12 @@ Partial Public Class frmCnfgMilRT2000
                     hssSiteTabItemControl.HandleInstallModeVisibility(tbbtnInstallationMode, mnuActionsInstallationMode)
                     ApplyUserTypeRoles()
                     FillBuzzerAttr()
-                Case eQueryStages.gotAPModes2, eQueryStages.MonitorQuery, eQueryStages.SiteConfigData
+                Case eQueryStages.gotAPModes2, eQueryStages.MonitorQuery
                     ' 019's link manager reads the whole configuration at login and keeps it; the
-                    ' first monitor answer after the dialog opens is its data-retrieved signal. A
-                    ' refresh waits for the site configuration read that it asked for.
+                    ' first monitor answer after the dialog opens is its data-retrieved signal.
                     ' object is created only in case the user was logged into manager, otherwise the object is empty
 
-                    If (m_needToRefreshData = True) AndAlso (p_queryStage <> eQueryStages.MonitorQuery OrElse Not Me.Loaded) Then
+                    If (m_needToRefreshData = True) Then
                         RefreshODUReflectionData()
 
                         If (pbRetrievingData.Visible = True) AndAlso pbRetrievingData.Value < pbRetrievingData.Maximum - 3 Then
