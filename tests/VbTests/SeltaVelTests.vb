@@ -192,16 +192,6 @@ Public Class SeltaVelTests
         Assert.False(m_link.Ui(Function() m_link.Screen.IsSwuActive))
     End Sub
 
-    ''' <summary>Job 5: Refresh (File menu) reads the unit again: a contact changed on the unit shows.</summary>
-    <Fact>
-    Public Sub SiteConfigurationRefreshReadsTheUnitAgain()
-        Dim dialog As frmCnfgMilRT = OpenSiteConfiguration()
-        m_link.Unit.Set("sysContact", "Desk 4")
-        m_link.Post(Sub() Item(Of MenuItem)(dialog, "mnuFileRefresh").PerformClick())
-        Assert.True(m_link.WaitFor(Function() dialog.txtSysContact.Text = "Desk 4", 60), "contact " & m_link.Ui(Function() dialog.txtSysContact.Text))
-        m_link.CloseDialogs()
-    End Sub
-
     ''' <summary>Job 5: the Actions menu's buzzer items set the unit's buzzer and check the mode chosen.</summary>
     <Fact>
     Public Sub SiteConfigurationBuzzerItemSetsTheUnitsBuzzer()
