@@ -1723,8 +1723,10 @@ namespace WmuxCommonCS
                 hss_dwncnv_clock_sync_current_sync_status, hss_dwncnv_clock_sync_desired_opr_state, hss_ehsm_eth_vlan_tag, hss_ehsm_ip_address,
                 HSS_ETHERNET_DESIRED_SYNC_PROTO, HSS_ETHERNET_DOMAIN_ID, HSS_ETHERNET_VLAN, hss_ieee1588_current_sync_status,
                 hss_ieee1588_desired_synchronization_protocol, hss_ieee1588_domain_id, hss_ieee1588_supported_synchronization_protocol,
-                HSS_sync_acquisition_seconds, HSSAqusitionSeconds, HSSDesiredExtPulseType, HSSDesiredOperatingState, HSSDesiredRFPValue,
-                hssExtPulsesStatus, HSSExtPulseStatus, HSSExtPulseType, hssExtPulseType, hssExtSync, HSSOperState, HUB_BRIDGE_MODE, IDU_AGING_TIME,
+                HSS_sync_acquisition_seconds, HSSAqusitionSeconds, HSSDesiredExtPulseType,
+                // 019's CDeviceReflection writes the HSS desired state and pulse type that the 2000 unit's site monitor handles.
+                HSSDesiredOperatingState = hss_dwncnv_clock_sync_desired_opr_state, HSSDesiredRFPValue = hss_cdma_sync_pulses_generator_desired_pulse_type,
+                hssExtPulsesStatus = HSSDesiredExtPulseType + 3, HSSExtPulseStatus, HSSExtPulseType, hssExtPulseType, hssExtSync, HSSOperState, HUB_BRIDGE_MODE, IDU_AGING_TIME,
                 IDU_DETECTION_MODE, IDU_VLAN_MODE, iduMonitor_changesCounter, iduOpo_configuration_mode, iduOpo_configuration_operation_status,
                 IfIndex, INIT_BUZZER_ADMIN_STATE, INIT_MAJOR_AGENT_VERSION, INIT_MINOR_AGENT_VERSION, INIT_NUM_OF_ETH_PORTS, INIT_NUM_OF_LAN_PORTS,
                 INIT_READ_COMMUNITY, INSTALL_FREQUENCE_AND_BANDWIDTH, installation_aairRssBalance, installation_aairTpcCurPower,

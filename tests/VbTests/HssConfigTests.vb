@@ -51,6 +51,23 @@ Public Class HssConfigTests
         Assert.DoesNotContain(GlobalResource.frmCnfgMilRTMsg_LoadFailed, messages)
     End Sub
 
+    ''' <summary>
+    ''' The HSS page's Apply (HssSiteTabItemControl.SetHssOperatingState and SetHssRfp) sets the desired state and
+    ''' pulse type on the site's reflection object and writes them: the 2000 unit takes both.
+    ''' </summary>
+    <Fact>
+    Public Sub HssApplyWritesTheDesiredStateAndPulseTypeToTheUnit()
+        Assert.True(m_link.LinkUp, LinkFixture.LinkDownMessage)
+        m_link.Unit.Set("winlink1000OduAirHssDesiredOpState", CInt(GlobalConsts.eHSSOperatingStates.MonitorOnly).ToString())
+        Dim reflector As CODUReflectionObj = Link.LocalSiteReflector
+        reflector.HSSDesiredOperatingState = GlobalConsts.eHSSOperatingStates.Active
+        Assert.True(reflector.setObjData(), "the desired HSS state is written")
+        reflector.HSSDesiredRFPValue = GlobalConsts.eHSSExtPulseTypes.C
+        Assert.True(reflector.setObjData(), "the desired pulse type is written")
+        Assert.Equal(CInt(GlobalConsts.eHSSOperatingStates.Active).ToString(), m_link.Unit.Get("winlink1000OduAirHssDesiredOpState"))
+        Assert.Equal(CInt(GlobalConsts.eHSSExtPulseTypes.C).ToString(), m_link.Unit.Get("winlink1000OduAirHssDesiredExtPulseType"))
+    End Sub
+
     Private Sub Report(ByVal script As UiScript)
         If script.Messages.Count > 0 Then m_out.WriteLine("messages: " & String.Join(" | ", script.Messages))
         If script.StepError IsNot Nothing Then m_out.WriteLine(script.StepError.ToString())

@@ -48,6 +48,12 @@ Friend NotInheritable Class WpfTypesForMono
                 color.DefineField(channel, GetType(Byte), FieldAttributes.Public)
             Next
             color.CreateType()
+            ' 008's HssProtocolsConverter (025's HSM status) answers a Visibility.
+            Dim visibility As EnumBuilder = [module].DefineEnum("System.Windows.Visibility", TypeAttributes.Public, GetType(Byte))
+            visibility.DefineLiteral("Visible", CByte(0))
+            visibility.DefineLiteral("Hidden", CByte(1))
+            visibility.DefineLiteral("Collapsed", CByte(2))
+            visibility.CreateType()
         Else
             Dim result As EnumBuilder = [module].DefineEnum("System.Windows.MessageBoxResult", TypeAttributes.Public, GetType(Integer))
             result.DefineLiteral("None", 0)
