@@ -155,11 +155,14 @@ namespace WmuxBusinessLogic
 
 
                     case GlobalConsts.eBLInterruptTypes.SITE_DISCOVERY_PROCESS:
+                    case GlobalConsts.eBLInterruptTypes.HssDiscovery:
                         StartHssDiscoveryProcess(isLocal, p_data);
                         break;
 
                     // The HSS dialog's Ethernet sync panel: the site's sync protocols and its associated units.
                     case GlobalConsts.eBLInterruptTypes.QUERY_ETH_SYNC:
+                    // The HSM monitor (025 HsmMonitorWindow): the same data, for the associated units' table.
+                    case GlobalConsts.eBLInterruptTypes.RetrieveHsmMonitorData:
                         SetRepairItem(GlobalConsts.eQueryStages.SiteConfigData, isLocal);
                         SetRepairItem(GlobalConsts.eQueryStages.GET_PRE_ASSOCIATED_HSS_DATA, isLocal);
                         break;

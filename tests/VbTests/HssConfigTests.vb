@@ -68,6 +68,27 @@ Public Class HssConfigTests
         Assert.Equal(CInt(GlobalConsts.eHSSExtPulseTypes.C).ToString(), m_link.Unit.Get("winlink1000OduAirHssDesiredExtPulseType"))
     End Sub
 
+    ''' <summary>
+    ''' The HSM monitor's request (025 HsmMonitorWindow: RetrieveHsmMonitorData) has 019 read the site's associated
+    ''' units, and the site reports the stage the window's table waits for (RetrieveHssEthernetEhsTableStatus).
+    ''' </summary>
+    <Fact>
+    Public Sub HsmMonitorRequestReadsTheUnitsAssociatedUnits()
+        Assert.True(m_link.LinkUp, LinkFixture.LinkDownMessage)
+        m_link.Unit.Set("winlink1000OduAirHssNumberOfAssociatedCU", "1")
+        m_link.Unit.Set("winlink1000OduAirHssAssociatedCUDescription.1", "10.0.0.7,12,1,1000,55,HSC One,1,0,0,30")
+        Dim tableReported As Boolean
+        Dim handler As CDeviceReflection.DataUpdatedEventHandler = Sub(stage) If stage = GlobalConsts.eQueryStages.RetrieveHssEthernetEhsTableStatus Then tableReported = True
+        AddHandler Link.LocalSiteReflector.DataUpdated, handler
+        Try
+            Link.LinkManager.RaiseBLInterrupt(GlobalConsts.eBLInterruptTypes.RetrieveHsmMonitorData, Nothing, GlobalConsts.eCommunityType.Local)
+            Assert.True(LinkFixture.Eventually(Function() tableReported AndAlso Link.LocalSiteReflector.HSSState.EthernetHSCes.Any(Function(h) h.Name = "HSC One")),
+                        "the associated unit is read and its table stage reported")
+        Finally
+            RemoveHandler Link.LocalSiteReflector.DataUpdated, handler
+        End Try
+    End Sub
+
     Private Sub Report(ByVal script As UiScript)
         If script.Messages.Count > 0 Then m_out.WriteLine("messages: " & String.Join(" | ", script.Messages))
         If script.StepError IsNot Nothing Then m_out.WriteLine(script.StepError.ToString())
