@@ -57,7 +57,8 @@ namespace UnitTests
 
                     // The viewer opens its trap catcher in the background: the trap service (not here,
                     // so it reports that in the log) and then its own listener on the trap port.
-                    Assert.True(PumpUntil(() => grid.RowCount >= 1, 15000), "catcher opened");
+                    // The row (no trap service) comes before the listener binds the port, so both are awaited.
+                    Assert.True(PumpUntil(() => grid.RowCount >= 1 && Bound(trapPort), 15000), "catcher opened");
                     int before = grid.RowCount;
 
                     const int traps = 250; // over two pages of 100 rows
@@ -150,6 +151,12 @@ namespace UnitTests
                 Thread.Sleep(20);
             }
             return true;
+        }
+
+        /// <summary>Whether a socket of this machine listens on the UDP port (Linux's socket table).</summary>
+        private static bool Bound(int port)
+        {
+            return File.ReadAllText("/proc/net/udp").Contains("00000000:" + port.ToString("X4") + " ");
         }
 
         private static int FreeUdpPort()
