@@ -45,6 +45,8 @@ namespace UnitTests
         public void TrapViewerPagesThroughTheTrapsTheUnitSends()
         {
             int trapPort = FreeUdpPort();
+            // The trap catcher is one per process: what the suite's logins started is stopped, so the viewer opens its own.
+            CTrapCatcherFromTrapService.GetInstance().ClearTrapCatcher();
             var adapter = Connect();
             try
             {
