@@ -105,6 +105,7 @@ namespace WmuxBusinessLogic
                 switch (p_BLInterruptType)
                 {
                     case GlobalConsts.eBLInterruptTypes.PRE_SPECTRUM:
+                    case GlobalConsts.eBLInterruptTypes.EBLInterrupt_StartSpectrumAnalysis:
                     case GlobalConsts.eBLInterruptTypes.EBLInterrupt_GetSpectrumData:
                         RetrievePreSpectrumData(p_communityType);
                         break;
