@@ -1745,7 +1745,9 @@ namespace WmuxCommonCS
                 radio_aair_max_eirp, radio_opo_set_mode, radio_total_tx_power, rfpCfmLower, rfpFreqRange, rfpIsOnDemandSupporting, RfpTable,
                 RING_ID, RING_LINK_MODE, RING_MAX_ALLOWED_TIME_FROM_LAST_RPM, RING_MIN_REQUIRED_TIME_FOR_RECOVERY, RingIDs,
                 RingMaxAllowedTimeFromLastRPM, RingMinTimeRequiredForRecovery, RingRPLLinkMode, RingRPLMinLinkState, RingVLANID, rpl_status,
-                RxRfFreq, SerialNumber, SiteName, SNMP_MODE, SNMPsysContact, SNMPsysName, SPECTRUM_ANALYSIS_OPERATION, SPECTRUM_ANALYSIS_TIMEOUT,
+                RxRfFreq, SerialNumber, SiteName, SNMP_MODE, SNMPsysContact, SNMPsysName,
+                // 019's 2000 site reflector writes the spectrum view's Start/Stop as SPECTRUM_ANALYSIS_OPERATION, which the table maps as eFODUSpecOperState.
+                SPECTRUM_ANALYSIS_OPERATION = eFODUSpecOperState, SPECTRUM_ANALYSIS_TIMEOUT = SNMPsysName + 2,
                 SWITCH_SUB_BAND = eFCOMBO_SWITCH_BAND, SwitchTaggingModeLANPortA = SPECTRUM_ANALYSIS_TIMEOUT + 2, SwitchTaggingModeLANPortB, SwitchTaggingModeSFPPort, SwitchTaggingNativeVLAN,
                 SwitchVlanTagging, SYNC_LOSS_THRESH, SYS_UP_TIME, SYSUP_TIME, TDM_CURRENT_TX_CLOCK, TDM_JB_DEFAULT_SIZE, TDM_JB_EVAL_SIZE,
                 TDM_JB_MAX_SIZE, TDM_JB_MIN_SIZE, TDM_JB_SIZE, TDM_JITTER_BUFFER_SIZE, TDM_JITTER_BUFFER_SIZE_EVAL, TDM_LINE_CODING, TDM_LOOPBACK,
