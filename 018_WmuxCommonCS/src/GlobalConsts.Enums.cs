@@ -115,7 +115,8 @@ namespace WmuxCommonCS
             GeneralConfigurationBL = BLUI }
         public enum eCBWACSStates { eCBWACSStateNone, NotSupported, NotSelected, Selected, Configured, eCBWACSStateShouldBeAdded,
             eCBWACSStateAlreadyAssigned, eEnabled, ENABLED = eEnabled, eRestricted, eAutoDisabled, ENABLED_NO_ACS, ENABLED_ACS_SUPPORTED, CBW5,
-            CBW10, CBW20, eCBWBlocked }
+            // 019's 2000 bandwidth state table names the unit's states 2 and 3 CBW10/CBW20; UpdateCBWValues accepts them as ENABLED_NO_ACS/ENABLED_ACS_SUPPORTED.
+            CBW10 = ENABLED_NO_ACS, CBW20 = ENABLED_ACS_SUPPORTED, eCBWBlocked = CBW5 + 3 }
         public enum eChannelOperState { eEnabled, eDisabled }
         // designers set 101 as a site community (CType(101, eCommunityType))
         public enum eCommunityType { CommunityNone, NONE = CommunityNone, eNone = CommunityNone, Extended2, BTS = Local, CPE = Remote, FAP_W_Multi = Extended2 + 3, ComDefault,
