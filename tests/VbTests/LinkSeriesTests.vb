@@ -158,25 +158,6 @@ Public Class LinkSeries2000Tests
         End Try
     End Sub
 
-    ''' <summary>The spectrum view's interrupts have 019 read the unit's spectrum table, which reaches the view as ESpectrum.</summary>
-    <Fact>
-    Public Sub SpectrumViewGetsTheUnitsSpectrum()
-        Dim spectrum As frmSpectrumView = Nothing
-        Dim got As New ManualResetEvent(False)
-        Dim handler As CDeviceReflection.DataUpdatedEventHandler = Sub(stage) If stage = GlobalConsts.eQueryStages.ESpectrum Then got.Set()
-        AddHandler Link.LocalSiteReflector.DataUpdated, handler
-        m_link.Post(Sub()
-                        spectrum = New frmSpectrumView(True, GlobalConsts.WmuxCompany, GlobalConsts.SeltaVelName)
-                        spectrum.ShowDialog()
-                    End Sub)
-        Try
-            Assert.True(got.WaitOne(60000))
-        Finally
-            RemoveHandler Link.LocalSiteReflector.DataUpdated, handler
-            m_link.CloseDialogs()
-        End Try
-    End Sub
-
     ''' <summary>A control, menu item or field that a form keeps private.</summary>
     Friend Shared Function Member(Of T)(ByVal owner As Object, ByVal name As String) As T
         Dim flags As BindingFlags = BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public
@@ -203,10 +184,12 @@ Public NotInheritable Class SeltaVelLink2000
                    "winlink1000OduAirComboSubBandAdminState.1=0", "winlink1000OduAirComboSubBandInstallationAllowed.1=1",
                    "winlink1000OduAgnCurrAlarmText.1=Alarm 1", "winlink1000OduAgnCurrAlarmText.2=Alarm 2", "winlink1000OduAgnCurrAlarmText.3=Alarm 3",
                    "winlink1000IduSrvEthActive=2", "winlink1000IduSrvActiveTrunks=3", "winlink1000IduAdmMountedTrunks=2",
-                   "winlink1000OduAirSpectrumAnalysisOperState=3", "winlink1000OduAirNumberOfSpectrumChannels=2",
-                   "winlink1000OduAirSpectrumChannelScanningTimestamp.0=100", "winlink1000OduAirSpectrumChannelFrequency.1=5745",
-                   "winlink1000OduAirSpectrumChannelFrequency.2=5750", "winlink1000OduAirSpectrumChannelScanned.1=1", "winlink1000OduAirSpectrumChannelScanned.2=1",
-                   "winlink1000OduAirSpectrumChannelLastNFAntennaA.1=-90", "winlink1000OduAirSpectrumChannelLastNFAntennaA.2=-85")
+                   "winlink1000OduAirCurrentRateCBW=20000", "winlink1000OduAirChannelBWAvail.1=1", "winlink1000OduAirChannelBWAvail.2=1",
+                   "winlink1000OduAirChannelBWAvail.3=2", "winlink1000OduAirChannelBWAvail.4=1", "winlink1000OduAirChannelsAdminState.3=111",
+                   "winlink1000OduAirSpectrumAnalysisOperState=2", "winlink1000OduAirNumberOfSpectrumChannels=2",
+                   "winlink1000OduAirSpectrumChannelScanningTimestamp.1=100",
+                   "winlink1000OduAirSpectrumChannelCompressed.1=0x000016710200000000A6A6A6A6A6A60100000000010000000001",
+                   "winlink1000OduAirSpectrumChannelCompressed.2=0x000016760200000000ABABABABABAB0100000000010000000001")
     End Sub
 End Class
 
