@@ -288,6 +288,13 @@ namespace WmuxBusinessLogic
                     }
                 }
 
+                // The product id and agent version are read in the agent version stage
+                // (CDeviceManagerBase.InitOIDMappingTable), so they are checked there too.
+                if (l_queryStage == GlobalConsts.eQueryStages.AgentVersionQuery && !IsProductIDUpdated(l_communityType))
+                {
+                    IsAgentVersionUpdated(l_communityType);
+                }
+
                 if (l_queryStage == GlobalConsts.eQueryStages.eQEth)
                 {
                     IsEthernetServiceUpdated(l_communityType);
