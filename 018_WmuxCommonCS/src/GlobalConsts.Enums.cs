@@ -102,7 +102,8 @@ namespace WmuxCommonCS
             Configuration = BLUI, SERVICE_BL = Utility + 2,
             // The requests of the HSU's, the sync device's and the HSU-direct's dialogs (009 CCpeManagerRemote, SyncDevice, CCpeManager) wait for their answer as the UI's.
             CONFIG_BL = BLUI, UI_REQUEST = BLUI, ALWAYS_REQUEST = SERVICE_BL + 3, MPMainBL, StatusMsgs, Changes = BLUI, Other = StatusMsgs + 2, Undefined, SWU, eSWULogic = SWU, MultiGetType, Unknown,
-            eUnknown = Unknown, Device, NOT_KNOWN, CLEAR_LOOPBACK, Wmux, Rtc, Status, DO_NOT_LOG, SystemSelection, BL_GET_REQUEST,
+            // 025's CWebUpdates reads the unit's up time as Device and waits for the answer as the UI's.
+            eUnknown = Unknown, Device = UI, NOT_KNOWN = Unknown + 2, CLEAR_LOOPBACK, Wmux, Rtc, Status, DO_NOT_LOG, SystemSelection, BL_GET_REQUEST,
             BL_auto_manual, eDiagnostics,
             // 019's performance monitor: its counters are a multi-request, its thresholds are answered as the UI's.
             BLTypeCPM = MultiGetType, BLTypeAPM = UI,
