@@ -409,9 +409,7 @@ Public Class SeltaVelLink
         ' InitApplication reads the product information from Application.StartupPath\Files\info.dat.
         Dim files As String = Path.Combine(Application.StartupPath, "Files")
         Directory.CreateDirectory(files)
-        If Not File.Exists(Path.Combine(files, "info.dat")) Then
-            File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Files", "info.dat"), Path.Combine(files, "info.dat"))
-        End If
+        File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Files", "info.dat"), Path.Combine(files, "info.dat"), True)
 
         Controller = New CBLController()
         m_services(GetType(IRuntimeSettings)) = Settings
