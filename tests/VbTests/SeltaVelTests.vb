@@ -384,6 +384,9 @@ Public Class SeltaVelLink
             Unit.Set("winlink1000OduAirChannelsDefaultFreq." & channel, "1")
         Next
         Unit.Set("winlink1000OduAirSesState", CInt(GlobalConsts.eLinkStatus.eRadioActive).ToString())
+        ' A product that the product information file (info.dat) knows: the screen limits its functions for
+        ' an unrecognized one.
+        Unit.Set("winlink1000OduProductId", "F58")
         Unit.Set("sysLocation", "Site A")
         Unit.Set("sysName", "Unit One")
         Unit.Set("winlink1000OduAirSSID", "LINK0007")
