@@ -384,6 +384,9 @@ Public Class SeltaVelLink
             Unit.Set("winlink1000OduAirChannelsDefaultFreq." & channel, "1")
         Next
         Unit.Set("winlink1000OduAirSesState", CInt(GlobalConsts.eLinkStatus.eRadioActive).ToString())
+        ' A product that the product information file (info.dat) knows: the screen limits its functions for
+        ' an unrecognized one.
+        Unit.Set("winlink1000OduProductId", "F58")
         Unit.Set("sysLocation", "Site A")
         Unit.Set("sysName", "Unit One")
         Unit.Set("winlink1000OduAirSSID", "LINK0007")
@@ -409,9 +412,7 @@ Public Class SeltaVelLink
         ' InitApplication reads the product information from Application.StartupPath\Files\info.dat.
         Dim files As String = Path.Combine(Application.StartupPath, "Files")
         Directory.CreateDirectory(files)
-        If Not File.Exists(Path.Combine(files, "info.dat")) Then
-            File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Files", "info.dat"), Path.Combine(files, "info.dat"))
-        End If
+        File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Files", "info.dat"), Path.Combine(files, "info.dat"), True)
 
         Controller = New CBLController()
         m_services(GetType(IRuntimeSettings)) = Settings
