@@ -89,8 +89,11 @@ namespace WmuxCommonCS
             eBLInterruptTypes_AraBandWidthPercentmodified, eWizardInitialized, eInterruptServices, StopServices, ServicesUpdated,
             eBLInt_RefreshDFSChannelsList, eBLInt_UpdateARA, eChannelsSelechanged, ROAttemptFailedAfterConsecutiveExceptions, GET_ALL, trGetFullBasicData = GET_ALL,
             SERVICE_UPDATED, GET_USER_SERVICE, GET_CHANNELS, ADMIN_DATA, CONFIG_IN_WORK, COMBO_INFO, AIR_DATA, GET_CHAT_DATA, GET_SITE_CONFIGURATION,
-            GET_VLANTAGGING_CONFIGURATION, GET_RING_CONFIGURATION, HISTORY_REQ, UPDATE_DETAILS_PARAM_REQ, GetAdjustedParams, eRetrieveRingData,
-            eRetrieveQoS, eRetrieveCrcData, eRetrieveSyncLossThreshold, eRetrieveInventory, eRetrieveHistoryEvents, eRetrieveSpectrumData,
+            GET_VLANTAGGING_CONFIGURATION, GET_RING_CONFIGURATION, HISTORY_REQ, UPDATE_DETAILS_PARAM_REQ, GetAdjustedParams,
+            // The diagnostics' (019 CGetDiagnosticsModel) site and Events Log steps: the requests under the names the link managers handle.
+            eRetrieveRingData = GET_RING_CONFIGURATION, eRetrieveQoS = HQOS, eRetrieveCrcData = GetAdjustedParams + 3,
+            eRetrieveSyncLossThreshold = SYNCHRONIZATION_LOSS_THRESHOLD, eRetrieveInventory = GetAdjustedParams + 5,
+            eRetrieveHistoryEvents = ADMIN_DATA, eRetrieveSpectrumData = eRetrieveInventory + 2,
             eRetrieveIduVlanMembership, eRetrievePortConnection, eRetrieveOduVlan, eRetrieveOduVlanSfpPorts, eRetrieveOduHubBridgeMode,
             eRetrieveHssEthDiscovery, eRetrieveSnmpDiscoveryOperMode, PRE_SPECTRUM, HQOS, BRIDGE_COLLECTION, ODU_PORT_VLAN_CONFIGURATIONS,
             IDU_PORT_VLAN_MEMBERSHIP, RADIO_TX_STATE, RADIO_TX_STATE2, CRC_ERRORS, TRANSMIT_DROPS, ETHERNET_PORTS_STATUS, SITE_DISCOVERY_PROCESS,
@@ -476,9 +479,10 @@ namespace WmuxCommonCS
             AccessSiteParametersState, InitialConfiguration, RecentEventsState, InterfaceTableQuery,
             SetCommand, General, SetCommandAsync, VLANAdjustedParams,
             // The diagnostics' (019 CGetDiagnosticsModel, CGetDiagnosticsModelGSS) active-alarms step: 019's walk (CActiveAlarmsModel).
-            eGetActAlarmSiteDesc = eActiveAlarmsDataUpdated, eGetHistoryEvents = VLANAdjustedParams + 2, GetHistoryEvents = eGetHistoryEvents,
-            eSpectrumBinListRetrieved, eGetIduVlanData, eGetOduSfpPortsData, eOduHubBridgeModeRetrieved, ePortConnectionRetrieved,
-            eAfterSyncLossThreshold, eSnmpDiscovery, eHssDiscoveryData, eRetrieveCrcData, eAfterCrcConfiguration, eRingConfigurationRetrieved,
+            eGetActAlarmSiteDesc = eActiveAlarmsDataUpdated, GetHistoryEvents = VLANAdjustedParams + 2,
+            // Its Events Log and site steps wait for the stages in which 019's link managers read the events' rows and the sync loss threshold.
+            eGetHistoryEvents = HistoryEventsQuery, eSpectrumBinListRetrieved = GetHistoryEvents + 1, eGetIduVlanData, eGetOduSfpPortsData, eOduHubBridgeModeRetrieved, ePortConnectionRetrieved,
+            eAfterSyncLossThreshold = GET_SYNC_LOSS_THRESHOLD, eSnmpDiscovery = GetHistoryEvents + 7, eHssDiscoveryData, eRetrieveCrcData, eAfterCrcConfiguration, eRingConfigurationRetrieved,
             eQoSConfigurationRetrieved, RetrieveQoSConfig = GET_QOS_DATA, OduVlanConfig = EhssConfig, IduVlanMembershipConfig = eQoSConfigurationRetrieved + 3,
             // 019 asks for the associated units' table (UpdatePreHssAssociatedData) under this name.
             GetHssLocalAssociatedNum = GET_ASSOCIATED_HSS_DATA,

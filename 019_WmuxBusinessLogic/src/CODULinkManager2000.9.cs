@@ -171,6 +171,10 @@ namespace WmuxBusinessLogic
                         SetRepairItem(GlobalConsts.eQueryStages.GET_PREFERED_CHANNELS, isLocal);
                         break;
 
+                    case GlobalConsts.eBLInterruptTypes.SYNCHRONIZATION_LOSS_THRESHOLD:
+                        SetRepairItem(GlobalConsts.eQueryStages.GET_SYNC_LOSS_THRESHOLD, isLocal);
+                        break;
+
                     case GlobalConsts.eBLInterruptTypes.linkStateRestart:
                         SetRepairItem(GlobalConsts.eQueryStages.linkStateRestarts, isLocal);
 
