@@ -331,7 +331,9 @@ namespace WmuxCommonCS
             eMMX_STANDALONE = GPS, eWPP2_VMS = GPSWI, GPS = HarmonyCPE + 7, Gps = GPS, GEOS4, GEOS3, SAVANNA, AVALON, GPS_P50C, GPSWI, _1K, _5K, _7k, _5k_1k, _5k_2k, _5kAxc7k,
             Gs_600, S40_sway_620, SNMPc, ptMobile, Safran, SKYEDGE_II, PTP25600, TORLALIO, BRS, Fibber,
             DualLink, Hub, RADWINGSS, RENRELOR5000BS, RENRELOR5000SS, WMUX5000_GPS, WMUX5000, UNIT_UNKNOWN, WMUX4000, WMUX3000, ePTP800G20, ePMP450m, ePTP450, ePTP600, ePTP40G, BH_TDD_V2, BTS_FDD, EVNELIA_5378_BTS, BTS_UNKNOWN,
-            CPE_WOD, ULC_HIGH, ULC_MIDDLE, ULC_LOW, EVNELIA_5250, BH_EVNELIA_5100, eSA, WCT2KA, WCT1K03, e800, BS, BS2K,
+            CPE_WOD, ULC_HIGH, ULC_MIDDLE, ULC_LOW, EVNELIA_5250, BH_EVNELIA_5100, eSA,
+            // 019's diagnostics (CGetDiagnosticsModel) names the 2000 and the 1000 series link so.
+            WCT2KA = Type2K, WCT1K03 = TypeUGS, e800 = eSA + 3, BS, BS2K,
             Asn, Asn2K,
             // 019's controller picks the sync data layer by these names for the units 012 detects as TypeISU / TypeGSU.
             SyncUnit = eIsu, GeoSynchronizationUnit = eGsu, eSite1000 = Asn2K + 3, Sync, RpCpeRpCpe, RpCpes, BalancedRpCpeRpCpe, BalancedRpCpes, PtpLink,
