@@ -103,13 +103,24 @@ Public Class LinkSeries2000Tests
         End Try
     End Sub
 
-    ''' <summary>Get Diagnostics builds its step list for the link (its Get stops at the model's
-    ''' eRetrieve* interrupts, which 019 does not handle).</summary>
+    ''' <summary>
+    ''' Get Diagnostics (opened as frmMDI opens it) writes its file with the unit's data. The
+    ''' spectrum step is left out: 019 reads no remote spectrum for it (see README).
+    ''' </summary>
     <Fact>
-    Public Sub DiagnosticsListsTheLinksSteps()
+    Public Sub DiagnosticsWritesTheUnitsData()
         Dim diagnostics As frmGetDiagnostics = m_link.OpenFromMenu(Of frmGetDiagnostics)(Function() Member(Of ToolStripMenuItem)(m_link.Screen, "mnuHelpInfo"))
+        Dim file As String = Path.Combine(Path.GetTempPath(), "link2000.diagnostics.txt")
+        IO.File.Delete(file)
+        Dim rows As ListView = Member(Of ListView)(diagnostics, "lvwCollect")
+        m_link.Ui(Sub()
+                      Member(Of TextBox)(diagnostics, "lblFilePath").Text = file
+                      rows.Items.Cast(Of ListViewItem)().Single(Function(i) i.Text = GlobalResource.frmSpectrumViewTitle).Checked = False
+                  End Sub)
+        m_link.Post(Sub() Member(Of ToolStripButton)(diagnostics, "tbbUpload").PerformClick())
         Try
-            Assert.True(m_link.WaitFor(Function() Member(Of ListView)(diagnostics, "lvwCollect").Items.Count > 0))
+            Assert.True(m_link.WaitFor(Function() IO.File.Exists(file), 120), m_link.Ui(Function() String.Join(" | ", rows.Items.Cast(Of ListViewItem)().Select(Function(i) i.SubItems(2).Text))))
+            Assert.Contains("Link established", IO.File.ReadAllText(file))
         Finally
             m_link.CloseDialogs()
         End Try
@@ -206,7 +217,8 @@ Public NotInheritable Class SeltaVelLink2000
                    "winlink1000OduAirSpectrumAnalysisOperState=3", "winlink1000OduAirNumberOfSpectrumChannels=2",
                    "winlink1000OduAirSpectrumChannelScanningTimestamp.0=100", "winlink1000OduAirSpectrumChannelFrequency.1=5745",
                    "winlink1000OduAirSpectrumChannelFrequency.2=5750", "winlink1000OduAirSpectrumChannelScanned.1=1", "winlink1000OduAirSpectrumChannelScanned.2=1",
-                   "winlink1000OduAirSpectrumChannelLastNFAntennaA.1=-90", "winlink1000OduAirSpectrumChannelLastNFAntennaA.2=-85")
+                   "winlink1000OduAirSpectrumChannelLastNFAntennaA.1=-90", "winlink1000OduAirSpectrumChannelLastNFAntennaA.2=-85",
+                   "winlink1000OduAgnLastEventsNumber=1", "winlink1000OduAgnLastEventsText.1=Link established")
     End Sub
 End Class
 
