@@ -89,9 +89,12 @@ namespace WmuxCommonCS
             eBLInterruptTypes_AraBandWidthPercentmodified, eWizardInitialized, eInterruptServices, StopServices, ServicesUpdated,
             eBLInt_RefreshDFSChannelsList, eBLInt_UpdateARA, eChannelsSelechanged, ROAttemptFailedAfterConsecutiveExceptions, GET_ALL, trGetFullBasicData = GET_ALL,
             SERVICE_UPDATED, GET_USER_SERVICE, GET_CHANNELS, ADMIN_DATA, CONFIG_IN_WORK, COMBO_INFO, AIR_DATA, GET_CHAT_DATA, GET_SITE_CONFIGURATION,
-            GET_VLANTAGGING_CONFIGURATION, GET_RING_CONFIGURATION, HISTORY_REQ, UPDATE_DETAILS_PARAM_REQ, GetAdjustedParams, eRetrieveRingData,
-            eRetrieveQoS, eRetrieveCrcData, eRetrieveSyncLossThreshold, eRetrieveInventory, eRetrieveHistoryEvents, eRetrieveSpectrumData,
-            eRetrieveIduVlanMembership, eRetrievePortConnection, eRetrieveOduVlan, eRetrieveOduVlanSfpPorts, eRetrieveOduHubBridgeMode,
+            GET_VLANTAGGING_CONFIGURATION, GET_RING_CONFIGURATION, HISTORY_REQ, UPDATE_DETAILS_PARAM_REQ, GetAdjustedParams,
+            // The diagnostics' (019 CGetDiagnosticsModel) site, Events Log and spectrum steps: the requests under the names the link managers handle.
+            eRetrieveRingData = GET_RING_CONFIGURATION, eRetrieveQoS = HQOS, eRetrieveCrcData = GetAdjustedParams + 3,
+            eRetrieveSyncLossThreshold = SYNCHRONIZATION_LOSS_THRESHOLD, eRetrieveInventory = GetAdjustedParams + 5,
+            eRetrieveHistoryEvents = ADMIN_DATA, eRetrieveSpectrumData = PRE_SPECTRUM,
+            eRetrieveIduVlanMembership = eRetrieveInventory + 3, eRetrievePortConnection, eRetrieveOduVlan, eRetrieveOduVlanSfpPorts, eRetrieveOduHubBridgeMode,
             eRetrieveHssEthDiscovery, eRetrieveSnmpDiscoveryOperMode, PRE_SPECTRUM, HQOS, BRIDGE_COLLECTION, ODU_PORT_VLAN_CONFIGURATIONS,
             IDU_PORT_VLAN_MEMBERSHIP, RADIO_TX_STATE, RADIO_TX_STATE2, CRC_ERRORS, TRANSMIT_DROPS, ETHERNET_PORTS_STATUS, SITE_DISCOVERY_PROCESS,
             linkStateRestart, CMI_MESSAGES, LoadEventsLog, UpdateLinkStatus, eSendChat = GET_CHAT_DATA }
@@ -330,7 +333,9 @@ namespace WmuxCommonCS
             eMMX_STANDALONE = GPS, eWPP2_VMS = GPSWI, GPS = HarmonyCPE + 7, Gps = GPS, GEOS4, GEOS3, SAVANNA, AVALON, GPS_P50C, GPSWI, _1K, _5K, _7k, _5k_1k, _5k_2k, _5kAxc7k,
             Gs_600, S40_sway_620, SNMPc, ptMobile, Safran, SKYEDGE_II, PTP25600, TORLALIO, BRS, Fibber,
             DualLink, Hub, RADWINGSS, RENRELOR5000BS, RENRELOR5000SS, WMUX5000_GPS, WMUX5000, UNIT_UNKNOWN, WMUX4000, WMUX3000, ePTP800G20, ePMP450m, ePTP450, ePTP600, ePTP40G, BH_TDD_V2, BTS_FDD, EVNELIA_5378_BTS, BTS_UNKNOWN,
-            CPE_WOD, ULC_HIGH, ULC_MIDDLE, ULC_LOW, EVNELIA_5250, BH_EVNELIA_5100, eSA, WCT2KA, WCT1K03, e800, BS, BS2K,
+            CPE_WOD, ULC_HIGH, ULC_MIDDLE, ULC_LOW, EVNELIA_5250, BH_EVNELIA_5100, eSA,
+            // 019's diagnostics (CGetDiagnosticsModel) names the 2000 and the 1000 series link so.
+            WCT2KA = Type2K, WCT1K03 = TypeUGS, e800 = eSA + 3, BS, BS2K,
             Asn, Asn2K,
             // 019's controller picks the sync data layer by these names for the units 012 detects as TypeISU / TypeGSU.
             SyncUnit = eIsu, GeoSynchronizationUnit = eGsu, eSite1000 = Asn2K + 3, Sync, RpCpeRpCpe, RpCpes, BalancedRpCpeRpCpe, BalancedRpCpes, PtpLink,
@@ -478,9 +483,10 @@ namespace WmuxCommonCS
             AccessSiteParametersState, InitialConfiguration, RecentEventsState, InterfaceTableQuery,
             SetCommand, General, SetCommandAsync, VLANAdjustedParams,
             // The diagnostics' (019 CGetDiagnosticsModel, CGetDiagnosticsModelGSS) active-alarms step: 019's walk (CActiveAlarmsModel).
-            eGetActAlarmSiteDesc = eActiveAlarmsDataUpdated, eGetHistoryEvents = VLANAdjustedParams + 2, GetHistoryEvents = eGetHistoryEvents,
-            eSpectrumBinListRetrieved, eGetIduVlanData, eGetOduSfpPortsData, eOduHubBridgeModeRetrieved, ePortConnectionRetrieved,
-            eAfterSyncLossThreshold, eSnmpDiscovery, eHssDiscoveryData, eRetrieveCrcData, eAfterCrcConfiguration, eRingConfigurationRetrieved,
+            eGetActAlarmSiteDesc = eActiveAlarmsDataUpdated, GetHistoryEvents = VLANAdjustedParams + 2,
+            // Its Events Log, spectrum and site steps wait for the stages in which 019's link managers read the events' rows, the spectrum table and the sync loss threshold.
+            eGetHistoryEvents = HistoryEventsQuery, eSpectrumBinListRetrieved = GET_SPECTRUM_DATA, eGetIduVlanData = GetHistoryEvents + 2, eGetOduSfpPortsData, eOduHubBridgeModeRetrieved, ePortConnectionRetrieved,
+            eAfterSyncLossThreshold = GET_SYNC_LOSS_THRESHOLD, eSnmpDiscovery = GetHistoryEvents + 7, eHssDiscoveryData, eRetrieveCrcData, eAfterCrcConfiguration, eRingConfigurationRetrieved,
             eQoSConfigurationRetrieved, RetrieveQoSConfig = GET_QOS_DATA, OduVlanConfig = EhssConfig, IduVlanMembershipConfig = eQoSConfigurationRetrieved + 3,
             // 019 asks for the associated units' table (UpdatePreHssAssociatedData) under this name.
             GetHssLocalAssociatedNum = GET_ASSOCIATED_HSS_DATA,
