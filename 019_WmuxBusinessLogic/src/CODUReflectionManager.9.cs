@@ -644,6 +644,9 @@ namespace WmuxBusinessLogic
             }
 
             m_remoteMonitorQueryStages.Add(GlobalConsts.eQueryStages.SNMP_GET_PROD_ID);
+            // The remote site reads the other stages of the monitor table too, as the local site does (the 2000 site
+            // monitor: its HSS state, which the HSM monitor reads when the remote site is the master).
+            m_remoteMonitorQueryStages.AddRange(m_localMonitorQueryStages.FindAll(s => s != GlobalConsts.eQueryStages.MonitorQuery));
         }
 
         /// <summary>
