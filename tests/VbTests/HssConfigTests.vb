@@ -52,41 +52,84 @@ Public Class HssConfigTests
     End Sub
 
     ''' <summary>
-    ''' The HSS page's Apply (HssSiteTabItemControl.SetHssOperatingState and SetHssRfp) sets the desired state and
-    ''' pulse type on the site's reflection object and writes them: the 2000 unit takes both.
+    ''' The HSS page's pulse type (HssSiteTabItemControl.SetHssRfp) is set on the site's reflection object and
+    ''' written: the 2000 unit takes it.
     ''' </summary>
     <Fact>
-    Public Sub HssApplyWritesTheDesiredStateAndPulseTypeToTheUnit()
+    Public Sub HssApplyWritesThePulseTypeToTheUnit()
         Assert.True(m_link.LinkUp, LinkFixture.LinkDownMessage)
-        m_link.Unit.Set("winlink1000OduAirHssDesiredOpState", CInt(GlobalConsts.eHSSOperatingStates.MonitorOnly).ToString())
         Dim reflector As CODUReflectionObj = Link.LocalSiteReflector
-        reflector.HSSDesiredOperatingState = GlobalConsts.eHSSOperatingStates.Active
-        Assert.True(reflector.setObjData(), "the desired HSS state is written")
         reflector.HSSDesiredRFPValue = GlobalConsts.eHSSExtPulseTypes.C
         Assert.True(reflector.setObjData(), "the desired pulse type is written")
-        Assert.Equal(CInt(GlobalConsts.eHSSOperatingStates.Active).ToString(), m_link.Unit.Get("winlink1000OduAirHssDesiredOpState"))
         Assert.Equal(CInt(GlobalConsts.eHSSExtPulseTypes.C).ToString(), m_link.Unit.Get("winlink1000OduAirHssDesiredExtPulseType"))
     End Sub
 
     ''' <summary>
-    ''' The HSM monitor's request (025 HsmMonitorWindow: RetrieveHsmMonitorData) has 019 read the site's associated
-    ''' units, and the site reports the stage the window's table waits for (RetrieveHssEthernetEhsTableStatus).
+    ''' The HSS page's Apply as the user clicks it: with the link down (the states can be chosen only then), HSS
+    ''' cleared on the page and Apply clicked, the dialog passes its own checks (the unit's address, link ID and
+    ''' channel) and sets the unit's desired HSS state to Monitor Only.
     ''' </summary>
     <Fact>
-    Public Sub HsmMonitorRequestReadsTheUnitsAssociatedUnits()
+    Public Sub HssApplyOnTheDialogSetsTheUnitsDesiredState()
         Assert.True(m_link.LinkUp, LinkFixture.LinkDownMessage)
+        m_link.Unit.Set("winlink1000OduAirHssCurrentOpState", CInt(GlobalConsts.eHSSOperatingStates.Active).ToString())
+        m_link.Unit.Set("winlink1000OduAirHssDesiredOpState", CInt(GlobalConsts.eHSSOperatingStates.Active).ToString())
+        m_link.Unit.Set("winlink1000OduAirSesState", CInt(GlobalConsts.eLinkStatus.eNoLink).ToString())
+        Try
+            Assert.True(LinkFixture.Eventually(Function() Not Link.LinkManager.LinkAvailable AndAlso
+                        Link.LocalSiteReflector.HSSState.CurrentOperatingState = GlobalConsts.eHSSOperatingStates.Active), "the link is down, HSS active")
+            UiScript.RunOnUiThread(
+                Sub()
+                    Using script As New UiScript()
+                        Dim dialog As New frmCnfgMilRT2000(GlobalConsts.eCommunityType.local, False, Nothing)
+                        Dim hss As HssSiteTabItemControl = Field(Of HssSiteTabItemControl)(dialog, "hssSiteTabItemControl")
+                        script.Add(Function() dialog.Loaded)
+                        script.Do(Sub() LinkSeries2000Tests.Member(Of CheckBox)(hss, "chkHSSEnabled").Checked = False)
+                        script.Do(Sub() Field(Of Button)(dialog, "cmdApply").PerformClick())
+                        script.Add(Function() m_link.Unit.Get("winlink1000OduAirHssDesiredOpState") = CInt(GlobalConsts.eHSSOperatingStates.MonitorOnly).ToString())
+                        script.Do(Sub() dialog.Close())
+                        script.TimeoutMs = 60000
+                        script.Start()
+                        dialog.ShowDialog()
+                        dialog.Dispose()
+                        Report(script)
+                    End Using
+                End Sub, 90000)
+        Finally
+            m_link.Unit.Set("winlink1000OduAirSesState", CInt(GlobalConsts.eLinkStatus.eRadioActive).ToString())
+            LinkFixture.Eventually(Function() Link.LinkManager.LinkAvailable)
+        End Try
+        Assert.Equal(CInt(GlobalConsts.eHSSOperatingStates.MonitorOnly).ToString(), m_link.Unit.Get("winlink1000OduAirHssDesiredOpState"))
+    End Sub
+
+    ''' <summary>
+    ''' The HSM monitor window (025 HsmMonitorWindow, as the HSS page's Advanced button opens it) shows the master
+    ''' site's associated units; the master is here the remote site, whose HSS state 019 reads as the local one's.
+    ''' </summary>
+    <Fact>
+    Public Sub HsmMonitorWindowShowsTheMasterSitesAssociatedUnits()
+        Assert.True(m_link.LinkUp, LinkFixture.LinkDownMessage)
+        m_link.Unit.Set("winlink1000OduAirHssCurrentOpState", CInt(GlobalConsts.eHSSOperatingStates.Active).ToString())
         m_link.Unit.Set("winlink1000OduAirHssNumberOfAssociatedCU", "1")
         m_link.Unit.Set("winlink1000OduAirHssAssociatedCUDescription.1", "10.0.0.7,12,1,1000,55,HSC One,1,0,0,30")
-        Dim tableReported As Boolean
-        Dim handler As CDeviceReflection.DataUpdatedEventHandler = Sub(stage) If stage = GlobalConsts.eQueryStages.RetrieveHssEthernetEhsTableStatus Then tableReported = True
-        AddHandler Link.LocalSiteReflector.DataUpdated, handler
-        Try
-            Link.LinkManager.RaiseBLInterrupt(GlobalConsts.eBLInterruptTypes.RetrieveHsmMonitorData, Nothing, GlobalConsts.eCommunityType.Local)
-            Assert.True(LinkFixture.Eventually(Function() tableReported AndAlso Link.LocalSiteReflector.HSSState.EthernetHSCes.Any(Function(h) h.Name = "HSC One")),
-                        "the associated unit is read and its table stage reported")
-        Finally
-            RemoveHandler Link.LocalSiteReflector.DataUpdated, handler
-        End Try
+        Assert.True(LinkFixture.Eventually(Function() Link.MasterSiteReflector.HSSState.CurrentOperatingState = GlobalConsts.eHSSOperatingStates.Active),
+                    "019 read the master site's HSS state")
+        Dim shown As Boolean
+        UiScript.RunOnUiThread(
+            Sub()
+                Using script As New UiScript()
+                    Dim window As New HsmMonitorWindow(GlobalConsts.eSites.Master, GlobalConsts.eSites.Master)
+                    Dim grid As DataGridView = LinkSeries2000Tests.Member(Of DataGridView)(window, "AssociatedGrid")
+                    script.Add(Function() grid.Rows.Cast(Of DataGridViewRow)().Any(Function(r) CStr(r.Cells(0).Value) = "HSC One"))
+                    script.Do(Sub() window.Close())
+                    script.Start()
+                    window.ShowDialog()
+                    shown = script.Done AndAlso script.StepError Is Nothing
+                    window.Dispose()
+                    Report(script)
+                End Using
+            End Sub, 60000)
+        Assert.True(shown, "the window's grid shows the associated unit")
     End Sub
 
     Private Sub Report(ByVal script As UiScript)

@@ -49,6 +49,22 @@ Public NotInheritable Class LinkFixture
         Unit.Set("winlink1000OduAirSesState", CInt(GlobalConsts.eLinkStatus.eRadioActive).ToString())
         Unit.Set("winlink1000OduAirRxPower", "-55")
         Unit.Set("sysLocation", "Site A")
+        ' The unit's own address and link ID (documentation range; never contacted), which the configuration dialog's Apply checks.
+        Unit.Set("winlink1000OduAdmAddres", "192.0.2.20")
+        Unit.Set("winlink1000OduAdmMask", "255.255.255.0")
+        Unit.Set("winlink1000OduAdmGateway", "192.0.2.1")
+        Unit.Set("winlink1000OduAirSSID", "LINK2027")
+        ' Its channel table (three channels from 5.740 GHz, all operating, available and default), on the second of which it works.
+        Unit.Set("winlink1000OduAirMinFrequency", "5740")
+        Unit.Set("winlink1000OduAirMaxFrequency", "5750")
+        Unit.Set("winlink1000OduAirFreqResolution", "5")
+        Unit.Set("winlink1000OduAirFreq", "5745")
+        Unit.Set("winlink1000OduAirNumberOfChannels", "3")
+        For channel As Integer = 1 To 3
+            Unit.Set("winlink1000OduAirChannelsOperState." & channel, "1")
+            Unit.Set("winlink1000OduAirChannelsAvail." & channel, "1")
+            Unit.Set("winlink1000OduAirChannelsDefaultFreq." & channel, "1")
+        Next
         ' Read once at the login: the unit's MAC address and its two sub-bands (the band dialog's list).
         Unit.Set("ifPhysAddress.1", "0x0020A6123456")
         Unit.Set("winlink1000OduAirComboNumberOfSubBands", "2")
