@@ -6,7 +6,7 @@ namespace System.Windows.Threading
 {
     /// <summary>
     /// Runs an action on the UI thread: the WPF application's dispatcher when there is one, else the
-    /// thread of the first open Windows Forms form, else in place.
+    /// thread of the last opened Windows Forms form (the one in use), else in place.
     /// </summary>
     public static class Dispatch
     {
@@ -78,7 +78,7 @@ namespace System.Windows.Threading
             lock (forms)
             {
                 if (forms.Count > 0)
-                    target = forms[0];
+                    target = forms[forms.Count - 1];
             }
             if (target == null || target.IsDisposed || !target.IsHandleCreated)
                 return false;
