@@ -53,6 +53,12 @@ Public NotInheritable Class LinkFixture
         Unit.Set("ifPhysAddress.1", "0x0020A6123456")
         Unit.Set("winlink1000OduAirComboNumberOfSubBands", "2")
         Unit.Set("winlink1000OduAirComboSwitchSubBand", "1")
+        ' Its bandwidths, by the codes of 019's 2000 state table (1 not offered, 2 without ACS, 3 with ACS):
+        ' 5 MHz not offered, 10 MHz, and 20 MHz (the current one).
+        Unit.Set("winlink1000OduAirCurrentRateCBW", "20000")
+        For index As Integer = 1 To 3
+            Unit.Set("winlink1000OduAirChannelBWAvail." & index, index.ToString())
+        Next
         ' The HSS RFP table (40 states) of the configuration dialog's HSS page.
         Unit.Set("winlink1000OduAirHssRfpStr", String.Join(",", Enumerable.Repeat("1", 40)))
         For band As Integer = 0 To 1

@@ -334,7 +334,7 @@ Public Class WizardTests
     End Sub
 
     ''' <summary>Job 10: the BRS control loads the sites' frequency data and raises Changed on an edit.</summary>
-    <Fact(Skip:="019: CODUReflectionManager.InitCBWMappingTable maps the unit's bandwidth state codes 1-3 to the states CBW5/CBW10/CBW20, while UpdateCBWValues lists a bandwidth only in the states ENABLED_NO_ACS/ENABLED_ACS_SUPPORTED, so no site has a bandwidth list and ctlBRSConfig.InitData loads nothing")>
+    <Fact>
     Public Sub BrsControlLoadsTheSitesAndRaisesChanged()
         Assert.True(m_link.LinkUp, LinkFixture.LinkDownMessage)
         Dim loaded As Boolean
