@@ -581,6 +581,9 @@ namespace WmuxBusinessLogic
                         // so this action is not relevant to 2x2 units - just run the diagnostics stage
                         SetRepairItem(GlobalConsts.eQueryStages.eDiagnostics, false);
                         break;
+                    case CAction.eScheduleActions.eSetRefreshTimer:
+                        SetRepairItem(GlobalConsts.eQueryStages.ePreSpectrumData, false);
+                        break;
                 }
             }
             catch (Exception ex)

@@ -104,8 +104,8 @@ Public Class LinkSeries2000Tests
     End Sub
 
     ''' <summary>
-    ''' Get Diagnostics (opened as frmMDI opens it) writes its file with the unit's data. The
-    ''' spectrum step is left out: 019 reads no remote spectrum for it (see README).
+    ''' Get Diagnostics (opened as frmMDI opens it) writes its file with the unit's data, its
+    ''' spectrum step waiting for both sites' spectrum.
     ''' </summary>
     <Fact>
     Public Sub DiagnosticsWritesTheUnitsData()
@@ -113,10 +113,7 @@ Public Class LinkSeries2000Tests
         Dim file As String = Path.Combine(Path.GetTempPath(), "link2000.diagnostics.txt")
         IO.File.Delete(file)
         Dim rows As ListView = Member(Of ListView)(diagnostics, "lvwCollect")
-        m_link.Ui(Sub()
-                      Member(Of TextBox)(diagnostics, "lblFilePath").Text = file
-                      rows.Items.Cast(Of ListViewItem)().Single(Function(i) i.Text = GlobalResource.frmSpectrumViewTitle).Checked = False
-                  End Sub)
+        m_link.Ui(Sub() Member(Of TextBox)(diagnostics, "lblFilePath").Text = file)
         m_link.Post(Sub() Member(Of ToolStripButton)(diagnostics, "tbbUpload").PerformClick())
         Try
             Assert.True(m_link.WaitFor(Function() IO.File.Exists(file), 120), m_link.Ui(Function() String.Join(" | ", rows.Items.Cast(Of ListViewItem)().Select(Function(i) i.SubItems(2).Text))))

@@ -23,7 +23,7 @@ namespace WmuxDALCommon
             GetHssData = 8,
             GetConfigurationData = 9,
             Update = 10,
-            eSetRefreshTimer = 11
+            eSetRefreshTimer = eSASpectrum
         }
 
         /// <summary>
