@@ -623,9 +623,12 @@ namespace WmuxBusinessLogic
                 
                 addHandlers();
                 m_needInterfacesUpdate = true;
-                // Interface discovery starts as soon as the model is built. The handlers are
-                // attached first, so the table response is not missed.
-                GetSupportedInterfaces(GlobalConsts.eCommunityType.LocalCommunity);
+                // Interface discovery starts once the creator's current work on its thread is done
+                // (on a UI thread the walk is posted), so the creator has subscribed to the model's
+                // events before the table comes back. The adapter handlers are attached first.
+                System.Threading.SynchronizationContext creator = System.Threading.SynchronizationContext.Current;
+                if (creator != null) creator.Post(state => GetSupportedInterfaces(GlobalConsts.eCommunityType.LocalCommunity), null);
+                else GetSupportedInterfaces(GlobalConsts.eCommunityType.LocalCommunity);
 
             }
             catch (Exception ex)

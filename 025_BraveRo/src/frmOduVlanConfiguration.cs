@@ -107,6 +107,10 @@ namespace BraveRo
                     // that raised the event.
                     BeginInvoke(new MethodInvoker(SetOduVlanValues));
                 }
+                else
+                {
+                    SetOduVlanValues();
+                }
             }
         }
 

@@ -91,7 +91,7 @@ Public Class LinkSeries2000Tests
     End Sub
 
     ''' <summary>The performance monitor's Get shows the unit's interface rows.</summary>
-    <Fact(Skip:="in the whole suite its Get now and then stays disabled for a minute (passes alone and in most runs); cause not found")>
+    <Fact>
     Public Sub PerformanceMonitorShowsTheUnitsInterfaces()
         Dim monitor As frmPerformanceMonitor2000 = m_link.OpenFromMenu(Of frmPerformanceMonitor2000)(Function() Member(Of ToolStripMenuItem)(m_link.Screen, "mnuToolsPM"))
         Try
