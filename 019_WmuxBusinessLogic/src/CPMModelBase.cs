@@ -623,11 +623,10 @@ namespace WmuxBusinessLogic
                 
                 addHandlers();
                 m_needInterfacesUpdate = true;
-                // Interface discovery starts once the creator's current work on its thread is done
-                // (on a UI thread the walk is posted), so the creator has subscribed to the model's
-                // events before the table comes back. The adapter handlers are attached first.
-                System.Threading.SynchronizationContext creator = System.Threading.SynchronizationContext.Current;
-                if (creator != null) creator.Post(state => GetSupportedInterfaces(GlobalConsts.eCommunityType.LocalCommunity), null);
+                // Interface discovery starts once the creating form's current work is done (the walk
+                // is posted to it), so the form has subscribed to the model's events before the table
+                // comes back. The adapter handlers are attached first.
+                if (m_sychForm.IsHandleCreated) m_sychForm.BeginInvoke(new MethodInvoker(() => GetSupportedInterfaces(GlobalConsts.eCommunityType.LocalCommunity)));
                 else GetSupportedInterfaces(GlobalConsts.eCommunityType.LocalCommunity);
 
             }

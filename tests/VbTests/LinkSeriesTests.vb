@@ -201,8 +201,7 @@ Public NotInheritable Class SeltaVelLink2000
                    "winlink1000OduAgnLastEventsNumber=1", "winlink1000OduAgnLastEventsText.1=Link established")
         ' Mono's WindowsFormsSynchronizationContext posts through one static control, made on the first
         ' UI thread of the process. When another collection's link ran first, that thread has ended and
-        ' posts (the diagnostics' BackgroundWorker, the monitor's interface walk) never run: this link's
-        ' UI thread takes the control over.
+        ' posts (the diagnostics' BackgroundWorker) never run: this link's UI thread takes the control over.
         Ui(Sub()
                Dim invoker As New Control()
                invoker.CreateControl()
