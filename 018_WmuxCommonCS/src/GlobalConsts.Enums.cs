@@ -118,7 +118,9 @@ namespace WmuxCommonCS
             // The base unit's dialog reads (009 BtsCommon's GetDataRequestSwitch).
             GeneralConfigurationBL = BLUI }
         public enum eCBWACSStates { eCBWACSStateNone, NotSupported, NotSelected, Selected, Configured, eCBWACSStateShouldBeAdded,
-            eCBWACSStateAlreadyAssigned, eEnabled, ENABLED = eEnabled, eRestricted, eAutoDisabled, ENABLED_NO_ACS, ENABLED_ACS_SUPPORTED, CBW5,
+            eCBWACSStateAlreadyAssigned,
+            // 026's 2000 wizard lists the bandwidths in eEnabled/eRestricted, which 019 keeps as ENABLED_ACS_SUPPORTED/ENABLED_NO_ACS.
+            eEnabled = ENABLED_ACS_SUPPORTED, ENABLED = eEnabled, eRestricted = ENABLED_NO_ACS, eAutoDisabled = 9, ENABLED_NO_ACS, ENABLED_ACS_SUPPORTED, CBW5,
             // 019's 2000 bandwidth state table names the unit's states 2 and 3 CBW10/CBW20; UpdateCBWValues accepts them as ENABLED_NO_ACS/ENABLED_ACS_SUPPORTED.
             CBW10 = ENABLED_NO_ACS, CBW20 = ENABLED_ACS_SUPPORTED, eCBWBlocked = CBW5 + 3 }
         public enum eChannelOperState { eEnabled, eDisabled }
@@ -212,7 +214,9 @@ namespace WmuxCommonCS
         public enum eHSSExtPulseTypes { NONE, None = NONE, eNone = NONE, NA, A, B, TypeB = B, C, D, E, eHssEpt_Gps1ppsAnd10Msec, eHssEpt_Rfp_1pps,
             IdfHssPulse_ONLY_FOR_WIMAX, WiMAX, eHSS_SIP_INVALID, eHSS_SIP_NONE, eHssExtPulsNotSupported, eHssExtPulsTypeA, eHSSEPTypeA, eHSSEPTypeB,
             eHSSEPTypeC, eHSSEPTypeD, eHSSEPTypeE, eHSSEPTypeF, eHSSEPTNotApplicable, eHSSEPTNotDefined, eExtPulse0TimeSlot, Type_Disabled,
-            eHSSGenerating, eScramble, ePassClear, P2, EXT_DISTANCE_5TO10_MHZ, HSS_SNMP_DATA_UNKNOWN, m_ExtPulseUndefined, m_ExtPulseProtocol, voice,
+            eHSSGenerating, eScramble, ePassClear, P2,
+            // 019's 2000 distance table keys its five RFPs from EXT_DISTANCE_5TO10_MHZ on: the RFPs A-E (unit values 2-6, 008 HssRfpConverter).
+            EXT_DISTANCE_5TO10_MHZ = A, HSS_SNMP_DATA_UNKNOWN = P2 + 2, m_ExtPulseUndefined, m_ExtPulseProtocol, voice,
             m_ExtPulseCombo, dial10, dial20 }
         // HssOpStatesConverter reads the states as the numbers 1-7; HSM/HSCCT/HSCDT/INU/ISU/GSS are the same states (018 Converters)
         public enum eHSSOperatingStates { Undefined, ungenStateNotSupported, NotSupported = ungenStateNotSupported,

@@ -705,6 +705,12 @@ namespace WmuxBusinessLogic
                     m_remoteQueryStages.Clear();
                     m_remoteQueryStages.AddRange(stages);
                     m_bRemoteQueryStagesUpdated = false;
+                    // The remote monitor (its basic data: link state, current bandwidth, which the
+                    // stages' updaters read) goes first, as StartWork reads the local one.
+                    foreach (GlobalConsts.eQueryStages stage in m_remoteMonitorQueryStages.ToList())
+                    {
+                        SetRepairItem(stage, false);
+                    }
                     foreach (GlobalConsts.eQueryStages stage in stages)
                     {
                         SetRepairItem(stage, false);

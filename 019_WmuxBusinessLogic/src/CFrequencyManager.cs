@@ -42,7 +42,8 @@ namespace WmuxBusinessLogic
             eAuto_Continue_ETSI_Restrictions = DFSNotSupported,
             Failed = Mismatch, ModemModeMismatch = Mismatch, UNINITIALIZED = Mismatch, eStartup_Preparer = Mismatch,
             eStateNoCBWIsConfigured = 6, eAutoSearch = eStateNoCBWIsConfigured,
-            eStateWaitForCBWChange = 7, eAutoSearchCBW = eStateWaitForCBWChange,
+            // 026's 2000 wizard: the current bandwidth supports ACS, the page's auto channel selection (Aligned).
+            eStateWaitForCBWChange = 7, eAutoSearchCBW = DFSOffAutoSupportedAuto,
             eStateCentralFrequency = 8, eAutoSearchFreq = eStateCentralFrequency,
             eStateInstallFreqMode = 9, eFixedCorrect = eStateInstallFreqMode,
             eStateDirtyCentralFrequency = 10, eFixedIncorrect = eStateDirtyCentralFrequency,
@@ -454,6 +455,13 @@ namespace WmuxBusinessLogic
                     case GlobalConsts.eLinkStatus.eLinkInitiating:
                     case GlobalConsts.eLinkStatus.eLinkRemoteNearConnected:
                     case GlobalConsts.eLinkStatus.eLinkRemoteFarConnected:
+                    // the 2000 link's states with the link established (CODULinkManager2000's IsLinkEstablished)
+                    case GlobalConsts.eLinkStatus.eRadioActive:
+                    case GlobalConsts.eLinkStatus.eRadioHW:
+                    case GlobalConsts.eLinkStatus.eEthLink:
+                    case GlobalConsts.eLinkStatus.eQAM:
+                    case GlobalConsts.eLinkStatus.eLinkError:
+                    case GlobalConsts.eLinkStatus.eEthLinkError:
                         CheckLinkStatus();
                         if (m_currentState == eStates.DFSOn)
                         {
