@@ -75,6 +75,12 @@ Public NotInheritable Class LinkFixture
         For index As Integer = 1 To 3
             Unit.Set("winlink1000OduAirChannelBWAvail." & index, index.ToString())
         Next
+        ' The channels each offered bandwidth admits (one flag a channel): all three.
+        Unit.Set("winlink1000OduAirChannelsAdminState.2", "111")
+        Unit.Set("winlink1000OduAirChannelsAdminState.3", "111")
+        ' Its radio frame pattern (A) and which bandwidths each pattern allows at the link's distance (5 patterns x 6 bandwidths, all).
+        Unit.Set("winlink1000OduAirHssExtPulseType", "2")
+        Unit.Set("winlink1000OduAirDistStr", New String("1"c, 30))
         ' The HSS RFP table (40 states) of the configuration dialog's HSS page.
         Unit.Set("winlink1000OduAirHssRfpStr", String.Join(",", Enumerable.Repeat("1", 40)))
         For band As Integer = 0 To 1

@@ -54,14 +54,15 @@ Public Class WizardTests
     End Sub
 
     ''' <summary>
-    ''' Job 2: the 2000 line's installation wizard walks its pages, writes the link name chosen on
-    ''' the system page to the unit, keeps open when the cancel question is answered No, and closes
-    ''' on Done.
+    ''' Job 2: the 2000 line's installation wizard walks its pages (its DFS page lists the unit's
+    ''' channels), writes the link name chosen on the system page to the unit, keeps open when the
+    ''' cancel question is answered No, and closes on Done.
     ''' </summary>
     <Fact>
     Public Sub InstallationWizardWalksItsPagesWritesTheSettingsAndDoneClosesIt()
         Assert.True(m_link.LinkUp, LinkFixture.LinkDownMessage)
         Dim pages As New List(Of String)
+        Dim dfsChannels As String = Nothing
         Dim stillOpenAfterNo As Boolean
         Dim closed As Boolean
         ' The unit reports the installation state (admin link hold) while the wizard runs.
@@ -104,6 +105,7 @@ Public Class WizardTests
                                            pages.Add(page.Name)
                                            m_out.WriteLine(Date.Now.ToString("mm:ss") & " on " & page.Name)
                                        End If
+                                       If page Is wizard.wpDFSChannels AndAlso dfsChannels Is Nothing Then dfsChannels = String.Join(" ", wizard.lstAvailableChannels.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text))
                                        If Date.Now > walkStart.AddSeconds(120) Then Return True
                                        If wizard.WizardControl.NextButton.Enabled AndAlso
                                           (page.Name <> lastClickPage OrElse Date.Now > lastClick.AddSeconds(5)) Then
@@ -128,6 +130,8 @@ Public Class WizardTests
         m_out.WriteLine("pages: " & String.Join(", ", pages))
         Assert.True(stillOpenAfterNo, "No to the cancel question keeps the wizard open")
         Assert.Contains("wpSystem", pages)
+        ' The DFS page lists the unit's three channels (5.740 GHz on, 5 MHz apart).
+        Assert.Equal("5.740 5.745 5.750", dfsChannels)
         Assert.True(closed, "Done closed the wizard")
         Assert.Equal("Wizard Link", m_link.Unit.Get("winlink1000OduAdmLinkName"))
     End Sub
