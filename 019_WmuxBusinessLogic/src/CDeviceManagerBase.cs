@@ -293,9 +293,8 @@ namespace WmuxBusinessLogic
         public int RadioFrameDurationValue { get { return m_radioFrameDurationValue; } }
 
         /// <summary>
-        /// Starts polling the unit: the first monitor cycle is run (its basic data, which the
-        /// stages' updaters read), the configuration stages of the local side are queued after it,
-        /// and the schedule timer sends the queues from then on.
+        /// Starts polling the unit: the configuration stages of the local side are queued, the
+        /// first monitor cycle is run, and the schedule timer sends the queues from then on.
         /// </summary>
         public virtual void StartWork()
         {
@@ -303,8 +302,8 @@ namespace WmuxBusinessLogic
             {
                 m_working = true;
                 m_isFirstTime = true;
-                RunMonitor();
                 InitQueryStages(true);
+                RunMonitor();
                 SendPendingQueries();
                 if (m_scheduleTimer != null)
                 {
@@ -707,7 +706,7 @@ namespace WmuxBusinessLogic
                     m_remoteQueryStages.AddRange(stages);
                     m_bRemoteQueryStagesUpdated = false;
                     // The remote monitor (its basic data: link state, current bandwidth, which the
-                    // stages' updaters read) goes first, as in StartWork for the local side.
+                    // stages' updaters read) goes first, as StartWork reads the local one.
                     foreach (GlobalConsts.eQueryStages stage in m_remoteMonitorQueryStages.ToList())
                     {
                         SetRepairItem(stage, false);
