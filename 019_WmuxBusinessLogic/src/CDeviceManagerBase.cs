@@ -705,8 +705,8 @@ namespace WmuxBusinessLogic
                     m_remoteQueryStages.Clear();
                     m_remoteQueryStages.AddRange(stages);
                     m_bRemoteQueryStagesUpdated = false;
-                    // The remote monitor (its basic data: link state, current bandwidth, which the
-                    // stages' updaters read) goes first, as StartWork reads the local one.
+                    // The remote monitor goes first: its basic data (link state, current
+                    // bandwidth) is what the stages' updaters read.
                     foreach (GlobalConsts.eQueryStages stage in m_remoteMonitorQueryStages.ToList())
                     {
                         SetRepairItem(stage, false);
