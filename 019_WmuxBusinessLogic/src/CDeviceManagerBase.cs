@@ -705,6 +705,12 @@ namespace WmuxBusinessLogic
                     m_remoteQueryStages.Clear();
                     m_remoteQueryStages.AddRange(stages);
                     m_bRemoteQueryStagesUpdated = false;
+                    // The remote monitor goes first: its basic data (link state, current
+                    // bandwidth) is what the stages' updaters read.
+                    foreach (GlobalConsts.eQueryStages stage in m_remoteMonitorQueryStages.ToList())
+                    {
+                        SetRepairItem(stage, false);
+                    }
                     foreach (GlobalConsts.eQueryStages stage in stages)
                     {
                         SetRepairItem(stage, false);
