@@ -91,10 +91,12 @@ namespace WmuxCommonCS
             SERVICE_UPDATED, GET_USER_SERVICE, GET_CHANNELS, ADMIN_DATA, CONFIG_IN_WORK, COMBO_INFO, AIR_DATA, GET_CHAT_DATA, GET_SITE_CONFIGURATION,
             GET_VLANTAGGING_CONFIGURATION, GET_RING_CONFIGURATION, HISTORY_REQ, UPDATE_DETAILS_PARAM_REQ, GetAdjustedParams,
             // The diagnostics' (019 CGetDiagnosticsModel) site, Events Log and spectrum steps: the requests under the names the link managers handle.
+            // Its site step's IDU VLAN chain: the inventory request ends with the IDU VLAN tagging read (the stage it waits for); the SFP ports are the IDU configuration's count of them.
             eRetrieveRingData = GET_RING_CONFIGURATION, eRetrieveQoS = HQOS, eRetrieveCrcData = GetAdjustedParams + 3,
-            eRetrieveSyncLossThreshold = SYNCHRONIZATION_LOSS_THRESHOLD, eRetrieveInventory = GetAdjustedParams + 5,
+            eRetrieveSyncLossThreshold = SYNCHRONIZATION_LOSS_THRESHOLD, eRetrieveInventory = GET_VLANTAGGING_CONFIGURATION,
             eRetrieveHistoryEvents = ADMIN_DATA, eRetrieveSpectrumData = PRE_SPECTRUM,
-            eRetrieveIduVlanMembership = eRetrieveInventory + 3, eRetrievePortConnection, eRetrieveOduVlan, eRetrieveOduVlanSfpPorts, eRetrieveOduHubBridgeMode,
+            eRetrieveIduVlanMembership = IDU_PORT_VLAN_MEMBERSHIP, eRetrievePortConnection = GetAdjustedParams + 9, eRetrieveOduVlan = ODU_PORT_VLAN_CONFIGURATIONS,
+            eRetrieveOduVlanSfpPorts = CONFIG_IN_WORK, eRetrieveOduHubBridgeMode = GetAdjustedParams + 12,
             eRetrieveHssEthDiscovery, eRetrieveSnmpDiscoveryOperMode, PRE_SPECTRUM, HQOS, BRIDGE_COLLECTION, ODU_PORT_VLAN_CONFIGURATIONS,
             IDU_PORT_VLAN_MEMBERSHIP, RADIO_TX_STATE, RADIO_TX_STATE2, CRC_ERRORS, TRANSMIT_DROPS, ETHERNET_PORTS_STATUS, SITE_DISCOVERY_PROCESS,
             linkStateRestart, CMI_MESSAGES, LoadEventsLog, UpdateLinkStatus, eSendChat = GET_CHAT_DATA }
@@ -484,8 +486,9 @@ namespace WmuxCommonCS
             SetCommand, General, SetCommandAsync, VLANAdjustedParams,
             // The diagnostics' (019 CGetDiagnosticsModel, CGetDiagnosticsModelGSS) active-alarms step: 019's walk (CActiveAlarmsModel).
             eGetActAlarmSiteDesc = eActiveAlarmsDataUpdated, GetHistoryEvents = VLANAdjustedParams + 2,
-            // Its Events Log, spectrum and site steps wait for the stages in which 019's link managers read the events' rows, the spectrum table and the sync loss threshold.
-            eGetHistoryEvents = HistoryEventsQuery, eSpectrumBinListRetrieved = GET_SPECTRUM_DATA, eGetIduVlanData = GetHistoryEvents + 2, eGetOduSfpPortsData, eOduHubBridgeModeRetrieved, ePortConnectionRetrieved,
+            // Its Events Log, spectrum and site steps wait for the stages in which 019's link managers read the events' rows, the spectrum table and the sync loss threshold;
+            // the site step's IDU VLAN chain for the IDU VLAN tagging, the IDU configuration (its SFP ports), the initial query (the ODU's hub/bridge mode) and the port connections.
+            eGetHistoryEvents = HistoryEventsQuery, eSpectrumBinListRetrieved = GET_SPECTRUM_DATA, eGetIduVlanData = VLANTaggingData, eGetOduSfpPortsData = IDUConfigQuery, eOduHubBridgeModeRetrieved = InitialQuery, ePortConnectionRetrieved = PortConfig,
             eAfterSyncLossThreshold = GET_SYNC_LOSS_THRESHOLD, eSnmpDiscovery = GetHistoryEvents + 7, eHssDiscoveryData, eRetrieveCrcData, eAfterCrcConfiguration, eRingConfigurationRetrieved,
             eQoSConfigurationRetrieved, RetrieveQoSConfig = GET_QOS_DATA, OduVlanConfig = EhssConfig, IduVlanMembershipConfig = eQoSConfigurationRetrieved + 3,
             // 019 asks for the associated units' table (UpdatePreHssAssociatedData) under this name.

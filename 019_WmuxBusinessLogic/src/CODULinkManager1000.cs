@@ -20,6 +20,20 @@ namespace WmuxBusinessLogic
         internal override int get_CapacityDirection(bool p_isLocal) { return (int)BLConsts.eCapacityDirection.eUndefined; }
         internal override System.Collections.Generic.Dictionary<int, CTDMBackupState> TDMBackupStates { get { return new System.Collections.Generic.Dictionary<int, CTDMBackupState>(); } }
 
+        /// <summary>
+        /// Nor has it port connections (CProductID1000.PortConnectionsSupported; their attribute is not in
+        /// its release table, so nothing would be read): a request for them is answered at once, with none.
+        /// </summary>
+        public override void RaiseBLInterrupt(GlobalConsts.eBLInterruptTypes p_BLInterruptType, object p_data, GlobalConsts.eCommunityType p_communityType)
+        {
+            if (p_BLInterruptType == GlobalConsts.eBLInterruptTypes.eRetrievePortConnection)
+            {
+                RaiseQueryStageUpdated(GlobalConsts.eQueryStages.PortConfig, IsLocal(p_communityType) ? GlobalConsts.eCommunityType.Local : GlobalConsts.eCommunityType.Remote);
+                return;
+            }
+            base.RaiseBLInterrupt(p_BLInterruptType, p_data, p_communityType);
+        }
+
         /// <summary>The side's release mask comes from the 1000-series release table.</summary>
         protected override bool UpdateSupportedFeaturesObj(GlobalConsts.eCommunityType p_communityType)
         {

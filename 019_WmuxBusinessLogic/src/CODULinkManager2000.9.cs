@@ -127,6 +127,16 @@ namespace WmuxBusinessLogic
                         RetrieveIduVlanMembershipConfiguration(p_communityType);
                         break;
 
+                    // The diagnostics' site step: the IDU port connections, and the ODU's hub/bridge mode,
+                    // which the initial query reads.
+                    case GlobalConsts.eBLInterruptTypes.eRetrievePortConnection:
+                        SetRepairItem(GlobalConsts.eQueryStages.PortConfig, isLocal);
+                        break;
+
+                    case GlobalConsts.eBLInterruptTypes.eRetrieveOduHubBridgeMode:
+                        SetRepairItem(GlobalConsts.eQueryStages.InitialQuery, isLocal);
+                        break;
+
                    
                     case GlobalConsts.eBLInterruptTypes.RADIO_TX_STATE:
                         SetRepairItem(GlobalConsts.eQueryStages.RetrieveRadioTxState, isLocal);

@@ -44,6 +44,23 @@ Public Class LinkSeries1000Tests
         End Using
         Assert.Equal(0.01, CDbl(quality), 6)
     End Sub
+
+    ''' <summary>Get Diagnostics (opened as frmMDI opens it) writes its file with both sites' configuration.</summary>
+    <Fact>
+    Public Sub DiagnosticsWritesTheSitesData()
+        Dim diagnostics As frmGetDiagnostics = m_link.OpenFromMenu(Of frmGetDiagnostics)(Function() LinkSeries2000Tests.Member(Of ToolStripMenuItem)(m_link.Screen, "mnuHelpInfo"))
+        Dim file As String = Path.Combine(Path.GetTempPath(), "link1000.diagnostics.txt")
+        IO.File.Delete(file)
+        Dim rows As ListView = LinkSeries2000Tests.Member(Of ListView)(diagnostics, "lvwCollect")
+        m_link.Ui(Sub() LinkSeries2000Tests.Member(Of TextBox)(diagnostics, "lblFilePath").Text = file)
+        m_link.Post(Sub() LinkSeries2000Tests.Member(Of ToolStripButton)(diagnostics, "tbbUpload").PerformClick())
+        Try
+            Assert.True(m_link.WaitFor(Function() IO.File.Exists(file), 120), m_link.Ui(Function() String.Join(" | ", rows.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text & ": " & i.SubItems(2).Text))))
+            Assert.Contains("Unit One", IO.File.ReadAllText(file))
+        Finally
+            m_link.CloseDialogs()
+        End Try
+    End Sub
 End Class
 
 <Collection("SeltaVel link 2000")>
