@@ -59,11 +59,12 @@ namespace UnitTests
         {
             Assert.Null(_session.LoginError);
             // 011's Ethernet service panel feeds the control from the monitors once they hold rates.
-            Assert.True(Eventually(() => Link.LocalMonitor.RemaingRatesMaster != null && Link.RemoteMonitor.RemaingRatesMaster != null), "rates read");
+            // Until both sites' trunk costs are read, a rate is counted with cost -1 (one bps more).
+            Assert.True(Eventually(() => Link.LocalMonitor.RemaingRatesMaster != null && Link.RemoteMonitor.RemaingRatesMaster != null &&
+                Link.LocalMonitor.RemaingRatesMaster.Last() == 169), "rates read with their trunk costs");
             var local = Link.LocalMonitor;
             Assert.Equal(87, local.CurrentEthThroughput);
             Assert.Equal(87, local.MaxPeriodicEthThroughput);
-            Assert.Equal(169, local.RemaingRatesMaster.Last());
 
             using (var form = new Form())
             {

@@ -216,15 +216,6 @@ Public NotInheritable Class SeltaVelLink2000
                    "winlink1000OduAirSpectrumChannelCompressed.1=0x000016710200000000A6A6A6A6A6A60100000000010000000001",
                    "winlink1000OduAirSpectrumChannelCompressed.2=0x000016760200000000ABABABABABAB0100000000010000000001",
                    "winlink1000OduAgnLastEventsNumber=1", "winlink1000OduAgnLastEventsText.1=Link established")
-        ' Mono's WindowsFormsSynchronizationContext posts through one static control, made on the first
-        ' UI thread of the process. When another collection's link ran first, that thread has ended and
-        ' posts (the diagnostics' BackgroundWorker) never run: this link's UI thread takes the control over.
-        Ui(Sub()
-               Dim invoker As New Control()
-               invoker.CreateControl()
-               Dim field As FieldInfo = GetType(WindowsFormsSynchronizationContext).GetField("invoke_control", BindingFlags.NonPublic Or BindingFlags.Static)
-               If field IsNot Nothing Then field.SetValue(Nothing, invoker)
-           End Sub)
     End Sub
 End Class
 

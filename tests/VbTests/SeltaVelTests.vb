@@ -434,6 +434,7 @@ Public Class SeltaVelLink
         ' The main screen on its UI thread: 016 hosts frmMDI and calls RunMainForm(True).
         Dim ready As New ManualResetEvent(False)
         m_thread = New Thread(Sub()
+                                  UiScript.TakeOverPosts()
                                   m_host = New Form With {.Width = 1100, .Height = 700, .Text = "host"}
                                   Dim provider As New Ptp2KStandAloneProvider()
                                   Screen = DirectCast(provider.MainForm, frmMDI)

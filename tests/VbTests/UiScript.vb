@@ -132,6 +132,18 @@ Public NotInheritable Class UiScript
     ''' <summary>The step the last script started, for the report of a UI thread that stopped answering.</summary>
     Public Shared LastStep As String = String.Empty
 
+    ''' <summary>
+    ''' Mono's WindowsFormsSynchronizationContext posts through one static control, made on the first
+    ''' UI thread of the process. When that thread has ended (another collection's link or script ran
+    ''' first), posts (a BackgroundWorker's steps) never run: the calling UI thread takes the control over.
+    ''' </summary>
+    Public Shared Sub TakeOverPosts()
+        Dim invoker As New Control()
+        invoker.CreateControl()
+        Dim field As FieldInfo = GetType(WindowsFormsSynchronizationContext).GetField("invoke_control", BindingFlags.NonPublic Or BindingFlags.Static)
+        If field IsNot Nothing Then field.SetValue(Nothing, invoker)
+    End Sub
+
     ''' <summary>Runs the action on a thread of its own (single-threaded apartment) and waits for it.</summary>
     Public Shared Sub RunOnUiThread(ByVal action As Action, ByVal timeoutMs As Integer)
         Dim failure As Exception = Nothing
@@ -142,6 +154,7 @@ Public NotInheritable Class UiScript
                                                                                       End SyncLock
                                                                                   End Sub
                                      AddHandler Application.ThreadException, onError
+                                     TakeOverPosts()
                                      Try
                                          action()
                                      Catch ex As Exception
