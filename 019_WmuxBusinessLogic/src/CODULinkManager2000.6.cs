@@ -121,9 +121,8 @@ namespace WmuxBusinessLogic
                             l_currentDictionary = new Dictionary<int, bool>(6);
                             l_currentExtTag = l_currentExtTag + 1;
                         }
-                        // The result is stored only for the two known community types and only
-                        // when the matching HSS state object exists. Any other type builds the
-                        // table and then discards it.
+                        // The result is stored in the site's HSS state. Read before that state
+                        // exists (it comes with the monitor's answer), the stage is read again.
                         if (m_localHSSState != null && p_communityType == GlobalConsts.eCommunityType.LOCALONTWO_S)
                         {
                             m_localHSSState.DistDictionary = l_distDictionary;
@@ -131,6 +130,10 @@ namespace WmuxBusinessLogic
                         else if (m_remoteHSSState != null && p_communityType == GlobalConsts.eCommunityType.REMOTE_A)
                         {
                             m_remoteHSSState.DistDictionary = l_distDictionary;
+                        }
+                        else
+                        {
+                            HandleQueryFailure(GlobalConsts.eQueryStages.GET_PRE_ASSOCIATED_DATA, p_communityType == GlobalConsts.eCommunityType.LOCALONTWO_S);
                         }
                     }
                     else

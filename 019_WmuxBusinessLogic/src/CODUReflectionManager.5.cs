@@ -140,6 +140,8 @@ namespace WmuxBusinessLogic
                         break;
                     case GlobalConsts.eQueryStages.AirQuery:
                         UpdateCBWValues(p_communityType);
+                        // The channel lists are cut per bandwidth from the admin states and frequency range read here.
+                        UpdateChannelsData(p_communityType);
                         UpdateTxPowerValues(p_communityType);//tx power min a,b max a,b
                         UpdateMIRValues(p_communityType);
                         updateTDMJitterBufferValues(p_communityType);
@@ -384,6 +386,15 @@ namespace WmuxBusinessLogic
             try
             {
                 CCBWItemWrapper cbwItemW = null;
+
+                // Each bandwidth is checked against the site's current one, from its basic data (the
+                // monitor's answer); read before that answer, the stage is read again.
+                bool l_isLocal = p_communityType == GlobalConsts.eCommunityType.LocalCommunity;
+                if ((l_isLocal ? m_localBasicDataSiteObj : m_remoteBasicDataSiteObj) == null)
+                {
+                    HandleQueryFailure(GlobalConsts.eQueryStages.AirQuery, l_isLocal);
+                    return;
+                }
 
                 if (p_communityType == GlobalConsts.eCommunityType.LocalCommunity)//Local eCommunityType
                 {

@@ -105,7 +105,7 @@ Public Class WizardTests
                                            pages.Add(page.Name)
                                            m_out.WriteLine(Date.Now.ToString("mm:ss") & " on " & page.Name)
                                        End If
-                                       If page Is wizard.wpDFSChannels AndAlso dfsChannels Is Nothing Then dfsChannels = String.Join(" ", wizard.lstAvailableChannels.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text))
+                                       If page Is wizard.wpDFSChannels Then dfsChannels = String.Join(" ", wizard.lstAvailableChannels.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text))
                                        If Date.Now > walkStart.AddSeconds(120) Then Return True
                                        If wizard.WizardControl.NextButton.Enabled AndAlso
                                           (page.Name <> lastClickPage OrElse Date.Now > lastClick.AddSeconds(5)) Then
@@ -130,9 +130,8 @@ Public Class WizardTests
         m_out.WriteLine("pages: " & String.Join(", ", pages))
         Assert.True(stillOpenAfterNo, "No to the cancel question keeps the wizard open")
         Assert.Contains("wpSystem", pages)
-        ' The DFS page lists the unit's three channels (5.740 GHz on, 5 MHz apart) when 019 has the local
-        ' distance table; now and then it drops it (it came before the site's HSS state) and the list stays empty.
-        m_out.WriteLine("DFS channels: " & dfsChannels)
+        ' The DFS page lists the unit's three channels (5.740 GHz on, 5 MHz apart).
+        Assert.Equal("5.740 5.745 5.750", dfsChannels)
         Assert.True(closed, "Done closed the wizard")
         Assert.Equal("Wizard Link", m_link.Unit.Get("winlink1000OduAdmLinkName"))
     End Sub
