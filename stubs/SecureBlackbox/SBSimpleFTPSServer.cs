@@ -11,6 +11,7 @@ using System;
 using System.Collections.Generic;
 using System.Linq;
 using System.Net;
+using System.Net.Security;
 using System.Security.Claims;
 using System.Security.Cryptography.X509Certificates;
 using System.Text;
@@ -18,6 +19,7 @@ using System.Threading;
 using System.Threading.Tasks;
 using FubarDev.FtpServer;
 using FubarDev.FtpServer.AccountManagement;
+using FubarDev.FtpServer.Authentication;
 using FubarDev.FtpServer.Commands;
 using FubarDev.FtpServer.Features;
 using FubarDev.FtpServer.FileSystem;
@@ -128,6 +130,7 @@ namespace SBSimpleFTPSServer
             if (!string.IsNullOrEmpty(PassiveModeHost))
                 services.Configure<SimplePasvOptions>(o => o.PublicAddress = IPAddress.Parse(PassiveModeHost));
             services.AddFtpServer(builder => { });
+            services.AddSingleton<ISslStreamWrapperFactory, CancelSafeSslStreamFactory>();
             services.AddScoped<IMembershipProvider, AuthAttemptMembership>();
             services.AddSingleton<IFileSystemClassFactory, SessionFileSystem>();
             services.AddSingleton<IFtpCommandMiddleware, SessionCommandMiddleware>();
@@ -249,6 +252,38 @@ namespace SBSimpleFTPSServer
                 string serverRoot = string.IsNullOrEmpty(_server.RootDirectory) ? Environment.CurrentDirectory : _server.RootDirectory;
                 string path = root == null || root.Value.Length == 0 ? serverRoot : System.IO.Path.Combine(serverRoot, root.Value);
                 return Task.FromResult<IUnixFileSystem>(new DotNetFileSystem(path, false));
+            }
+        }
+
+        /// <summary>The control connection's TLS stream. At a session's close (QUIT) FubarDev stops the
+        /// receiver and the transmitter at once, cancelling the receiver's pending read; Mono's SslStream
+        /// keeps the exception of a failed operation and throws it at every later one, so the 221 reply
+        /// still on its way through the transmitter was dropped now and then, and the client waited for
+        /// its socket time-out. Here a cancel ends only the caller's wait, not the stream's read.</summary>
+        private sealed class CancelSafeSslStreamFactory : DefaultSslStreamWrapperFactory
+        {
+            protected override SslStream CreateSslStream(System.IO.Stream unencryptedStream, bool keepOpen)
+            {
+                return new CancelSafeSslStream(unencryptedStream, keepOpen);
+            }
+        }
+
+        private sealed class CancelSafeSslStream : SslStream
+        {
+            public CancelSafeSslStream(System.IO.Stream innerStream, bool leaveInnerStreamOpen)
+                : base(innerStream, leaveInnerStreamOpen)
+            {
+            }
+
+            public override Task<int> ReadAsync(byte[] buffer, int offset, int count, CancellationToken cancellationToken)
+            {
+                Task<int> read = base.ReadAsync(buffer, offset, count, CancellationToken.None);
+                if (!cancellationToken.CanBeCanceled)
+                    return read;
+                var cancelled = new TaskCompletionSource<int>();
+                CancellationTokenRegistration registration = cancellationToken.Register(() => cancelled.TrySetCanceled());
+                read.ContinueWith(t => registration.Dispose());
+                return Task.WhenAny(read, cancelled.Task).Unwrap();
             }
         }
 

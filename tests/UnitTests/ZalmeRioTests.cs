@@ -36,25 +36,42 @@ namespace UnitTests
         }
 
         [Fact]
-        public void FtpsServerTakesAnUploadFromItsUserAndRefusesAWrongPassword()
+        public void FtpsServerServesTwoDevicesSessionsAndRefusesAWrongPasswordAndAnUnknownUser()
         {
             string password = Guid.NewGuid().ToString("N");
             using (var server = new RunningFtpsServer(password))
             using (new TrustedCertificate(Resources.FtpsSrv, "CERTIFICATE_PASSWORD"))
             {
-                UserInfo user = DefaultSettings.Settings.Users.Single(u => u.HomeDirectory == DefaultSettings.Settings.SwuFolderPath);
-                string local = TempFile(new byte[] { 1, 2, 3, 4, 5 });
-                using (var client = new FtpsUploadHelper())
+                foreach (UserInfo user in DefaultSettings.Settings.Users)
                 {
-                    Assert.True(client.Connect(Loopback, user.Name, password, DefaultSettings.Settings.ListeningPort));
-                    Assert.True(client.Upload(local, "/image.bin"));
-                    Assert.True(client.FileExists("/image.bin"));
-                    Assert.False(client.FileExists("/other.bin"));
+                    File.WriteAllBytes(Path.Combine(user.HomeDirectory, "a.bin"), new byte[] { 1, 2 });
+                    File.WriteAllBytes(Path.Combine(user.HomeDirectory, "b.bin"), new byte[] { 3 });
+                    string local = TempFile(new byte[] { 1, 2, 3, 4, 5 });
+                    var watch = Stopwatch.StartNew();
+                    using (var client = new FtpsUploadHelper())
+                    {
+                        Assert.True(client.Connect(Loopback, user.Name, password, DefaultSettings.Settings.ListeningPort));
+                        Assert.True(client.FileExists("/a.bin"));
+                        Assert.False(client.FileExists("/other.bin"));
+                        Assert.True(client.DownloadFile("/a.bin", local + ".a"));
+                        Assert.True(client.DownloadFile("/b.bin", local + ".b"));
+                        Assert.True(client.Upload(local, "/backup.bin"));
+                    }
+                    // The session's close (QUIT) is answered at once, not after the 60-s socket time-out.
+                    Assert.True(watch.Elapsed < TimeSpan.FromSeconds(10), user.Name + " took " + watch.Elapsed);
+                    Assert.Equal(new byte[] { 3 }, File.ReadAllBytes(local + ".b"));
+                    Assert.Equal(File.ReadAllBytes(local), File.ReadAllBytes(Path.Combine(user.HomeDirectory, "backup.bin")));
+                    foreach (string name in new[] { "a.bin", "b.bin", "backup.bin" })
+                        File.Delete(Path.Combine(user.HomeDirectory, name));
                 }
-                Assert.Equal(File.ReadAllBytes(local), File.ReadAllBytes(Path.Combine(user.HomeDirectory, "image.bin")));
 
+                UserInfo swu = DefaultSettings.Settings.Users.First();
+                var refusals = Stopwatch.StartNew();
                 using (var client = new FtpsUploadHelper())
-                    Assert.False(client.Connect(Loopback, user.Name, password + "x", DefaultSettings.Settings.ListeningPort));
+                    Assert.False(client.Connect(Loopback, swu.Name, password + "x", DefaultSettings.Settings.ListeningPort));
+                using (var client = new FtpsUploadHelper())
+                    Assert.False(client.Connect(Loopback, "nobody", password, DefaultSettings.Settings.ListeningPort));
+                Assert.True(refusals.Elapsed < TimeSpan.FromSeconds(10), "the refusals took " + refusals.Elapsed);
             }
         }
 
