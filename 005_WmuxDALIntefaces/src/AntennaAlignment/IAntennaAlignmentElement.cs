@@ -50,12 +50,14 @@ namespace WmuxDALIntefaces.AntennaAlignment
         None = 1010,
         Skipped = 1011,
         Start = 1012,
-        // The top-LED antenna states of a remote unit (016 shows them in the HSU list).
-        TOP_LED_SBT_ANT_STATE_ALIGNED = 1013,
+        // The top-LED antenna states of a remote unit (016 shows them in the HSU list), as the base unit's link record
+        // (009 BtsSnmpParseHelper, byte 61) gives them: aligned is the finished alignment, removed 0 and unspecified -1 (no
+        // byte: a unit without alignment data), the states 016 CpeRemoteCommandsService tests as -1 and 0.
+        TOP_LED_SBT_ANT_STATE_ALIGNED = Finished,
         TOP_LED_SBT_ANT_STATE_PASSIVE = 1014,
-        TOP_LED_SBT_ANT_STATE_REMOVED = 1015,
+        TOP_LED_SBT_ANT_STATE_REMOVED = Unknown,
         TOP_LED_SBT_ANT_STATE_SYNCED = 1016,
-        TOP_LED_SBT_ANT_STATE_UNSPECIFIED = 1017,
+        TOP_LED_SBT_ANT_STATE_UNSPECIFIED = NotSupported,
         // The alignment steps of a remote unit (016: channel and command checks).
         Calibration1 = 1018,
         Calibration2 = 1019,
