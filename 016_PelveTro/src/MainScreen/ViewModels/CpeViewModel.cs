@@ -124,6 +124,22 @@ namespace PelveTro.MainScreen.ViewModels
             }
         }
 
+        /// <summary>
+        ///   The HSU's own commands (its command service, as the map's markers get it), the menu of its row in the grid.
+        /// </summary>
+        public System.Collections.Generic.IList<ICommandItem> CommandsList
+        {
+            get
+            {
+                if (m_commandsService == null && Model is ICpeRemote)
+                {
+                    m_commandsService = IoC.Get<IServiceLocator>().ServiceFactory<ICommandsServiceFactory>().CreateInstance<ICpeRemote>(Model);
+                }
+
+                return m_commandsService == null ? null : m_commandsService.CommandsList;
+            }
+        }
+
         public override void Dispose()
         {
             // Only MapData is released here; base.Dispose is not called.
