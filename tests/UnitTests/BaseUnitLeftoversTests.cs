@@ -1,4 +1,6 @@
+using System.Linq;
 using LogoFX.Async;
+using LogoFX.ViewModels;
 using WmuxCommonCS;
 using WmuxDALIntefaces;
 using WmuxDALIntefaces.Interfaces;
@@ -66,6 +68,61 @@ namespace UnitTests
             Assert.Null(load.Error);
             Assert.Equal(GlobalConsts.ErrorStatusSNMP.ERR_NO_ERROR, load.Responce.ErrorStatus);
             Assert.Equal(32.5, hsu.GeoInformation.DeviceLatitude);
+        }
+
+        /// <summary>
+        /// The sector's HSU actions (016 SelectorPresenterViewModel, the HSU grid's presenter) on the unit's states: a
+        /// registered HSU offers Deregister and Update Service, and its Deregister dialog's command reaches the unit; an
+        /// unregistered, aligned HSU offers Register; the registered HSU off link offers Replace.
+        /// </summary>
+        [Fact]
+        public void TheSectorsHsuActionsFollowTheUnitsStatesAndDeregisterReachesTheUnit()
+        {
+            RegisterAnHsu();
+            var row = new byte[62];
+            row[0] = (byte)BLConsts.eCpeStates.unregistered;
+            row[5] = 12; // session id
+            row[35] = 2; // HSU id
+            row[61] = (byte)DeviceAlignmentStatuses.Finished; // aligned
+            _unit.Set("LinksMonitorComp.2", "0x" + System.BitConverter.ToString(row).Replace("-", string.Empty));
+            var record = new byte[84];
+            record[16] = 7;
+            record[22] = 2; // two links
+            _unit.Set("BtsMonitorComp", "0x" + System.BitConverter.ToString(record).Replace("-", string.Empty));
+            Assert.True(LoginFlowTests.Eventually(() => _controller.Sector.Cpes.Count == 2 && _controller.Sector.Cpes.Any(cpe => cpe.LinkState == BLConsts.eCpeStates.Unregistered)), "the two HSUs");
+            ICpeRemote registered = _controller.Sector.Cpes.Single(cpe => cpe.CpeId == 1);
+
+            using (var presenter = new PelveTro.MainScreen.ViewModels.SelectorPresenterViewModel(_controller.Sector.Cpes))
+            {
+                presenter.SelectedItem = presenter.Children.Cast<IObjectViewModel<IDevice>>().Single(hsu => hsu.Model == registered);
+                Assert.True(presenter.DeregisterCommand.CanExecute(null));
+                Assert.True(presenter.UpdateServiceCommand.CanExecute(null));
+                // The OK of the Deregister dialog (WPF) that DeregisterCommand opens (DeregisterWithSuspendDialogViewModel.ExecuteDeregistration).
+                Bts.SetAttributeData(MibAttributes.ServiceCommandStr, new BLConsts.CpeOperationCmd { Operation = GlobalConsts.CpeOperation.UnRegister, CpeId = "1", MacAddress = registered.Product.MacAddress }.ToString());
+                Assert.Null(LoginFlowTests.Answer<IUIResponse>(done => Bts.SetDataRequest(BLConsts.eMPBLInterrupts.SERVICE_CONTROL_CMD, new ResultCallback<IUIResponse>(done))).Error);
+                Assert.Equal("3,3,1,0", _unit.Get(MibAttributes.ServiceCommandStr));
+
+                presenter.SelectedItem = null;
+                presenter.SelectedItem = presenter.Children.Cast<IObjectViewModel<IDevice>>().Single(hsu => hsu.Model != registered);
+                Assert.True(presenter.RegisterCommand.CanExecute(null));
+
+                // The registered HSU off link (its link byte linkOff): Replace.
+                row[0] = (byte)BLConsts.eCpeStates.linkOff;
+                row[5] = 11;
+                row[35] = 1;
+                _unit.Set("LinksMonitorComp.1", "0x" + System.BitConverter.ToString(row).Replace("-", string.Empty));
+                Assert.True(LoginFlowTests.Eventually(() => registered.LinkState == BLConsts.eCpeStates.Disconnected), "the HSU off link");
+                presenter.SelectedItem = null;
+                presenter.SelectedItem = presenter.Children.Cast<IObjectViewModel<IDevice>>().Single(hsu => hsu.Model == registered);
+                Assert.True(presenter.ReplaceCommand.CanExecute(null));
+            }
+        }
+
+        /// <summary>The base unit panel's Estimate Throughput (016 BtsViewModel) is offered on the unit in service.</summary>
+        [Fact]
+        public void EstimateThroughputIsOfferedOnTheBaseUnitInService()
+        {
+            Assert.True(new PelveTro.MainScreen.ViewModels.BtsViewModel((IBtsSector)Bts).EstimateThroughputCommand.CanExecute(null));
         }
 
         /// <summary>One HSU registered on the unit, under session 11, as in RestrictionTableListsTheRegisteredHsusPorts.</summary>

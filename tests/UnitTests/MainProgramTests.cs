@@ -55,6 +55,15 @@ namespace UnitTests
             Assert.NotSame(first, factory.CreateOrShowWindow<PerformanceViewModel>((IDevice)null));
         }
 
+        /// <summary>The link budget calculator page that the main screens open (016 MainScreenBase, 011 frmMDI) is in DATA beside the program.</summary>
+        [Fact]
+        public void TheLinkBudgetCalculatorPageIsBesideTheProgram()
+        {
+            string page = System.IO.File.ReadAllText(System.IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "DATA", "Link Budget Calculator.htm"));
+
+            Assert.Contains("Fade margin", page);
+        }
+
         [Fact]
         public void ServiceLocatorCreatesEachFactoryOnceThroughTheModuleProvider()
         {
