@@ -49,7 +49,8 @@ namespace WmuxDALIntefaces.AntennaAlignment
         Completed = 1009,
         None = 1010,
         Skipped = 1011,
-        Start = 1012,
+        // 016's HSU card shows Start as the start of the continuous phase: the unit's StartOfContinues.
+        Start = StartOfContinues,
         // The top-LED antenna states of a remote unit (016 shows them in the HSU list), as the base unit's link record
         // (009 BtsSnmpParseHelper, byte 61) gives them: aligned is the finished alignment, removed 0 and unspecified -1 (no
         // byte: a unit without alignment data), the states 016 CpeRemoteCommandsService tests as -1 and 0.
@@ -58,10 +59,11 @@ namespace WmuxDALIntefaces.AntennaAlignment
         TOP_LED_SBT_ANT_STATE_REMOVED = Unknown,
         TOP_LED_SBT_ANT_STATE_SYNCED = 1016,
         TOP_LED_SBT_ANT_STATE_UNSPECIFIED = NotSupported,
-        // The alignment steps of a remote unit (016: channel and command checks).
-        Calibration1 = 1018,
-        Calibration2 = 1019,
-        Coarse = 1020,
+        // The alignment steps of a remote unit (016: channel and command checks). The per-HSU Register (016
+        // CpeRemoteCommandsService) tests the first three where the HSU list's tests the top-LED states above.
+        Calibration1 = TOP_LED_SBT_ANT_STATE_ALIGNED,
+        Calibration2 = TOP_LED_SBT_ANT_STATE_PASSIVE,
+        Coarse = TOP_LED_SBT_ANT_STATE_SYNCED,
         CoarseAzi = 1021,
         CoarseElevation = 1022,
         FineAziWithFreezeInitiator = 1023,
