@@ -689,7 +689,7 @@ namespace WmuxCommonCS
         public enum SelectionRestriction { None, MultipleDevices, Link, Multiple, ResetMultipleRestricted = 4 }
         public enum SnmpMode { None, SnmpMode_V2, SnmpV2c = SnmpMode_V2, SNMP_V2 = SnmpMode_V2, V2 = SnmpMode_V2, v2c = SnmpMode_V2,
             V2c = SnmpMode_V2, NoStatus, Snmpv3, SnmpV3 = Snmpv3, SNMP_V3 = Snmpv3, snmp_v3 = Snmpv3, V3 = Snmpv3, v3 = Snmpv3, eSNMPModeV3 = Snmpv3,
-            SnmpV1, V1 = SnmpV1, v1 = SnmpV1, eSNMPModeV1 = SnmpV1, V3AuthNoPriv, SnmpOff, Auto, AUTO = Auto, mode1, mode3, Secure,
+            SnmpV1, V1 = SnmpV1, v1 = SnmpV1, eSNMPModeV1 = SnmpV1, V3AuthNoPriv, SnmpOff, Auto, AUTO = Auto, mode1, mode3 = Snmpv3, Secure = mode1 + 2,
             v3_LocalDeliverAndWireless, Enabled, V1_V3_Combined, DEFAULT, Disabled, BOTH, NotSet, One, Undefined, UNDEFINED = Undefined,
             eSNMPModeV1AndV3, Alternate, Regular, DalSnmp, Unknown }
         public enum SnmpTrapMode { Snmpv2c, v1, SNMPv1 = v1, Disabled, SNMP3_1, v3 }

@@ -139,6 +139,35 @@ namespace UnitTests
             provider.CleanUp();
         }
 
+        /// <summary>
+        /// J51: with the tools' default SNMP setting (V1) the list asks each unit over SNMPv3 first and then
+        /// over v2c: a unit from a file with a v3 user and a unit typed by hand that answers v2c only are
+        /// listed; a silent unit of the file stays a placeholder. (The v3 unit comes first: the SNMP
+        /// library keeps the engine id it found on 127.0.0.1:161.)
+        /// </summary>
+        [Fact]
+        public void DefaultSettingFindsFileAndTypedUnits()
+        {
+            UseSettings(new RuntimeSettingsSnmpc());
+            StartUnit("oduHSUIntegratedAntenna", "admin:secret123:md5:des");
+            var provider = IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<ISoftwareUpgradeProvider>();
+            provider.ProviderMode = GlobalConsts.SwuProviderMode.Tool;
+            provider.InitDevicesForSwu(new List<BLConsts.IpCommunityPair>());
+            var list = new SwuDeviceListViewModel(provider, new PackageServiceProvider()) { NewDeviceAddress = Loopback, NewDeviceCommunity = "public" };
+
+            Call(list, "AnalizeDeviceList", "127.0.0.1,public,admin,secret123,MD5,DES\n127.0.0.2,public\n");
+            WaitFor(() => provider.DevicesForSwu.Count == 2 && !provider.IsLoadingDevices, 60);
+            Assert.IsType<SwuDeviceCpe>(provider.DevicesForSwu.Single(d => d.IpAddress == Loopback));
+            Assert.IsType<SwuDeviceDefault>(provider.DevicesForSwu.Single(d => d.IpAddress == "127.0.0.2"));
+            provider.RemoveAllDevices();
+            _unit.Dispose();
+            StartUnit("oduHBSIntegratedAntenna");
+            Call(list, "AddDevice");
+            WaitFor(() => provider.DevicesForSwu.Count == 1 && !provider.IsLoadingDevices, 30);
+            Assert.IsType<SwuDeviceBts>(provider.DevicesForSwu.Single());
+            provider.CleanUp();
+        }
+
         /// <summary>J53: an upgrade run copies the package to the unit's folder and keeps its HighLink tree (case-sensitive file system).</summary>
         [Fact]
         public void UpgradeCopyKeepsTheHighLinkFolder()
@@ -192,9 +221,16 @@ namespace UnitTests
             _services[typeof(ISwuSettings)] = settings;
         }
 
-        private void StartUnit(string product)
+        /// <summary>The unit; with a v3 user it answers no community of the tests.</summary>
+        private void StartUnit(string product, string user = null)
         {
-            _unit = new UnitAgent(new UnitOptions { Port = 161, MibFile = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Files", "Mib.txt"), Product = product });
+            var options = new UnitOptions { Port = 161, MibFile = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Files", "Mib.txt"), Product = product };
+            if (user != null)
+            {
+                options.Users.Add(user);
+                options.ReadCommunity = options.WriteCommunity = "other";
+            }
+            _unit = new UnitAgent(options);
             _unit.Set("MajorAgentVersion", "31");
             _unit.Set("MinorAgentversion", "90");
             _unit.Set("SwRevision", "4.9.35_b100_Jan 01 2024");
