@@ -1263,6 +1263,7 @@ namespace BrireNor.WinForm
 				}
 				case GlobalConsts.eProjectType.RENRELOR5000BS:
 				case GlobalConsts.eProjectType.RENRELOR5000SS:
+				case GlobalConsts.eProjectType.Hsu:
 				{
 					str = "\\SWU_5k";
 					break;

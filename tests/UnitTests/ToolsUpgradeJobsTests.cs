@@ -11,11 +11,13 @@ using BraveRo.Dialogs.ViewModels;
 using System.Threading;
 using BraneRex;
 using BrireNor;
+using BrireNor.Backup.ViewModels;
 using BrireNor.Helpers;
 using BrireNor.Shell.ViewModels;
 using BrireNor.UpgradeTools;
 using BrireNor.WinForm;
 using Caliburn.Micro;
+using ICSharpCode.SharpZipLib.Zip;
 using RW_ToolsDALImpl;
 using RW_ToolsDALImpl.Services;
 using SnmpUnit;
@@ -166,6 +168,38 @@ namespace UnitTests
             WaitFor(() => provider.DevicesForSwu.Count == 1 && !provider.IsLoadingDevices, 30);
             Assert.IsType<SwuDeviceBts>(provider.DevicesForSwu.Single());
             provider.CleanUp();
+        }
+
+        /// <summary>
+        /// J54: the bulk-backup window backs the listed HSU up into the folder chosen in it; the backup's
+        /// entries are relative to its package folder, and opening it (as a restore does) puts the unit's
+        /// cfg.ini where the restore reads it.
+        /// </summary>
+        [Fact]
+        public void BulkBackupLandsInTheChosenFolder()
+        {
+            var settings = new RuntimeSettingsSnmpc();
+            settings.PeriodicLoggingSettings.BackupOutputFolder = Path.Combine(_dir, "periodic");
+            UseSettings(settings);
+            StartUnit("oduHSUIntegratedAntenna");
+            StartFlashDisk();
+            var window = new BulkBackupMainWindowViewModel(new WindowKey()) { BackupFolder = Path.Combine(_dir, "chosen") };
+            // The launch's unit (015 ShellViewModel, BULK_BACKUP).
+            window.Provider.InitDevicesForSwu(new List<BLConsts.IpCommunityPair> { new BLConsts.IpCommunityPair(Loopback, "private", null, null,
+                GlobalConsts.AuthenticationMode.MD5, GlobalConsts.SnmpV3PrivacyMode.DES, GlobalMethods.GetSnmpMode("snmpV1")) });
+            WaitFor(() => window.Provider.DevicesForSwu.Count == 1 && !window.Provider.IsLoadingDevices, 30);
+
+            window.StartBackup();
+
+            WaitFor(() => Directory.Exists(window.BackupFolder) && Directory.GetFiles(window.BackupFolder, "127.0.0.1_*.backup").Length == 1, 60);
+            string backup = Directory.GetFiles(window.BackupFolder).Single();
+            CAESCryptoNEW.DecryptFile(backup, backup + ".zip", GlobalMethods.GetAppSettingsKey("swupackagekey"));
+            using (var zip = new ZipFile(backup + ".zip"))
+                Assert.All(zip.Cast<ZipEntry>(), entry => Assert.StartsWith(".", entry.Name));
+            Assert.True(CSWUHandler.OpenSWUPacket(backup));
+            Assert.Equal("unit CFG/cfg.ini", File.ReadAllText(CSWUHandler.SwuSourcePath + "\\flashDisk\\HighLink\\CFG\\cfg.ini"));
+            Directory.Delete(CSWUHandler.SwuSourcePath, true);
+            window.Provider.CleanUp();
         }
 
         /// <summary>J53: an upgrade run copies the package to the unit's folder and keeps its HighLink tree (case-sensitive file system).</summary>

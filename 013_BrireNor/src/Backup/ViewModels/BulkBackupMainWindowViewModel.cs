@@ -29,7 +29,7 @@ namespace BrireNor.Backup.ViewModels
         {
             _key = key;
             _provider = IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<ISoftwareUpgradeProvider>();
-            _provider.ProviderMode = GlobalConsts.SwuProviderMode.Tool;
+            _provider.ProviderMode = GlobalConsts.SwuProviderMode.BackupAndRestore;   // BackupProcessController: BulkBakupFolder (Tool: the periodic logging's folder)
             DeviceList = new SwuDeviceListViewModel(_provider, new PackageServiceProvider());
             DisplayName = "Backup";
         }
