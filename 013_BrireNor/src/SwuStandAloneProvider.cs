@@ -41,7 +41,7 @@ namespace BrireNor
 
     /// <summary>
     /// Restore mode gets a RestoreHelper built on the IRestorable. Every other mode gets a
-    /// BackupRestoreHelper, which needs an IDevice.
+    /// BackupRestoreHelper, built on an IDevice or on the restore data a listed unit holds.
     /// </summary>
     public IBackupRestoreHelper DeviceBackupRestoreHelper(IRestorable targetDevice, GlobalConsts.BackupRestoreModes backupRestoreMode)
     {
@@ -52,9 +52,13 @@ namespace BrireNor
       }
       else
       {
-        // If targetDevice does not implement IDevice, "as" yields null, and null is what gets
-        // passed on.
         var targetDev = targetDevice as IDevice;
+        if (targetDev == null)
+        {
+          // A unit of the tools' device list is no IDevice: its restore data is.
+          return new BackupRestoreHelper((targetDevice as ISwuDeviceCpe)?.DeviceDataForRestore ?? (targetDevice as ISwuDeviceBts)?.DeviceDataForRestore
+            ?? (targetDevice as ISwuDeviceUlc)?.DeviceDataForRestore);
+        }
         return new BackupRestoreHelper(targetDev);
       }
 

@@ -610,6 +610,7 @@ namespace BrireNor.WinForm
 
 				case GlobalConsts.eProjectType.RENRELOR5000BS:
 				case GlobalConsts.eProjectType.RENRELOR5000SS:
+				case GlobalConsts.eProjectType.Hsu:
 				{
 					switch (siteData.CPUId)
 					{

@@ -1,4 +1,5 @@
 using System;
+using System.Collections.Concurrent;
 using System.Collections.Generic;
 using System.IO;
 using System.Linq;
@@ -8,6 +9,7 @@ using System.Reflection;
 using System.Reflection.Metadata;
 using System.Reflection.PortableExecutable;
 using BraveRo.Dialogs.ViewModels;
+using BraveRo.Helpers;
 using System.Threading;
 using BraneRex;
 using BrireNor;
@@ -25,7 +27,10 @@ using WmuxCommonCS;
 using WmuxCommonCS.Modules.Classes;
 using WmuxDALCommon.SoftwareUpgrade;
 using WmuxDALIntefaces;
+using WmuxDALIntefaces.Interfaces;
+using WmuxDALIntefaces.Interfaces.SwuAPI;
 using WmuxDALIntefaces.RW_Tools;
+using WmuxDALIntefaces.SwuAPI;
 using Xunit;
 using ZalmeRio.Ftps;
 
@@ -202,6 +207,47 @@ namespace UnitTests
             window.Provider.CleanUp();
         }
 
+        /// <summary>
+        /// J56: the tools' restore lists the unit (015 ShellViewModel, SHOW_RESTORE_ALL_TAB); the VxWorks
+        /// restore window's helper (SwuStandAloneProvider, RestoreFull) backs it up over FTP and puts the
+        /// backup's cfg.ini back on it.
+        /// </summary>
+        [Fact]
+        public void VxWorksRestorePutsTheBackupsCfgIniBack()
+        {
+            UseSettings(new RuntimeSettingsSnmpc());
+            StartUnit("oduHSUIntegratedAntenna");
+            StartFlashDisk();
+            var provider = IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<IRestoreProvider>();
+            var loaded = new ManualResetEvent(false);
+            provider.DevicesLoadingFinished += () => loaded.Set();
+            provider.InitDevicesForSwu(new List<BLConsts.IpCommunityPair> { new BLConsts.IpCommunityPair(Loopback, "private", null, null,
+                GlobalConsts.AuthenticationMode.MD5, GlobalConsts.SnmpV3PrivacyMode.DES, GlobalMethods.GetSnmpMode("snmpV1")) });
+            Assert.True(loaded.WaitOne(30000));
+            _services[typeof(ISwuStandAloneProvider)] = new SwuStandAloneProvider();   // 015 ShellBootstrapper
+            var unit = (IRestorable)provider.DevicesForSwu[0];
+            Assert.IsType<VxWorksRestoreViewModel>(RestoreViewModelHelper.GetRestoreViewModel(unit, false, true));
+            var helper = IoC.Get<ISwuStandAloneProvider>().DeviceBackupRestoreHelper(unit, GlobalConsts.BackupRestoreModes.RestoreFull);
+            var finished = new BlockingCollection<BackupRestoreStatus>();
+            helper.OnFinishBackupRestore += finished.Add;
+            string backup = Path.Combine(_dir, "unit.backup");
+            helper.DefaultBackupFilePath = backup;
+            helper.BackupData();
+            Assert.True(finished.TryTake(out BackupRestoreStatus status, 60000));
+            Assert.Equal(BackupRestoreStatus.BackupCompleted, status);
+            string cfg = Path.Combine(DefaultSettings.Settings.SwuFolderPath, "flashDisk", "HighLink", "CFG", "cfg.ini");
+            File.WriteAllText(cfg, "changed");
+
+            helper.FileToRestore = backup;   // the window's file (ProcessFileForRestore)
+            Assert.NotEmpty(helper.GetBackupReleaseData());
+            helper.RestoreData(true);
+
+            Assert.True(finished.TryTake(out status, 60000));
+            Assert.Equal(BackupRestoreStatus.RestoreCompleted, status);
+            Assert.Equal("unit CFG/cfg.ini", File.ReadAllText(cfg));
+            provider.CleanUp();
+        }
+
         /// <summary>J53: an upgrade run copies the package to the unit's folder and keeps its HighLink tree (case-sensitive file system).</summary>
         [Fact]
         public void UpgradeCopyKeepsTheHighLinkFolder()
@@ -280,7 +326,7 @@ namespace UnitTests
             _ftps.StartServer((ok, msg) => started = ok, CSWUHandler.FTP_USER_NAME, CSWUHandler.FTP_PASSWORD, 1, Loopback);
             Assert.True(started);
             string flashDisk = Path.Combine(DefaultSettings.Settings.SwuFolderPath, "flashDisk", "HighLink");
-            foreach (string file in new[] { "Bin/oduComp", "CFG/cfg.ini", "MNG/MibLnk.txt", "Config/Defaults/defaults.ini", "Config/Odu/device.ini" })
+            foreach (string file in new[] { "Bin/oduComp", "CFG/cfg.ini", "MNG/MibLnk.txt", "Config/Defaults/defaults.ini", "Config/Defaults/ComboBands.ini", "Config/Odu/device.ini" })
             {
                 Directory.CreateDirectory(Path.GetDirectoryName(Path.Combine(flashDisk, file)));
                 File.WriteAllText(Path.Combine(flashDisk, file), "unit " + file);

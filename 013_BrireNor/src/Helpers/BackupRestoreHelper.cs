@@ -34,7 +34,7 @@ namespace BrireNor.Helpers
         {
         }
 
-        protected BackupRestoreHelper(IRestorable device)
+        public BackupRestoreHelper(IRestorable device)
         {
             _device = device as IVxWorksRestorable;
             DefaultBackupFilePath = GlobalMethods.GetMyDocumentsFolderPath();
@@ -139,8 +139,9 @@ namespace BrireNor.Helpers
                 RaiseValidation(GlobalResource.ERROR_3004_PackageSWUCorrupted);
                 return BackupRestoreStatus.RestoreFailedDueToCorruptedFile;
             }
+            // The file lists come from the backup's binaries (017 InitSiteObject), which reads the write community: FTP needs none.
             var site = new SiteForSWU(new SiteDataSwu { IPAddress = _device.RestorableIpAddress, ProjectType = _device.RestorableProjectType,
-                LinkType = _device.RestorableProjectType, ReleaseName = _device.RestorableSwVersion });
+                LinkType = _device.RestorableProjectType, ReleaseName = _device.RestorableSwVersion, WriteCommunity = string.Empty });
             var startFtp = OnStartFtpRestore;
             if (startFtp != null)
             {
@@ -165,12 +166,18 @@ namespace BrireNor.Helpers
                 BackupRestoreStatus status;
                 try
                 {
+                    // The transfers keep the unit's security open (017 CSWUHandler.AddIPForSecurityRelease), as the upgrade controllers do.
+                    SwuProcessHelper.StartSecurityTimer();
                     status = work();
                 }
                 catch (Exception ex)
                 {
                     ErrorLogger.addToLog(ex.StackTrace, ex.Message);
                     status = BackupRestoreStatus.RestoreFailed;
+                }
+                finally
+                {
+                    SwuProcessHelper.StopSecurityTimer();
                 }
                 var handler = OnFinishBackupRestore;
                 if (handler != null)
