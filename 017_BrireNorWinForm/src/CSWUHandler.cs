@@ -610,6 +610,7 @@ namespace BrireNor.WinForm
 
 				case GlobalConsts.eProjectType.RENRELOR5000BS:
 				case GlobalConsts.eProjectType.RENRELOR5000SS:
+				case GlobalConsts.eProjectType.Hsu:
 				{
 					switch (siteData.CPUId)
 					{
@@ -1263,6 +1264,7 @@ namespace BrireNor.WinForm
 				}
 				case GlobalConsts.eProjectType.RENRELOR5000BS:
 				case GlobalConsts.eProjectType.RENRELOR5000SS:
+				case GlobalConsts.eProjectType.Hsu:
 				{
 					str = "\\SWU_5k";
 					break;

@@ -1,4 +1,5 @@
 using System;
+using System.Collections.Concurrent;
 using System.Collections.Generic;
 using System.IO;
 using System.Linq;
@@ -8,14 +9,17 @@ using System.Reflection;
 using System.Reflection.Metadata;
 using System.Reflection.PortableExecutable;
 using BraveRo.Dialogs.ViewModels;
+using BraveRo.Helpers;
 using System.Threading;
 using BraneRex;
 using BrireNor;
+using BrireNor.Backup.ViewModels;
 using BrireNor.Helpers;
 using BrireNor.Shell.ViewModels;
 using BrireNor.UpgradeTools;
 using BrireNor.WinForm;
 using Caliburn.Micro;
+using ICSharpCode.SharpZipLib.Zip;
 using RW_ToolsDALImpl;
 using RW_ToolsDALImpl.Services;
 using SnmpUnit;
@@ -23,7 +27,10 @@ using WmuxCommonCS;
 using WmuxCommonCS.Modules.Classes;
 using WmuxDALCommon.SoftwareUpgrade;
 using WmuxDALIntefaces;
+using WmuxDALIntefaces.Interfaces;
+using WmuxDALIntefaces.Interfaces.SwuAPI;
 using WmuxDALIntefaces.RW_Tools;
+using WmuxDALIntefaces.SwuAPI;
 using Xunit;
 using ZalmeRio.Ftps;
 
@@ -139,6 +146,108 @@ namespace UnitTests
             provider.CleanUp();
         }
 
+        /// <summary>
+        /// J51: with the tools' default SNMP setting (V1) the list asks each unit over SNMPv3 first and then
+        /// over v2c: a unit from a file with a v3 user and a unit typed by hand that answers v2c only are
+        /// listed; a silent unit of the file stays a placeholder. (The v3 unit comes first: the SNMP
+        /// library keeps the engine id it found on 127.0.0.1:161.)
+        /// </summary>
+        [Fact]
+        public void DefaultSettingFindsFileAndTypedUnits()
+        {
+            UseSettings(new RuntimeSettingsSnmpc());
+            StartUnit("oduHSUIntegratedAntenna", "admin:secret123:md5:des");
+            var provider = IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<ISoftwareUpgradeProvider>();
+            provider.ProviderMode = GlobalConsts.SwuProviderMode.Tool;
+            provider.InitDevicesForSwu(new List<BLConsts.IpCommunityPair>());
+            var list = new SwuDeviceListViewModel(provider, new PackageServiceProvider()) { NewDeviceAddress = Loopback, NewDeviceCommunity = "public" };
+
+            Call(list, "AnalizeDeviceList", "127.0.0.1,public,admin,secret123,MD5,DES\n127.0.0.2,public\n");
+            WaitFor(() => provider.DevicesForSwu.Count == 2 && !provider.IsLoadingDevices, 60);
+            Assert.IsType<SwuDeviceCpe>(provider.DevicesForSwu.Single(d => d.IpAddress == Loopback));
+            Assert.IsType<SwuDeviceDefault>(provider.DevicesForSwu.Single(d => d.IpAddress == "127.0.0.2"));
+            provider.RemoveAllDevices();
+            _unit.Dispose();
+            StartUnit("oduHBSIntegratedAntenna");
+            Call(list, "AddDevice");
+            WaitFor(() => provider.DevicesForSwu.Count == 1 && !provider.IsLoadingDevices, 30);
+            Assert.IsType<SwuDeviceBts>(provider.DevicesForSwu.Single());
+            provider.CleanUp();
+        }
+
+        /// <summary>
+        /// J54: the bulk-backup window backs the listed HSU up into the folder chosen in it; the backup's
+        /// entries are relative to its package folder, and opening it (as a restore does) puts the unit's
+        /// cfg.ini where the restore reads it.
+        /// </summary>
+        [Fact]
+        public void BulkBackupLandsInTheChosenFolder()
+        {
+            var settings = new RuntimeSettingsSnmpc();
+            settings.PeriodicLoggingSettings.BackupOutputFolder = Path.Combine(_dir, "periodic");
+            UseSettings(settings);
+            StartUnit("oduHSUIntegratedAntenna");
+            StartFlashDisk();
+            var window = new BulkBackupMainWindowViewModel(new WindowKey()) { BackupFolder = Path.Combine(_dir, "chosen") };
+            // The launch's unit (015 ShellViewModel, BULK_BACKUP).
+            window.Provider.InitDevicesForSwu(new List<BLConsts.IpCommunityPair> { new BLConsts.IpCommunityPair(Loopback, "private", null, null,
+                GlobalConsts.AuthenticationMode.MD5, GlobalConsts.SnmpV3PrivacyMode.DES, GlobalMethods.GetSnmpMode("snmpV1")) });
+            WaitFor(() => window.Provider.DevicesForSwu.Count == 1 && !window.Provider.IsLoadingDevices, 30);
+
+            window.StartBackup();
+
+            WaitFor(() => Directory.Exists(window.BackupFolder) && Directory.GetFiles(window.BackupFolder, "127.0.0.1_*.backup").Length == 1, 60);
+            string backup = Directory.GetFiles(window.BackupFolder).Single();
+            CAESCryptoNEW.DecryptFile(backup, backup + ".zip", GlobalMethods.GetAppSettingsKey("swupackagekey"));
+            using (var zip = new ZipFile(backup + ".zip"))
+                Assert.All(zip.Cast<ZipEntry>(), entry => Assert.StartsWith(".", entry.Name));
+            Assert.True(CSWUHandler.OpenSWUPacket(backup));
+            Assert.Equal("unit CFG/cfg.ini", File.ReadAllText(CSWUHandler.SwuSourcePath + "\\flashDisk\\HighLink\\CFG\\cfg.ini"));
+            Directory.Delete(CSWUHandler.SwuSourcePath, true);
+            window.Provider.CleanUp();
+        }
+
+        /// <summary>
+        /// J56: the tools' restore lists the unit (015 ShellViewModel, SHOW_RESTORE_ALL_TAB); the VxWorks
+        /// restore window's helper (SwuStandAloneProvider, RestoreFull) backs it up over FTP and puts the
+        /// backup's cfg.ini back on it.
+        /// </summary>
+        [Fact]
+        public void VxWorksRestorePutsTheBackupsCfgIniBack()
+        {
+            UseSettings(new RuntimeSettingsSnmpc());
+            StartUnit("oduHSUIntegratedAntenna");
+            StartFlashDisk();
+            var provider = IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<IRestoreProvider>();
+            var loaded = new ManualResetEvent(false);
+            provider.DevicesLoadingFinished += () => loaded.Set();
+            provider.InitDevicesForSwu(new List<BLConsts.IpCommunityPair> { new BLConsts.IpCommunityPair(Loopback, "private", null, null,
+                GlobalConsts.AuthenticationMode.MD5, GlobalConsts.SnmpV3PrivacyMode.DES, GlobalMethods.GetSnmpMode("snmpV1")) });
+            Assert.True(loaded.WaitOne(30000));
+            _services[typeof(ISwuStandAloneProvider)] = new SwuStandAloneProvider();   // 015 ShellBootstrapper
+            var unit = (IRestorable)provider.DevicesForSwu[0];
+            Assert.IsType<VxWorksRestoreViewModel>(RestoreViewModelHelper.GetRestoreViewModel(unit, false, true));
+            var helper = IoC.Get<ISwuStandAloneProvider>().DeviceBackupRestoreHelper(unit, GlobalConsts.BackupRestoreModes.RestoreFull);
+            var finished = new BlockingCollection<BackupRestoreStatus>();
+            helper.OnFinishBackupRestore += finished.Add;
+            string backup = Path.Combine(_dir, "unit.backup");
+            helper.DefaultBackupFilePath = backup;
+            helper.BackupData();
+            Assert.True(finished.TryTake(out BackupRestoreStatus status, 60000));
+            Assert.Equal(BackupRestoreStatus.BackupCompleted, status);
+            string cfg = Path.Combine(DefaultSettings.Settings.SwuFolderPath, "flashDisk", "HighLink", "CFG", "cfg.ini");
+            File.WriteAllText(cfg, "changed");
+
+            helper.FileToRestore = backup;   // the window's file (ProcessFileForRestore)
+            Assert.NotEmpty(helper.GetBackupReleaseData());
+            helper.RestoreData(true);
+
+            Assert.True(finished.TryTake(out status, 60000));
+            Assert.Equal(BackupRestoreStatus.RestoreCompleted, status);
+            Assert.Equal("unit CFG/cfg.ini", File.ReadAllText(cfg));
+            provider.CleanUp();
+        }
+
         /// <summary>J53: an upgrade run copies the package to the unit's folder and keeps its HighLink tree (case-sensitive file system).</summary>
         [Fact]
         public void UpgradeCopyKeepsTheHighLinkFolder()
@@ -192,9 +301,16 @@ namespace UnitTests
             _services[typeof(ISwuSettings)] = settings;
         }
 
-        private void StartUnit(string product)
+        /// <summary>The unit; with a v3 user it answers no community of the tests.</summary>
+        private void StartUnit(string product, string user = null)
         {
-            _unit = new UnitAgent(new UnitOptions { Port = 161, MibFile = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Files", "Mib.txt"), Product = product });
+            var options = new UnitOptions { Port = 161, MibFile = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Files", "Mib.txt"), Product = product };
+            if (user != null)
+            {
+                options.Users.Add(user);
+                options.ReadCommunity = options.WriteCommunity = "other";
+            }
+            _unit = new UnitAgent(options);
             _unit.Set("MajorAgentVersion", "31");
             _unit.Set("MinorAgentversion", "90");
             _unit.Set("SwRevision", "4.9.35_b100_Jan 01 2024");
@@ -210,7 +326,7 @@ namespace UnitTests
             _ftps.StartServer((ok, msg) => started = ok, CSWUHandler.FTP_USER_NAME, CSWUHandler.FTP_PASSWORD, 1, Loopback);
             Assert.True(started);
             string flashDisk = Path.Combine(DefaultSettings.Settings.SwuFolderPath, "flashDisk", "HighLink");
-            foreach (string file in new[] { "Bin/oduComp", "CFG/cfg.ini", "MNG/MibLnk.txt", "Config/Defaults/defaults.ini", "Config/Odu/device.ini" })
+            foreach (string file in new[] { "Bin/oduComp", "CFG/cfg.ini", "MNG/MibLnk.txt", "Config/Defaults/defaults.ini", "Config/Defaults/ComboBands.ini", "Config/Odu/device.ini" })
             {
                 Directory.CreateDirectory(Path.GetDirectoryName(Path.Combine(flashDisk, file)));
                 File.WriteAllText(Path.Combine(flashDisk, file), "unit " + file);
