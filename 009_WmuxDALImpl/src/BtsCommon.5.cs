@@ -131,6 +131,12 @@ namespace WmuxDALImpl
                     InsertQueryToQueue(GlobalConsts.eQueryStages.QosSyncStatus, SessionId, GlobalConsts.eBusinessLogicTypes.GeneralConfigurationBL);
                     queriesCounter = 1;
                     break;
+                // Change band on a unit with compressed change band (009 AdvancedChangeBandOperationService):
+                // the compressed band list, then the bands' details.
+                case BLConsts.eMPBLInterrupts.BandDetails:
+                    InsertQueryToQueue(GlobalConsts.eQueryStages.GET_CHANGE_BAND_INDEXES_LIST, SessionId, GlobalConsts.eBusinessLogicTypes.GeneralConfigurationBL);
+                    queriesCounter = 2;
+                    break;
                 case BLConsts.eMPBLInterrupts.QosStatusComplete:
                     InsertQueryToQueue(GlobalConsts.eQueryStages.ReadComplete, SessionId, GlobalConsts.eBusinessLogicTypes.GeneralConfigurationBL);
                     queriesCounter = 1;

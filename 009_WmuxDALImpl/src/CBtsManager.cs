@@ -217,6 +217,10 @@ namespace WmuxDALImpl {
                     }
                     result = data;
                     break;
+                // The diagnostics' site step (009 SiteDiagnosticItem) reads the configuration pages.
+                case BLConsts.eMPBLInterrupts.GetConfigData:
+                    result = GetResponseDataObject(BLConsts.eMPBLInterrupts.onDataBts);
+                    break;
                 case BLConsts.eMPBLInterrupts.upQoSCpe:
                     result = _qosCpeData.Clone();
                     break;
@@ -241,6 +245,7 @@ namespace WmuxDALImpl {
 
         protected override void GetDataRequestSwitch(BLConsts.eMPBLInterrupts type, out int queriesCounter) {
             switch (type) {
+                case BLConsts.eMPBLInterrupts.GetConfigData:
                 case BLConsts.eMPBLInterrupts.onDataBts:
                     // The configuration pages: the general configuration read (CommonConfig, then SiteConfig).
                     InsertQueryToQueue(GlobalConsts.eQueryStages.CommonConfig, SessionId, GlobalConsts.eBusinessLogicTypes.eSNMP_TYPE);

@@ -460,6 +460,11 @@ namespace WmuxDALImpl
 					InsertQueryToQueue(QueryStages.ActiveAlarmsPre, SessionId, GlobalConsts.eBusinessLogicTypes.eSNMP_TYPE);
 					queriesCounter = 3;
 					break;
+				// The spectrum (009 SpectrumAnalisysDiagnosticItem): the channels' count, the timestamp, the channels.
+				case BLConsts.eMPBLInterrupts.iSpectrumViewData:
+					InsertQueryToQueue(QueryStages.NumSpectrumChannels, SessionId, GlobalConsts.eBusinessLogicTypes.eSNMP_TYPE);
+					queriesCounter = 3;
+					break;
 				case BLConsts.eMPBLInterrupts.iGetSysUpTime:
 					InsertQueryToQueue(QueryStages.SysUpTimeQuery, SessionId, GlobalConsts.eBusinessLogicTypes.eSNMP_TYPE);
 					queriesCounter = 1;

@@ -102,7 +102,9 @@ namespace WmuxCommonCS
             linkStateRestart, CMI_MESSAGES, LoadEventsLog, UpdateLinkStatus, eSendChat = GET_CHAT_DATA }
         public enum eBusinessLogicTypes { eNone, none = eNone, eNORMAL_TYPE, BLUI, eSingle, eMulti, SwuPrimaryNmsMode,
             SwuReceiveHardwareManufacturingList, MULTIPLE_ATTR_GET, SIMPLE_GET, PERIODIC_ATTR_SET, HBS, Data, SoftwareUpgrade, BLMQueryResponse,
-            BLUpdateOnce, blInit, Init, UI, SNMPGet, SNMPSet, eBLT_WMUX_CLIENT, Utility,
+            BLUpdateOnce, blInit, Init, UI, SNMPGet, SNMPSet,
+            // The change band's bands' details (009 BtsCommon) answer the base unit's band list request.
+            eBLT_WMUX_CLIENT = BLUI, Utility = SNMPSet + 2,
             // The point-to-point base unit's dialog reads (009 BtsPointToPoint's GetDataRequestSwitch).
             Configuration = BLUI, SERVICE_BL = Utility + 2,
             // The requests of the HSU's, the sync device's and the HSU-direct's dialogs (009 CCpeManagerRemote, SyncDevice, CCpeManager) wait for their answer as the UI's.
@@ -372,7 +374,7 @@ namespace WmuxCommonCS
             Monitor, HbsGettingCompressedMonitor = Monitor, bts_regular = Monitor, LinksMonitor = Monitor,
             stMpHaveHeadConfig = Monitor, GET_RAW_MONITOR_VALUES = Monitor, wm_BpmpMpBasicHierarchyGet = Monitor,
             // 019's ODU managers read the remote side's monitor as SNMP_GET_PROD_ID.
-            MonitoringAttributes = Monitor, MonitorQuery = Monitor, eMonitor = Monitor, monitor_stage = Monitor, SNMP_GET_PROD_ID = Monitor, Init_Bts, Agent,
+            MonitoringAttributes = Monitor, MonitorQuery = Monitor, eMonitor = Monitor, monitor_stage = Monitor, SNMP_GET_PROD_ID = Monitor, Init_Bts = e_Init_BTS, Agent = Monitor + 2,
             AgtVersTest = Agent, stFirstTime = Agent, AGENT = Agent, PostAgent, PnmTestQuery = PostAgent,
             POST_AGENT = PostAgent, Site, Links, ChangesCounter_Bts, ChangesCounter_Cpe, CpeRegister, CPERegisterQuery = CpeRegister,
             PortConnections, daPortConnectionTableInit = PortConnections, PortConnectionsQuery = PortConnections, CpeRegisterConfig, CPERegisterConfigQuery = CpeRegisterConfig,
@@ -389,7 +391,7 @@ namespace WmuxCommonCS
             // The base unit's general configuration read (009 CMpDeviceBase: CommonConfig, then SiteConfig).
             CommonConfig = PreSiteConfig, cookieData, MonitorRestricted, GPSData, GpsDataStage = GPSData, BandMismatch,
             BandMismatchStage = BandMismatch, Alignment_FinalData,
-            AlignmentFinalDataStage = Alignment_FinalData, MobilityCpeIds, ChangesCounter, CbwInitData, PtpRemoteData,
+            AlignmentFinalDataStage = Alignment_FinalData, MobilityCpeIds = MobilityStage, ChangesCounter = Alignment_FinalData + 2, CbwInitData, PtpRemoteData,
             PTP_RemoteDataQuery = PtpRemoteData, FreqIdSubBands, SC_Get, SC_Init, ATPC_Init, daAtpcInitData = ATPC_Init, AtpcInit = ATPC_Init, AutomaticAlignment, GET_AUTOMATIC_REALIGNMENT_CONFIG = AutomaticAlignment, S0521AutoRealignmentConfigurationTable = AutomaticAlignment,
             ChangesCounter_BtsRemote, LocalChannelSetting, ComboChannelSettings, SoftwareUpgrade_Status, SoftwareUpgrade_Error,
             SoftwareUpgrade_Metadata, COMMON_RadiusAuthentication, PerfMon_ModulationData, BandDetails, BandConfig, SwCapability,
@@ -428,21 +430,25 @@ namespace WmuxCommonCS
             daServiceCategoriesAdvancedData, daUtilizationMonitorInit, daAtpcMonitor,
             bts_register_only, cpe_static, ModificationReset, InitAlignment, InterfacesTableQuery = InterfacesTable, LicencesIndicesQuery = LicensesTablePre, LicencesTable = LicensesTable, SysUpTimeQuery = eQS_UPDATE_UPTIME_FOR_SWU_BACKUP_RESTORE,
             RadiusAthenticationAccessResponse = InitAlignment + 4, RadiusSessionKeepAlive, ComboBandsValidation,
-            ComboFreqIdSubBandsData, NumSpectrumChannels, SpectrumViewPre, SpectrumView, MinMaxSpectrumChannels, CookieUpdate, CloudLogin, ConfigurationMonitor = CONFIG_MONITOR,
-            eConfigurationMonitor = ConfigurationMonitor, RemoteConfigurationMonitor = CloudLogin + 2, wm_BpmpMpP2pGetHubInfo = e_Init_BTS, wm_BpmpMpBasicLinkStatisticGet = EQS_ChangesCounterBtsWizard, wm_BpmpMpOduSetFreqGet = CloudLogin + 5,
-            wm_BpmpMpBasicCpesSnmpGet, wm_BpmpMpBasicCpeDlAllocationIndicationGet, wm_BpmpMpDiagnosticBcuFramingErrorGet,
+            ComboFreqIdSubBandsData, NumSpectrumChannels = SpectrumNumberOfChannels, SpectrumViewPre = SpectrumViewPreData, SpectrumView = SpectrumViewData, MinMaxSpectrumChannels = ComboFreqIdSubBandsData + 4, CookieUpdate, CloudLogin, ConfigurationMonitor = CONFIG_MONITOR,
+            eConfigurationMonitor = ConfigurationMonitor, RemoteConfigurationMonitor = CloudLogin + 2, wm_BpmpMpP2pGetHubInfo = e_Init_BTS, wm_BpmpMpBasicLinkStatisticGet = EQS_ChangesCounterBtsWizard, wm_BpmpMpOduSetFreqGet = BandDetails,
+            wm_BpmpMpBasicCpesSnmpGet = CloudLogin + 6, wm_BpmpMpBasicCpeDlAllocationIndicationGet, wm_BpmpMpDiagnosticBcuFramingErrorGet,
             wm_BpmpMpBasicWanNumberOfCpesGet, wm_BpmpMpBasicNetworkStatusGet, wm_BpmpMpBasicLowLevelHierarchyGet,
             wm_BpmpMpBasicServiceCategoryIndexPppoeGet, wm_BpmpMpBasicServiceCategoryPppoeGet, wm_BpmpMpDiagnosticBitHbsCpesGet,
             BtsGettingCpeStatusOpenLoop = wm_BpmpMpDiagnosticBitHbsCpesGet + 2, ReadCpeData,
             ReadCpeDataAndResource, ReadBtsStatus, StartTxPower, StartRSL, ReadGreenField, SRV_SYNC = EQS_ChangesCounterBtsWizard, BTS_LINK_CONFIG = EQS_LinksConfig, BTS_GPS_MONITOR = Monitor, CRP_REG_CONIG = ReadGreenField + 4,
             CPE_BIT_FAILED = MonitorRestricted, PRE_TILT = CRP_REG_CONIG + 2, CHANNEL_ADMIN_STATE = LocalChannelSetting,
-            ChannelAdminState = CHANNEL_ADMIN_STATE, ComboPage = CRP_REG_CONIG + 4, S0101ConfigCounter,
+            ChannelAdminState = CHANNEL_ADMIN_STATE, ComboPage = eQS_GET_COMBO_FREQ_BAND_ID, S0101ConfigCounter = CRP_REG_CONIG + 5,
             S0102SMRegistrationTimeout, S0209ThresholdsRemotePerfMonThreshold, S0519CpeGeoLocationsInfo = GeoInformationAgent,
             S0508HssUpaIpTable = S0209ThresholdsRemotePerfMonThreshold + 2, S0507HssMonitor, S0104DefaultValues, StMoThresholds, ComboBandCfgValidation,
-            QosSyncStatus, ReadComplete, BTSUploadMethod, TestMethod, BTSUploadMethod2, BtsGetConfAllMethod, BTSGetCurrStationMethod,
-            BtsGetStationLevelMethod, SetDataMethod, GET_REGISTERED_CPES_INIT_DATA, GET_CPE_REGISTER_CONFIG = EQS_LinksConfig,
+            QosSyncStatus, ReadComplete,
+            // The mobility upload's (009 BtsUploadConfiguration) stages, as the query catalogue (008 MpQueriesHelper) builds them.
+            BTSUploadMethod = Agent, TestMethod = DetectionStage, BTSUploadMethod2 = PostAgent, BtsGetConfAllMethod = e_Init_BTS, BTSGetCurrStationMethod = MobilityStage,
+            BtsGetStationLevelMethod = eMobilityLevelsStructureStage, SetDataMethod = ReadComplete + 7, GET_REGISTERED_CPES_INIT_DATA, GET_CPE_REGISTER_CONFIG = EQS_LinksConfig,
             GET_INITIAL_VALUES = e_Init_BTS, GET_COUNTER_VALUES = EQS_ChangesCounterBtsWizard, GET_CPES_VALUES = GET_REGISTERED_CPES_INIT_DATA + 4, GET_CPE_REGISTER_PARAMS,
-            GET_PERFMON_THRESH, GET_REGISTERED_INDICIES, GET_MOBILITY_LEVELS_STRUCTURE, GET_CHANNEL_ADMIN_STATE, GET_CHANGE_BAND_INDEXES_LIST, GET_CHANGE_BAND_DETAILS, GET_EXTEND_BAND_DATA, GET_CPE_INCOMING_CONFIRMATION, HssMonitorInfo, FrequencyInfo, ChannelInfo, ChannelInfo2,
+            GET_PERFMON_THRESH, GET_REGISTERED_INDICIES, GET_MOBILITY_LEVELS_STRUCTURE, GET_CHANNEL_ADMIN_STATE,
+            // The base unit's change band (009 BtsCommon): the compressed band list, then the bands' details.
+            GET_CHANGE_BAND_INDEXES_LIST = eQS_GET_COMPRESSED_BAND, GET_CHANGE_BAND_DETAILS = eQS_GET_COMBO_FREQ_BAND_ID, GET_EXTEND_BAND_DATA = GET_CHANNEL_ADMIN_STATE + 3, GET_CPE_INCOMING_CONFIRMATION, HssMonitorInfo, FrequencyInfo, ChannelInfo, ChannelInfo2,
             CpeQosConfigurationValues, StartReadPtPConfigServ = PtpServiceConfiguration, BTSRemoteChanges_RMC = CpeQosConfigurationValues + 2, PTP_RemoteInitData, PTP_RemoteGetInterruptStatus,
             StartRead8021pPolicyCfg = eConfigDataPtpQosStage, BTSMonitor_MRC = PTP_RemoteGetInterruptStatus + 2, PTP_RemoteServiceGroupRedundancy, ReadEnableSncGmt, ReadUlcSwStatus, ReadUlcSwError,
             ReadUlcSwMetadata, StartBTSMonitor,
@@ -581,7 +587,9 @@ namespace WmuxCommonCS
             SNMPERR_GeneralError = GeneralError, GenErr = GeneralError, ERROR_STATUS_GEN = GeneralError, NOREPLY = 100,
             // 012's adapter reports a request that timed out as SNMPERR_NoResponse; 009's devices read it as a timeout.
             SNMPERR_NoResponse = SNMP_TIMEOUT, ERR_ALL_QUERIES_FAILED = NOREPLY + 1, ERR_ITEM_NO_INSTANCES, CONNECTION_BROKEN, AcessToTunnelDenied, SNMP_TIMEOUT, Timeout = SNMP_TIMEOUT,
-            RequestTimeout = SNMP_TIMEOUT, ZeroString, ExpectedValuesMissing, InvalidResponse, NoCommunity, WrongOperationMode, MacSecurityInvalid,
+            RequestTimeout = SNMP_TIMEOUT, ZeroString, ExpectedValuesMissing, InvalidResponse,
+            // The mobility upload's community check (009 BtsUploadConfiguration): the unit refuses the set of its read-only description.
+            NoCommunity = SNMP_READONLY, WrongOperationMode = InvalidResponse + 2, MacSecurityInvalid,
             ProgramError, SNMPOperations, Response, UnknownErr }
         public enum eSavedMessages { OtaConnectDialogResult }
         public enum eScanParameterType { PLAN_PRE_TRANSITION, PLAN_POST_TRANSITION, PLAN_ALL, PLAN_LEGACY }
@@ -625,12 +633,13 @@ namespace WmuxCommonCS
             eEthernetPlusThirteenIQ_T1 = 73727, eEthernetPlusFourteenIQ_T1 = 81919, eEthernetPlusFifteenIQ_T1 = 98303,
             eEthernetPlusSixteenIQ_T1 = 131071 }
         public enum eTelnetHTTPSetValues { ENABLE_TELNET_HTTPS, DISABLE_TELNET_HTTPS }
-        public enum eTrapType { Imret, WmuxDeviceUnreachable, SystemSetupTrap, Info, info = Info, INFO_TRAP = Info, MP_INFORMAL_WITH_PROXY = Info,
-            MP_INFORMAL = Info, TRAP_INFO = Info, Information = Info, eTrapType_Info = Info, eInfoMsg = Info, TRAP_INFORMATIONAL = Info, ERROR_TRAP,
-            TRAP_WARNING, warning = TRAP_WARNING, Warning = TRAP_WARNING, eTrapType_Warning = TRAP_WARNING, NormalProxyTrap,
-            NormalTrap = NormalProxyTrap, Normal = NormalProxyTrap, eTrapType_Normal = NormalProxyTrap, Unreachable, notification, major,
-            Major = major, eTrapType_Major = major, TRAP_MAJOR = major, RESET, WmuxLogMsg, Critical, eTrapType_Critical = Critical, eOperational,
-            R_STATUS_NO_CHANGE, Comment, CLEAR_TRAP, TrapErr, STATUS_TRAP, eStatus = STATUS_TRAP, eTrapType_Minor, Minor = eTrapType_Minor, Cleared,
+        // The units' severity codes (011 frmActiveAlarms: event 1, normal 2, warning 4, minor 8, major 16, critical 32).
+        public enum eTrapType { Imret, WmuxDeviceUnreachable = 33, SystemSetupTrap, Info = 1, info = Info, INFO_TRAP = Info, MP_INFORMAL_WITH_PROXY = Info,
+            MP_INFORMAL = Info, TRAP_INFO = Info, Information = Info, eTrapType_Info = Info, eInfoMsg = Info, TRAP_INFORMATIONAL = Info, ERROR_TRAP = 35,
+            TRAP_WARNING = 4, warning = TRAP_WARNING, Warning = TRAP_WARNING, eTrapType_Warning = TRAP_WARNING, NormalProxyTrap = 2,
+            NormalTrap = NormalProxyTrap, Normal = NormalProxyTrap, eTrapType_Normal = NormalProxyTrap, Unreachable = 36, notification, major = 16,
+            Major = major, eTrapType_Major = major, TRAP_MAJOR = major, RESET = 38, WmuxLogMsg, Critical = 32, eTrapType_Critical = Critical, eOperational = 40,
+            R_STATUS_NO_CHANGE, Comment, CLEAR_TRAP, TrapErr, STATUS_TRAP, eStatus = STATUS_TRAP, eTrapType_Minor = 8, Minor = eTrapType_Minor, Cleared = 46,
             Indeterminate }
         public enum eTrunkIndices { }
         public enum eTrunkStatus { NotAvailable, LineLoopBack, NoAlarm, AIS, LOS, ReverseLineLoopback }
