@@ -13,7 +13,8 @@ namespace UnitTests
     {
         /// <summary>
         /// 016 RecentEventsViewModel (counter, then table) and ActiveAlarmsViewModel: the unit's events
-        /// and alarms, each with its interface's name from the walked interfaces table.
+        /// and alarms, each with its interface's name from the walked interfaces table, and the events' severity
+        /// names for the unit's codes.
         /// </summary>
         [Fact]
         public void RecentEventsAndActiveAlarmsReturnTheUnitsRows()
@@ -24,7 +25,7 @@ namespace UnitTests
             {
                 _unit.Set(MibAttributes.RecentEventsText + "." + row, "Event " + row);
                 _unit.Set(MibAttributes.RecentEventsTime + "." + row, "100");
-                _unit.Set(MibAttributes.RecentEventsSeverity + "." + row, "1");
+                _unit.Set(MibAttributes.RecentEventsSeverity + "." + row, row == 1 ? "1" : "32"); // event, critical (011 frmActiveAlarms)
                 _unit.Set(MibAttributes.RecentEventsIfIndex + "." + row, "1");
                 _unit.Set(MibAttributes.ActiveAlarmRoot + "." + row, row.ToString());
                 _unit.Set(MibAttributes.ActiveAlarmCounter + "." + row, row.ToString());
@@ -41,6 +42,10 @@ namespace UnitTests
 
             Assert.Equal(new[] { "Event 1", "Event 2" }, events.Select(item => item.Description));
             Assert.Equal("LAN", events[0].Interface);
+            // The events table writes each severity by one of its names (009 CRecentEventItem.ToRawString).
+            var severities = events.Select(item => item.ToRawString("\t").Split('\t')[4].ToUpperInvariant()).ToList();
+            Assert.Contains("INFO", severities[0]);
+            Assert.Contains("CRITICAL", severities[1]);
             Assert.Equal(new[] { "Alarm 1", "Alarm 2" }, alarms.Select(item => item.Description));
             Assert.Equal("LAN", alarms[0].Interface);
         }
@@ -97,6 +102,38 @@ namespace UnitTests
             Assert.False(string.IsNullOrEmpty(Bts.SystemParams.SysUpTime));
         }
     
+        /// <summary>
+        /// Change band on a unit with compressed change band (009 AdvancedChangeBandOperationService): the bands
+        /// come from the unit's compressed band list and their details, and the chosen band's command is set on the unit.
+        /// </summary>
+        [Fact]
+        public void CompressedChangeBandListsTheUnitsBandsAndSetsTheChosenOne()
+        {
+            var bands = new byte[6 + 12 * 2];
+            bands[1] = 2;
+            for (int band = 0; band < 2; band++)
+            {
+                int at = 6 + 12 * band;
+                bands[at + 2] = (byte)(10 + band);    // frequency id
+                bands[at + 3] = (byte)(band + 1);     // index
+                bands[at + 6] = 0x16; bands[at + 7] = 0x5D; bands[at + 8] = 0x16; bands[at + 9] = 0xDA; // 5725..5850 MHz
+                bands[at + 11] = 5;                   // resolution
+                _unit.Set(MibAttributes.ComboBandId + "." + (band + 1), band == 0 ? "5.8 GHz FCC" : "5.4 GHz ETSI");
+                _unit.Set(MibAttributes.ComboBandDescription + "." + (band + 1), band == 0 ? "5.8 GHz FCC" : "5.4 GHz ETSI");
+            }
+            _unit.Set(MibAttributes.CompressedBandData + ".1", "0x" + System.BitConverter.ToString(bands).Replace("-", string.Empty));
+            var service = new WmuxDALImpl.AdvancedChangeBandOperationService();
+            var devices = new List<IDevice> { Bts };
+            Assert.True(Bts.Support.CompressedChangeBandSupported);
+
+            AsyncResponceEventArgs<IList<IBand>> read = LoginFlowTests.Answer<IList<IBand>>(done => service.GetSectorBands(devices, done));
+            service.ChangeSectorBand(devices, read.Responce[1], response => { });
+
+            Assert.Null(read.Error);
+            Assert.Equal(new[] { "5.8 GHz FCC", "5.4 GHz ETSI" }, read.Responce.Select(band => band.BandId));
+            Assert.True(LoginFlowTests.Eventually(() => (_unit.Get(MibAttributes.ChangeBandCommandStr) ?? "").StartsWith("11;")), "the chosen band's command");
+        }
+
         /// <summary>016 LicensesTableViewModel's load: the number of keys (readAllLicenseKeys), then the keys (licensesList).</summary>
         [Fact]
         public void LicencesTableListsTheUnitsKeys()

@@ -267,22 +267,32 @@ namespace UnitTests
             Assert.Equal("1,1,00A0B0C0D0E0,3,60", _unit.Get(MibAttributes.ServiceCommandStr));
         }
 
-        /// <summary>Diagnostics (009 SectorDiagnosticManager): the on-air unit gets its items, and the report is written.</summary>
+        /// <summary>
+        /// Diagnostics (009 SectorDiagnosticManager): the on-air unit gets its ten items; each selected one comes
+        /// back OK (events, alarms, spectrum and service categories under the dialogs' requests) and the report is written.
+        /// </summary>
         [Fact]
         public void DiagnosticsWritesAReport()
         {
             IDiagnosticManager diagnostics = ((WmuxDALImpl.CDataLayerBase)_controller.DataLayer).DiagnosticMngr;
             IDiagnosticData data = LoginFlowTests.Answer<IDiagnosticData>(done => diagnostics.CreateDiagnosticData(new ResultCallback<IDiagnosticData>(done))).Responce;
-            Assert.True(data.DiagnosticItems.Count > 3, "the on-air unit's items");
+            Assert.Equal(10, data.DiagnosticItems.Count);
+            _unit.Set(MibAttributes.RecentEventsCounter, "1");
+            _unit.Set(MibAttributes.RecentEventsText + ".1", "Event 1");
+            for (int site = 1; site <= 2; site++)
+                _unit.Set(MibAttributes.PerfMonCurrent + "." + site, "0x" + new string('0', 74));
+            // Not joined: the site configuration's analysis (009 DiagnosticDataAnalizer) reads the pages under other
+            // names than the configuration dialog's (System is the unit's ISystem there, the channel manager here).
             foreach (IDiagnosticItem item in data.DiagnosticItems)
-                item.IsSelected = item == data.DiagnosticItems[0];
+                item.IsSelected = item.Name != "Site Configuration";
             string file = Path.GetTempFileName();
             _settings.DiagnosticsFilePath = file;
 
             diagnostics.StartCollectData();
 
-            Assert.True(LoginFlowTests.Eventually(() => !diagnostics.IsCollectDataInProcess), "collected");
-            Assert.Equal("OK", data.DiagnosticItems[0].Status);
+            Assert.True(LoginFlowTests.Eventually(() => !diagnostics.IsCollectDataInProcess), "collected " + string.Join("|", data.DiagnosticItems.Select(item => item.Name + ": " + item.Status + item.Errors)));
+            IEnumerable<IDiagnosticItem> selected = data.DiagnosticItems.Where(item => item.IsSelected).ToList();
+            Assert.Equal(selected.Select(item => item.Name + ": OK"), selected.Select(item => item.Name + ": " + item.Status + item.Errors));
             Assert.NotEmpty(File.ReadAllText(file));
             File.Delete(file);
         }
