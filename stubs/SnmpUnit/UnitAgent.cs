@@ -279,11 +279,12 @@ namespace SnmpUnit
                     return;
                 }
                 // The system group's description and object id are read-only (RFC 1213): the unit answers
-                // readOnly, which the manager takes as proof that the community may write (008 upgrade devices).
+                // readOnly under every version, which the manager takes as proof that the community or user
+                // may write (019 ProjectDetector's write test, 008 upgrade devices).
                 var target = (node.SameAs ?? node).Oid;
                 if (target == SysDescr || target == SysObjectId)
                 {
-                    Fail(response, request, v1 ? ErrorStatus.ReadOnly : ErrorStatus.NotWritable, i + 1);
+                    Fail(response, request, ErrorStatus.ReadOnly, i + 1);
                     return;
                 }
                 if (variable.Value == null || variable.Value is Null)

@@ -41,7 +41,8 @@ namespace UnitTests
                 Port = 0,
                 MibFile = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Files", "Mib.txt"),
                 Product = "oduHBSIntegratedAntenna",
-                Verbose = Environment.GetEnvironmentVariable("UNIT_VERBOSE") != null
+                Verbose = Environment.GetEnvironmentVariable("UNIT_VERBOSE") != null,
+                Users = { "sha1user:sha1secret:sha:aes", "md5user:md5secret:md5:des" }
             });
             _unit.Set("MajorAgentVersion", "33");
             _unit.Set("MinorAgentversion", "15");
@@ -118,21 +119,56 @@ namespace UnitTests
         }
 
         /// <summary>
-        /// The login form's parameters (LoginScreenViewModel → ProcessLogon), SNMPv2c, stored in the
-        /// settings as ProcessLogon's UpdateSettings does before it calls Login.
+        /// SNMPv3, the program's default login, with either user (the login form's second
+        /// authentication choice, DES, is SHA-1): the unit answers the detector's write test and the
+        /// sector screen opens read-write; a wrong password gets no answer and the login is refused.
         /// </summary>
-        private LoginParams Params(string writeCommunity)
+        [Fact]
+        public void SnmpV3LoginsOpenTheSectorReadWriteAndAWrongPasswordIsRefused()
         {
+            AsyncResponceEventArgs<ILoginResult> sha1 = Answer<ILoginResult>(done => _controller.Login(Params(null, "sha1user", "sha1secret", GlobalConsts.AuthenticationMode.DES, GlobalConsts.SnmpV3PrivacyMode.AES), true, done));
+            Assert.Null(sha1.Error);
+            Assert.IsType<WmuxDALImpl.SectorDataLayer>(_controller.DataLayer);
+            Assert.False(_settings.IsReadOnlyMode);
+            _controller.Logout();
+
+            AsyncResponceEventArgs<ILoginResult> md5 = Answer<ILoginResult>(done => _controller.Login(Params(null, "md5user", "md5secret", GlobalConsts.AuthenticationMode.MD5, GlobalConsts.SnmpV3PrivacyMode.DES), true, done));
+            Assert.Null(md5.Error);
+            Assert.True(Eventually(() => _controller.Sector.Bts != null && _controller.Sector.Bts.Status == BLConsts.eBtsStates.transceiving), "base unit read");
+            Assert.False(_settings.IsReadOnlyMode);
+            _controller.Logout();
+
+            AsyncResponceEventArgs<ILoginResult> wrong = Answer<ILoginResult>(done => _controller.Login(Params(null, "md5user", "wrongsecret", GlobalConsts.AuthenticationMode.MD5, GlobalConsts.SnmpV3PrivacyMode.DES), true, done));
+            Assert.NotNull(wrong.Error);
+            Assert.Null(_controller.DataLayer);
+        }
+
+        /// <summary>
+        /// The login form's parameters (LoginScreenViewModel → ProcessLogon), SNMPv2c or (with a user)
+        /// SNMPv3, stored in the settings as ProcessLogon's UpdateSettings does before it calls Login.
+        /// </summary>
+        private LoginParams Params(string writeCommunity, string user = null, string password = null,
+            GlobalConsts.AuthenticationMode authentication = GlobalConsts.AuthenticationMode.None, GlobalConsts.SnmpV3PrivacyMode privacy = GlobalConsts.SnmpV3PrivacyMode.None)
+        {
+            var version = user == null ? GlobalConsts.SnmpMode.V2 : GlobalConsts.SnmpMode.V3;
             _settings.UserType = GlobalConsts.eUserType.OPERATOR;
-            _settings.LoginSnmpVersion = GlobalConsts.SnmpMode.V2;
+            _settings.LoginSnmpVersion = version;
+            _settings.SnmpUserName = user;
+            _settings.SnmpPassword = password;
+            _settings.AuthenticationMode = authentication;
+            _settings.PrivacyMode = privacy;
             return new LoginParams
             {
                 IpAddress = "127.0.0.1",
                 OduEndPointPort = _unit.Port,
                 ReadOnlyCommunity = "public",
                 ReadWriteCommunity = writeCommunity,
+                SnmpUserName = user,
+                SnmpPassword = password,
                 UserType = GlobalConsts.eUserType.OPERATOR,
-                LoginSnmpVersion = GlobalConsts.SnmpMode.V2
+                LoginSnmpVersion = version,
+                AuthenticationMode = authentication,
+                PrivacyMode = privacy
             };
         }
 
