@@ -2241,7 +2241,7 @@ namespace WmuxCommonCS
             cpSystemEnvConfig = 63, DATA_RATE = 64, DataTime = 65, DATE_TIME = 66, DateAndTime = 67, DateTime = 68, eSysPage = 69,
             eSystem = 70, EthData = 71, Ethernet = 72, Ethernet_Link = 73, EthernetAsym = 74, EthernetConfig = 75, EthernetManagement = 76,
             ethernetSettings = 77, FALSE_RADAR = 78, General = 79, GLOBAL = 80, GlobalConfiguration = 81, GlobalDataPage = 82, Hss = 83,
-            hss = 84, HssSetting = 85, HssSync = 86, ICS = 87, IGMP = 88, Igmp = 89, IGMPConfig = 90, IP_PARAMS = 91, IPAdress = 92,
+            hss = 84, HssSetting = 85, HssSync = 86, ICS = Monitoring, IGMP = 88, Igmp = 89, IGMPConfig = 90, IP_PARAMS = 91, IPAdress = 92,
             IpParams = 93, IpSetting = 94, License = 95, LinkStatus = 96, MANAGEMENT = 97, Management = 98, Mobility = 99,
             ModulesAntenna = 100, Monitoring = 101, MP = 102, NetworkConfig = 103, PAGE_INI_ATPC = 104, PAGE_INI_CHANNEL_MANAGER_HR = 105,
             PAGE_INI_GLOBAL_DATA_BTS = 106, PAGE_INI_INIWIMAX_CPE_BTS = 107, pgAntenna = 108, PRODUCT = 109, Product = 110, ProductData = 111,

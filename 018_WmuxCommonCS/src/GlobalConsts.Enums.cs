@@ -425,7 +425,8 @@ namespace WmuxCommonCS
             eUpdateCommonValuesFromMp, ChangeChannelAdminState = LocalChannelSetting,
             LicensesTable = eUpdateCommonValuesFromMp + 2, UlcSwuMetadata, UlcSwuError, ServiceCategoryInitData, ServiceCategoryData, daServiceCategoriesData = ServiceCategoryData, ComboChangeChannelAdminState, LicensesTablePre,
             BtsChangesCounterRemote, daLinkQualityDetectionHsuData,
-            daServiceCategoriesAdvancedData, daUtilizationMonitorInit, daAtpcMonitor,
+            // The base unit's advanced service categories (009 CBtsManager, RADIUS authorization) read the names and filters of the init stage.
+            daServiceCategoriesAdvancedData = ServiceCategoryInitData, daUtilizationMonitorInit = daLinkQualityDetectionHsuData + 2, daAtpcMonitor,
             bts_register_only, cpe_static, ModificationReset, InitAlignment, InterfacesTableQuery = InterfacesTable, LicencesIndicesQuery = LicensesTablePre, LicencesTable = LicensesTable, SysUpTimeQuery = eQS_UPDATE_UPTIME_FOR_SWU_BACKUP_RESTORE,
             RadiusAthenticationAccessResponse = InitAlignment + 4, RadiusSessionKeepAlive, ComboBandsValidation,
             ComboFreqIdSubBandsData, NumSpectrumChannels, SpectrumViewPre, SpectrumView, MinMaxSpectrumChannels, CookieUpdate, CloudLogin, ConfigurationMonitor = CONFIG_MONITOR,
@@ -434,17 +435,20 @@ namespace WmuxCommonCS
             wm_BpmpMpBasicWanNumberOfCpesGet, wm_BpmpMpBasicNetworkStatusGet, wm_BpmpMpBasicLowLevelHierarchyGet,
             wm_BpmpMpBasicServiceCategoryIndexPppoeGet, wm_BpmpMpBasicServiceCategoryPppoeGet, wm_BpmpMpDiagnosticBitHbsCpesGet,
             BtsGettingCpeStatusOpenLoop = wm_BpmpMpDiagnosticBitHbsCpesGet + 2, ReadCpeData,
-            ReadCpeDataAndResource, ReadBtsStatus, StartTxPower, StartRSL, ReadGreenField, SRV_SYNC = EQS_ChangesCounterBtsWizard, BTS_LINK_CONFIG = EQS_LinksConfig, BTS_GPS_MONITOR = Monitor, CRP_REG_CONIG = ReadGreenField + 4,
-            CPE_BIT_FAILED = MonitorRestricted, PRE_TILT = CRP_REG_CONIG + 2, CHANNEL_ADMIN_STATE = LocalChannelSetting,
-            ChannelAdminState = CHANNEL_ADMIN_STATE, ComboPage = CRP_REG_CONIG + 4, S0101ConfigCounter,
+            ReadCpeDataAndResource, ReadBtsStatus, StartTxPower, StartRSL, ReadGreenField, SRV_SYNC = EQS_ChangesCounterBtsWizard, BTS_LINK_CONFIG = EQS_LinksConfig, BTS_GPS_MONITOR = Monitor, CRP_REG_CONIG = CpeRegisterConfig,
+            CPE_BIT_FAILED = MonitorRestricted, PRE_TILT = ReadGreenField + 6, CHANNEL_ADMIN_STATE = LocalChannelSetting,
+            ChannelAdminState = CHANNEL_ADMIN_STATE, ComboPage = ReadGreenField + 8, S0101ConfigCounter,
             S0102SMRegistrationTimeout, S0209ThresholdsRemotePerfMonThreshold, S0519CpeGeoLocationsInfo = GeoInformationAgent,
             S0508HssUpaIpTable = S0209ThresholdsRemotePerfMonThreshold + 2, S0507HssMonitor, S0104DefaultValues, StMoThresholds, ComboBandCfgValidation,
             QosSyncStatus, ReadComplete, BTSUploadMethod, TestMethod, BTSUploadMethod2, BtsGetConfAllMethod, BTSGetCurrStationMethod,
             BtsGetStationLevelMethod, SetDataMethod, GET_REGISTERED_CPES_INIT_DATA, GET_CPE_REGISTER_CONFIG = EQS_LinksConfig,
             GET_INITIAL_VALUES = e_Init_BTS, GET_COUNTER_VALUES = EQS_ChangesCounterBtsWizard, GET_CPES_VALUES = GET_REGISTERED_CPES_INIT_DATA + 4, GET_CPE_REGISTER_PARAMS,
-            GET_PERFMON_THRESH, GET_REGISTERED_INDICIES, GET_MOBILITY_LEVELS_STRUCTURE, GET_CHANNEL_ADMIN_STATE, GET_CHANGE_BAND_INDEXES_LIST, GET_CHANGE_BAND_DETAILS, GET_EXTEND_BAND_DATA, GET_CPE_INCOMING_CONFIRMATION, HssMonitorInfo, FrequencyInfo, ChannelInfo, ChannelInfo2,
-            CpeQosConfigurationValues, StartReadPtPConfigServ = PtpServiceConfiguration, BTSRemoteChanges_RMC = CpeQosConfigurationValues + 2, PTP_RemoteInitData, PTP_RemoteGetInterruptStatus,
-            StartRead8021pPolicyCfg = eConfigDataPtpQosStage, BTSMonitor_MRC = PTP_RemoteGetInterruptStatus + 2, PTP_RemoteServiceGroupRedundancy, ReadEnableSncGmt, ReadUlcSwStatus, ReadUlcSwError,
+            GET_PERFMON_THRESH, GET_REGISTERED_INDICIES, GET_MOBILITY_LEVELS_STRUCTURE, GET_CHANNEL_ADMIN_STATE = LocalChannelSetting, GET_CHANGE_BAND_INDEXES_LIST = GET_MOBILITY_LEVELS_STRUCTURE + 2, GET_CHANGE_BAND_DETAILS, GET_EXTEND_BAND_DATA, GET_CPE_INCOMING_CONFIRMATION, HssMonitorInfo, FrequencyInfo, ChannelInfo, ChannelInfo2,
+            CpeQosConfigurationValues, StartReadPtPConfigServ = PtpServiceConfiguration,
+            // The point-to-point base unit's remote side once its link is up (009 BtsPointToPoint): init data, channel admin
+            // states, sync changes, configuration monitor (current Tx power) and service changes.
+            BTSRemoteChanges_RMC = BtsChangesCounterRemote, PTP_RemoteInitData = Init_DeviceRemote, PTP_RemoteGetInterruptStatus = LocalChannelSetting,
+            StartRead8021pPolicyCfg = eConfigDataPtpQosStage, BTSMonitor_MRC = cOMMON_Configuration, PTP_RemoteServiceGroupRedundancy = SERVICE_CHANGED_REMOTE_BTS, ReadEnableSncGmt = CpeQosConfigurationValues + 8, ReadUlcSwStatus, ReadUlcSwError,
             ReadUlcSwMetadata, StartBTSMonitor,
             // The HSU's (009 CCpeManagerRemote, CpePointToPoint, CCpeManagerDirect) and the sync device's (009 SyncDevice)
             // stages, as the query catalogue (008 MpQueriesHelper, SyncQueriesHelper) builds them.
@@ -457,8 +461,10 @@ namespace WmuxCommonCS
             HssDiscoveredOdusNumber = eHssPreDiscoveryStage, GeneralCookieQuery = StartBTSMonitor + 4, PreInterfaceTableQuery = INTERFACE,
             PreHssAssociatedHscNumberQuery = Monitor, eRemoteInitStage = Init_DeviceRemote, eRemoteDataStage = PtpRemoteData,
             eConfig = ChangesCounterLinkQuery, eQos = StartBTSMonitor + 5,
-            eJsonConfig, eQST_CHECK_TX, stGeneric, stBasicBroadcast, stMpCpeMgmtGeneric, stMpToBtsDiffParams = EQS_LinksConfig,
-            stMpCpeRegsiterConfig = stMpCpeMgmtGeneric + 2, Changes, SwuGetUlcStatus, SwuGetUlcError, SwuGetUlcMetadata,
+            // The base unit's Tx check on transceiving reads its monitor; its HSUs' MIR and management reads (CRP_REG_CONIG's
+            // indices) the HSUs' registration configuration.
+            eJsonConfig, eQST_CHECK_TX = Monitor, stGeneric = eJsonConfig + 2, stBasicBroadcast = CpeRegisterConfig, stMpCpeMgmtGeneric = CpeRegisterConfig, stMpToBtsDiffParams = EQS_LinksConfig,
+            stMpCpeRegsiterConfig = eJsonConfig + 6, Changes, SwuGetUlcStatus, SwuGetUlcError, SwuGetUlcMetadata,
             PerffMonCurr = PerfMon_CurrentData, PerffMonInt = PerfMon_IntervalData, PerffMonHist = PerfMon_DayData,
             PerffMonCompressed = PerfMon_CurrentData, PreSiteConfigValues = BtsWizardConfiguration, AlarmsGet = SwuGetUlcMetadata + 1, Keepalive, eSTATICVARIABLES, NA, NetStatusNextGet, NextScannedNetworkTableGet,
             NextPPPTunnelInfoTableGet, PerformanceTableGet, WinTraxDataExtenderNextGet, WinTraxDataMonitoringNextGet, Unknown, oduGetQosData = GET_QOS_DATA,
