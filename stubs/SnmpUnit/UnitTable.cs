@@ -199,6 +199,9 @@ namespace SnmpUnit
                 int min, max;
                 return new Integer(Range(syntax, out min, out max) ? Math.Max(min, Math.Min(max, 0)) : 0);
             }
+            // An opaque record is answered as Opaque (of no bytes) and an unset IPv6 address as "::", as a unit answers them.
+            if (syntax == "Opaque") return new Opaque(new byte[0]);
+            if (node.Name.EndsWith("IPv6Address", StringComparison.Ordinal) || node.Name.EndsWith("IPv6DefaultGateWay", StringComparison.Ordinal)) return new OctetString("::");
             return Parse(node, syntax == "ObjectIdentifier" ? "0.0" : syntax == "IpAddress" ? "0.0.0.0" : syntax.Contains("String") ? string.Empty : "0");
         }
 

@@ -46,7 +46,8 @@ namespace UnitTests
             _unit.Set("BtsState", "7");
             _unit.Set("SysContact", "Mast 3");
             _unit.Set("MaxNumOfHSUs", "16"); // read at login: the registered HSUs of BaseUnitDialogsMoreTests
-            _unit.Set("SysName", "HBS-3"); _unit.Set("ProductName", "HBS 5200"); _unit.Set("IPv6Address", "::"); // read at login (BaseUnitLeftoversTests)
+            _unit.Set("SysName", "HBS-3"); _unit.Set("ProductName", "HBS 5200"); // read at login (BaseUnitLeftoversTests)
+            _unit.Set("RadiusAuthorizationMode", "2"); _unit.Set("ServiceCategoryName.1", "Gold"); // RADIUS authorization: the HSUs' advanced categories
             _unit.Start();
 
             var values = BusinessLogicTests.Fake.Get(_settings).Values;
@@ -119,7 +120,6 @@ namespace UnitTests
             _unit.Set(MibAttributes.HssNumOfAssociatedCU, "2");
             _unit.Set(MibAttributes.RecentEventsCounter, "2");
             _unit.Set(MibAttributes.AutoRealignmentConfiguration + ".1", "1,30,0,0,0,");
-            _unit.Set(MibAttributes.IPv6DefaultGateway, "::");
             for (int row = 1; row <= 2; row++)
             {
                 _unit.Set(MibAttributes.HbsBridgeUnicastTableInterfaceID + "." + row, "1");

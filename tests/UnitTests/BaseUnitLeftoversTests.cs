@@ -48,6 +48,17 @@ namespace UnitTests
         }
 
         /// <summary>
+        /// With RADIUS authorization on, 009 CBtsManager reads the HSUs' advanced service categories at start-up
+        /// (daServiceCategoriesAdvancedData, the catalogue's category init stage): names and filters.
+        /// </summary>
+        [Fact]
+        public void WithRadiusAuthorizationTheHsusAdvancedCategoriesAreRead()
+        {
+            Assert.True(LoginFlowTests.Eventually(() => ((IBtsSector)Bts).HsuCategories.ServiceCategories.Count == 8), "the advanced categories");
+            Assert.Equal("Gold", ((IBtsSector)Bts).HsuCategories.ServiceCategories[0].CategoryName);
+        }
+
+        /// <summary>
         /// 016 CoordinatesViewModel's load of a registered HSU through the base unit (CpeGeographicalCoordinatesMessageInBts,
         /// the HSU's id as index) is answered, and the sector's geo update (009 SectorDataLayer, FaGetCpeGeoLocationInBts)
         /// gives the HSU the location that the base unit holds for it, which the dialog shows.
@@ -110,6 +121,25 @@ namespace UnitTests
             Assert.Equal(GlobalConsts.eQoSMode.VLAN, ((IQosBtsData)qos[1]).Mode);
             Assert.IsAssignableFrom<IQosCpeData>(qos[0]);
             Assert.True(pages.Contains(BLConsts.eConfigPages.General));
+        }
+
+        /// <summary>
+        /// The point-to-point base unit as the far end of an HSU's link (009 BtsPointToPoint): once the HSU's monitor
+        /// reports the link up, it reads the remote's init data (PTP_RemoteInitData, the catalogue's remote init stage)
+        /// and, while the configuration dialog's monitoring page is on, its current Tx power (BTSMonitor_MRC).
+        /// </summary>
+        [Fact]
+        public void PtpBaseUnitWithItsLinkUpReadsTheRemotesInitDataAndTxPower()
+        {
+            // The HSU reports its link up and the far end's static data (location, address, mask, antenna, agent version, name).
+            _login.LogIn("oduHSUIntegratedAntenna", "ActualConnectMode=2", "CpeLinkStateDirect=" + (int)BLConsts.eCpeStates.Up, "CpeRemoteStaticComp=Roof B,0A000102,FFFF0000,1,3315,HBS-9",
+                "ProductId=1234", "CurrentTxPower=17", "LinksConfigComp.1=b,0A000101,HSU-7,Roof 7,S1234567,00A0B0C0D0E1,1,10,20");
+            IBtsPtp bts = _login._controller.PtpDataLayer.Bts;
+            Assert.True(LoginFlowTests.Eventually(() => bts.IsInitialized), "the remote's init data");
+            Assert.Equal("1234", bts.Product.ProductId);
+
+            bts.StartConfigMonitor(BLConsts.eConfigPages.Monitoring);
+            Assert.True(LoginFlowTests.Eventually(() => bts.Antenna.CurrentTxPower == 17), "the remote's current Tx power");
         }
     }
 }
