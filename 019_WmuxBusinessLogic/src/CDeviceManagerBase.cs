@@ -870,7 +870,8 @@ namespace WmuxBusinessLogic
                 {
                     RunMonitor();
                 }
-                foreach (GlobalConsts.eQueryStages stage in IsDataUpdateNeeded())
+                // A manager with nothing to repair may answer null (the GSS manager).
+                foreach (GlobalConsts.eQueryStages stage in IsDataUpdateNeeded() ?? new List<GlobalConsts.eQueryStages>())
                 {
                     SetRepairItem(stage, true);
                 }
@@ -1049,7 +1050,7 @@ namespace WmuxBusinessLogic
 
                 // What was written is read back (also after a failure, so the screens show the
                 // unit's values).
-                foreach (GlobalConsts.eQueryStages stage in stages.Concat(IsDataUpdateNeeded()).Distinct())
+                foreach (GlobalConsts.eQueryStages stage in stages.Concat(IsDataUpdateNeeded() ?? new List<GlobalConsts.eQueryStages>()).Distinct())
                 {
                     if (stage != GlobalConsts.eQueryStages.SetCommand)
                     {

@@ -224,6 +224,40 @@ Public Class SeltaVelLink2000Collection
     Implements ICollectionFixture(Of SeltaVelLink2000)
 End Class
 
+''' <summary>The link screen on a GPS sync unit (GSS), whose monitor shows the unit's satellites.</summary>
+<Collection("SeltaVel link GSS")>
+Public Class LinkSeriesGssTests
+    Private ReadOnly m_link As SeltaVelLinkGss
+
+    Public Sub New(ByVal link As SeltaVelLinkGss)
+        m_link = link
+        link.UseServices()
+    End Sub
+
+    ''' <summary>The monitor shows the unit's number of satellites, and reads it again when it changes.</summary>
+    <Fact>
+    Public Sub MonitorReadsAChangeOfSatellites()
+        Dim satellites As Func(Of String) = Function() DirectCast(m_link.Screen.Controls.Find("m_ctlGSSMonitor", True)(0), BraveRo.ctlGSSMonitor).ValueText("Satellites")
+        Assert.True(m_link.WaitFor(Function() satellites() = "7", 60), "first poll")
+        m_link.Unit.Set("winlink1000OduAirHssNumSatellites", "9")
+        Assert.True(m_link.WaitFor(Function() satellites() = "9", 30), m_link.Ui(satellites))
+    End Sub
+End Class
+
+''' <summary>The main screen of a GPS sync unit (GSS) that sees seven satellites.</summary>
+Public NotInheritable Class SeltaVelLinkGss
+    Inherits SeltaVelLink
+
+    Public Sub New()
+        MyBase.New("oduGSUExternalAntenna", "20", "97", "127.0.0.1", "winlink1000OduAirHssNumSatellites=7")
+    End Sub
+End Class
+
+<CollectionDefinition("SeltaVel link GSS")>
+Public Class SeltaVelLinkGssCollection
+    Implements ICollectionFixture(Of SeltaVelLinkGss)
+End Class
+
 ''' <summary>The singleton services the dialogs' backup asks the host for (016's factory holds 008's FTP logger).</summary>
 Friend NotInheritable Class FtpLoggerFactory
     Implements ISingletoneServiceFactory
