@@ -703,6 +703,8 @@ Partial Public Class frmCnfgMilRT2000
             End If
 
             InterruptBLData(GlobalConsts.eBLInterruptTypes.NoActivity)
+            ' The IDU VLAN tagging, read at start-up, is read again for the opened dialog (gotIduVlan enables its button).
+            InterruptBLData(GlobalConsts.eBLInterruptTypes.GET_VLANTAGGING_CONFIGURATION)
 
         Catch excep As Exception
             ' An exception stops the remaining initialisation steps. It is only logged.

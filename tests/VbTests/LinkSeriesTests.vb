@@ -126,6 +126,24 @@ Public Class LinkSeries2000Tests
     ''' </summary>
     <Fact>
     Public Sub DiagnosticsWritesTheUnitsData()
+        Assert.Contains("Link established", Diagnose())
+    End Sub
+
+    ''' <summary>Get Diagnostics writes its file also for a unit that keeps no events and no spectrum records.</summary>
+    <Fact>
+    Public Sub DiagnosticsWritesTheFileForAUnitWithNoEventsOrSpectrum()
+        m_link.Unit.Set("winlink1000OduAgnLastEventsNumber", "0")
+        m_link.Unit.Set("winlink1000OduAirNumberOfSpectrumChannels", "0")
+        Try
+            Assert.DoesNotContain("Link established", Diagnose())
+        Finally
+            m_link.Unit.Set("winlink1000OduAgnLastEventsNumber", "1")
+            m_link.Unit.Set("winlink1000OduAirNumberOfSpectrumChannels", "2")
+        End Try
+    End Sub
+
+    ''' <summary>Runs Get Diagnostics (opened as frmMDI opens it) and returns the file it wrote.</summary>
+    Private Function Diagnose() As String
         Dim diagnostics As frmGetDiagnostics = m_link.OpenFromMenu(Of frmGetDiagnostics)(Function() Member(Of ToolStripMenuItem)(m_link.Screen, "mnuHelpInfo"))
         Dim file As String = Path.Combine(Path.GetTempPath(), "link2000.diagnostics.txt")
         IO.File.Delete(file)
@@ -133,11 +151,24 @@ Public Class LinkSeries2000Tests
         m_link.Ui(Sub() Member(Of TextBox)(diagnostics, "lblFilePath").Text = file)
         m_link.Post(Sub() Member(Of ToolStripButton)(diagnostics, "tbbUpload").PerformClick())
         Try
-            Assert.True(m_link.WaitFor(Function() IO.File.Exists(file), 120), m_link.Ui(Function() String.Join(" | ", rows.Items.Cast(Of ListViewItem)().Select(Function(i) i.SubItems(2).Text))))
-            Assert.Contains("Link established", IO.File.ReadAllText(file))
+            Assert.True(m_link.WaitFor(Function() IO.File.Exists(file), 120), m_link.Ui(Function() String.Join(" | ", rows.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text & ": " & i.SubItems(2).Text))))
+            Return IO.File.ReadAllText(file)
         Finally
             m_link.CloseDialogs()
         End Try
+    End Function
+
+    ''' <summary>The site configuration enables its IDU VLAN button on each opening, the unit supporting IDU VLAN tagging.</summary>
+    <Fact>
+    Public Sub IduVlanButtonEnabledOnEachOpening()
+        For opening As Integer = 1 To 3
+            Dim dialog As frmCnfgMilRT2000 = m_link.OpenFromMenu(Of frmCnfgMilRT2000)(Function() m_link.Screen.mnuCfgRtLocal)
+            Try
+                Assert.True(m_link.WaitFor(Function() Member(Of Button)(dialog, "btnIduVLANConfiguration").Enabled, 60), "opening " & opening)
+            Finally
+                m_link.CloseDialogs()
+            End Try
+        Next
     End Sub
 
     ''' <summary>The ODU VLAN dialog loads the unit's port configuration and OK applies the egress mode chosen.</summary>
@@ -208,7 +239,7 @@ Public NotInheritable Class SeltaVelLink2000
                    "winlink1000OduAirComboSubBandId.1=2", "winlink1000OduAirComboSubBandDescription.1=5.4 GHz", "winlink1000OduAirComboSubBandInstallFreq.1=5480",
                    "winlink1000OduAirComboSubBandAdminState.1=0", "winlink1000OduAirComboSubBandInstallationAllowed.1=1",
                    "winlink1000OduAgnCurrAlarmText.1=Alarm 1", "winlink1000OduAgnCurrAlarmText.2=Alarm 2", "winlink1000OduAgnCurrAlarmText.3=Alarm 3",
-                   "winlink1000IduSrvEthActive=2", "winlink1000IduSrvActiveTrunks=3", "winlink1000IduAdmMountedTrunks=2",
+                   "winlink1000IduSrvEthActive=2", "winlink1000IduSrvActiveTrunks=3", "winlink1000IduAdmMountedTrunks=2", "winlink1000IduAdmVlanSupported=2",
                    "winlink1000OduAirCurrentRateCBW=20000", "winlink1000OduAirChannelBWAvail.1=1", "winlink1000OduAirChannelBWAvail.2=1",
                    "winlink1000OduAirChannelBWAvail.3=2", "winlink1000OduAirChannelBWAvail.4=1", "winlink1000OduAirChannelsAdminState.3=111",
                    "winlink1000OduAirSpectrumAnalysisOperState=2", "winlink1000OduAirNumberOfSpectrumChannels=2",
