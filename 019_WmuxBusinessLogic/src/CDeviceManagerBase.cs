@@ -1280,6 +1280,12 @@ namespace WmuxBusinessLogic
                 {
                     SetRepairItem(stage, isLocal);
                 }
+                else if (counter == 0)
+                {
+                    // No events kept: the (empty) list is read, as its rows would be.
+                    if (isLocal) m_localHistoryEvents = new List<STrap>(); else m_remoteHistoryEvents = new List<STrap>();
+                    RaiseQueryStageUpdated(GlobalConsts.eQueryStages.HistoryEventsQuery, p_communityType);
+                }
             }
             catch (Exception ex)
             {

@@ -396,8 +396,8 @@ namespace WmuxBusinessLogic
                 {
                     numberOfChannels = Convert.ToInt32(attributes[ATTR_ODU_SPEC_NUM_OF_CHANNELS]);
                     // The index list is cleared before refilling, so fewer channels than last time
-                    // drops the stale indices. A count of 0 or less leaves the list empty and
-                    // stops here.
+                    // drops the stale indices. A count of 0 or less leaves the list and the table
+                    // empty, and the (empty) spectrum is reported as read.
                     indicesAttrList.Clear();
                     if (numberOfChannels > 0)
                     {
@@ -409,6 +409,8 @@ namespace WmuxBusinessLogic
                     }
                     else
                     {
+                        currentSpecObj.SpectrumDataTable.Clear();
+                        RaiseQueryStageUpdated(GlobalConsts.eQueryStages.eSpectrumData, p_communityType);
                         return;
                     }
                 }
