@@ -149,7 +149,7 @@ namespace WmuxCommonCS
             NULL, COMMUNITY_NULL = NULL, Undefined, eUndefined = Undefined, Session, comUNDEFINED, NA, Custom, nullLoginCommunity, ULC, ctCommunity1 = Local,
             // 025 names the local and the remote site so too (the values after them are kept).
             ctCommunity2 = P2pRemoteWrite, Public_Site2 = P2pRemoteWrite, Public_Site1 = Local, ELeft = Local, ERight = P2pRemoteWrite, Both = NONE, eBoth = Both, ODUAir1 = Local, ODUAir2 = P2pRemoteWrite, UNKNOW_COMM = ULC + 10, MASTER_SITE = Local, SLAVE_SITE = P2pRemoteWrite,
-            CommunityA = Local, CommunityB = P2pRemoteWrite, ePublic = UNKNOW_COMM + 5, communityPublic = ePublic, evpNone,
+            CommunityA = Local, CommunityB = P2pRemoteWrite, ePublic = UNKNOW_COMM + 5, evpNone,
             // 011's live monitor (ctlMonitor.Monitoring) takes the local site's monitor answers under this name.
             Subscriber = evpNone + 2, Agent, Misc, ODU, CommunityAll = Local, community_all = ODU + 1, Administrator, Configuration,
             ReadOnlyCommunity, Community_1, Community_2, eGet_Set, cmtyPM, cmtyODU1, eLinkOdu, Unit, Radio, GSR_RT, eMILRT, GOLD_COMMUNITY = RemoteCommunity,
@@ -161,7 +161,10 @@ namespace WmuxCommonCS
             // The local and the remote site of the link's diagnostics (019 CGetDiagnosticsModel).
             eCommunityType_101 = Local, eCommunityType_102 = P2pRemoteWrite, eSlaveCom = eMasterCom + 3, eSNMP_COMMUNITY_NAME_SET,
             eSNMP_COMMUNITY_NAME_SET2, eOtherCommunity, comOdu1, comOdu2, UNDEFINE, PvtIrus = UNDEFINE + 3, Write,
-            communityPrivate, PRIVATE = communityPrivate, COMM_MASTER = Local, COMM_SLAVE = REMOTE, COMM_NA = communityPrivate + 3, wmPrivate, GENERAL, eCommunityTypeDevice, RemoteToSlave,
+            PRIVATE, COMM_MASTER = Local, COMM_SLAVE = REMOTE, COMM_NA = PRIVATE + 3, wmPrivate, GENERAL, eCommunityTypeDevice, RemoteToSlave,
+            // The 1000-series performance monitor (019 CPerformanceMonitorModel1000) names the local and the remote
+            // site so; its model base and its form hand it these.
+            communityPrivate = Local, communityPublic = P2pRemoteWrite,
             // The detector's queries (019 ProjectDetector) go through the queue of the unit at the login
             // address, which a proxy may stand in front of.
             WMUX_COMM_TYPE_PROXY = Local ,
@@ -265,7 +268,7 @@ namespace WmuxCommonCS
             SPECTRUM_INTERFERENCE, SSNotRegistered, linkDown, DOWNLINK = linkDown, eLinkStatus_Down = linkDown, Down = linkDown, DOWN = linkDown,
             eLinkDown = linkDown, Potential_IBI_CONFLICT_ACTIVE, IBI_CONFLICT_DETECTED, Potential_HSS_CONFLICT, NOT_ACTIVE, LINK_LOCKED_MISMATCH,
             LINK_PASSWORD_MISMATCH, READY_FOR_SYNTHESIZER_SYNCH, NOT_LOCKED_ON, NO_LINK, noLink = NO_LINK, eNoLink = NO_LINK, LinkOn, InstallOn,
-            Ready, ToRfOff, ToRfOn, ToTpIGECAligned, ToTpModemAligned, ToTpRegistrationDone, ToTpSNMPcommunication, ToTpConnecting,
+            ToTpSNMPcommunication = InstallOn + 7, ToTpConnecting,
             ToTpSwdpCommunication, ToTpWaitInt, ToRfUp, Unknown, eLinkStatus_Unknown = Unknown, eUnknown = Unknown, RecoveringSXU, RemotePMClear,
             NoConnection, Faulty, ToTpFault, CrossConnect, InstallMode, Activate, AtpcActive, AtpcInactive, InstalM, Normal, Failure, NotInstalled,
             VerIsNotMatched, Activating, lsConnected, lsPLUG, lsPLUGnPLAY, lsStarted, lsStartStopSupported, lsTransmitting, lsDownloading,
@@ -292,7 +295,11 @@ namespace WmuxCommonCS
             eStopping, eStopped, eConnectingWR, eConnectingWR_Checking, eRadioActive, eSTEADYSTATE = eRadioActive, eRadioHW, eADMIN_LINK_HOLD = eRadioHW, eEthLink, eQAM, eLinkError, eEthLinkError,
             eNoMngStationsConnection, eUnitDown, eUnitUp, eESN1, eESN2, eEthBridge, eProductIDReset, eLinkLocalInitiating,
             eLinkLocalWaitingConnected, eLinkInitiating, eLinkRemoteNearConnected, eLinkRemoteFarConnected, eLinkAlarm, eLinkNoTraffic, eLinkOil,
-            eLinkSquelch }
+            eLinkSquelch,
+            // 011's 1000-series performance monitor takes these as the link up (both sites queried): the established
+            // states that 019's link manager reads from the unit (IsLinkEstablished).
+            Ready = eRadioActive, ToRfOff = eRadioHW, ToRfOn = eEthLink, ToTpIGECAligned = eQAM, ToTpModemAligned = eLinkError,
+            ToTpRegistrationDone = eEthLinkError }
         public enum eLinkTTCState { NoOptionSelected, TTCDisableSelected }
         public enum eLoopback { eLoopbackNone, NONE = eLoopbackNone, eLoopbackNormal, eLoopbackReverse, reverse = eLoopbackReverse, eLoopbackLine,
             line = eLoopbackLine, eOff }

@@ -20,6 +20,8 @@ namespace SnmpUnit
         private readonly UnitTable _table;
         private readonly Agent _agent = new Agent();
         private readonly Stopwatch _upTime = Stopwatch.StartNew();
+        // Where the far end of the link (community NAME-remote) reads otherwise than the unit itself.
+        private readonly Dictionary<Cell, SnmpValue> _remote = new Dictionary<Cell, SnmpValue>();
 
         public UnitAgent(UnitOptions options)
         {
@@ -103,6 +105,14 @@ namespace SnmpUnit
             UnitNode node;
             var cell = Instance(nameIndex, out node);
             cell.Value = UnitTable.Parse(node.SameAs ?? node, value);
+        }
+
+        /// <summary>Sets NAME[.INDEX] as the far end of the link reads it (e.g. the slave where the unit is master).</summary>
+        public void SetRemote(string nameIndex, string value)
+        {
+            UnitNode node;
+            var cell = Instance(nameIndex, out node);
+            _remote[cell] = UnitTable.Parse(node.SameAs ?? node, value);
         }
 
         public string Command(string line)
@@ -207,7 +217,7 @@ namespace SnmpUnit
                 {
                     var id = request.Variables[i].Id;
                     var found = request is GetNextMessage ? NextInstance(id) : id;
-                    var value = found == null ? null : Read(found, request is GetMessage);
+                    var value = found == null ? null : Read(found, request is GetMessage, request.Community != null && request.Community.EndsWith("-remote", StringComparison.Ordinal));
                     if (value == null)
                     {
                         if (v1)
@@ -253,11 +263,12 @@ namespace SnmpUnit
 
         /// <summary>The value of an instance. A get of an instance of a known object that the table lacks
         /// (another row or index) reads the syntax's default, which the table keeps from then on.</summary>
-        private SnmpValue Read(string instanceOid, bool create)
+        private SnmpValue Read(string instanceOid, bool create, bool remote)
         {
             if (instanceOid == SysUpTime) return UpTime();
             Cell cell;
-            if (_table.TryGet(instanceOid, out cell)) return cell.Value;
+            SnmpValue far;
+            if (_table.TryGet(instanceOid, out cell)) return remote && _remote.TryGetValue(cell, out far) ? far : cell.Value;
             if (!create) return null;
             string suffix;
             var node = _table.FindObject(instanceOid, out suffix);

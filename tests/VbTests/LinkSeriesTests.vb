@@ -45,6 +45,20 @@ Public Class LinkSeries1000Tests
         Assert.Equal(0.01, CDbl(quality), 6)
     End Sub
 
+    ''' <summary>The performance monitor's Get shows the unit's interface rows (the remote site reports slave).</summary>
+    <Fact>
+    Public Sub PerformanceMonitorShowsTheUnitsInterfaces()
+        Assert.True(m_link.WaitFor(Function() Link.MasterSiteReflector IsNot Nothing, 60), "the link's master site known")
+        Dim monitor As frmPerformanceMonitor1000 = m_link.OpenFromMenu(Of frmPerformanceMonitor1000)(Function() LinkSeries2000Tests.Member(Of ToolStripMenuItem)(m_link.Screen, "mnuToolsPM"))
+        Try
+            Assert.True(m_link.WaitFor(Function() monitor.tbbUpload.Enabled AndAlso monitor.tvwInterface.Nodes.Count > 0, 60), "Get enabled on the unit's interfaces")
+            m_link.Post(Sub() monitor.mnuFileUpload.PerformClick())
+            Assert.True(m_link.WaitFor(Function() monitor.LvwPM.Items.Count > 0, 60), String.Join(" | ", m_link.Messages))
+        Finally
+            m_link.CloseDialogs()
+        End Try
+    End Sub
+
     ''' <summary>Get Diagnostics (opened as frmMDI opens it) writes its file with both sites' configuration.</summary>
     <Fact>
     Public Sub DiagnosticsWritesTheSitesData()

@@ -399,6 +399,9 @@ Public Class SeltaVelLink
         For Each value As String In unitValues
             Unit.Set(value.Split("="c)(0), value.Substring(value.IndexOf("="c) + 1))
         Next
+        ' The unit is the link's master; its far end (the same stand-in under the remote community) the slave.
+        Unit.Set("winlink1000OduAirMstrSlv", "1")
+        Unit.SetRemote("winlink1000OduAirMstrSlv", "2")
         Unit.Start()
 
         Settings = FakeSettings.Create()
