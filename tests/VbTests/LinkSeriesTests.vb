@@ -45,6 +45,20 @@ Public Class LinkSeries1000Tests
         Assert.Equal(0.01, CDbl(quality), 6)
     End Sub
 
+    ''' <summary>The performance monitor's Get shows the unit's interface rows (the remote site reports slave).</summary>
+    <Fact>
+    Public Sub PerformanceMonitorShowsTheUnitsInterfaces()
+        Assert.True(m_link.WaitFor(Function() Link.MasterSiteReflector IsNot Nothing, 60), "the link's master site known")
+        Dim monitor As frmPerformanceMonitor1000 = m_link.OpenFromMenu(Of frmPerformanceMonitor1000)(Function() LinkSeries2000Tests.Member(Of ToolStripMenuItem)(m_link.Screen, "mnuToolsPM"))
+        Try
+            Assert.True(m_link.WaitFor(Function() monitor.tbbUpload.Enabled AndAlso monitor.tvwInterface.Nodes.Count > 0, 60), "Get enabled on the unit's interfaces")
+            m_link.Post(Sub() monitor.mnuFileUpload.PerformClick())
+            Assert.True(m_link.WaitFor(Function() monitor.LvwPM.Items.Count > 0, 60), String.Join(" | ", m_link.Messages))
+        Finally
+            m_link.CloseDialogs()
+        End Try
+    End Sub
+
     ''' <summary>Get Diagnostics (opened as frmMDI opens it) writes its file with both sites' configuration.</summary>
     <Fact>
     Public Sub DiagnosticsWritesTheSitesData()
@@ -126,6 +140,24 @@ Public Class LinkSeries2000Tests
     ''' </summary>
     <Fact>
     Public Sub DiagnosticsWritesTheUnitsData()
+        Assert.Contains("Link established", Diagnose())
+    End Sub
+
+    ''' <summary>Get Diagnostics writes its file also for a unit that keeps no events and no spectrum records.</summary>
+    <Fact>
+    Public Sub DiagnosticsWritesTheFileForAUnitWithNoEventsOrSpectrum()
+        m_link.Unit.Set("winlink1000OduAgnLastEventsNumber", "0")
+        m_link.Unit.Set("winlink1000OduAirNumberOfSpectrumChannels", "0")
+        Try
+            Assert.DoesNotContain("Link established", Diagnose())
+        Finally
+            m_link.Unit.Set("winlink1000OduAgnLastEventsNumber", "1")
+            m_link.Unit.Set("winlink1000OduAirNumberOfSpectrumChannels", "2")
+        End Try
+    End Sub
+
+    ''' <summary>Runs Get Diagnostics (opened as frmMDI opens it) and returns the file it wrote.</summary>
+    Private Function Diagnose() As String
         Dim diagnostics As frmGetDiagnostics = m_link.OpenFromMenu(Of frmGetDiagnostics)(Function() Member(Of ToolStripMenuItem)(m_link.Screen, "mnuHelpInfo"))
         Dim file As String = Path.Combine(Path.GetTempPath(), "link2000.diagnostics.txt")
         IO.File.Delete(file)
@@ -133,11 +165,24 @@ Public Class LinkSeries2000Tests
         m_link.Ui(Sub() Member(Of TextBox)(diagnostics, "lblFilePath").Text = file)
         m_link.Post(Sub() Member(Of ToolStripButton)(diagnostics, "tbbUpload").PerformClick())
         Try
-            Assert.True(m_link.WaitFor(Function() IO.File.Exists(file), 120), m_link.Ui(Function() String.Join(" | ", rows.Items.Cast(Of ListViewItem)().Select(Function(i) i.SubItems(2).Text))))
-            Assert.Contains("Link established", IO.File.ReadAllText(file))
+            Assert.True(m_link.WaitFor(Function() IO.File.Exists(file), 120), m_link.Ui(Function() String.Join(" | ", rows.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text & ": " & i.SubItems(2).Text))))
+            Return IO.File.ReadAllText(file)
         Finally
             m_link.CloseDialogs()
         End Try
+    End Function
+
+    ''' <summary>The site configuration enables its IDU VLAN button on each opening, the unit supporting IDU VLAN tagging.</summary>
+    <Fact>
+    Public Sub IduVlanButtonEnabledOnEachOpening()
+        For opening As Integer = 1 To 3
+            Dim dialog As frmCnfgMilRT2000 = m_link.OpenFromMenu(Of frmCnfgMilRT2000)(Function() m_link.Screen.mnuCfgRtLocal)
+            Try
+                Assert.True(m_link.WaitFor(Function() Member(Of Button)(dialog, "btnIduVLANConfiguration").Enabled, 60), "opening " & opening)
+            Finally
+                m_link.CloseDialogs()
+            End Try
+        Next
     End Sub
 
     ''' <summary>The ODU VLAN dialog loads the unit's port configuration and OK applies the egress mode chosen.</summary>
@@ -208,7 +253,7 @@ Public NotInheritable Class SeltaVelLink2000
                    "winlink1000OduAirComboSubBandId.1=2", "winlink1000OduAirComboSubBandDescription.1=5.4 GHz", "winlink1000OduAirComboSubBandInstallFreq.1=5480",
                    "winlink1000OduAirComboSubBandAdminState.1=0", "winlink1000OduAirComboSubBandInstallationAllowed.1=1",
                    "winlink1000OduAgnCurrAlarmText.1=Alarm 1", "winlink1000OduAgnCurrAlarmText.2=Alarm 2", "winlink1000OduAgnCurrAlarmText.3=Alarm 3",
-                   "winlink1000IduSrvEthActive=2", "winlink1000IduSrvActiveTrunks=3", "winlink1000IduAdmMountedTrunks=2",
+                   "winlink1000IduSrvEthActive=2", "winlink1000IduSrvActiveTrunks=3", "winlink1000IduAdmMountedTrunks=2", "winlink1000IduAdmVlanSupported=2",
                    "winlink1000OduAirCurrentRateCBW=20000", "winlink1000OduAirChannelBWAvail.1=1", "winlink1000OduAirChannelBWAvail.2=1",
                    "winlink1000OduAirChannelBWAvail.3=2", "winlink1000OduAirChannelBWAvail.4=1", "winlink1000OduAirChannelsAdminState.3=111",
                    "winlink1000OduAirSpectrumAnalysisOperState=2", "winlink1000OduAirNumberOfSpectrumChannels=2",
@@ -222,6 +267,40 @@ End Class
 <CollectionDefinition("SeltaVel link 2000")>
 Public Class SeltaVelLink2000Collection
     Implements ICollectionFixture(Of SeltaVelLink2000)
+End Class
+
+''' <summary>The link screen on a GPS sync unit (GSS), whose monitor shows the unit's satellites.</summary>
+<Collection("SeltaVel link GSS")>
+Public Class LinkSeriesGssTests
+    Private ReadOnly m_link As SeltaVelLinkGss
+
+    Public Sub New(ByVal link As SeltaVelLinkGss)
+        m_link = link
+        link.UseServices()
+    End Sub
+
+    ''' <summary>The monitor shows the unit's number of satellites, and reads it again when it changes.</summary>
+    <Fact>
+    Public Sub MonitorReadsAChangeOfSatellites()
+        Dim satellites As Func(Of String) = Function() DirectCast(m_link.Screen.Controls.Find("m_ctlGSSMonitor", True)(0), BraveRo.ctlGSSMonitor).ValueText("Satellites")
+        Assert.True(m_link.WaitFor(Function() satellites() = "7", 60), "first poll")
+        m_link.Unit.Set("winlink1000OduAirHssNumSatellites", "9")
+        Assert.True(m_link.WaitFor(Function() satellites() = "9", 30), m_link.Ui(satellites))
+    End Sub
+End Class
+
+''' <summary>The main screen of a GPS sync unit (GSS) that sees seven satellites.</summary>
+Public NotInheritable Class SeltaVelLinkGss
+    Inherits SeltaVelLink
+
+    Public Sub New()
+        MyBase.New("oduGSUExternalAntenna", "20", "97", "127.0.0.1", "winlink1000OduAirHssNumSatellites=7")
+    End Sub
+End Class
+
+<CollectionDefinition("SeltaVel link GSS")>
+Public Class SeltaVelLinkGssCollection
+    Implements ICollectionFixture(Of SeltaVelLinkGss)
 End Class
 
 ''' <summary>The singleton services the dialogs' backup asks the host for (016's factory holds 008's FTP logger).</summary>
