@@ -4,9 +4,8 @@ Imports WmuxCommonCS
 Imports Xunit
 
 ''' <summary>
-''' The older (1000-series) link on frmMDI (issue 27): its installation states and quick install, and the
-''' chat, against the unit stand-in
-''' (SeltaVelLink).
+''' The older (1000-series) link on frmMDI (issue 27): its installation states and quick install, against
+''' the unit stand-in (SeltaVelLink).
 ''' </summary>
 <Collection("SeltaVel link")>
 Public Class OlderLineTests
