@@ -4,6 +4,7 @@ using System.Diagnostics;
 using System.IO;
 using System.Linq;
 using System.Net;
+using System.Reflection;
 using System.Threading;
 using System.Windows.Forms;
 using BraveRo;
@@ -41,7 +42,7 @@ namespace UnitTests
             _unit.Dispose();
         }
 
-        [Fact(Skip = "in the whole suite the viewer's in-process catcher now and then never binds its port (passes alone); cause not found")]
+        [Fact]
         public void TrapViewerPagesThroughTheTrapsTheUnitSends()
         {
             int trapPort = FreeUdpPort();
@@ -52,6 +53,10 @@ namespace UnitTests
             {
                 using (var form = new Form())
                 {
+                    // The viewer opens its catcher from a BackgroundWorker, whose completion Mono's
+                    // WindowsFormsSynchronizationContext posts through one control made on the process's first
+                    // UI thread: when an earlier test's thread made it and has ended, the completion never runs.
+                    TakeOverPosts();
                     var viewer = new ctlTrapsViewer(adapter, new CTrapCatcherManager(trapPort)) { Dock = DockStyle.Fill };
                     form.Controls.Add(viewer);
                     form.Show();
@@ -141,6 +146,15 @@ namespace UnitTests
             Assert.Equal(GlobalConsts.ErrorStatusSNMP.SNMPERR_NoError, adapter.GetData(new List<string> { "sysObjectID|0" },
                 GlobalConsts.eCommunityType.Local, GlobalConsts.eBusinessLogicTypes.Other, ref detected));
             return adapter;
+        }
+
+        /// <summary>Mono's WindowsFormsSynchronizationContext posts through a control of this thread from now on
+        /// (kept undisposed, as the one it replaces).</summary>
+        private static void TakeOverPosts()
+        {
+            var invoker = new Control();
+            invoker.CreateControl();
+            typeof(WindowsFormsSynchronizationContext).GetField("invoke_control", BindingFlags.NonPublic | BindingFlags.Static)?.SetValue(null, invoker);
         }
 
         private static bool PumpUntil(Func<bool> condition, int timeoutMs)
