@@ -20,6 +20,7 @@ namespace SnmpUnit
         private readonly UnitTable _table;
         private readonly Agent _agent = new Agent();
         private readonly Stopwatch _upTime = Stopwatch.StartNew();
+        private readonly string _masterSlave;
 
         public UnitAgent(UnitOptions options)
         {
@@ -30,6 +31,8 @@ namespace SnmpUnit
             if (product == null) throw new ArgumentException("No product node " + options.Product + " in the MIB file.");
             Set("sysObjectID", product.Oid);
             Set("sysDescr", "SNMP unit stand-in (" + options.Product + ")");
+            var masterSlave = _table.FindNode("winlink1000OduAirMstrSlv");
+            _masterSlave = masterSlave == null ? null : masterSlave.Oid + ".0";
             foreach (var item in options.Sets)
             {
                 var equals = item.IndexOf('=');
@@ -218,6 +221,10 @@ namespace SnmpUnit
                         value = request is GetNextMessage ? Null.EndOfMibView() : Null.NoSuchInstance();
                         found = found ?? id;
                     }
+                    // The far end (NAME-remote) is the link's other unit: it reads the same table but has the other
+                    // master/slave role (1 = master), as a link has one master.
+                    if (found == _masterSlave && value is Integer && request.Community != null && request.Community.EndsWith("-remote", StringComparison.Ordinal))
+                        value = new Integer(((Integer)value).Value == 1 ? 0 : 1);
                     response.Variables.Add(new Variable(found, value));
                 }
             }
