@@ -3,8 +3,7 @@
 // seeded from the compiled MIB file; a set changes what later gets read; it sends a trap when asked.
 //
 // Start: mono SnmpUnit.exe <port> <mib file> [options]      (port 0 picks a free one; it prints the port)
-//   --community NAME         read community (default public); NAME-remote is accepted too (the far end, which has the other
-//                            master/slave role; NAME-remote<session> an HSU behind a base unit)
+//   --community NAME         read community (default public); NAME-remote is accepted too (the far end; NAME-remote<session> an HSU behind a base unit)
 //   --write-community NAME   read-write community (default private); likewise NAME-remote
 //   --user NAME:PASSWORD[:md5|sha[:des|aes|aes192|none]]  a v3 user (one password for authentication
 //                            and privacy, as the manager sends them; default md5, des); repeatable
@@ -90,6 +89,8 @@ namespace SnmpUnit
         /// <summary>NAME[.INDEX]=VALUE</summary>
         public List<string> Sets { get; private set; }
         public bool Verbose { get; set; }
+        /// <summary>The far end (NAME-remote) answers the other master/slave role than the table's (a link's two ends).</summary>
+        public bool FarEndOtherRole { get; set; }
 
         public static UnitOptions Parse(string[] args)
         {

@@ -221,9 +221,9 @@ namespace SnmpUnit
                         value = request is GetNextMessage ? Null.EndOfMibView() : Null.NoSuchInstance();
                         found = found ?? id;
                     }
-                    // The far end (NAME-remote) is the link's other unit: it reads the same table but has the other
-                    // master/slave role (1 = master), as a link has one master.
-                    if (found == _masterSlave && value is Integer && request.Community != null && request.Community.EndsWith("-remote", StringComparison.Ordinal))
+                    // The far end (NAME-remote) is the link's other unit: it reads the same table but, when asked
+                    // (FarEndOtherRole), has the other master/slave role (1 = master), as a link has one master.
+                    if (_options.FarEndOtherRole && found == _masterSlave && value is Integer && request.Community != null && request.Community.EndsWith("-remote", StringComparison.Ordinal))
                         value = new Integer(((Integer)value).Value == 1 ? 0 : 1);
                     response.Variables.Add(new Variable(found, value));
                 }

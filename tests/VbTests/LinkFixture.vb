@@ -43,6 +43,7 @@ Public NotInheritable Class LinkFixture
             .MibFile = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Files", "Mib.txt"),
             .Product = "odu2KIntegratedAntenna",
             .Rows = 3,
+            .FarEndOtherRole = True,
             .Verbose = Environment.GetEnvironmentVariable("UNIT_VERBOSE") IsNot Nothing})
         Unit.Set("winlink1000OduAdmSnmpAgentVersion", "20")
         Unit.Set("winlink1000OduAdmSnmpAgentMinorVersion", "97")
