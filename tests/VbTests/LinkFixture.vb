@@ -44,6 +44,8 @@ Public NotInheritable Class LinkFixture
             .Product = "odu2KIntegratedAntenna",
             .Rows = 3,
             .Verbose = Environment.GetEnvironmentVariable("UNIT_VERBOSE") IsNot Nothing})
+        ' The unit is the link's slave; its far end (the same stand-in under the remote community) the master, as a link has one.
+        Unit.SetRemote("winlink1000OduAirMstrSlv", "1")
         Unit.Set("winlink1000OduAdmSnmpAgentVersion", "20")
         Unit.Set("winlink1000OduAdmSnmpAgentMinorVersion", "97")
         Unit.Set("winlink1000OduAirSesState", CInt(GlobalConsts.eLinkStatus.eRadioActive).ToString())
