@@ -89,6 +89,9 @@ namespace UnitTests
         [Fact]
         public void TheSectorsHsuActionsFollowTheUnitsStatesAndDeregisterReachesTheUnit()
         {
+            // Without RADIUS authorization (with it, Authorization Now stands for Register).
+            _unit.Set("RadiusAuthorizationMode", "1");
+            Assert.True(LoginFlowTests.Eventually(() => !((IBtsSector)Bts).Radius.AuthorizationEnabled), "authorization off");
             RegisterAnHsu();
             var row = new byte[62];
             row[0] = (byte)BLConsts.eCpeStates.unregistered;
