@@ -360,6 +360,15 @@ Public Class SeltaVelLink
         Start(product, version, minorVersion, address, unitValues)
     End Sub
 
+    ''' <summary>Whether the far end is the slave. The 2000 link's two ends keep one role: its loopback test
+    ''' needs the local site's active service and loopback table, which 019 reads there only while the master
+    ''' changes (with one master it reads one of them; not joined).</summary>
+    Protected Overridable ReadOnly Property FarEndSlave As Boolean
+        Get
+            Return True
+        End Get
+    End Property
+
     <MethodImpl(MethodImplOptions.NoInlining)>
     Private Sub Start(ByVal product As String, ByVal version As String, ByVal minorVersion As String, ByVal address As String, ByVal unitValues As String())
         Unit = New UnitAgent(New UnitOptions With {
@@ -400,8 +409,10 @@ Public Class SeltaVelLink
             Unit.Set(value.Split("="c)(0), value.Substring(value.IndexOf("="c) + 1))
         Next
         ' The unit is the link's master; its far end (the same stand-in under the remote community) the slave.
-        Unit.Set("winlink1000OduAirMstrSlv", "1")
-        Unit.SetRemote("winlink1000OduAirMstrSlv", "2")
+        If FarEndSlave Then
+            Unit.Set("winlink1000OduAirMstrSlv", "1")
+            Unit.SetRemote("winlink1000OduAirMstrSlv", "2")
+        End If
         Unit.Start()
 
         Settings = FakeSettings.Create()
