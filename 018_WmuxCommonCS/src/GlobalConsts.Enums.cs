@@ -119,8 +119,9 @@ namespace WmuxCommonCS
             eSNMP_TYPE = BLUI, MIB = BLUI,
             // The base unit's dialog reads (009 BtsCommon's GetDataRequestSwitch).
             GeneralConfigurationBL = BLUI }
-        public enum eCBWACSStates { eCBWACSStateNone, NotSupported, NotSelected, Selected, Configured, eCBWACSStateShouldBeAdded,
-            eCBWACSStateAlreadyAssigned,
+        public enum eCBWACSStates { eCBWACSStateNone, NotSupported, NotSelected, Selected, Configured,
+            // 026's older-line wizard lists the bandwidths in eCBWACSStateShouldBeAdded/eCBWACSStateAlreadyAssigned, which 019 keeps as ENABLED_NO_ACS/ENABLED_ACS_SUPPORTED.
+            eCBWACSStateShouldBeAdded = ENABLED_NO_ACS, eCBWACSStateAlreadyAssigned = ENABLED_ACS_SUPPORTED,
             // 026's 2000 wizard lists the bandwidths in eEnabled/eRestricted, which 019 keeps as ENABLED_ACS_SUPPORTED/ENABLED_NO_ACS.
             eEnabled = ENABLED_ACS_SUPPORTED, ENABLED = eEnabled, eRestricted = ENABLED_NO_ACS, eAutoDisabled = 9, ENABLED_NO_ACS, ENABLED_ACS_SUPPORTED, CBW5,
             // 019's 2000 bandwidth state table names the unit's states 2 and 3 CBW10/CBW20; UpdateCBWValues accepts them as ENABLED_NO_ACS/ENABLED_ACS_SUPPORTED.

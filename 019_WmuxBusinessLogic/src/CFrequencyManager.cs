@@ -462,6 +462,11 @@ namespace WmuxBusinessLogic
                     case GlobalConsts.eLinkStatus.eQAM:
                     case GlobalConsts.eLinkStatus.eLinkError:
                     case GlobalConsts.eLinkStatus.eEthLinkError:
+                    // the older line's installation states (LinkWiz's InstallationAvailable and ConfigurationAvailable)
+                    case GlobalConsts.eLinkStatus.TrunkConfigured:
+                    case GlobalConsts.eLinkStatus.RemoteTrunkConfigured:
+                    case GlobalConsts.eLinkStatus.Installed:
+                    case GlobalConsts.eLinkStatus.RemoteInstalled:
                         CheckLinkStatus();
                         if (m_currentState == eStates.DFSOn)
                         {

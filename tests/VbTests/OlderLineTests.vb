@@ -47,4 +47,43 @@ Public Class OlderLineTests
             m_link.Unit.Set("winlink1000OduAirSesState", CInt(GlobalConsts.eLinkStatus.eRadioActive).ToString())
         End Try
     End Sub
+
+    ''' <summary>
+    ''' Job 100: with the unit in TrunkConfigured, Install on the link screen opens the older line's
+    ''' wizard (LinkWiz), which Next walks page by page (system, DFS, ...) to Done.
+    ''' </summary>
+    <Fact>
+    Public Sub InstallationWizardWalksToDone()
+        Dim pages As New List(Of String)
+        Dim wizard As WmuxWizard.LinkWiz = Nothing
+        Try
+            m_link.Unit.Set("winlink1000OduAirSesState", CInt(GlobalConsts.eLinkStatus.TrunkConfigured).ToString())
+            Assert.True(m_link.WaitFor(Function() Link.BasicDataObj.LinkStatus = GlobalConsts.eLinkStatus.TrunkConfigured AndAlso m_link.Screen.mnuInstall.Enabled), "the link took TrunkConfigured")
+            m_link.Post(Sub() m_link.Screen.mnuInstall.PerformClick())
+            Assert.True(m_link.WaitFor(Function()
+                                           wizard = Application.OpenForms.OfType(Of WmuxWizard.LinkWiz)().FirstOrDefault()
+                                           Return wizard IsNot Nothing AndAlso wizard.Visible
+                                       End Function), "the wizard opened")
+            ' Next (Done on the last page) once a page, again after 5 s if the page stays.
+            Dim lastClick As Date = Date.MinValue
+            m_link.WaitFor(Function()
+                               If Not wizard.Visible Then Return True
+                               Dim page As String = If(wizard.WizardControl.CurrentPage Is Nothing, "-", wizard.WizardControl.CurrentPage.Name)
+                               If pages.Count = 0 OrElse pages(pages.Count - 1) <> page Then
+                                   pages.Add(page)
+                                   lastClick = Date.MinValue
+                               End If
+                               If wizard.WizardControl.NextButton.Enabled AndAlso Date.Now > lastClick.AddSeconds(5) Then
+                                   lastClick = Date.Now
+                                   m_link.Post(Sub() wizard.WizardControl.NextButton.PerformClick())
+                               End If
+                               Return False
+                           End Function, 150)
+            Assert.False(m_link.Ui(Function() wizard.Visible), "Done closed the wizard; pages: " & String.Join(", ", pages) & "; messages: " & String.Join(" | ", m_link.Messages))
+            Assert.Contains("wpDFSChannels", pages)
+        Finally
+            m_link.CloseDialogs()
+            m_link.Unit.Set("winlink1000OduAirSesState", CInt(GlobalConsts.eLinkStatus.eRadioActive).ToString())
+        End Try
+    End Sub
 End Class

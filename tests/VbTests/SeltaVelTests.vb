@@ -351,7 +351,11 @@ Public Class SeltaVelLink
     Private ReadOnly m_services As New Dictionary(Of Type, Object)
 
     Public Sub New()
-        Me.New("oduIntegratedAntenna", "7", "95", "192.0.2.10")
+        ' Its bandwidths (as LinkFixture's: 10 MHz, and 20 MHz with ACS, the current one), whose channels
+        ' are all admitted (the older line's installation wizard offers them on its DFS page).
+        Me.New("oduIntegratedAntenna", "7", "95", "192.0.2.10",
+               "winlink1000OduAirCurrentRateCBW=20000", "winlink1000OduAirChannelBWAvail.1=1", "winlink1000OduAirChannelBWAvail.2=2",
+               "winlink1000OduAirChannelBWAvail.3=3", "winlink1000OduAirChannelsAdminState.2=111", "winlink1000OduAirChannelsAdminState.3=111")
     End Sub
 
     ''' <summary>A link of another product and release (its unit's own address and further values, NAME=VALUE, given).</summary>
