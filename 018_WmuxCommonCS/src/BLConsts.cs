@@ -1740,7 +1740,9 @@ namespace WmuxCommonCS
                 ODU_VLAN_EGRESS_PROV_TAG = eFVlanProivderTagModeOduPerPort, ODU_VLAN_EGRESS_TAG = eFVlanTagModeOduPerPort, ODU_VLAN_FILTER_SELECT = eFVlanFilterOduPerPort,
                 ODU_VLAN_INGRESS_MODE = eFVlanIngressModeOduPerPort, ODUProductName = ODU_CBWATDDMinimum + 6, ODUReset, ODUSetMode,
                 OduSetMode, ODUVlanId, ODUVlanPriority, OPERATION_MODE, Planning, PORT_CONNECTIONS_CONFIGURATION, port_vlanSupportedStatus,
-                POS_SERVICES_REMAINING_RATE, POS_SERVICES_TRUNK_COST, PREFERRED_RF_CHANNEL_LIST, ProductID, ProductType, ProtectionSwitchingMode,
+                POS_SERVICES_REMAINING_RATE, POS_SERVICES_TRUNK_COST,
+                // 019's 2000 site reflector writes the preferred channels as PREFERRED_RF_CHANNEL_LIST, which the table maps as eFOduPreferedChannels.
+                PREFERRED_RF_CHANNEL_LIST = eFOduPreferedChannels, ProductID = POS_SERVICES_TRUNK_COST + 2, ProductType, ProtectionSwitchingMode,
                 QOS_DSCP_PRIORTIES, QOS_MODE, QOS_PCP_PRIORTIES, QOS_Q_MIR, QOS_Q_WEIGHT, radio_aair_antenna_type, radio_aair_current_tx_power,
                 radio_aair_max_eirp, radio_opo_set_mode, radio_total_tx_power, rfpCfmLower, rfpFreqRange, rfpIsOnDemandSupporting, RfpTable,
                 RING_ID, RING_LINK_MODE, RING_MAX_ALLOWED_TIME_FROM_LAST_RPM, RING_MIN_REQUIRED_TIME_FOR_RECOVERY, RingIDs,

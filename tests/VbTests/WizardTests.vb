@@ -137,6 +137,66 @@ Public Class WizardTests
     End Sub
 
     ''' <summary>
+    ''' Job 101: on the 2000 wizard's DFS page, Preferred Channels lists the unit's channels; OK writes
+    ''' the list with the first channel unchecked to both sites.
+    ''' </summary>
+    <Fact>
+    Public Sub PreferredChannelsDialogWritesTheListToTheUnit()
+        Assert.True(m_link.LinkUp, LinkFixture.LinkDownMessage)
+        Dim messages As New List(Of String)
+        Dim listed As Integer
+        m_link.Unit.Set("winlink1000OduAirPreferredChannelsStr", "111")
+        m_link.Unit.Set("winlink1000OduAirSesState", CInt(GlobalConsts.eLinkStatus.eADMIN_LINK_HOLD).ToString())
+        Try
+            Assert.True(LinkFixture.Eventually(Function() Link.BasicDataObj.LinkStatus = GlobalConsts.eLinkStatus.eADMIN_LINK_HOLD), "the link took the installation state")
+            UiScript.RunOnUiThread(
+                Sub()
+                    Using script As New UiScript()
+                        Dim wizard As LinkWizd2000 = Nothing
+                        Dim dialog As BraveRo.Forms.frmPreferredChannels = Nothing
+                        script.Add(Function()
+                                       wizard = Application.OpenForms.OfType(Of LinkWizd2000)().FirstOrDefault()
+                                       Return wizard IsNot Nothing AndAlso wizard.Visible AndAlso wizard.WizardControl.NextButton.Enabled
+                                   End Function)
+                        script.Do(Sub() wizard.WizardControl.NextButton.PerformClick())
+                        script.Add(Function() wizard.WizardControl.CurrentPage Is wizard.wpSystem AndAlso wizard.WizardControl.NextButton.Enabled)
+                        script.Do(Sub() wizard.WizardControl.NextButton.PerformClick())
+                        script.Add(Function() wizard.WizardControl.CurrentPage Is wizard.wpDFSChannels AndAlso wizard.lstAvailableChannels.Items.Count = 3)
+                        script.Do(Sub() wizard.btnPreferedChannels.PerformClick())
+                        script.Add(Function()
+                                       dialog = Application.OpenForms.OfType(Of BraveRo.Forms.frmPreferredChannels)().FirstOrDefault()
+                                       If dialog Is Nothing OrElse Not dialog.Visible Then Return False
+                                       Dim list As ListView = DirectCast(dialog.Controls.Find("lstAvailableChannels", True)(0), ListView)
+                                       listed = list.Items.Count
+                                       Return listed = 3
+                                   End Function)
+                        script.Do(Sub()
+                                      DirectCast(dialog.Controls.Find("lstAvailableChannels", True)(0), ListView).Items(0).Checked = False
+                                      DirectCast(dialog.Controls.Find("btnOK", True)(0), Button).PerformClick()
+                                  End Sub)
+                        script.Add(Function() m_link.Unit.Get("winlink1000OduAirPreferredChannelsStr") = "011")
+                        script.Do(Sub()
+                                      dialog.Close()
+                                      script.MessageAnswer = DialogResult.Yes
+                                      wizard.WizardControl.CancelButton.PerformClick()
+                                  End Sub)
+                        script.TimeoutMs = 90000
+                        script.Start()
+                        Dim manager As New CWizardMgr2000(m_link.Adapter, Nothing, Nothing, Nothing, GlobalConsts.eOperation.Install, "Manager", "Company", False, String.Empty)
+                        manager.Init(Nothing)
+                        messages.AddRange(script.Messages)
+                        Report(script)
+                    End Using
+                End Sub, 120000)
+        Finally
+            m_link.Unit.Set("winlink1000OduAirSesState", CInt(GlobalConsts.eLinkStatus.eRadioActive).ToString())
+        End Try
+        Assert.Equal(3, listed)
+        Assert.Equal("011", m_link.Unit.Get("winlink1000OduAirPreferredChannelsStr"))
+        Assert.DoesNotContain(GlobalResource.genMsg_SET_FAILED, messages)
+    End Sub
+
+    ''' <summary>
     ''' Job 3: the sub-wizard base (CSubWizardMgr, as ISubWizardMgr) reports the operation and the
     ''' master site, and writes the jitter buffers chosen on the services page to both sites, ten
     ''' times the value shown.
