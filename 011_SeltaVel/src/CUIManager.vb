@@ -85,13 +85,15 @@ Public Class CUIManager
             ' Update the Expander Control (different in GSS and SDM/SRM
             UpdateExpanderControl()
 
+            ' Set before the link starts: the first update check (on the product ID) can answer
+            ' while WaitProcessStart still waits.
+            CWebUpdates.IsStartUp = True
+
             ' Start Link
             WmuxBusinessLogic.Link.DeviceManager.StartWork()
 
             ' Set WaitProcessStart of mdiClass
             m_MainForm.WaitProcessStart()
-
-            CWebUpdates.IsStartUp = True
 
             ' Arms the one-time local/remote IP comparison in CheckLocalVsRemoteIP.
             m_ipDetectionNeeded = True

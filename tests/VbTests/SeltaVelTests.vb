@@ -435,6 +435,7 @@ Public Class SeltaVelLink
                                                .LoginSnmpVersion = GlobalConsts.SnmpMode.V2}, True, Sub(e) loggedIn.Set())
         loggedIn.WaitOne(90000)
 
+        BeforeScreen()
         ' The main screen on its UI thread: 016 hosts frmMDI and calls RunMainForm(True).
         Dim ready As New ManualResetEvent(False)
         m_thread = New Thread(Sub()
@@ -461,6 +462,10 @@ Public Class SeltaVelLink
         If Not ready.WaitOne(120000) Then Throw New TimeoutException("the main screen did not show")
         ' RunMainForm shows its progress dialog until the link's first data has arrived.
         WaitFor(Function() Not Application.OpenForms.Cast(Of Form)().Any(Function(f) f.GetType().Name = "ProgressFrm" AndAlso f.Visible), 60)
+    End Sub
+
+    ''' <summary>What a link's collection prepares after the login and before the main screen starts.</summary>
+    Protected Overridable Sub BeforeScreen()
     End Sub
 
     Public Sub UseServices()
@@ -538,7 +543,7 @@ Public Class SeltaVelLink
         Next
     End Sub
 
-    Public Sub Dispose() Implements IDisposable.Dispose
+    Public Overridable Sub Dispose() Implements IDisposable.Dispose
         Try
             If m_host IsNot Nothing Then
                 CloseDialogs()

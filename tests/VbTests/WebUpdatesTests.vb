@@ -54,3 +54,77 @@ Public Class WebUpdatesTests
         End Using
     End Sub
 End Class
+
+''' <summary>
+''' Web updates already on (Preferences' CheckUpdates in the registry) when the link screen starts: the
+''' update page is served on this machine's port 8096 from before the start.
+''' </summary>
+<Collection("SeltaVel link updates")>
+Public Class WebUpdatesAtStartUpTests
+    Private ReadOnly m_link As SeltaVelLinkUpdatesOn
+
+    Public Sub New(ByVal link As SeltaVelLinkUpdatesOn)
+        m_link = link
+        link.UseServices()
+    End Sub
+
+    ''' <summary>The page's answer, requested at the screen's start, shows the newer-manager notice.</summary>
+    <Fact>
+    Public Sub StartUpCheckShowsTheNewerManager()
+        Assert.True(m_link.WaitFor(Function() Application.OpenForms.OfType(Of frmUpdates)().Any(Function(f) f.Visible AndAlso f.Controls("lblVersions").Text.Contains("9.9")), 60),
+                    "newer manager shown at start-up; pages requested: " & String.Join(", ", m_link.Requested))
+        Assert.Contains("/updates/connect", m_link.Requested)
+    End Sub
+End Class
+
+''' <summary>The older link's screen (SeltaVelLink), started with update checking on and the update page served.</summary>
+Public NotInheritable Class SeltaVelLinkUpdatesOn
+    Inherits SeltaVelLink
+
+    Public Requested As List(Of String)
+    Private m_server As HttpListener
+
+    Protected Overrides Sub BeforeScreen()
+        Requested = New List(Of String)
+        Using key As RegistryKey = Registry.CurrentUser.CreateSubKey(GlobalMethods.GetRegistryPath(""))
+            key.SetValue("CheckUpdates", "Yes")
+        End Using
+        m_server = New HttpListener()
+        m_server.Prefixes.Add("http://127.0.0.1:8096/")
+        m_server.Start()
+        m_server.BeginGetContext(AddressOf Answer, Nothing)
+    End Sub
+
+    ''' <summary>Answers each request with a page offering a newer manager.</summary>
+    Private Sub Answer(ByVal pending As IAsyncResult)
+        Try
+            Dim context As HttpListenerContext = m_server.EndGetContext(pending)
+            SyncLock Requested
+                Requested.Add(context.Request.Url.AbsolutePath)
+            End SyncLock
+            Dim page As Byte() = Text.Encoding.ASCII.GetBytes("LatestManager=9.9" & vbCrLf & "LatestManagerURL=http://127.0.0.1:8096/m" & vbCrLf & "LatestManagerNotify=yes" & vbCrLf)
+            context.Response.OutputStream.Write(page, 0, page.Length)
+            context.Response.Close()
+            m_server.BeginGetContext(AddressOf Answer, Nothing)
+        Catch ex As Exception
+        End Try
+    End Sub
+
+    Public Overrides Sub Dispose()
+        Try
+            CloseDialogs()
+            CWebUpdates.AbortWebUpdates()
+            m_server.Close()
+            Using key As RegistryKey = Registry.CurrentUser.OpenSubKey(GlobalMethods.GetRegistryPath(""), True)
+                key.DeleteValue("CheckUpdates", False)
+            End Using
+        Finally
+            MyBase.Dispose()
+        End Try
+    End Sub
+End Class
+
+<CollectionDefinition("SeltaVel link updates")>
+Public Class SeltaVelLinkUpdatesOnCollection
+    Implements ICollectionFixture(Of SeltaVelLinkUpdatesOn)
+End Class
