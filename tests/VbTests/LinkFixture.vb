@@ -83,6 +83,8 @@ Public NotInheritable Class LinkFixture
         Unit.Set("winlink1000OduAirDistStr", New String("1"c, 30))
         ' The HSS RFP table (40 states) of the configuration dialog's HSS page.
         Unit.Set("winlink1000OduAirHssRfpStr", String.Join(",", Enumerable.Repeat("1", 40)))
+        ' Ring protection supported (read once at the login): the wizard's services page offers its ring dialog.
+        Unit.Set("winlink1000OduSrvRingTopologySupported", "2")
         For band As Integer = 0 To 1
             Unit.Set("winlink1000OduAirComboSubBandId." & band, (band + 1).ToString())
             Unit.Set("winlink1000OduAirComboFrequencyBandId." & band, (band + 1).ToString())

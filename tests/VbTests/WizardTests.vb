@@ -184,6 +184,7 @@ Public Class WizardTests
                         script.Start()
                         Dim manager As New CWizardMgr2000(m_link.Adapter, Nothing, Nothing, Nothing, GlobalConsts.eOperation.Install, "Manager", "Company", False, String.Empty)
                         manager.Init(Nothing)
+                        manager.Dispose()
                         messages.AddRange(script.Messages)
                         Report(script)
                     End Using
@@ -194,6 +195,92 @@ Public Class WizardTests
         Assert.Equal(3, listed)
         Assert.Equal("011", m_link.Unit.Get("winlink1000OduAirPreferredChannelsStr"))
         Assert.DoesNotContain(GlobalResource.genMsg_SET_FAILED, messages)
+    End Sub
+
+    ''' <summary>
+    ''' Job 102: with an IDU on the unit (Ethernet available), the 2000 wizard's walk reaches the services
+    ''' page, whose buttons open the QoS and ring dialogs.
+    ''' </summary>
+    <Fact>
+    Public Sub ServicesPageIsReachedAndOpensQosAndRing()
+        Assert.True(m_link.LinkUp, LinkFixture.LinkDownMessage)
+        Dim opened As New List(Of String)
+        Dim pages As New List(Of String)
+        ' The unit (answering for both sites) is the master, offers Ethernet and has an IDU with its revisions.
+        m_link.Unit.Set("winlink1000OduAirMstrSlv", "1")
+        m_link.Unit.Set("winlink1000IduSrvEthAvailable", "2")
+        m_link.Unit.Set("winlink1000IduAdmProductType", "IDU_MC_2")
+        m_link.Unit.Set("winlink1000IduAdmHwRev", "1")
+        m_link.Unit.Set("winlink1000IduAdmSwRev", "2.1")
+        m_link.Unit.Set("winlink1000OduAirSesState", CInt(GlobalConsts.eLinkStatus.eADMIN_LINK_HOLD).ToString())
+        Try
+            Assert.True(LinkFixture.Eventually(Function() Link.BasicDataObj.LinkStatus = GlobalConsts.eLinkStatus.eADMIN_LINK_HOLD), "the link took the installation state")
+            UiScript.RunOnUiThread(
+                Sub()
+                    Using script As New UiScript()
+                        Dim manager As CWizardMgr2000 = Nothing
+                        Dim wizard As LinkWizd2000 = Nothing
+                        Dim services As CPagePanelServices = Nothing
+                        script.Add(Function()
+                                       wizard = Application.OpenForms.OfType(Of LinkWizd2000)().FirstOrDefault()
+                                       Return wizard IsNot Nothing AndAlso wizard.Visible
+                                   End Function)
+                        ' Next once a page (again after 5 s if the page stays) until the services page shows.
+                        Dim lastClick As Date = Date.MinValue
+                        script.Add(Function()
+                                       Dim page As WizardPage = wizard.WizardControl.CurrentPage
+                                       If page Is wizard.wpARAServices Then Return True
+                                       Dim name As String = If(page Is Nothing, "-", page.Name)
+                                       If pages.Count = 0 OrElse pages(pages.Count - 1) <> name Then
+                                           pages.Add(name)
+                                           lastClick = Date.MinValue
+                                       End If
+                                       If wizard.WizardControl.NextButton.Enabled AndAlso Date.Now > lastClick.AddSeconds(5) Then
+                                           lastClick = Date.Now
+                                           script.Post(Sub() wizard.WizardControl.NextButton.PerformClick())
+                                       End If
+                                       Return False
+                                   End Function)
+                        script.Do(Sub()
+                                      services = DirectCast(manager.WizardPages(GlobalConsts.eWizardPages.eWPServices), CPagePanelServices)
+                                      services.tabCtrlService.SelectedTab = services.tpQoS
+                                      services.btnLocalQosConfig.PerformClick()
+                                  End Sub)
+                        script.Add(Function() Application.OpenForms.OfType(Of BraveRo.frmQosConfig)().Any(Function(f) f.Visible))
+                        script.Do(Sub()
+                                      opened.Add("QoS")
+                                      Application.OpenForms.OfType(Of BraveRo.frmQosConfig)().First().Close()
+                                  End Sub)
+                        script.Do(Sub()
+                                      services.tabCtrlService.SelectedTab = services.tbRingProtection
+                                      services.btnRingConfig.PerformClick()
+                                  End Sub)
+                        script.Add(Function() Application.OpenForms.OfType(Of BraveRo.frmRingConfiguration)().Any(Function(f) f.Visible))
+                        script.Do(Sub()
+                                      opened.Add("ring")
+                                      Application.OpenForms.OfType(Of BraveRo.frmRingConfiguration)().First().Close()
+                                  End Sub)
+                        script.Do(Sub()
+                                      script.MessageAnswer = DialogResult.Yes
+                                      wizard.WizardControl.CancelButton.PerformClick()
+                                  End Sub)
+                        script.TimeoutMs = 150000
+                        script.Start()
+                        manager = New CWizardMgr2000(m_link.Adapter, Nothing, Nothing, Nothing, GlobalConsts.eOperation.Install, "Manager", "Company", False, String.Empty)
+                        manager.Init(Nothing)
+                        manager.Dispose()
+                        Report(script)
+                    End Using
+                End Sub, 180000)
+        Finally
+            m_link.Unit.Set("winlink1000OduAirSesState", CInt(GlobalConsts.eLinkStatus.eRadioActive).ToString())
+            ' The collection's other tests run on the unit as it was (a lone slave ODU).
+            For Each name As String In {"winlink1000OduAirMstrSlv", "winlink1000IduSrvEthAvailable", "winlink1000IduAdmProductType"}
+                m_link.Unit.Set(name, "0")
+            Next
+        End Try
+        m_out.WriteLine("pages: " & String.Join(", ", pages))
+        Assert.Equal({"QoS", "ring"}, opened)
     End Sub
 
     ''' <summary>
