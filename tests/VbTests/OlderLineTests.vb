@@ -61,8 +61,8 @@ Public Class OlderLineTests
             Assert.True(m_link.WaitFor(Function() Link.BasicDataObj.LinkStatus = GlobalConsts.eLinkStatus.TrunkConfigured AndAlso m_link.Screen.mnuInstall.Enabled), "the link took TrunkConfigured")
             m_link.Post(Sub() m_link.Screen.mnuInstall.PerformClick())
             Assert.True(m_link.WaitFor(Function()
-                                           wizard = Application.OpenForms.OfType(Of WmuxWizard.LinkWiz)().FirstOrDefault()
-                                           Return wizard IsNot Nothing AndAlso wizard.Visible
+                                           wizard = Application.OpenForms.OfType(Of WmuxWizard.LinkWiz)().FirstOrDefault(Function(f) f.Visible)
+                                           Return wizard IsNot Nothing
                                        End Function), "the wizard opened")
             ' Next (Done on the last page) once a page, again after 5 s if the page stays.
             Dim lastClick As Date = Date.MinValue

@@ -184,7 +184,7 @@ Public Class WizardTests
                         script.Start()
                         Dim manager As New CWizardMgr2000(m_link.Adapter, Nothing, Nothing, Nothing, GlobalConsts.eOperation.Install, "Manager", "Company", False, String.Empty)
                         manager.Init(Nothing)
-                        manager.Dispose()
+                        wizard.Dispose()
                         messages.AddRange(script.Messages)
                         Report(script)
                     End Using
@@ -268,7 +268,7 @@ Public Class WizardTests
                         script.Start()
                         manager = New CWizardMgr2000(m_link.Adapter, Nothing, Nothing, Nothing, GlobalConsts.eOperation.Install, "Manager", "Company", False, String.Empty)
                         manager.Init(Nothing)
-                        manager.Dispose()
+                        wizard.Dispose()
                         Report(script)
                     End Using
                 End Sub, 180000)
