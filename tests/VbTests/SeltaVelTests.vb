@@ -351,7 +351,11 @@ Public Class SeltaVelLink
     Private ReadOnly m_services As New Dictionary(Of Type, Object)
 
     Public Sub New()
-        Me.New("oduIntegratedAntenna", "7", "95", "192.0.2.10")
+        ' Its bandwidths (as LinkFixture's: 10 MHz, and 20 MHz with ACS, the current one), whose channels
+        ' are all admitted (the older line's installation wizard offers them on its DFS page).
+        Me.New("oduIntegratedAntenna", "7", "95", "192.0.2.10",
+               "winlink1000OduAirCurrentRateCBW=20000", "winlink1000OduAirChannelBWAvail.1=1", "winlink1000OduAirChannelBWAvail.2=2",
+               "winlink1000OduAirChannelBWAvail.3=3", "winlink1000OduAirChannelsAdminState.2=111", "winlink1000OduAirChannelsAdminState.3=111")
     End Sub
 
     ''' <summary>A link of another product and release (its unit's own address and further values, NAME=VALUE, given).</summary>
@@ -445,6 +449,7 @@ Public Class SeltaVelLink
                                                .LoginSnmpVersion = GlobalConsts.SnmpMode.V2}, True, Sub(e) loggedIn.Set())
         loggedIn.WaitOne(90000)
 
+        BeforeScreen()
         ' The main screen on its UI thread: 016 hosts frmMDI and calls RunMainForm(True).
         Dim ready As New ManualResetEvent(False)
         m_thread = New Thread(Sub()
@@ -471,6 +476,10 @@ Public Class SeltaVelLink
         If Not ready.WaitOne(120000) Then Throw New TimeoutException("the main screen did not show")
         ' RunMainForm shows its progress dialog until the link's first data has arrived.
         WaitFor(Function() Not Application.OpenForms.Cast(Of Form)().Any(Function(f) f.GetType().Name = "ProgressFrm" AndAlso f.Visible), 60)
+    End Sub
+
+    ''' <summary>What a link's collection prepares after the login and before the main screen starts.</summary>
+    Protected Overridable Sub BeforeScreen()
     End Sub
 
     Public Sub UseServices()
@@ -548,7 +557,7 @@ Public Class SeltaVelLink
         Next
     End Sub
 
-    Public Sub Dispose() Implements IDisposable.Dispose
+    Public Overridable Sub Dispose() Implements IDisposable.Dispose
         Try
             If m_host IsNot Nothing Then
                 CloseDialogs()
