@@ -217,9 +217,18 @@ namespace WmuxDALImpl {
                     }
                     result = data;
                     break;
-                // The diagnostics' site step (009 SiteDiagnosticItem) reads the configuration pages.
+                // The diagnostics' site step (009 DiagnosticDataAnalizer) reads the configuration pages under its own names
+                // (System is the unit's system there and the channel manager here).
                 case BLConsts.eMPBLInterrupts.GetConfigData:
-                    result = GetResponseDataObject(BLConsts.eMPBLInterrupts.onDataBts);
+                    var names = new Dictionary<BLConsts.eConfigPages, BLConsts.eConfigPages> {
+                        { BLConsts.eConfigPages.SystemInfo, BLConsts.eConfigPages.System }, { BLConsts.eConfigPages.System, BLConsts.eConfigPages.Channels },
+                        { BLConsts.eConfigPages.License, BLConsts.eConfigPages.Antenna }, { BLConsts.eConfigPages.Product, BLConsts.eConfigPages.EthernetManagement },
+                        { BLConsts.eConfigPages.IpParams, BLConsts.eConfigPages.IPAdress }, { BLConsts.eConfigPages.DateTime, BLConsts.eConfigPages.DateAndTime },
+                        { BLConsts.eConfigPages.EthData, BLConsts.eConfigPages.Ethernet }, { BLConsts.eConfigPages.Vlan, BLConsts.eConfigPages.VLANManagement },
+                        { BLConsts.eConfigPages.BtsGlobalData, BLConsts.eConfigPages.GlobalConfiguration }, { BLConsts.eConfigPages.QosBts, BLConsts.eConfigPages.QoSBts },
+                        { BLConsts.eConfigPages.IGMP, BLConsts.eConfigPages.Igmp } };
+                    result = ((Dictionary<BLConsts.eConfigPages, IModel>)GetResponseDataObject(BLConsts.eMPBLInterrupts.onDataBts))
+                        .ToDictionary(page => names.TryGetValue(page.Key, out var name) ? name : page.Key, page => page.Value);
                     break;
                 case BLConsts.eMPBLInterrupts.upQoSCpe:
                     result = _qosCpeData.Clone();

@@ -754,7 +754,14 @@ namespace WmuxDALImpl
 						// interrupt that started the chain.
 						if (interrupType == BLConsts.eMPBLInterrupts.eHistoryEventsData)
 						{
-							InsertQueryToQueue(QueryStages.RecentEvents, SessionId, e.BLType);
+							if (m_recentEventsCounter > 0)
+								InsertQueryToQueue(QueryStages.RecentEvents, SessionId, e.BLType);
+							else
+							{
+								// A unit without events: the empty table ends the request.
+								UpdateHistoryEvents();
+								counter = 0;
+							}
 						}
 
 						if (interrupType == BLConsts.eMPBLInterrupts.iActiveAlarms)

@@ -379,8 +379,12 @@ namespace WmuxDALImpl
                                                               _currentMonitorSite = _monitorSite;
                                                               CurrenDatatList.Clear();
                                                           }
-                                                          if (CurrenDatatList.Count == 0) CurrenDatatList.Add(RawData[0]);
-                                                          else CurrenDatatList.Insert(0, RawData[0]);
+                                                          // A unit without a current record answers an empty table: no row is added.
+                                                          if (RawData.Count > 0)
+                                                          {
+                                                              if (CurrenDatatList.Count == 0) CurrenDatatList.Add(RawData[0]);
+                                                              else CurrenDatatList.Insert(0, RawData[0]);
+                                                          }
                                                           callback.Invoke(new AsyncResponceEventArgs<ITableDataList<IPerformanceData>>(CurrenDatatList));
                                                       }
                                                       else

@@ -127,7 +127,7 @@ namespace UnitTests
             Assert.True(Bts.Support.CompressedChangeBandSupported);
 
             AsyncResponceEventArgs<IList<IBand>> read = LoginFlowTests.Answer<IList<IBand>>(done => service.GetSectorBands(devices, done));
-            service.ChangeSectorBand(devices, read.Responce[1], response => { });
+            LoginFlowTests.WithoutRunnerContext(() => service.ChangeSectorBand(devices, read.Responce[1], response => { }));
 
             Assert.Null(read.Error);
             Assert.Equal(new[] { "5.8 GHz FCC", "5.4 GHz ETSI" }, read.Responce.Select(band => band.BandId));

@@ -196,7 +196,7 @@ namespace UnitTests
                 server.Start();
                 _settings.UrlAddress = "http://127.0.0.1:" + port + "/updates?";
                 var layer = (WmuxDALImpl.CDataLayerBase)_controller.DataLayer;
-                layer.AddUpdatesToScheduler();
+                LoginFlowTests.WithoutRunnerContext(layer.AddUpdatesToScheduler);
 
                 IAsyncResult pending = server.BeginGetContext(null, null);
                 Assert.True(pending.AsyncWaitHandle.WaitOne(Wait), "posted within " + Wait + " ms");
@@ -224,7 +224,7 @@ namespace UnitTests
 
             bulk.ReadConfigurationFile(file);
             Assert.True(parsed);
-            bulk.StartConfigurating();
+            LoginFlowTests.WithoutRunnerContext(bulk.StartConfigurating);
 
             Assert.True(LoginFlowTests.Eventually(() => finished.HasValue), "configured");
             Assert.True(finished);
@@ -239,7 +239,7 @@ namespace UnitTests
         {
             var layer = (WmuxDALImpl.SectorDataLayer)_controller.DataLayer;
             IMobilitySettings collected = null;
-            layer.CollectMobilitySettings(settings => collected = settings);
+            LoginFlowTests.WithoutRunnerContext(() => layer.CollectMobilitySettings(settings => collected = settings));
             Assert.True(LoginFlowTests.Eventually(() => collected != null), "collected");
             string file = Path.GetTempFileName();
 
@@ -268,8 +268,9 @@ namespace UnitTests
         }
 
         /// <summary>
-        /// Diagnostics (009 SectorDiagnosticManager): the on-air unit gets its ten items; each selected one comes
-        /// back OK (events, alarms, spectrum and service categories under the dialogs' requests) and the report is written.
+        /// Diagnostics (009 SectorDiagnosticManager): the on-air unit gets its ten items; all ten come back OK (events,
+        /// alarms, spectrum and service categories under the dialogs' requests, the site configuration's pages under the
+        /// analysis' names; a unit without events or PM records) and the report is written.
         /// </summary>
         [Fact]
         public void DiagnosticsWritesAReport()
@@ -277,23 +278,17 @@ namespace UnitTests
             IDiagnosticManager diagnostics = ((WmuxDALImpl.CDataLayerBase)_controller.DataLayer).DiagnosticMngr;
             IDiagnosticData data = LoginFlowTests.Answer<IDiagnosticData>(done => diagnostics.CreateDiagnosticData(new ResultCallback<IDiagnosticData>(done))).Responce;
             Assert.Equal(10, data.DiagnosticItems.Count);
-            _unit.Set(MibAttributes.RecentEventsCounter, "1");
-            _unit.Set(MibAttributes.RecentEventsText + ".1", "Event 1");
-            for (int site = 1; site <= 2; site++)
-                _unit.Set(MibAttributes.PerfMonCurrent + "." + site, "0x" + new string('0', 74));
-            // Not joined: the site configuration's analysis (009 DiagnosticDataAnalizer) reads the pages under other
-            // names than the configuration dialog's (System is the unit's ISystem there, the channel manager here).
             foreach (IDiagnosticItem item in data.DiagnosticItems)
-                item.IsSelected = item.Name != "Site Configuration";
+                item.IsSelected = true;
             string file = Path.GetTempFileName();
             _settings.DiagnosticsFilePath = file;
 
-            diagnostics.StartCollectData();
+            LoginFlowTests.WithoutRunnerContext(diagnostics.StartCollectData);
 
             Assert.True(LoginFlowTests.Eventually(() => !diagnostics.IsCollectDataInProcess), "collected " + string.Join("|", data.DiagnosticItems.Select(item => item.Name + ": " + item.Status + item.Errors)));
             IEnumerable<IDiagnosticItem> selected = data.DiagnosticItems.Where(item => item.IsSelected).ToList();
             Assert.Equal(selected.Select(item => item.Name + ": OK"), selected.Select(item => item.Name + ": " + item.Status + item.Errors));
-            Assert.NotEmpty(File.ReadAllText(file));
+            Assert.Contains("Mast 3", File.ReadAllText(file)); // the site configuration's system page
             File.Delete(file);
         }
 

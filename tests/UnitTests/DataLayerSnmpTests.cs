@@ -363,6 +363,7 @@ namespace UnitTests
                 foreach (string channel in new[] { "A", "R", "G", "B" })
                     color.DefineField(channel, typeof(byte), FieldAttributes.Public);
                 color.CreateType();
+                Enum(module, "System.Windows.Visibility", "Visible", 0, "Hidden", 1, "Collapsed", 2); // 018 HssEnumsConverter (the diagnostics' HSS lines)
             }
             else
             {

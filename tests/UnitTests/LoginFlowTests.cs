@@ -140,25 +140,33 @@ namespace UnitTests
         {
             AsyncResponceEventArgs<T> answer = null;
             var answered = new ManualResetEvent(false);
-            // Without the test runner's synchronization context (the program's is WPF's dispatcher):
-            // the layers' AsyncOperations would post their periodic callbacks to the runner's few
-            // worker threads and starve it.
+            WithoutRunnerContext(() => call(e =>
+            {
+                answer = e;
+                answered.Set();
+            }));
+            Assert.True(answered.WaitOne(Wait), "answered within " + Wait + " ms");
+            return answer;
+        }
+
+        /// <summary>
+        /// A call into the layers without the test runner's synchronization context (the program's is WPF's dispatcher):
+        /// the layers' AsyncOperations would post their periodic callbacks to the runner's few worker threads and starve
+        /// it, and as they end with Post (not PostOperationCompleted), xUnit would wait after the test until they are
+        /// finalized (minutes).
+        /// </summary>
+        internal static void WithoutRunnerContext(Action call)
+        {
             SynchronizationContext runner = SynchronizationContext.Current;
             SynchronizationContext.SetSynchronizationContext(null);
             try
             {
-                call(e =>
-                {
-                    answer = e;
-                    answered.Set();
-                });
+                call();
             }
             finally
             {
                 SynchronizationContext.SetSynchronizationContext(runner);
             }
-            Assert.True(answered.WaitOne(Wait), "answered within " + Wait + " ms");
-            return answer;
         }
 
         internal static bool Eventually(Func<bool> condition)
