@@ -2165,8 +2165,10 @@ namespace WmuxCommonCS
             D = 4,
             // Names callers use: new values go on from the last; a name for a declared member takes its value.
             BTS = 5, Critical = 6, eBest = 7, eFixed = 8, eGood = 9, eHighMobility = 10, eMedium = 11, eMediumMobility = 12, ePoor = 13,
-            eSlowMobility = 14, High = 15, Level1 = 16, Level2 = 17, Level3 = 18, Level4 = 19, LevelA = 20, LevelB = 21, LevelC = 22,
-            LevelD = 23, Low = 24, Medium = eMedium, NotConnected = 25, Stop = 26, Ultra = 27
+            eSlowMobility = 14, High = C, Level1 = 16, Level2 = 17, Level3 = 18, Level4 = 19, LevelA = 20, LevelB = 21, LevelC = 22,
+            LevelD = 23,
+            // The mobility settings' levels (009 SectorDataLayer) are compared with the units' levels (1 to 4).
+            Low = A, Medium = B, NotConnected = 25, Stop = 26, Ultra = D
         }
 
         public enum MobilityTypes : int
@@ -2186,10 +2188,13 @@ namespace WmuxCommonCS
             UlcResidential = 8,
             // Names callers use: new values go on from the last; a name for a declared member takes its value.
             Bicycle = 9, Car = 10, CPEl1 = 11, CPEl2 = 12, eFixedHsu = 13, eMobile = Mobile, eNomadic = Nomadic, eRoamingHsu = 14, Fast = 15,
-            Fixed_ULC = 16, Highways = 17, Hub = 18, Hybrid39 = 19, Hybrid39_20Mhz = 20, InvalidMinorType = 21, InvalidType = 22, Master = 23,
-            MGM = 24, MobileCpeMode = 25, MOBILITY = 26, mobility = MOBILITY, MobilityType_Fixed = 27, MobilityType_Mobile = 28,
-            MobilityType_Nomadic = 29, MultiMode = 30, NOMADIC = Nomadic, Normal = 31, NotApplicable = 32, PIAA = 33, Portable = 34,
-            Professional = 35, Regular = 36, Remote = 37, Reserved = 38, ResidentialHsu = 39, RR = 40, S1SA = Mobile, S2SA = Residential, Slave = 43,
+            Fixed_ULC = 16, Highways = 17, Hub = 18, Hybrid39 = 19, Hybrid39_20Mhz = 20, InvalidMinorType = 21, InvalidType = 22, Master = Mobile,
+            MGM = 24, MobileCpeMode = 25,
+            // The upload window's two types are the mobility settings file's (009 SectorDataLayer collects Residential and Mobile),
+            // and the upload's levels structure (009 BtsUploadConfiguration) keeps them as the unit reports the registered ones.
+            MOBILITY = Mobile, mobility = MOBILITY, MobilityType_Fixed = 27, MobilityType_Mobile = 28,
+            MobilityType_Nomadic = 29, MultiMode = 30, NOMADIC = Residential, Normal = 31, NotApplicable = 32, PIAA = 33, Portable = 34,
+            Professional = 35, Regular = 36, Remote = 37, Reserved = 38, ResidentialHsu = 39, RR = 40, S1SA = Mobile, S2SA = Residential, Slave = Residential,
             Vehicular = 44, WirelessResidential = 45
         }
 

@@ -102,9 +102,11 @@ namespace WmuxCommonCS
             linkStateRestart, CMI_MESSAGES, LoadEventsLog, UpdateLinkStatus, eSendChat = GET_CHAT_DATA }
         public enum eBusinessLogicTypes { eNone, none = eNone, eNORMAL_TYPE, BLUI, eSingle, eMulti, SwuPrimaryNmsMode,
             SwuReceiveHardwareManufacturingList, MULTIPLE_ATTR_GET, SIMPLE_GET, PERIODIC_ATTR_SET, HBS, Data, SoftwareUpgrade, BLMQueryResponse,
-            BLUpdateOnce, blInit, Init, UI, SNMPGet, SNMPSet,
+            BLUpdateOnce, blInit, Init, UI, SNMPGet,
+            // The mobility upload's sets and reads (009 BtsUploadConfiguration) wait for their answers as the UI's.
+            SNMPSet = BLUI,
             // The change band's bands' details (009 BtsCommon) answer the base unit's band list request.
-            eBLT_WMUX_CLIENT = BLUI, Utility = SNMPSet + 2,
+            eBLT_WMUX_CLIENT = BLUI, Utility = SNMPGet + 3,
             // The point-to-point base unit's dialog reads (009 BtsPointToPoint's GetDataRequestSwitch).
             Configuration = BLUI, SERVICE_BL = Utility + 2,
             // The requests of the HSU's, the sync device's and the HSU-direct's dialogs (009 CCpeManagerRemote, SyncDevice, CCpeManager) wait for their answer as the UI's.
@@ -331,7 +333,9 @@ namespace WmuxCommonCS
             TypeISU = eIsu, eWave1, eAp5, eCpe, Cpe = eCpe, CPE = eCpe, TypeCPE = eCpe, eBeacon, eRdu, eRdths, eRu, GC_PROJECT_TYPE_HSU, Isu_Bts,
             DuoULC_Bts, Ulc_Bts, NotKnown, JalnoVia, UlcHsu, Unrecognized, BTS, TypeBTS = BTS, Cmts, Nvg300Hsu, Radius, EClr, bdApp, sbu,
             GC_PROJECT_TYPE_ODU, eBaseStationSW, Gss, GSS = Gss, TypeGSS = Gss, eGSS = Gss, PT_NA, PT_HALO2K, PT_NEPTUNE, PT_ORION, PT_VENUS,
-            PT_URANUS_3K, PT_URANUS, PT_SEC, HubBaseStation, BANDIT, CPE_ULC, WMUX_GSU, WMUX_ISU, MP, TypeUGS, Type2K, _2K = Type2K,
+            PT_URANUS_3K, PT_URANUS, PT_SEC,
+            // The mobility upload (009 BtsUploadConfiguration) compares 012's detection of the unit with its hub base station.
+            HubBaseStation = BTS, BANDIT = PT_SEC + 2, CPE_ULC, WMUX_GSU, WMUX_ISU, MP, TypeUGS, Type2K, _2K = Type2K,
             // 012's detection names the HSUs whose product id ends in .3 (and the maker's other ids) apart.
             TypeCPE_SLAVE = eCpe, TypeCPEt = eCpe, MANAGER = Type2K + 3, VSAT = Type2K, Satellite = TypeUGS, TDMA = MANAGER + 3, PTP, PMP, eptSingleSiteSmall, eptSingleSiteLarge, eptSingleSiteMedium, ePT7000,
             ePT9000E7_MD1_BandD, ePT9000E3, SLink, DLink, ETSI, HUBEVAL, IUEVAL, HarmonyCPE,
@@ -444,7 +448,7 @@ namespace WmuxCommonCS
             QosSyncStatus, ReadComplete,
             // The mobility upload's (009 BtsUploadConfiguration) stages, as the query catalogue (008 MpQueriesHelper) builds them.
             BTSUploadMethod = Agent, TestMethod = DetectionStage, BTSUploadMethod2 = PostAgent, BtsGetConfAllMethod = e_Init_BTS, BTSGetCurrStationMethod = MobilityStage,
-            BtsGetStationLevelMethod = eMobilityLevelsStructureStage, SetDataMethod = ReadComplete + 7, GET_REGISTERED_CPES_INIT_DATA, GET_CPE_REGISTER_CONFIG = EQS_LinksConfig,
+            BtsGetStationLevelMethod = eMobilityLevelsStructureStage, SetDataMethod = SetConfigParameters, GET_REGISTERED_CPES_INIT_DATA = ReadComplete + 8, GET_CPE_REGISTER_CONFIG = EQS_LinksConfig,
             GET_INITIAL_VALUES = e_Init_BTS, GET_COUNTER_VALUES = EQS_ChangesCounterBtsWizard, GET_CPES_VALUES = GET_REGISTERED_CPES_INIT_DATA + 4, GET_CPE_REGISTER_PARAMS,
             GET_PERFMON_THRESH, GET_REGISTERED_INDICIES, GET_MOBILITY_LEVELS_STRUCTURE, GET_CHANNEL_ADMIN_STATE,
             // The base unit's change band (009 BtsCommon): the compressed band list, then the bands' details.
@@ -589,7 +593,9 @@ namespace WmuxCommonCS
             SNMPERR_NoResponse = SNMP_TIMEOUT, ERR_ALL_QUERIES_FAILED = NOREPLY + 1, ERR_ITEM_NO_INSTANCES, CONNECTION_BROKEN, AcessToTunnelDenied, SNMP_TIMEOUT, Timeout = SNMP_TIMEOUT,
             RequestTimeout = SNMP_TIMEOUT, ZeroString, ExpectedValuesMissing, InvalidResponse,
             // The mobility upload's community check (009 BtsUploadConfiguration): the unit refuses the set of its read-only description.
-            NoCommunity = SNMP_READONLY, WrongOperationMode = InvalidResponse + 2, MacSecurityInvalid,
+            NoCommunity = SNMP_READONLY,
+            // Its detection (009 BtsUploadConfiguration.DeviceDataUpdated) of an HBS that does not answer: the adapter's timeout.
+            WrongOperationMode = SNMP_TIMEOUT, MacSecurityInvalid = InvalidResponse + 3,
             ProgramError, SNMPOperations, Response, UnknownErr }
         public enum eSavedMessages { OtaConnectDialogResult }
         public enum eScanParameterType { PLAN_PRE_TRANSITION, PLAN_POST_TRANSITION, PLAN_ALL, PLAN_LEGACY }

@@ -253,6 +253,58 @@ namespace UnitTests
         }
 
         /// <summary>
+        /// Upload mobility settings (016 UploadMobilitySettingsViewModel over 009 BtsUploadConfiguration, which ask each HBS
+        /// on port 161): the sector's settings file (no mobile HSUs) is uploaded to the window's HBS (a unit on
+        /// 127.0.0.1:161 with a registered mobile HSU): it is detected and its mobile HSU deregistered, as the file holds
+        /// none; a silent HBS (127.0.0.2:161) is marked.
+        /// </summary>
+        [Fact]
+        public void UploadMobilitySettingsReachesTheHbsAndMarksASilentOne()
+        {
+            var layer = (WmuxDALImpl.SectorDataLayer)_controller.DataLayer;
+            IMobilitySettings collected = null;
+            LoginFlowTests.WithoutRunnerContext(() => layer.CollectMobilitySettings(settings => collected = settings));
+            Assert.True(LoginFlowTests.Eventually(() => collected != null), "collected");
+            string file = Path.GetTempFileName();
+            collected.WriteToEncryptedFile(file);
+            using (var hbs = new UnitAgent(new UnitOptions { Port = 161, MibFile = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Files", "Mib.txt"), Product = "oduHBSIntegratedAntenna" }))
+            using (var silent = new System.Net.Sockets.UdpClient(new System.Net.IPEndPoint(System.Net.IPAddress.Parse("127.0.0.2"), 161)))
+            {
+                foreach (string set in new[] { "MajorAgentVersion=33", "MinorAgentversion=15", "BtsState=7", "MaxNumOfHSUs=16", "MobilitySupport=2", "MobilTypeInBts.1=3", "MobilLevelInBts.1=1" })
+                    hbs.Set(set.Split('=')[0], set.Split('=')[1]);
+                hbs.Start();
+                _settings.ReadWriteCommunity = "private";
+                PelveTro.Dialogs.ViewModels.UploadMobilitySettingsViewModel window = null;
+                LoginFlowTests.WithoutRunnerContext(() =>
+                {
+                    window = new PelveTro.Dialogs.ViewModels.UploadMobilitySettingsViewModel(new WindowKey());
+                    foreach (string ip in new[] { "127.0.0.1", "127.0.0.2" })
+                    {
+                        window.AddIpAddress = ip;
+                        window.AddCommunity = "private";
+                        window.AddCommand.Execute(null);
+                    }
+                });
+                IBtsUploadConfiguration answering = window.BtsCollection[1], quiet = window.BtsCollection[2];
+                Assert.True(LoginFlowTests.Eventually(() => answering.IsValid), "the HBS detected: " + answering.Status);
+                // The file that the window's Open reads (its file dialog is WPF).
+                window.MobilitySettings = layer.GetMobilitySettingsFromEncryptedFile(file);
+
+                LoginFlowTests.WithoutRunnerContext(() => window.StartCommand.Execute(null));
+
+                Assert.True(LoginFlowTests.Eventually(() => !window.IsBusy), "uploaded: " + answering.Status);
+                Assert.Equal(BLConsts.UploadMobilitySettingsStatus.DONE_SUCCESSFULLY, answering.Status);
+                Assert.Equal("0", window.MobilityCount);
+                Assert.Equal("0", window.NomadicCount);
+                Assert.Equal(new BLConsts.CpeOperationCmd { Operation = GlobalConsts.CpeOperation.CpeDeregistration, CpeId = "1", Parameter = 2 }.ToString(), hbs.Get(MibAttributes.ServiceCommandStr));
+                Assert.True(LoginFlowTests.Eventually(() => quiet.Status == BLConsts.UploadMobilitySettingsStatus.ErrorDuringProcess), "the silent HBS marked: " + quiet.Status);
+                Assert.False(quiet.IsValid);
+                window.Dispose();
+            }
+            File.Delete(file);
+        }
+
+        /// <summary>
         /// Estimate throughput (016 EstimateTputViewModel.OkCommand through DeviceMonitorViewModelBase.SetOperation:
         /// the command's text as the service command, then CPE_OPERATION): the unit gets the command text.
         /// </summary>

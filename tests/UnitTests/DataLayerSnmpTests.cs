@@ -341,7 +341,7 @@ namespace UnitTests
         {
             string name = new AssemblyName(e.Name).Name;
             string by = e.RequestingAssembly == null ? null : e.RequestingAssembly.GetName().Name;
-            if ((name != "PresentationCore" && name != "PresentationFramework" && name != "WindowsBase") || (by != "WmuxCommonCS" && by != "WmuxDALCommon" && by != "Caliburn.Micro" && by != "RENRELORManager" && by != "BrireNor" && by != "BraveRo"))
+            if ((name != "PresentationCore" && name != "PresentationFramework" && name != "WindowsBase") || (by != "WmuxCommonCS" && by != "WmuxDALCommon" && by != "Caliburn.Micro" && by != "RENRELORManager" && by != "BrireNor" && by != "BraveRo" && by != "PelveTro"))
                 return null;
             lock (Made)
             {
