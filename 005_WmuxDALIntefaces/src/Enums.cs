@@ -165,7 +165,8 @@ namespace WmuxDALIntefaces
         RESTORE_REMOTE,
         ResetRegisterConfigData,
         ServiceChanged,
-        UpdateRegisterConfigIndicies,
+        // The sector reads a unit's registration configuration when its machine enters Registered.
+        UpdateRegisterConfigIndicies = RegisteredOn,
         // Members 016 names (their own values, after the device values).
         CLOSE_IDU_EVENT = 1000,
         CPE_OP_EVENT = 1001,

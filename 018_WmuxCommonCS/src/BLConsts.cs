@@ -2291,7 +2291,7 @@ namespace WmuxCommonCS
             RegisteredAndPassive = 99, RegisteredPassive = registeredPassive, RegisteredRecovery = 100, RegisteredReset = 101,
             RegisteredResuming = 102, RegisteredSuspending = 103, REGISTRATION = 104, RegistrationInProcess = 105, RegistrationPassive = 106,
             RegNotPermitted = 107, Relinking = 108, REREGISTERED = 109, RestaringRf = 110, RF_SWEEP = 111, RfOff = 112, SCAN = 113,
-            ScanOrLinkUp = 114, Service = 115, ServiceDown = 116, ServiceOff = 117, ServiceUp = 118, Shutdown = 119, STATE_ACTIVATED = 120,
+            ScanOrLinkUp = 114, Service = registered, ServiceDown = 116, ServiceOff = 117, ServiceUp = 118, Shutdown = 119, STATE_ACTIVATED = 120,
             StgRegistered = 121, stHBS_IN_SERVICE = registered, stINITIALIZING = 123, stProvisioning = 124, stProvisioningFault = 125,
             Suspended = 126, SYNCH_START = 127, TDM_NO_REGIS = 128, TDM_RESET = 129, TestingRegistered = 130, TX_ON = 131, UnderReset = 132,
             UNREGISTERED = unregistered, Unregistered = unregistered, Up = eUp, WAIT_BTS_DATA = 133, WAIT_CPE_DATA = 134

@@ -432,7 +432,7 @@ namespace WmuxCommonCS
             LicensesTable = eUpdateCommonValuesFromMp + 2, UlcSwuMetadata, UlcSwuError, ServiceCategoryInitData, ServiceCategoryData, daServiceCategoriesData = ServiceCategoryData, ComboChangeChannelAdminState, LicensesTablePre,
             BtsChangesCounterRemote, daLinkQualityDetectionHsuData,
             daServiceCategoriesAdvancedData, daUtilizationMonitorInit, daAtpcMonitor,
-            bts_register_only, cpe_static, ModificationReset, InitAlignment, InterfacesTableQuery = InterfacesTable, LicencesIndicesQuery = LicensesTablePre, LicencesTable = LicensesTable, SysUpTimeQuery = eQS_UPDATE_UPTIME_FOR_SWU_BACKUP_RESTORE,
+            bts_register_only, cpe_static = CpeRegisterConfig, ModificationReset = bts_register_only + 2, InitAlignment, InterfacesTableQuery = InterfacesTable, LicencesIndicesQuery = LicensesTablePre, LicencesTable = LicensesTable, SysUpTimeQuery = eQS_UPDATE_UPTIME_FOR_SWU_BACKUP_RESTORE,
             RadiusAthenticationAccessResponse = InitAlignment + 4, RadiusSessionKeepAlive, ComboBandsValidation,
             ComboFreqIdSubBandsData, NumSpectrumChannels = SpectrumNumberOfChannels, SpectrumViewPre = SpectrumViewPreData, SpectrumView = SpectrumViewData, MinMaxSpectrumChannels = ComboFreqIdSubBandsData + 4, CookieUpdate, CloudLogin, ConfigurationMonitor = CONFIG_MONITOR,
             eConfigurationMonitor = ConfigurationMonitor, RemoteConfigurationMonitor = CloudLogin + 2, wm_BpmpMpP2pGetHubInfo = e_Init_BTS, wm_BpmpMpBasicLinkStatisticGet = EQS_ChangesCounterBtsWizard, wm_BpmpMpOduSetFreqGet = BandDetails,
@@ -448,8 +448,8 @@ namespace WmuxCommonCS
             QosSyncStatus, ReadComplete,
             // The mobility upload's (009 BtsUploadConfiguration) stages, as the query catalogue (008 MpQueriesHelper) builds them.
             BTSUploadMethod = Agent, TestMethod = DetectionStage, BTSUploadMethod2 = PostAgent, BtsGetConfAllMethod = e_Init_BTS, BTSGetCurrStationMethod = MobilityStage,
-            BtsGetStationLevelMethod = eMobilityLevelsStructureStage, SetDataMethod = SetConfigParameters, GET_REGISTERED_CPES_INIT_DATA = ReadComplete + 8, GET_CPE_REGISTER_CONFIG = EQS_LinksConfig,
-            GET_INITIAL_VALUES = e_Init_BTS, GET_COUNTER_VALUES = EQS_ChangesCounterBtsWizard, GET_CPES_VALUES = GET_REGISTERED_CPES_INIT_DATA + 4, GET_CPE_REGISTER_PARAMS,
+            BtsGetStationLevelMethod = eMobilityLevelsStructureStage, SetDataMethod = SetConfigParameters, GET_REGISTERED_CPES_INIT_DATA = CpeRegisterConfig, GET_CPE_REGISTER_CONFIG = EQS_LinksConfig,
+            GET_INITIAL_VALUES = e_Init_BTS, GET_COUNTER_VALUES = EQS_ChangesCounterBtsWizard, GET_CPES_VALUES = ReadComplete + 12, GET_CPE_REGISTER_PARAMS,
             GET_PERFMON_THRESH, GET_REGISTERED_INDICIES, GET_MOBILITY_LEVELS_STRUCTURE, GET_CHANNEL_ADMIN_STATE,
             // The base unit's change band (009 BtsCommon): the compressed band list, then the bands' details.
             GET_CHANGE_BAND_INDEXES_LIST = eQS_GET_COMPRESSED_BAND, GET_CHANGE_BAND_DETAILS = eQS_GET_COMBO_FREQ_BAND_ID, GET_EXTEND_BAND_DATA = GET_CHANNEL_ADMIN_STATE + 3, GET_CPE_INCOMING_CONFIRMATION, HssMonitorInfo, FrequencyInfo, ChannelInfo, ChannelInfo2,
@@ -468,7 +468,7 @@ namespace WmuxCommonCS
             PreHssAssociatedHscNumberQuery = Monitor, eRemoteInitStage = Init_DeviceRemote, eRemoteDataStage = PtpRemoteData,
             eConfig = ChangesCounterLinkQuery, eQos = StartBTSMonitor + 5,
             eJsonConfig, eQST_CHECK_TX, stGeneric, stBasicBroadcast, stMpCpeMgmtGeneric, stMpToBtsDiffParams = EQS_LinksConfig,
-            stMpCpeRegsiterConfig = stMpCpeMgmtGeneric + 2, Changes, SwuGetUlcStatus, SwuGetUlcError, SwuGetUlcMetadata,
+            stMpCpeRegsiterConfig = CpeRegisterConfig, Changes = stMpCpeMgmtGeneric + 3, SwuGetUlcStatus, SwuGetUlcError, SwuGetUlcMetadata,
             PerffMonCurr = PerfMon_CurrentData, PerffMonInt = PerfMon_IntervalData, PerffMonHist = PerfMon_DayData,
             PerffMonCompressed = PerfMon_CurrentData, PreSiteConfigValues = BtsWizardConfiguration, AlarmsGet = SwuGetUlcMetadata + 1, Keepalive, eSTATICVARIABLES, NA, NetStatusNextGet, NextScannedNetworkTableGet,
             NextPPPTunnelInfoTableGet, PerformanceTableGet, WinTraxDataExtenderNextGet, WinTraxDataMonitoringNextGet, Unknown, oduGetQosData = GET_QOS_DATA,

@@ -238,6 +238,13 @@ namespace UnitTests
         public void MobilitySettingsSaveAndReadBack()
         {
             var layer = (WmuxDALImpl.SectorDataLayer)_controller.DataLayer;
+            // A mobile HSU at level 2 links (unregistered), then registers: the sector reads its registration configuration.
+            foreach (string set in new[] { "MobilitySupport=2", "CpeNumberOfTs.1=2", "MobilTypeInBts.1=3", "MobilLevelInBts.1=2", "MirDownLink.1=7000", "MirUpLink.1=3000" })
+                _unit.Set(set.Split('=')[0], set.Split('=')[1]);
+            RegisterAnHsu(BLConsts.eCpeStates.unregistered);
+            Assert.True(LoginFlowTests.Eventually(() => _controller.Sector.Cpes.Count == 1), "the HSU linked");
+            RegisterAnHsu();
+            Assert.True(LoginFlowTests.Eventually(() => _controller.Sector.Cpes[0].MobilityLevel == BLConsts.MobilityLevels.B), "the HSU's mobility read: " + _controller.Sector.Cpes[0].MobilityType);
             IMobilitySettings collected = null;
             LoginFlowTests.WithoutRunnerContext(() => layer.CollectMobilitySettings(settings => collected = settings));
             Assert.True(LoginFlowTests.Eventually(() => collected != null), "collected");

@@ -126,14 +126,14 @@ namespace UnitTests
         }
 
         /// <summary>One HSU registered on the unit, under session 11, as in RestrictionTableListsTheRegisteredHsusPorts.</summary>
-        private void RegisterAnHsu()
+        private void RegisterAnHsu(BLConsts.eCpeStates state = BLConsts.eCpeStates.registered)
         {
             var record = new byte[84];
             record[16] = 7;
             record[22] = 1; // one link
             _unit.Set("BtsMonitorComp", "0x" + System.BitConverter.ToString(record).Replace("-", string.Empty));
             var row = new byte[62];
-            row[0] = (byte)BLConsts.eCpeStates.registered;
+            row[0] = (byte)state;
             row[5] = 11; // session id
             row[35] = 1; // HSU id
             _unit.Set("LinksMonitorComp.1", "0x" + System.BitConverter.ToString(row).Replace("-", string.Empty));
