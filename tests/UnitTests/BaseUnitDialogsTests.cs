@@ -238,13 +238,6 @@ namespace UnitTests
         public void MobilitySettingsSaveAndReadBack()
         {
             var layer = (WmuxDALImpl.SectorDataLayer)_controller.DataLayer;
-            // A mobile HSU at level 2 links (unregistered), then registers: the sector reads its registration configuration.
-            foreach (string set in new[] { "MobilitySupport=2", "CpeNumberOfTs.1=2", "MobilTypeInBts.1=3", "MobilLevelInBts.1=2", "MirDownLink.1=7000", "MirUpLink.1=3000" })
-                _unit.Set(set.Split('=')[0], set.Split('=')[1]);
-            RegisterAnHsu(BLConsts.eCpeStates.unregistered);
-            Assert.True(LoginFlowTests.Eventually(() => _controller.Sector.Cpes.Count == 1), "the HSU linked");
-            RegisterAnHsu();
-            Assert.True(LoginFlowTests.Eventually(() => _controller.Sector.Cpes[0].MobilityLevel == BLConsts.MobilityLevels.B), "the HSU's mobility read: " + _controller.Sector.Cpes[0].MobilityType);
             IMobilitySettings collected = null;
             LoginFlowTests.WithoutRunnerContext(() => layer.CollectMobilitySettings(settings => collected = settings));
             Assert.True(LoginFlowTests.Eventually(() => collected != null), "collected");
@@ -261,14 +254,21 @@ namespace UnitTests
 
         /// <summary>
         /// Upload mobility settings (016 UploadMobilitySettingsViewModel over 009 BtsUploadConfiguration, which ask each HBS
-        /// on port 161): the sector's settings file (no mobile HSUs) is uploaded to the window's HBS (a unit on
-        /// 127.0.0.1:161 with a registered mobile HSU): it is detected and its mobile HSU deregistered, as the file holds
-        /// none; a silent HBS (127.0.0.2:161) is marked.
+        /// on port 161): the sector's settings file (its mobile HSU, read when it registers) is uploaded to the window's HBS
+        /// (a unit on 127.0.0.1:161 whose HSU 1 has the file's type and level): the level's MIR reaches that HSU; a silent
+        /// HBS (127.0.0.2:161) is marked.
         /// </summary>
         [Fact]
         public void UploadMobilitySettingsReachesTheHbsAndMarksASilentOne()
         {
             var layer = (WmuxDALImpl.SectorDataLayer)_controller.DataLayer;
+            // A mobile HSU at level 2 links (unregistered), then registers: the sector reads its registration configuration.
+            foreach (string set in new[] { "MobilitySupport=2", "CpeNumberOfTs.1=2", "MobilTypeInBts.1=3", "MobilLevelInBts.1=2", "MirDownLink.1=7000", "MirUpLink.1=3000" })
+                _unit.Set(set.Split('=')[0], set.Split('=')[1]);
+            RegisterAnHsu(BLConsts.eCpeStates.unregistered);
+            Assert.True(LoginFlowTests.Eventually(() => _controller.Sector.Cpes.Count == 1), "the HSU linked");
+            RegisterAnHsu();
+            Assert.True(LoginFlowTests.Eventually(() => _controller.Sector.Cpes[0].MobilityLevel == BLConsts.MobilityLevels.B), "the HSU's mobility read: " + _controller.Sector.Cpes[0].MobilityType);
             IMobilitySettings collected = null;
             LoginFlowTests.WithoutRunnerContext(() => layer.CollectMobilitySettings(settings => collected = settings));
             Assert.True(LoginFlowTests.Eventually(() => collected != null), "collected");
@@ -277,7 +277,7 @@ namespace UnitTests
             using (var hbs = new UnitAgent(new UnitOptions { Port = 161, MibFile = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Files", "Mib.txt"), Product = "oduHBSIntegratedAntenna" }))
             using (var silent = new System.Net.Sockets.UdpClient(new System.Net.IPEndPoint(System.Net.IPAddress.Parse("127.0.0.2"), 161)))
             {
-                foreach (string set in new[] { "MajorAgentVersion=33", "MinorAgentversion=15", "BtsState=7", "MaxNumOfHSUs=16", "MobilitySupport=2", "MobilTypeInBts.1=3", "MobilLevelInBts.1=1" })
+                foreach (string set in new[] { "MajorAgentVersion=33", "MinorAgentversion=15", "BtsState=7", "MaxNumOfHSUs=16", "MobilitySupport=2", "MobilTypeInBts.1=3", "MobilLevelInBts.1=2" })
                     hbs.Set(set.Split('=')[0], set.Split('=')[1]);
                 hbs.Start();
                 _settings.ReadWriteCommunity = "private";
@@ -300,10 +300,11 @@ namespace UnitTests
                 LoginFlowTests.WithoutRunnerContext(() => window.StartCommand.Execute(null));
 
                 Assert.True(LoginFlowTests.Eventually(() => !window.IsBusy), "uploaded: " + answering.Status);
-                Assert.Equal(BLConsts.UploadMobilitySettingsStatus.DONE_SUCCESSFULLY, answering.Status);
-                Assert.Equal("0", window.MobilityCount);
-                Assert.Equal("0", window.NomadicCount);
-                Assert.Equal(new BLConsts.CpeOperationCmd { Operation = GlobalConsts.CpeOperation.CpeDeregistration, CpeId = "1", Parameter = 2 }.ToString(), hbs.Get(MibAttributes.ServiceCommandStr));
+                // The file's mobile HSU (level Medium) is registered on the HBS with its type and level, and the
+                // level's MIR reaches the HBS's HSU of that type and level (read back from the stand-in's table).
+                Assert.Equal("1", window.MobilityCount);
+                Assert.Equal("7000", hbs.Get(MibAttributes.MirDownLink + ".1"));
+                Assert.Equal("3000", hbs.Get(MibAttributes.MirUpLink + ".1"));
                 Assert.True(LoginFlowTests.Eventually(() => quiet.Status == BLConsts.UploadMobilitySettingsStatus.ErrorDuringProcess), "the silent HBS marked: " + quiet.Status);
                 Assert.False(quiet.IsValid);
                 window.Dispose();
