@@ -196,7 +196,7 @@ namespace UnitTests
                 server.Start();
                 _settings.UrlAddress = "http://127.0.0.1:" + port + "/updates?";
                 var layer = (WmuxDALImpl.CDataLayerBase)_controller.DataLayer;
-                layer.AddUpdatesToScheduler();
+                LoginFlowTests.WithoutRunnerContext(layer.AddUpdatesToScheduler);
 
                 IAsyncResult pending = server.BeginGetContext(null, null);
                 Assert.True(pending.AsyncWaitHandle.WaitOne(Wait), "posted within " + Wait + " ms");
@@ -224,7 +224,7 @@ namespace UnitTests
 
             bulk.ReadConfigurationFile(file);
             Assert.True(parsed);
-            bulk.StartConfigurating();
+            LoginFlowTests.WithoutRunnerContext(bulk.StartConfigurating);
 
             Assert.True(LoginFlowTests.Eventually(() => finished.HasValue), "configured");
             Assert.True(finished);
@@ -239,7 +239,7 @@ namespace UnitTests
         {
             var layer = (WmuxDALImpl.SectorDataLayer)_controller.DataLayer;
             IMobilitySettings collected = null;
-            layer.CollectMobilitySettings(settings => collected = settings);
+            LoginFlowTests.WithoutRunnerContext(() => layer.CollectMobilitySettings(settings => collected = settings));
             Assert.True(LoginFlowTests.Eventually(() => collected != null), "collected");
             string file = Path.GetTempFileName();
 
@@ -249,6 +249,66 @@ namespace UnitTests
             Assert.Equal(33, read.MajorAgentVersion);
             Assert.Equal(4, read.MobilityTypeSettings[BLConsts.MobilityTypes.Residential].Count);
             Assert.Equal(4, read.MobilityTypeSettings[BLConsts.MobilityTypes.Mobile].Count);
+            File.Delete(file);
+        }
+
+        /// <summary>
+        /// Upload mobility settings (016 UploadMobilitySettingsViewModel over 009 BtsUploadConfiguration, which ask each HBS
+        /// on port 161): the sector's settings file (its mobile HSU, read when it registers) is uploaded to the window's HBS
+        /// (a unit on 127.0.0.1:161 whose HSU 1 has the file's type and level): the level's MIR reaches that HSU; a silent
+        /// HBS (127.0.0.2:161) is marked.
+        /// </summary>
+        [Fact]
+        public void UploadMobilitySettingsReachesTheHbsAndMarksASilentOne()
+        {
+            var layer = (WmuxDALImpl.SectorDataLayer)_controller.DataLayer;
+            // A mobile HSU at level 2 links (unregistered), then registers: the sector reads its registration configuration.
+            foreach (string set in new[] { "MobilitySupport=2", "CpeNumberOfTs.1=2", "MobilTypeInBts.1=3", "MobilLevelInBts.1=2", "MirDownLink.1=7000", "MirUpLink.1=3000" })
+                _unit.Set(set.Split('=')[0], set.Split('=')[1]);
+            RegisterAnHsu(BLConsts.eCpeStates.unregistered);
+            Assert.True(LoginFlowTests.Eventually(() => _controller.Sector.Cpes.Count == 1), "the HSU linked");
+            RegisterAnHsu();
+            Assert.True(LoginFlowTests.Eventually(() => _controller.Sector.Cpes[0].MobilityLevel == BLConsts.MobilityLevels.B), "the HSU's mobility read: " + _controller.Sector.Cpes[0].MobilityType);
+            IMobilitySettings collected = null;
+            LoginFlowTests.WithoutRunnerContext(() => layer.CollectMobilitySettings(settings => collected = settings));
+            Assert.True(LoginFlowTests.Eventually(() => collected != null), "collected");
+            string file = Path.GetTempFileName();
+            collected.WriteToEncryptedFile(file);
+            using (var hbs = new UnitAgent(new UnitOptions { Port = 161, MibFile = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Files", "Mib.txt"), Product = "oduHBSIntegratedAntenna" }))
+            using (var silent = new System.Net.Sockets.UdpClient(new System.Net.IPEndPoint(System.Net.IPAddress.Parse("127.0.0.2"), 161)))
+            {
+                foreach (string set in new[] { "MajorAgentVersion=33", "MinorAgentversion=15", "BtsState=7", "MaxNumOfHSUs=16", "MobilitySupport=2", "MobilTypeInBts.1=3", "MobilLevelInBts.1=2" })
+                    hbs.Set(set.Split('=')[0], set.Split('=')[1]);
+                hbs.Start();
+                _settings.ReadWriteCommunity = "private";
+                PelveTro.Dialogs.ViewModels.UploadMobilitySettingsViewModel window = null;
+                LoginFlowTests.WithoutRunnerContext(() =>
+                {
+                    window = new PelveTro.Dialogs.ViewModels.UploadMobilitySettingsViewModel(new WindowKey());
+                    foreach (string ip in new[] { "127.0.0.1", "127.0.0.2" })
+                    {
+                        window.AddIpAddress = ip;
+                        window.AddCommunity = "private";
+                        window.AddCommand.Execute(null);
+                    }
+                });
+                IBtsUploadConfiguration answering = window.BtsCollection[1], quiet = window.BtsCollection[2];
+                Assert.True(LoginFlowTests.Eventually(() => answering.IsValid), "the HBS detected: " + answering.Status);
+                // The file that the window's Open reads (its file dialog is WPF).
+                window.MobilitySettings = layer.GetMobilitySettingsFromEncryptedFile(file);
+
+                LoginFlowTests.WithoutRunnerContext(() => window.StartCommand.Execute(null));
+
+                Assert.True(LoginFlowTests.Eventually(() => !window.IsBusy), "uploaded: " + answering.Status);
+                // The file's mobile HSU (level Medium) is registered on the HBS with its type and level, and the
+                // level's MIR reaches the HBS's HSU of that type and level (read back from the stand-in's table).
+                Assert.Equal("1", window.MobilityCount);
+                Assert.Equal("7000", hbs.Get(MibAttributes.MirDownLink + ".1"));
+                Assert.Equal("3000", hbs.Get(MibAttributes.MirUpLink + ".1"));
+                Assert.True(LoginFlowTests.Eventually(() => quiet.Status == BLConsts.UploadMobilitySettingsStatus.ErrorDuringProcess), "the silent HBS marked: " + quiet.Status);
+                Assert.False(quiet.IsValid);
+                window.Dispose();
+            }
             File.Delete(file);
         }
 
@@ -268,8 +328,9 @@ namespace UnitTests
         }
 
         /// <summary>
-        /// Diagnostics (009 SectorDiagnosticManager): the on-air unit gets its ten items; each selected one comes
-        /// back OK (events, alarms, spectrum and service categories under the dialogs' requests) and the report is written.
+        /// Diagnostics (009 SectorDiagnosticManager): the on-air unit gets its ten items; all ten come back OK (events,
+        /// alarms, spectrum and service categories under the dialogs' requests, the site configuration's pages under the
+        /// analysis' names; a unit without events or PM records) and the report is written.
         /// </summary>
         [Fact]
         public void DiagnosticsWritesAReport()
@@ -277,23 +338,17 @@ namespace UnitTests
             IDiagnosticManager diagnostics = ((WmuxDALImpl.CDataLayerBase)_controller.DataLayer).DiagnosticMngr;
             IDiagnosticData data = LoginFlowTests.Answer<IDiagnosticData>(done => diagnostics.CreateDiagnosticData(new ResultCallback<IDiagnosticData>(done))).Responce;
             Assert.Equal(10, data.DiagnosticItems.Count);
-            _unit.Set(MibAttributes.RecentEventsCounter, "1");
-            _unit.Set(MibAttributes.RecentEventsText + ".1", "Event 1");
-            for (int site = 1; site <= 2; site++)
-                _unit.Set(MibAttributes.PerfMonCurrent + "." + site, "0x" + new string('0', 74));
-            // Not joined: the site configuration's analysis (009 DiagnosticDataAnalizer) reads the pages under other
-            // names than the configuration dialog's (System is the unit's ISystem there, the channel manager here).
             foreach (IDiagnosticItem item in data.DiagnosticItems)
-                item.IsSelected = item.Name != "Site Configuration";
+                item.IsSelected = true;
             string file = Path.GetTempFileName();
             _settings.DiagnosticsFilePath = file;
 
-            diagnostics.StartCollectData();
+            LoginFlowTests.WithoutRunnerContext(diagnostics.StartCollectData);
 
             Assert.True(LoginFlowTests.Eventually(() => !diagnostics.IsCollectDataInProcess), "collected " + string.Join("|", data.DiagnosticItems.Select(item => item.Name + ": " + item.Status + item.Errors)));
             IEnumerable<IDiagnosticItem> selected = data.DiagnosticItems.Where(item => item.IsSelected).ToList();
             Assert.Equal(selected.Select(item => item.Name + ": OK"), selected.Select(item => item.Name + ": " + item.Status + item.Errors));
-            Assert.NotEmpty(File.ReadAllText(file));
+            Assert.Contains("Mast 3", File.ReadAllText(file)); // the site configuration's system page
             File.Delete(file);
         }
 

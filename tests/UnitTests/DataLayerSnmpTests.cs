@@ -341,7 +341,7 @@ namespace UnitTests
         {
             string name = new AssemblyName(e.Name).Name;
             string by = e.RequestingAssembly == null ? null : e.RequestingAssembly.GetName().Name;
-            if ((name != "PresentationCore" && name != "PresentationFramework" && name != "WindowsBase") || (by != "WmuxCommonCS" && by != "WmuxDALCommon" && by != "Caliburn.Micro" && by != "RENRELORManager" && by != "BrireNor" && by != "BraveRo"))
+            if ((name != "PresentationCore" && name != "PresentationFramework" && name != "WindowsBase") || (by != "WmuxCommonCS" && by != "WmuxDALCommon" && by != "Caliburn.Micro" && by != "RENRELORManager" && by != "BrireNor" && by != "BraveRo" && by != "PelveTro"))
                 return null;
             lock (Made)
             {
@@ -363,6 +363,7 @@ namespace UnitTests
                 foreach (string channel in new[] { "A", "R", "G", "B" })
                     color.DefineField(channel, typeof(byte), FieldAttributes.Public);
                 color.CreateType();
+                Enum(module, "System.Windows.Visibility", "Visible", 0, "Hidden", 1, "Collapsed", 2); // 018 HssEnumsConverter (the diagnostics' HSS lines)
             }
             else
             {
