@@ -48,14 +48,20 @@ Public Class LinkSeries1000Tests
     ''' <summary>The performance monitor's Get shows the unit's interface rows (the remote site reports slave).</summary>
     <Fact>
     Public Sub PerformanceMonitorShowsTheUnitsInterfaces()
-        Assert.True(m_link.WaitFor(Function() Link.MasterSiteReflector IsNot Nothing, 60), "the link's master site known")
-        Dim monitor As frmPerformanceMonitor1000 = m_link.OpenFromMenu(Of frmPerformanceMonitor1000)(Function() LinkSeries2000Tests.Member(Of ToolStripMenuItem)(m_link.Screen, "mnuToolsPM"))
+        ' The unit is the link's master and its far end the slave (1 = master).
+        m_link.Unit.Set("winlink1000OduAirMstrSlv", "1")
+        m_link.Unit.SetRemote("winlink1000OduAirMstrSlv", "2")
+        Dim monitor As frmPerformanceMonitor1000 = Nothing
         Try
+            Assert.True(m_link.WaitFor(Function() Link.MasterSiteReflector Is Link.LocalSiteReflector, 60), "the link's master site known")
+            monitor = m_link.OpenFromMenu(Of frmPerformanceMonitor1000)(Function() LinkSeries2000Tests.Member(Of ToolStripMenuItem)(m_link.Screen, "mnuToolsPM"))
             Assert.True(m_link.WaitFor(Function() monitor.tbbUpload.Enabled AndAlso monitor.tvwInterface.Nodes.Count > 0, 60), "Get enabled on the unit's interfaces")
             m_link.Post(Sub() monitor.mnuFileUpload.PerformClick())
             Assert.True(m_link.WaitFor(Function() monitor.LvwPM.Items.Count > 0, 60), String.Join(" | ", m_link.Messages))
         Finally
             m_link.CloseDialogs()
+            m_link.Unit.Set("winlink1000OduAirMstrSlv", "0")
+            m_link.Unit.SetRemote("winlink1000OduAirMstrSlv", "0")
         End Try
     End Sub
 
@@ -262,12 +268,6 @@ Public NotInheritable Class SeltaVelLink2000
                    "winlink1000OduAirSpectrumChannelCompressed.2=0x000016760200000000ABABABABABAB0100000000010000000001",
                    "winlink1000OduAgnLastEventsNumber=1", "winlink1000OduAgnLastEventsText.1=Link established")
     End Sub
-
-    Protected Overrides ReadOnly Property FarEndSlave As Boolean
-        Get
-            Return False
-        End Get
-    End Property
 End Class
 
 <CollectionDefinition("SeltaVel link 2000")>
@@ -302,6 +302,12 @@ Public NotInheritable Class SeltaVelLinkGss
     Public Sub New()
         MyBase.New("oduGSUExternalAntenna", "20", "97", "127.0.0.1", "winlink1000OduAirHssNumSatellites=7")
     End Sub
+
+    Protected Overrides ReadOnly Property FarEndSlave As Boolean
+        Get
+            Return True
+        End Get
+    End Property
 End Class
 
 <CollectionDefinition("SeltaVel link GSS")>

@@ -364,12 +364,13 @@ Public Class SeltaVelLink
         Start(product, version, minorVersion, address, unitValues)
     End Sub
 
-    ''' <summary>Whether the far end is the slave. The 2000 link's two ends keep one role: its loopback test
-    ''' needs the local site's active service and loopback table, which 019 reads there only while the master
-    ''' changes (with one master it reads one of them; not joined).</summary>
+    ''' <summary>Whether the unit is master and its far end the slave from the start (the GSS link). The 1000 and
+    ''' 2000 links keep their two ends in one role, as their tests were written (the 2000 loopback test reads the
+    ''' local site's active service and loopback table only while the master changes; not joined); the 1000
+    ''' performance monitor test gives the far end the other role itself.</summary>
     Protected Overridable ReadOnly Property FarEndSlave As Boolean
         Get
-            Return True
+            Return False
         End Get
     End Property
 
