@@ -68,17 +68,24 @@ Public Class LinkSeries1000Tests
     ''' <summary>Get Diagnostics (opened as frmMDI opens it) writes its file with both sites' configuration.</summary>
     <Fact>
     Public Sub DiagnosticsWritesTheSitesData()
-        Dim diagnostics As frmGetDiagnostics = m_link.OpenFromMenu(Of frmGetDiagnostics)(Function() LinkSeries2000Tests.Member(Of ToolStripMenuItem)(m_link.Screen, "mnuHelpInfo"))
+        ' The unit is the link's master and its far end the slave, so that both sites are read as one link's.
+        m_link.Unit.Set("winlink1000OduAirMstrSlv", "1")
+        m_link.Unit.SetRemote("winlink1000OduAirMstrSlv", "2")
         Dim file As String = Path.Combine(Path.GetTempPath(), "link1000.diagnostics.txt")
-        IO.File.Delete(file)
-        Dim rows As ListView = LinkSeries2000Tests.Member(Of ListView)(diagnostics, "lvwCollect")
-        m_link.Ui(Sub() LinkSeries2000Tests.Member(Of TextBox)(diagnostics, "lblFilePath").Text = file)
-        m_link.Post(Sub() LinkSeries2000Tests.Member(Of ToolStripButton)(diagnostics, "tbbUpload").PerformClick())
+        Dim rows As ListView = Nothing
         Try
-            Assert.True(m_link.WaitFor(Function() IO.File.Exists(file), 120), m_link.Ui(Function() String.Join(" | ", rows.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text & ": " & i.SubItems(2).Text))))
-            Assert.Contains("Unit One", IO.File.ReadAllText(file))
+            Assert.True(m_link.WaitFor(Function() Link.MasterSiteReflector Is Link.LocalSiteReflector, 60), "the link's master site known")
+            Dim diagnostics As frmGetDiagnostics = m_link.OpenFromMenu(Of frmGetDiagnostics)(Function() LinkSeries2000Tests.Member(Of ToolStripMenuItem)(m_link.Screen, "mnuHelpInfo"))
+            IO.File.Delete(file)
+            rows = LinkSeries2000Tests.Member(Of ListView)(diagnostics, "lvwCollect")
+            m_link.Ui(Sub() LinkSeries2000Tests.Member(Of TextBox)(diagnostics, "lblFilePath").Text = file)
+            m_link.Post(Sub() LinkSeries2000Tests.Member(Of ToolStripButton)(diagnostics, "tbbUpload").PerformClick())
+            ' The file is created, then written: its content is waited for.
+            Assert.True(m_link.WaitFor(Function() IO.File.Exists(file) AndAlso IO.File.ReadAllText(file).Contains("Unit One"), 120), m_link.Ui(Function() String.Join(" | ", rows.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text & ": " & i.SubItems(2).Text))))
         Finally
             m_link.CloseDialogs()
+            m_link.Unit.Set("winlink1000OduAirMstrSlv", "0")
+            m_link.Unit.SetRemote("winlink1000OduAirMstrSlv", "0")
         End Try
     End Sub
 End Class
