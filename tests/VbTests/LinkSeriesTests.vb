@@ -48,40 +48,39 @@ Public Class LinkSeries1000Tests
     ''' <summary>The performance monitor's Get shows the unit's interface rows (the remote site reports slave).</summary>
     <Fact>
     Public Sub PerformanceMonitorShowsTheUnitsInterfaces()
-        ' The unit is the link's master and its far end the slave (1 = master).
-        m_link.Unit.Set("winlink1000OduAirMstrSlv", "1")
-        m_link.Unit.SetRemote("winlink1000OduAirMstrSlv", "2")
-        Dim monitor As frmPerformanceMonitor1000 = Nothing
-        Try
-            Assert.True(m_link.WaitFor(Function() Link.MasterSiteReflector Is Link.LocalSiteReflector, 60), "the link's master site known")
-            monitor = m_link.OpenFromMenu(Of frmPerformanceMonitor1000)(Function() LinkSeries2000Tests.Member(Of ToolStripMenuItem)(m_link.Screen, "mnuToolsPM"))
-            Assert.True(m_link.WaitFor(Function() monitor.tbbUpload.Enabled AndAlso monitor.tvwInterface.Nodes.Count > 0, 60), "Get enabled on the unit's interfaces")
-            m_link.Post(Sub() monitor.mnuFileUpload.PerformClick())
-            Assert.True(m_link.WaitFor(Function() monitor.LvwPM.Items.Count > 0, 60), String.Join(" | ", m_link.Messages))
-        Finally
-            m_link.CloseDialogs()
-            m_link.Unit.Set("winlink1000OduAirMstrSlv", "0")
-            m_link.Unit.SetRemote("winlink1000OduAirMstrSlv", "0")
-        End Try
+        AsMasterWithSlaveFarEnd(
+            Sub()
+                Dim monitor As frmPerformanceMonitor1000 = m_link.OpenFromMenu(Of frmPerformanceMonitor1000)(Function() LinkSeries2000Tests.Member(Of ToolStripMenuItem)(m_link.Screen, "mnuToolsPM"))
+                Assert.True(m_link.WaitFor(Function() monitor.tbbUpload.Enabled AndAlso monitor.tvwInterface.Nodes.Count > 0, 60), "Get enabled on the unit's interfaces")
+                m_link.Post(Sub() monitor.mnuFileUpload.PerformClick())
+                Assert.True(m_link.WaitFor(Function() monitor.LvwPM.Items.Count > 0, 60), String.Join(" | ", m_link.Messages))
+            End Sub)
     End Sub
 
     ''' <summary>Get Diagnostics (opened as frmMDI opens it) writes its file with both sites' configuration.</summary>
     <Fact>
     Public Sub DiagnosticsWritesTheSitesData()
-        ' The unit is the link's master and its far end the slave, so that both sites are read as one link's.
+        AsMasterWithSlaveFarEnd(
+            Sub()
+                Dim file As String = Path.Combine(Path.GetTempPath(), "link1000.diagnostics.txt")
+                Dim diagnostics As frmGetDiagnostics = m_link.OpenFromMenu(Of frmGetDiagnostics)(Function() LinkSeries2000Tests.Member(Of ToolStripMenuItem)(m_link.Screen, "mnuHelpInfo"))
+                IO.File.Delete(file)
+                Dim rows As ListView = LinkSeries2000Tests.Member(Of ListView)(diagnostics, "lvwCollect")
+                m_link.Ui(Sub() LinkSeries2000Tests.Member(Of TextBox)(diagnostics, "lblFilePath").Text = file)
+                m_link.Post(Sub() LinkSeries2000Tests.Member(Of ToolStripButton)(diagnostics, "tbbUpload").PerformClick())
+                ' The file is created, then written: its content is waited for.
+                Assert.True(m_link.WaitFor(Function() IO.File.Exists(file) AndAlso IO.File.ReadAllText(file).Contains("Unit One"), 120), m_link.Ui(Function() String.Join(" | ", rows.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text & ": " & i.SubItems(2).Text))))
+            End Sub)
+    End Sub
+
+    ''' <summary>Runs a test with the unit the link's master and its far end the slave (1 = master), so that both
+    ''' sites are read as one link's; then closes its dialogs and gives both ends the collection's one role again.</summary>
+    Private Sub AsMasterWithSlaveFarEnd(ByVal test As Action)
         m_link.Unit.Set("winlink1000OduAirMstrSlv", "1")
         m_link.Unit.SetRemote("winlink1000OduAirMstrSlv", "2")
-        Dim file As String = Path.Combine(Path.GetTempPath(), "link1000.diagnostics.txt")
-        Dim rows As ListView = Nothing
         Try
             Assert.True(m_link.WaitFor(Function() Link.MasterSiteReflector Is Link.LocalSiteReflector, 60), "the link's master site known")
-            Dim diagnostics As frmGetDiagnostics = m_link.OpenFromMenu(Of frmGetDiagnostics)(Function() LinkSeries2000Tests.Member(Of ToolStripMenuItem)(m_link.Screen, "mnuHelpInfo"))
-            IO.File.Delete(file)
-            rows = LinkSeries2000Tests.Member(Of ListView)(diagnostics, "lvwCollect")
-            m_link.Ui(Sub() LinkSeries2000Tests.Member(Of TextBox)(diagnostics, "lblFilePath").Text = file)
-            m_link.Post(Sub() LinkSeries2000Tests.Member(Of ToolStripButton)(diagnostics, "tbbUpload").PerformClick())
-            ' The file is created, then written: its content is waited for.
-            Assert.True(m_link.WaitFor(Function() IO.File.Exists(file) AndAlso IO.File.ReadAllText(file).Contains("Unit One"), 120), m_link.Ui(Function() String.Join(" | ", rows.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text & ": " & i.SubItems(2).Text))))
+            test()
         Finally
             m_link.CloseDialogs()
             m_link.Unit.Set("winlink1000OduAirMstrSlv", "0")
