@@ -1082,7 +1082,7 @@ namespace WmuxCommonCS
                 ePerformanceMonitorData = 226, eRadiusAuthenticationData = 227, eSetChangeBandInfo = 228, ETHERNET_MAC_ADDRESS = 229,
                 EthernetHsc = HssAssosiatedCUDescriptionIndex, EthernetHscs = 231, EventModelConnectionTable = 232, EventsCounter = eHistoryEventsDataCounter, EventsHistory = eHistoryEventsData,
                 EVT_SYS_MON_GET_AUTOREALIGNMENT = AutomaticRealignment, EVT_SYS_MON_SET_AUTOREALIGNMENT = 236, FaGetBandMismatch = 237,
-                FaGetCpeGeoLocationInBts = CpeGeoLocationInBts, FaGetCpeQosConfiguration = 239, FaGetGeoInformation = 240, FaGetVLANConfiguration = 241,
+                FaGetCpeGeoLocationInBts = CpeGeoLocationInBts, FaGetCpeQosConfiguration = upQoSCpe, FaGetGeoInformation = 240, FaGetVLANConfiguration = VlanTable,
                 FaSetsnmpCmDataCmd = 242, FaSetsnmpInterfaceResetSectorData = 243, FaSetsnmpInterfaceResetSystemData = 244,
                 FaUpdateSwDownloadStatus = eModelUpdated, FLASH_UPCONVERTER = 246, ForceDownload = 247, FTA_CBW_First_Config_Request = GET_ANTENNA_ALIGNMENT_INIT_DATA,
                 GC_BGND_GENERAL = 249, GENERAL_SET = 250, GenInd = 251, GeographicalCoordinatesMessage = 252, GeoInformationData = 253,

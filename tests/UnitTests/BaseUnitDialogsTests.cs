@@ -262,8 +262,8 @@ namespace UnitTests
         public void UploadMobilitySettingsReachesTheHbsAndMarksASilentOne()
         {
             var layer = (WmuxDALImpl.SectorDataLayer)_controller.DataLayer;
-            // A mobile HSU at level 2 links (unregistered), then registers: the sector reads its registration configuration.
-            foreach (string set in new[] { "MobilitySupport=2", "CpeNumberOfTs.1=2", "MobilTypeInBts.1=3", "MobilLevelInBts.1=2", "MirDownLink.1=7000", "MirUpLink.1=3000" })
+            // A mobile HSU at level 2 (VLAN transparent) links (unregistered), then registers: the sector reads its registration configuration.
+            foreach (string set in new[] { "MobilitySupport=2", "CpeNumberOfTs.1=2", "MobilTypeInBts.1=3", "MobilLevelInBts.1=2", "MirDownLink.1=7000", "MirUpLink.1=3000", "VlanTblMajorMode.1=8" })
                 _unit.Set(set.Split('=')[0], set.Split('=')[1]);
             RegisterAnHsu(BLConsts.eCpeStates.unregistered);
             Assert.True(LoginFlowTests.Eventually(() => _controller.Sector.Cpes.Count == 1), "the HSU linked");
@@ -301,10 +301,12 @@ namespace UnitTests
 
                 Assert.True(LoginFlowTests.Eventually(() => !window.IsBusy), "uploaded: " + answering.Status);
                 // The file's mobile HSU (level Medium) is registered on the HBS with its type and level, and the
-                // level's MIR reaches the HBS's HSU of that type and level (read back from the stand-in's table).
+                // level's MIR and VLAN mode reach the HBS's HSU of that type and level (read back from the stand-in's table).
                 Assert.Equal("1", window.MobilityCount);
+                Assert.Equal(BLConsts.UploadMobilitySettingsStatus.DONE_SUCCESSFULLY, answering.Status);
                 Assert.Equal("7000", hbs.Get(MibAttributes.MirDownLink + ".1"));
                 Assert.Equal("3000", hbs.Get(MibAttributes.MirUpLink + ".1"));
+                Assert.Equal("8", hbs.Get(MibAttributes.VlanTblMajorMode + ".1"));
                 Assert.True(LoginFlowTests.Eventually(() => quiet.Status == BLConsts.UploadMobilitySettingsStatus.ErrorDuringProcess), "the silent HBS marked: " + quiet.Status);
                 Assert.False(quiet.IsValid);
                 window.Dispose();
