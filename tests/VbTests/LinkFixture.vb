@@ -35,6 +35,15 @@ Public NotInheritable Class LinkFixture
     Private ReadOnly m_services As New Dictionary(Of Type, Object)
     Private m_linkUp As Boolean?
 
+    ''' <summary>The unit is the link's master, offers Ethernet and has an IDU (IDU_MC_2) with its revisions.</summary>
+    Public Shared Sub SetMasterWithIdu(ByVal unit As UnitAgent)
+        unit.Set("winlink1000OduAirMstrSlv", "1")
+        unit.Set("winlink1000IduSrvEthAvailable", "2")
+        unit.Set("winlink1000IduAdmProductType", "IDU_MC_2")
+        unit.Set("winlink1000IduAdmHwRev", "1")
+        unit.Set("winlink1000IduAdmSwRev", "2.1")
+    End Sub
+
     Public Sub New()
         WpfTypesForMono.Offer()
         Trace.Listeners.Add(New LogListener(Log))

@@ -82,11 +82,7 @@ Public Class LinkLeftovers2000Tests
     ''' </summary>
     <Fact>
     Public Sub LoopbackChosenIsSetOnTheUnit()
-        m_link.Unit.Set("winlink1000OduAirMstrSlv", "1")
-        m_link.Unit.Set("winlink1000IduSrvEthAvailable", "2")
-        m_link.Unit.Set("winlink1000IduAdmProductType", "IDU_MC_2")
-        m_link.Unit.Set("winlink1000IduAdmHwRev", "1")
-        m_link.Unit.Set("winlink1000IduAdmSwRev", "2.1")
+        LinkFixture.SetMasterWithIdu(m_link.Unit)
         m_link.Unit.Set("winlink1000IduTdmLoopbackConfig.0", CInt(GlobalConsts.eLoopback.eLoopbackNormal).ToString())
         m_link.Unit.Set("winlink1000IduTdmLoopbackConfig.1", CInt(GlobalConsts.eLoopback.eLoopbackNormal).ToString())
         Assert.True(LinkFixture.Eventually(Function() Link.LocalSiteReflector.ActiveService IsNot Nothing AndAlso Link.LocalSiteReflector.LoopbackTable.Count = 2), "the active service is known")

@@ -53,7 +53,7 @@ Public Class OlderLineTests
     ''' </summary>
     <Fact>
     Public Sub InstallationWizardWalksToDone()
-        Dim pages As New List(Of String)
+        Dim walk As New WizardWalk()
         Dim wizard As WmuxWizard.LinkWiz = Nothing
         Try
             m_link.Unit.Set("winlink1000OduAirSesState", CInt(GlobalConsts.eLinkStatus.TrunkConfigured).ToString())
@@ -63,23 +63,14 @@ Public Class OlderLineTests
                                            wizard = Application.OpenForms.OfType(Of WmuxWizard.LinkWiz)().FirstOrDefault(Function(f) f.Visible)
                                            Return wizard IsNot Nothing
                                        End Function), "the wizard opened")
-            ' Next (Done on the last page) once a page, again after 5 s if the page stays.
-            Dim lastClick As Date = Date.MinValue
+            ' Next (Done on the last page) until the wizard closes.
             m_link.WaitFor(Function()
                                If Not wizard.Visible Then Return True
-                               Dim page As String = If(wizard.WizardControl.CurrentPage Is Nothing, "-", wizard.WizardControl.CurrentPage.Name)
-                               If pages.Count = 0 OrElse pages(pages.Count - 1) <> page Then
-                                   pages.Add(page)
-                                   lastClick = Date.MinValue
-                               End If
-                               If wizard.WizardControl.NextButton.Enabled AndAlso Date.Now > lastClick.AddSeconds(5) Then
-                                   lastClick = Date.Now
-                                   m_link.Post(Sub() wizard.WizardControl.NextButton.PerformClick())
-                               End If
+                               walk.NextOnce(wizard.WizardControl, AddressOf m_link.Post)
                                Return False
                            End Function, 150)
-            Assert.False(m_link.Ui(Function() wizard.Visible), "Done closed the wizard; pages: " & String.Join(", ", pages) & "; messages: " & String.Join(" | ", m_link.Messages))
-            Assert.Contains("wpDFSChannels", pages)
+            Assert.False(m_link.Ui(Function() wizard.Visible), "Done closed the wizard; pages: " & String.Join(", ", walk.Pages) & "; messages: " & String.Join(" | ", m_link.Messages))
+            Assert.Contains("wpDFSChannels", walk.Pages)
         Finally
             m_link.CloseDialogs()
             m_link.Unit.Set("winlink1000OduAirSesState", CInt(GlobalConsts.eLinkStatus.eRadioActive).ToString())

@@ -190,3 +190,24 @@ Public NotInheritable Class UiScript
         m_invoker.Dispose()
     End Sub
 End Class
+
+''' <summary>
+''' A user's walk through a wizard, one call a tick: it keeps the names of the pages shown ("-" for
+''' none) and clicks Next, through post, once a page, again after 5 s if the page stays.
+''' </summary>
+Public NotInheritable Class WizardWalk
+    Public ReadOnly Pages As New List(Of String)
+    Private m_lastClick As Date = Date.MinValue
+
+    Public Sub NextOnce(ByVal wizard As WizardControl.Wizard, ByVal post As Action(Of Action))
+        Dim page As String = If(wizard.CurrentPage Is Nothing, "-", wizard.CurrentPage.Name)
+        If Pages.Count = 0 OrElse Pages(Pages.Count - 1) <> page Then
+            Pages.Add(page)
+            m_lastClick = Date.MinValue
+        End If
+        If wizard.NextButton.Enabled AndAlso Date.Now > m_lastClick.AddSeconds(5) Then
+            m_lastClick = Date.Now
+            post(Sub() wizard.NextButton.PerformClick())
+        End If
+    End Sub
+End Class

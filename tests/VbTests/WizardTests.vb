@@ -61,75 +61,57 @@ Public Class WizardTests
     <Fact>
     Public Sub InstallationWizardWalksItsPagesWritesTheSettingsAndDoneClosesIt()
         Assert.True(m_link.LinkUp, LinkFixture.LinkDownMessage)
-        Dim pages As New List(Of String)
+        Dim walk As New WizardWalk()
         Dim dfsChannels As String = Nothing
         Dim stillOpenAfterNo As Boolean
         Dim closed As Boolean
         ' The unit reports the installation state (admin link hold) while the wizard runs.
-        m_link.Unit.Set("winlink1000OduAirSesState", CInt(GlobalConsts.eLinkStatus.eADMIN_LINK_HOLD).ToString())
-        Try
-            Assert.True(LinkFixture.Eventually(Function() Link.BasicDataObj.LinkStatus = GlobalConsts.eLinkStatus.eADMIN_LINK_HOLD), "the link took the installation state")
-            UiScript.RunOnUiThread(
-                Sub()
-                    Using script As New UiScript()
-                        Dim wizard As LinkWizd2000 = Nothing
-                        script.Add(Function()
-                                       wizard = Application.OpenForms.OfType(Of LinkWizd2000)().FirstOrDefault()
-                                       Return wizard IsNot Nothing AndAlso wizard.Visible
-                                   End Function)
-                        ' The wizard reads the link's data first (Next stays off meanwhile).
-                        script.Add(Function() wizard.WizardControl.NextButton.Enabled)
-                        script.Do(Sub() wizard.WizardControl.NextButton.PerformClick())
-                        script.Add(Function() wizard.WizardControl.CurrentPage Is wizard.wpSystem)
-                        script.Do(Sub()
-                                      script.MessageAnswer = DialogResult.No
-                                      wizard.WizardControl.CancelButton.PerformClick()
-                                  End Sub)
-                        script.Add(Function()
-                                       stillOpenAfterNo = wizard.Visible
-                                       script.MessageAnswer = DialogResult.Yes
-                                       wizard.txtLinkName.Text = "Wizard Link"
-                                       wizard.txtSSID.Text = "LINK2026"
-                                       Return True
-                                   End Function)
-                        ' Next on every page until the summary page shows, then Done. A click is
-                        ' given once per page (again after 5 s if the page stays), as a user would.
-                        Dim lastClick As Date = Date.MinValue
-                        Dim lastClickPage As String = Nothing
-                        Dim walkStart As Date = Date.MaxValue
-                        script.Add(Function()
-                                       If walkStart = Date.MaxValue Then walkStart = Date.Now
-                                       Dim page As WizardPage = wizard.WizardControl.CurrentPage
-                                       If page Is Nothing Then Return True
-                                       If pages.Count = 0 OrElse pages(pages.Count - 1) <> page.Name Then
-                                           pages.Add(page.Name)
-                                           m_out.WriteLine(Date.Now.ToString("mm:ss") & " on " & page.Name)
-                                       End If
-                                       If page Is wizard.wpDFSChannels Then dfsChannels = String.Join(" ", wizard.lstAvailableChannels.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text))
-                                       If Date.Now > walkStart.AddSeconds(120) Then Return True
-                                       If wizard.WizardControl.NextButton.Enabled AndAlso
-                                          (page.Name <> lastClickPage OrElse Date.Now > lastClick.AddSeconds(5)) Then
-                                           lastClick = Date.Now
-                                           lastClickPage = page.Name
-                                           script.Post(Sub() wizard.WizardControl.NextButton.PerformClick())
-                                       End If
-                                       Return False
-                                   End Function)
-                        script.Do(Sub() If wizard.WizardControl.CurrentPage Is Nothing Then wizard.WizardControl.NextButton.PerformClick())
-                        script.TimeoutMs = 170000
-                        script.Start()
-                        Dim manager As New CWizardMgr2000(m_link.Adapter, Nothing, Nothing, Nothing, GlobalConsts.eOperation.Install, "Manager", "Company", False, String.Empty)
-                        manager.Init(Nothing)
-                        closed = wizard IsNot Nothing AndAlso Not wizard.Visible AndAlso script.Done
-                        Report(script)
-                    End Using
-                End Sub, 200000)
-        Finally
-            m_link.Unit.Set("winlink1000OduAirSesState", CInt(GlobalConsts.eLinkStatus.eRadioActive).ToString())
-        End Try
-        m_out.WriteLine("pages: " & String.Join(", ", pages))
+        RunInInstallationState(
+            Sub()
+                Using script As New UiScript()
+                    Dim wizard As LinkWizd2000 = Nothing
+                    script.Add(Function()
+                                   wizard = Application.OpenForms.OfType(Of LinkWizd2000)().FirstOrDefault()
+                                   Return wizard IsNot Nothing AndAlso wizard.Visible
+                               End Function)
+                    ' The wizard reads the link's data first (Next stays off meanwhile).
+                    script.Add(Function() wizard.WizardControl.NextButton.Enabled)
+                    script.Do(Sub() wizard.WizardControl.NextButton.PerformClick())
+                    script.Add(Function() wizard.WizardControl.CurrentPage Is wizard.wpSystem)
+                    script.Do(Sub()
+                                  script.MessageAnswer = DialogResult.No
+                                  wizard.WizardControl.CancelButton.PerformClick()
+                              End Sub)
+                    script.Add(Function()
+                                   stillOpenAfterNo = wizard.Visible
+                                   script.MessageAnswer = DialogResult.Yes
+                                   wizard.txtLinkName.Text = "Wizard Link"
+                                   wizard.txtSSID.Text = "LINK2026"
+                                   Return True
+                               End Function)
+                    ' Next on every page until the summary page shows, then Done, as a user would.
+                    Dim walkStart As Date = Date.MaxValue
+                    script.Add(Function()
+                                   If walkStart = Date.MaxValue Then walkStart = Date.Now
+                                   Dim page As WizardPage = wizard.WizardControl.CurrentPage
+                                   If page Is Nothing Then Return True
+                                   If page Is wizard.wpDFSChannels Then dfsChannels = String.Join(" ", wizard.lstAvailableChannels.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text))
+                                   If Date.Now > walkStart.AddSeconds(120) Then Return True
+                                   walk.NextOnce(wizard.WizardControl, AddressOf script.Post)
+                                   Return False
+                               End Function)
+                    script.Do(Sub() If wizard.WizardControl.CurrentPage Is Nothing Then wizard.WizardControl.NextButton.PerformClick())
+                    script.TimeoutMs = 170000
+                    script.Start()
+                    Dim manager As New CWizardMgr2000(m_link.Adapter, Nothing, Nothing, Nothing, GlobalConsts.eOperation.Install, "Manager", "Company", False, String.Empty)
+                    manager.Init(Nothing)
+                    closed = wizard IsNot Nothing AndAlso Not wizard.Visible AndAlso script.Done
+                    Report(script)
+                End Using
+            End Sub, 200000)
+        m_out.WriteLine("pages: " & String.Join(", ", walk.Pages))
         Assert.True(stillOpenAfterNo, "No to the cancel question keeps the wizard open")
-        Assert.Contains("wpSystem", pages)
+        Assert.Contains("wpSystem", walk.Pages)
         ' The DFS page lists the unit's three channels (5.740 GHz on, 5 MHz apart).
         Assert.Equal("5.740 5.745 5.750", dfsChannels)
         Assert.True(closed, "Done closed the wizard")
@@ -146,52 +128,46 @@ Public Class WizardTests
         Dim messages As New List(Of String)
         Dim listed As Integer
         m_link.Unit.Set("winlink1000OduAirPreferredChannelsStr", "111")
-        m_link.Unit.Set("winlink1000OduAirSesState", CInt(GlobalConsts.eLinkStatus.eADMIN_LINK_HOLD).ToString())
-        Try
-            Assert.True(LinkFixture.Eventually(Function() Link.BasicDataObj.LinkStatus = GlobalConsts.eLinkStatus.eADMIN_LINK_HOLD), "the link took the installation state")
-            UiScript.RunOnUiThread(
-                Sub()
-                    Using script As New UiScript()
-                        Dim wizard As LinkWizd2000 = Nothing
-                        Dim dialog As BraveRo.Forms.frmPreferredChannels = Nothing
-                        script.Add(Function()
-                                       wizard = Application.OpenForms.OfType(Of LinkWizd2000)().FirstOrDefault()
-                                       Return wizard IsNot Nothing AndAlso wizard.Visible AndAlso wizard.WizardControl.NextButton.Enabled
-                                   End Function)
-                        script.Do(Sub() wizard.WizardControl.NextButton.PerformClick())
-                        script.Add(Function() wizard.WizardControl.CurrentPage Is wizard.wpSystem AndAlso wizard.WizardControl.NextButton.Enabled)
-                        script.Do(Sub() wizard.WizardControl.NextButton.PerformClick())
-                        script.Add(Function() wizard.WizardControl.CurrentPage Is wizard.wpDFSChannels AndAlso wizard.lstAvailableChannels.Items.Count = 3)
-                        script.Do(Sub() wizard.btnPreferedChannels.PerformClick())
-                        script.Add(Function()
-                                       dialog = Application.OpenForms.OfType(Of BraveRo.Forms.frmPreferredChannels)().FirstOrDefault()
-                                       If dialog Is Nothing OrElse Not dialog.Visible Then Return False
-                                       Dim list As ListView = DirectCast(dialog.Controls.Find("lstAvailableChannels", True)(0), ListView)
-                                       listed = list.Items.Count
-                                       Return listed = 3
-                                   End Function)
-                        script.Do(Sub()
-                                      DirectCast(dialog.Controls.Find("lstAvailableChannels", True)(0), ListView).Items(0).Checked = False
-                                      DirectCast(dialog.Controls.Find("btnOK", True)(0), Button).PerformClick()
-                                  End Sub)
-                        script.Add(Function() m_link.Unit.Get("winlink1000OduAirPreferredChannelsStr") = "011")
-                        script.Do(Sub()
-                                      dialog.Close()
-                                      script.MessageAnswer = DialogResult.Yes
-                                      wizard.WizardControl.CancelButton.PerformClick()
-                                  End Sub)
-                        script.TimeoutMs = 90000
-                        script.Start()
-                        Dim manager As New CWizardMgr2000(m_link.Adapter, Nothing, Nothing, Nothing, GlobalConsts.eOperation.Install, "Manager", "Company", False, String.Empty)
-                        manager.Init(Nothing)
-                        wizard.Dispose()
-                        messages.AddRange(script.Messages)
-                        Report(script)
-                    End Using
-                End Sub, 120000)
-        Finally
-            m_link.Unit.Set("winlink1000OduAirSesState", CInt(GlobalConsts.eLinkStatus.eRadioActive).ToString())
-        End Try
+        RunInInstallationState(
+            Sub()
+                Using script As New UiScript()
+                    Dim wizard As LinkWizd2000 = Nothing
+                    Dim dialog As BraveRo.Forms.frmPreferredChannels = Nothing
+                    script.Add(Function()
+                                   wizard = Application.OpenForms.OfType(Of LinkWizd2000)().FirstOrDefault()
+                                   Return wizard IsNot Nothing AndAlso wizard.Visible AndAlso wizard.WizardControl.NextButton.Enabled
+                               End Function)
+                    script.Do(Sub() wizard.WizardControl.NextButton.PerformClick())
+                    script.Add(Function() wizard.WizardControl.CurrentPage Is wizard.wpSystem AndAlso wizard.WizardControl.NextButton.Enabled)
+                    script.Do(Sub() wizard.WizardControl.NextButton.PerformClick())
+                    script.Add(Function() wizard.WizardControl.CurrentPage Is wizard.wpDFSChannels AndAlso wizard.lstAvailableChannels.Items.Count = 3)
+                    script.Do(Sub() wizard.btnPreferedChannels.PerformClick())
+                    script.Add(Function()
+                                   dialog = Application.OpenForms.OfType(Of BraveRo.Forms.frmPreferredChannels)().FirstOrDefault()
+                                   If dialog Is Nothing OrElse Not dialog.Visible Then Return False
+                                   Dim list As ListView = DirectCast(dialog.Controls.Find("lstAvailableChannels", True)(0), ListView)
+                                   listed = list.Items.Count
+                                   Return listed = 3
+                               End Function)
+                    script.Do(Sub()
+                                  DirectCast(dialog.Controls.Find("lstAvailableChannels", True)(0), ListView).Items(0).Checked = False
+                                  DirectCast(dialog.Controls.Find("btnOK", True)(0), Button).PerformClick()
+                              End Sub)
+                    script.Add(Function() m_link.Unit.Get("winlink1000OduAirPreferredChannelsStr") = "011")
+                    script.Do(Sub()
+                                  dialog.Close()
+                                  script.MessageAnswer = DialogResult.Yes
+                                  wizard.WizardControl.CancelButton.PerformClick()
+                              End Sub)
+                    script.TimeoutMs = 90000
+                    script.Start()
+                    Dim manager As New CWizardMgr2000(m_link.Adapter, Nothing, Nothing, Nothing, GlobalConsts.eOperation.Install, "Manager", "Company", False, String.Empty)
+                    manager.Init(Nothing)
+                    wizard.Dispose()
+                    messages.AddRange(script.Messages)
+                    Report(script)
+                End Using
+            End Sub, 120000)
         Assert.Equal(3, listed)
         Assert.Equal("011", m_link.Unit.Get("winlink1000OduAirPreferredChannelsStr"))
         Assert.DoesNotContain(GlobalResource.genMsg_SET_FAILED, messages)
@@ -205,17 +181,11 @@ Public Class WizardTests
     Public Sub ServicesPageIsReachedAndOpensQosAndRing()
         Assert.True(m_link.LinkUp, LinkFixture.LinkDownMessage)
         Dim opened As New List(Of String)
-        Dim pages As New List(Of String)
+        Dim walk As New WizardWalk()
         ' The unit (answering for both sites) is the master, offers Ethernet and has an IDU with its revisions.
-        m_link.Unit.Set("winlink1000OduAirMstrSlv", "1")
-        m_link.Unit.Set("winlink1000IduSrvEthAvailable", "2")
-        m_link.Unit.Set("winlink1000IduAdmProductType", "IDU_MC_2")
-        m_link.Unit.Set("winlink1000IduAdmHwRev", "1")
-        m_link.Unit.Set("winlink1000IduAdmSwRev", "2.1")
-        m_link.Unit.Set("winlink1000OduAirSesState", CInt(GlobalConsts.eLinkStatus.eADMIN_LINK_HOLD).ToString())
+        LinkFixture.SetMasterWithIdu(m_link.Unit)
         Try
-            Assert.True(LinkFixture.Eventually(Function() Link.BasicDataObj.LinkStatus = GlobalConsts.eLinkStatus.eADMIN_LINK_HOLD), "the link took the installation state")
-            UiScript.RunOnUiThread(
+            RunInInstallationState(
                 Sub()
                     Using script As New UiScript()
                         Dim manager As CWizardMgr2000 = Nothing
@@ -225,20 +195,10 @@ Public Class WizardTests
                                        wizard = Application.OpenForms.OfType(Of LinkWizd2000)().FirstOrDefault()
                                        Return wizard IsNot Nothing AndAlso wizard.Visible
                                    End Function)
-                        ' Next once a page (again after 5 s if the page stays) until the services page shows.
-                        Dim lastClick As Date = Date.MinValue
+                        ' Next until the services page shows.
                         script.Add(Function()
-                                       Dim page As WizardPage = wizard.WizardControl.CurrentPage
-                                       If page Is wizard.wpARAServices Then Return True
-                                       Dim name As String = If(page Is Nothing, "-", page.Name)
-                                       If pages.Count = 0 OrElse pages(pages.Count - 1) <> name Then
-                                           pages.Add(name)
-                                           lastClick = Date.MinValue
-                                       End If
-                                       If wizard.WizardControl.NextButton.Enabled AndAlso Date.Now > lastClick.AddSeconds(5) Then
-                                           lastClick = Date.Now
-                                           script.Post(Sub() wizard.WizardControl.NextButton.PerformClick())
-                                       End If
+                                       If wizard.WizardControl.CurrentPage Is wizard.wpARAServices Then Return True
+                                       walk.NextOnce(wizard.WizardControl, AddressOf script.Post)
                                        Return False
                                    End Function)
                         script.Do(Sub()
@@ -273,13 +233,12 @@ Public Class WizardTests
                     End Using
                 End Sub, 180000)
         Finally
-            m_link.Unit.Set("winlink1000OduAirSesState", CInt(GlobalConsts.eLinkStatus.eRadioActive).ToString())
             ' The collection's other tests run on the unit as it was (a lone slave ODU).
             For Each name As String In {"winlink1000OduAirMstrSlv", "winlink1000IduSrvEthAvailable", "winlink1000IduAdmProductType"}
                 m_link.Unit.Set(name, "0")
             Next
         End Try
-        m_out.WriteLine("pages: " & String.Join(", ", pages))
+        m_out.WriteLine("pages: " & String.Join(", ", walk.Pages))
         Assert.Equal({"QoS", "ring"}, opened)
     End Sub
 
@@ -529,6 +488,18 @@ Public Class WizardTests
             End Sub, 60000)
         Assert.Empty(disagreements)
         Assert.Equal(GlobalConsts.eHSSOperatingStates.SLAVE, args.DesiredOperStateRemote)
+    End Sub
+
+    ''' <summary>Runs the UI work with the unit reporting the installation state (admin link hold), as while a
+    ''' wizard runs; the unit reports radio active again after it.</summary>
+    Private Sub RunInInstallationState(ByVal work As Action, ByVal timeoutMs As Integer)
+        m_link.Unit.Set("winlink1000OduAirSesState", CInt(GlobalConsts.eLinkStatus.eADMIN_LINK_HOLD).ToString())
+        Try
+            Assert.True(LinkFixture.Eventually(Function() Link.BasicDataObj.LinkStatus = GlobalConsts.eLinkStatus.eADMIN_LINK_HOLD), "the link took the installation state")
+            UiScript.RunOnUiThread(work, timeoutMs)
+        Finally
+            m_link.Unit.Set("winlink1000OduAirSesState", CInt(GlobalConsts.eLinkStatus.eRadioActive).ToString())
+        End Try
     End Sub
 
     Private Sub Report(ByVal script As UiScript)
