@@ -34,7 +34,7 @@ namespace WmuxCommonCS
             EstimateTput, OPERATION_ESTIMATED_TPUT = EstimateTput, Registration, RegistrationGen4, LinkSuspend, SpectrumStart, SpectrumStop, SpectrumStartSingle, CpeRegistrationMobile,
             CpeRegistrationMobileGen4, StartSiteWalkTputTest, StopSiteWalkTputTest, AuthorizateNow, UnRegisterAndSuspend, EvaluationStartRemote,
             EvaluationStopRemote, DfsAndAcsDisable, HsuInstallationConfirmation, UpdateResources,
-            RegisterWithHsuDelaySensitivityAndHsuResourceType, ChangeHsuParameters }
+            RegisterWithHsuDelaySensitivityAndHsuResourceType = RegistrationGen4, ChangeHsuParameters = UpdateResources }
         public enum DelaySensitivities { Normal, DelaySensitive, ThroughputOptimized }
         public enum eAdminState { asEnable, Enabled = asEnable, Activate = asEnable, on = asEnable, eEnabled = asEnable, asEnabled = asEnable,
             asDisable, off = asDisable, eDisabled = asDisable, asDisabled = asDisable, Disabled = asDisable }

@@ -1,6 +1,9 @@
+using System.Collections.Generic;
 using System.Linq;
+using Caliburn.Micro;
 using LogoFX.Async;
 using LogoFX.ViewModels;
+using PelveTro.Dialogs.ViewModels;
 using WmuxCommonCS;
 using WmuxDALIntefaces;
 using WmuxDALIntefaces.Interfaces;
@@ -89,22 +92,7 @@ namespace UnitTests
         [Fact]
         public void TheSectorsHsuActionsFollowTheUnitsStatesAndDeregisterReachesTheUnit()
         {
-            // Without RADIUS authorization (with it, Authorization Now stands for Register).
-            _unit.Set("RadiusAuthorizationMode", "1");
-            Assert.True(LoginFlowTests.Eventually(() => !((IBtsSector)Bts).Radius.AuthorizationEnabled), "authorization off");
-            RegisterAnHsu();
-            var row = new byte[62];
-            row[0] = (byte)BLConsts.eCpeStates.unregistered;
-            row[5] = 12; // session id
-            row[35] = 2; // HSU id
-            row[61] = (byte)DeviceAlignmentStatuses.Finished; // aligned
-            _unit.Set("LinksMonitorComp.2", "0x" + System.BitConverter.ToString(row).Replace("-", string.Empty));
-            var record = new byte[84];
-            record[16] = 7;
-            record[22] = 2; // two links
-            _unit.Set("BtsMonitorComp", "0x" + System.BitConverter.ToString(record).Replace("-", string.Empty));
-            Assert.True(LoginFlowTests.Eventually(() => _controller.Sector.Cpes.Count == 2 && _controller.Sector.Cpes.Any(cpe => cpe.LinkState == BLConsts.eCpeStates.Unregistered)), "the two HSUs");
-            ICpeRemote registered = _controller.Sector.Cpes.Single(cpe => cpe.CpeId == 1);
+            ICpeRemote registered = RegisteredAndUnregisteredAlignedHsus(out byte[] row);
 
             using (var presenter = new PelveTro.MainScreen.ViewModels.SelectorPresenterViewModel(_controller.Sector.Cpes))
             {
@@ -132,11 +120,72 @@ namespace UnitTests
             }
         }
 
+        /// <summary>
+        /// The sector's Gen4 Register and Update Service (016 RegisterGen4CpeViewModel, as the presenter opens it): the
+        /// unregistered, aligned HSU's registration writes the Gen4 registration command with the typed name and location,
+        /// the registered HSU's change to Volume the resources command.
+        /// </summary>
+        [Fact]
+        public void Gen4RegisterAndUpdateServiceWriteTheirCommands()
+        {
+            _unit.Set(MibAttributes.LinksConfigComp + ".1", "b,0A000101,HSU-7,Roof 7,S1234567,00A0B0C0D0E1,1,10,20");
+            ICpeRemote registered = RegisteredAndUnregisteredAlignedHsus(out _);
+            Assert.True(LoginFlowTests.Eventually(() => registered.Location == "Roof 7"), "the HSU's name and location");
+            var dialogs = new List<object>();
+            _services[typeof(IWindowManager)] = new VelmeVanTests.DialogRecorder(dialogs);
+            using (var presenter = new PelveTro.MainScreen.ViewModels.SelectorPresenterViewModel(_controller.Sector.Cpes))
+            {
+                presenter.SelectedItem = presenter.Children.Cast<IObjectViewModel<IDevice>>().Single(hsu => hsu.Model != registered);
+                presenter.RegisterCommand.Execute(null);
+                var register = (RegisterGen4CpeViewModel)dialogs.Last();
+                ((IActivate)register).Activate();
+                register.CpeName = "HSU-9";
+                register.Location = "Roof 9";
+                register.DesiredResourceType = BLConsts.HsuResourceTypes.Volume;
+                LoginFlowTests.WithoutRunnerContext(() => register.RegisterCommand.Execute(null));
+                Assert.True(LoginFlowTests.Eventually(() => _unit.Get(MibAttributes.ServiceCommandStr).StartsWith("2,")), "registered: " + _unit.Get(MibAttributes.ServiceCommandStr));
+                Assert.Contains(",HSU-9,Roof 9,", _unit.Get(MibAttributes.ServiceCommandStr));
+
+                presenter.SelectedItem = null;
+                presenter.SelectedItem = presenter.Children.Cast<IObjectViewModel<IDevice>>().Single(hsu => hsu.Model == registered);
+                presenter.UpdateServiceCommand.Execute(null);
+                var update = (RegisterGen4CpeViewModel)dialogs.Last();
+                ((IActivate)update).Activate();
+                update.DesiredResourceType = BLConsts.HsuResourceTypes.Volume;
+                LoginFlowTests.WithoutRunnerContext(() => update.RegisterCommand.Execute(null));
+                Assert.True(LoginFlowTests.Eventually(() => _unit.Get(MibAttributes.ServiceCommandStr).StartsWith("13,")), "updated: " + _unit.Get(MibAttributes.ServiceCommandStr));
+            }
+        }
+
         /// <summary>The base unit panel's Estimate Throughput (016 BtsViewModel) is offered on the unit in service.</summary>
         [Fact]
         public void EstimateThroughputIsOfferedOnTheBaseUnitInService()
         {
             Assert.True(new PelveTro.MainScreen.ViewModels.BtsViewModel((IBtsSector)Bts).EstimateThroughputCommand.CanExecute(null));
+        }
+
+        /// <summary>
+        /// Without RADIUS authorization (with it, Authorization Now stands for Register), RegisterAnHsu's HSU and an
+        /// unregistered, aligned one (its link row given back), with room for a best-effort HSU; the registered HSU.
+        /// </summary>
+        private ICpeRemote RegisteredAndUnregisteredAlignedHsus(out byte[] row)
+        {
+            _unit.Set("RadiusAuthorizationMode", "1");
+            Assert.True(LoginFlowTests.Eventually(() => !((IBtsSector)Bts).Radius.AuthorizationEnabled), "authorization off");
+            RegisterAnHsu();
+            row = new byte[62];
+            row[0] = (byte)BLConsts.eCpeStates.unregistered;
+            row[5] = 12; // session id
+            row[35] = 2; // HSU id
+            row[61] = (byte)DeviceAlignmentStatuses.Finished; // aligned
+            _unit.Set("LinksMonitorComp.2", "0x" + System.BitConverter.ToString(row).Replace("-", string.Empty));
+            var record = new byte[84];
+            record[16] = 7;
+            record[22] = 2; // two links
+            record[83] = 4; // best-effort HSUs available
+            _unit.Set("BtsMonitorComp", "0x" + System.BitConverter.ToString(record).Replace("-", string.Empty));
+            Assert.True(LoginFlowTests.Eventually(() => _controller.Sector.Cpes.Count == 2 && _controller.Sector.Cpes.Any(cpe => cpe.LinkState == BLConsts.eCpeStates.Unregistered)), "the two HSUs");
+            return _controller.Sector.Cpes.Single(cpe => cpe.CpeId == 1);
         }
 
         /// <summary>One HSU registered on the unit, under session 11, as in RestrictionTableListsTheRegisteredHsusPorts.</summary>

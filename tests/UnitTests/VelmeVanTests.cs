@@ -337,7 +337,7 @@ namespace UnitTests
         }
 
         /// <summary>The window manager: records each dialog; a question before closing is answered Yes.</summary>
-        private sealed class DialogRecorder : IWindowManager
+        internal sealed class DialogRecorder : IWindowManager
         {
             private readonly List<object> _dialogs;
 
