@@ -68,18 +68,5 @@ namespace UnitTests
             var alarms = (ITableDataList<IActiveAlarmItem>)HsuSyncDataTests.Request(_login._controller.SyncDataLayer.SyncDevice, BLConsts.eMPBLInterrupts.iMPBL_GetActiveAlarms).Responce.DataObject;
             Assert.Equal("LAN2", Assert.Single(alarms, a => a.Description == "Link down").Interface);
         }
-
-        /// <summary>
-        /// The sync unit's Activate (016 SyncUnitViewModel.ActivationCommand) is offered on the read unit; it opens the
-        /// activation wizard as the base unit's does (a WPF dialog, which Mono cannot build).
-        /// </summary>
-        [Fact]
-        public void SyncUnitsActivateIsOffered()
-        {
-            _login.LogIn("hssISU");
-            Assert.True(LoginFlowTests.Eventually(() => _login._controller.SyncDataLayer.SyncDevice.IsAccessible), "sync device read");
-
-            Assert.True(new PelveTro.MainScreen.ViewModels.SyncUnitViewModel(_login._controller.SyncDataLayer.SyncDevice).ActivationCommand.CanExecute(null));
-        }
     }
 }

@@ -90,14 +90,7 @@ namespace PelveTro.MainScreen.ViewModels
         {
             get
             {
-                // Opened as the base unit's activation (BtsViewModel): the activation wizard on the unit.
-                return ActionCommand.When(() => Model != null && Model.IsAccessible && (Model.ReadOnlyModeState & eReadOnlyStates.DisallowConfiguration) == 0)
-                    .Do(() =>
-                        {
-                            ErrorLogger.addToLog("Open dialog", "Activation wizard", LogLevel.Info);
-                            IoC.Get<IWindowManager>().ShowDialog(new ActivationWizardViewModel(Model));
-                        }
-                    );
+                return null;
             }
         }
 
