@@ -733,6 +733,12 @@ namespace WmuxDALImpl
             CpeConfigData data;
             bool paresResult = SnmpParseHelper.ParceCpeData(_cpeIdQueueForResponces.Dequeue(), out data);
             UpdateRegisteredCpesList(data, paresResult);
+            // HSUs that registered in the same cycle wait in the queue: the shared read is pointed at the next one.
+            if (_cpeIdQueueForResponces.Count > 0)
+            {
+                _bts.UpdateCpeRegisterConfigIndicies(_cpeIdQueueForResponces.Peek().ToString(CultureInfo.InvariantCulture));
+                _bts.RetrieveRegisterCpeConfigData();
+            }
         }
 		
         /// <summary>

@@ -254,21 +254,22 @@ namespace UnitTests
 
         /// <summary>
         /// Upload mobility settings (016 UploadMobilitySettingsViewModel over 009 BtsUploadConfiguration, which ask each HBS
-        /// on port 161): the sector's settings file (its mobile HSU, read when it registers) is uploaded to the window's HBS
-        /// (a unit on 127.0.0.1:161 whose HSU 1 has the file's type and level): the level's MIR reaches that HSU; a silent
+        /// on port 161): the sector's settings file (its two mobile HSUs with their levels, read when they register in one monitor cycle) is uploaded to the window's HBS
+        /// (a unit on 127.0.0.1:161 whose HSUs 1 and 2 have the file's type and levels): the level's MIR reaches that HSU; a silent
         /// HBS (127.0.0.2:161) is marked.
         /// </summary>
         [Fact]
         public void UploadMobilitySettingsReachesTheHbsAndMarksASilentOne()
         {
             var layer = (WmuxDALImpl.SectorDataLayer)_controller.DataLayer;
-            // A mobile HSU at level 2 (VLAN transparent) links (unregistered), then registers: the sector reads its registration configuration.
-            foreach (string set in new[] { "MobilitySupport=2", "CpeNumberOfTs.1=2", "MobilTypeInBts.1=3", "MobilLevelInBts.1=2", "MirDownLink.1=7000", "MirUpLink.1=3000", "VlanTblMajorMode.1=8" })
+            // Two mobile HSUs, at levels 2 (VLAN transparent) and 3, link (unregistered), then register in one monitor cycle: the sector reads
+            // the registration configuration of each.
+            foreach (string set in new[] { "MobilitySupport=2", "CpeNumberOfTs.1=2", "MobilTypeInBts.1=3", "MobilLevelInBts.1=2", "MirDownLink.1=7000", "MirUpLink.1=3000", "VlanTblMajorMode.1=8", "MobilTypeInBts.2=3", "MobilLevelInBts.2=3", "MirDownLink.2=5000", "MirUpLink.2=2000", "VlanTblMajorMode.2=8" })
                 _unit.Set(set.Split('=')[0], set.Split('=')[1]);
-            RegisterAnHsu(BLConsts.eCpeStates.unregistered);
-            Assert.True(LoginFlowTests.Eventually(() => _controller.Sector.Cpes.Count == 1), "the HSU linked");
-            RegisterAnHsu();
-            Assert.True(LoginFlowTests.Eventually(() => _controller.Sector.Cpes[0].MobilityLevel == BLConsts.MobilityLevels.B), "the HSU's mobility read: " + _controller.Sector.Cpes[0].MobilityType);
+            RegisterAnHsu(BLConsts.eCpeStates.unregistered, 2);
+            Assert.True(LoginFlowTests.Eventually(() => _controller.Sector.Cpes.Count == 2), "the HSUs linked");
+            RegisterAnHsu(BLConsts.eCpeStates.registered, 2);
+            Assert.True(LoginFlowTests.Eventually(() => _controller.Sector.Cpes.Count(cpe => cpe.MobilityLevel != BLConsts.MobilityLevels.Unknown) == 2), "the HSUs' mobility read");
             IMobilitySettings collected = null;
             LoginFlowTests.WithoutRunnerContext(() => layer.CollectMobilitySettings(settings => collected = settings));
             Assert.True(LoginFlowTests.Eventually(() => collected != null), "collected");
@@ -277,7 +278,7 @@ namespace UnitTests
             using (var hbs = new UnitAgent(new UnitOptions { Port = 161, MibFile = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Files", "Mib.txt"), Product = "oduHBSIntegratedAntenna" }))
             using (var silent = new System.Net.Sockets.UdpClient(new System.Net.IPEndPoint(System.Net.IPAddress.Parse("127.0.0.2"), 161)))
             {
-                foreach (string set in new[] { "MajorAgentVersion=33", "MinorAgentversion=15", "BtsState=7", "MaxNumOfHSUs=16", "MobilitySupport=2", "MobilTypeInBts.1=3", "MobilLevelInBts.1=2" })
+                foreach (string set in new[] { "MajorAgentVersion=33", "MinorAgentversion=15", "BtsState=7", "MaxNumOfHSUs=16", "MobilitySupport=2", "MobilTypeInBts.1=3", "MobilLevelInBts.1=2", "MobilTypeInBts.2=3", "MobilLevelInBts.2=3" })
                     hbs.Set(set.Split('=')[0], set.Split('=')[1]);
                 hbs.Start();
                 _settings.ReadWriteCommunity = "private";
@@ -302,11 +303,13 @@ namespace UnitTests
                 Assert.True(LoginFlowTests.Eventually(() => !window.IsBusy), "uploaded: " + answering.Status);
                 // The file's mobile HSU (level Medium) is registered on the HBS with its type and level, and the
                 // level's MIR and VLAN mode reach the HBS's HSU of that type and level (read back from the stand-in's table).
-                Assert.Equal("1", window.MobilityCount);
+                Assert.Equal("2", window.MobilityCount);
+                Assert.Equal(new[] { 2, 3 }, window.MobilitySettings.MobilityTypeSettings[BLConsts.MobilityTypes.Mobile].Where(level => level.Count == 1).Select(level => (int)level.Id).OrderBy(id => id)); // the file's levels
                 Assert.Equal(BLConsts.UploadMobilitySettingsStatus.DONE_SUCCESSFULLY, answering.Status);
                 Assert.Equal("7000", hbs.Get(MibAttributes.MirDownLink + ".1"));
                 Assert.Equal("3000", hbs.Get(MibAttributes.MirUpLink + ".1"));
                 Assert.Equal("8", hbs.Get(MibAttributes.VlanTblMajorMode + ".1"));
+                Assert.Equal("5000", hbs.Get(MibAttributes.MirDownLink + ".2"));
                 Assert.True(LoginFlowTests.Eventually(() => quiet.Status == BLConsts.UploadMobilitySettingsStatus.ErrorDuringProcess), "the silent HBS marked: " + quiet.Status);
                 Assert.False(quiet.IsValid);
                 window.Dispose();

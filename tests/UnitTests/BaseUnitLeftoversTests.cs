@@ -139,18 +139,21 @@ namespace UnitTests
             Assert.True(new PelveTro.MainScreen.ViewModels.BtsViewModel((IBtsSector)Bts).EstimateThroughputCommand.CanExecute(null));
         }
 
-        /// <summary>One HSU registered on the unit, under session 11, as in RestrictionTableListsTheRegisteredHsusPorts.</summary>
-        private void RegisterAnHsu(BLConsts.eCpeStates state = BLConsts.eCpeStates.registered)
+        /// <summary>One HSU (or HSUs 1 to hsus, in one monitor cycle) registered on the unit, under session 10 + its id, as in RestrictionTableListsTheRegisteredHsusPorts.</summary>
+        private void RegisterAnHsu(BLConsts.eCpeStates state = BLConsts.eCpeStates.registered, int hsus = 1)
         {
+            for (int hsu = 1; hsu <= hsus; hsu++)
+            {
+                var row = new byte[62];
+                row[0] = (byte)state;
+                row[5] = (byte)(10 + hsu); // session id
+                row[35] = (byte)hsu; // HSU id
+                _unit.Set("LinksMonitorComp." + hsu, "0x" + System.BitConverter.ToString(row).Replace("-", string.Empty));
+            }
             var record = new byte[84];
             record[16] = 7;
-            record[22] = 1; // one link
+            record[22] = (byte)hsus; // the links
             _unit.Set("BtsMonitorComp", "0x" + System.BitConverter.ToString(record).Replace("-", string.Empty));
-            var row = new byte[62];
-            row[0] = (byte)state;
-            row[5] = 11; // session id
-            row[35] = 1; // HSU id
-            _unit.Set("LinksMonitorComp.1", "0x" + System.BitConverter.ToString(row).Replace("-", string.Empty));
         }
     }
 
