@@ -1089,7 +1089,7 @@ namespace WmuxCommonCS
                 GET_ANTENNA_ALIGNMENT_ELECTRICAL_ANGLE = 254, GET_ANTENNA_ALIGNMENT_FINAL_REPORT = 255, GET_ANTENNA_ALIGNMENT_INIT_DATA = 256,
                 GET_ANTENNA_ALIGNMENT_POLLING_DATA = 257, GET_BAND_MISSMATCH = 258, GET_BTS_BRIDGE_TABLE_CNT_REQ = BridgeTableEntriesCounter,
                 GET_BTS_BRIDGE_TABLE_RECORD_REQ = BridgeTable, get_CaptureKeyFile = eGetDeviceActivationKey, GET_DEVICE_DATA = 261, GET_QOS_CONFIG_DATA = 262,
-                get_RxTraffic = 263, get_SwitchPortParams = 264, get_ToBts_Vlan = 265, get_TxPowerLinear = 266, GET_UP_TIME = iGetSysUpTime,
+                get_RxTraffic = 263, get_SwitchPortParams = upQoSCpe, get_ToBts_Vlan = VlanTable, get_TxPowerLinear = 266, GET_UP_TIME = iGetSysUpTime,
                 GET_VLAN_CONFIG_DATA = 268, GETALL = 269, GetAutoReAlignmentData = 270, GetBandMismatch = 271, GetChangesCounterValue = 272,
                 GetConfigData = 273, GetDeviceVersion = 274, GetDiscoveryTableLength = 275, GetHssAcquisitionData = 276,
                 GetLinkDetectionHBSData = 277, GetNumberOfResources = 278, GETPERFMONDATA_DAILY_I = ThresholdsPerfMonDayIndex1, GETPERFMONDATA_DAILY_III = ThresholdsPerfMonDayIndex,
@@ -2274,6 +2274,8 @@ namespace WmuxCommonCS
             // Names callers use: new values go on from the last; a name for a declared member takes its value.
             // The HSU list's twins of 016 CpeRemoteCommandsService take the link byte as DeviceMonitorViewModelBase reads it:
             // CpeRegistered is its Unregistered, CpeRegistering its Registered, CpeUnregistered its Disconnected (a registered HSU off link).
+            // 009 SectorDataLayer's registered-HSU filters take it too: Link is registered, LinkRestricted registeredAlp (both carry traffic, as
+            // 016's ThroughputValueConverter reads them), RegistrationInProcess swUpgradeRequired (linked, not yet registered; a software-upgrade target).
             Aborted = 9, AcqEst = 10, ACQUIREDSTATS = 11, Active = 12, Alarm = 13, BEACON_ON_LOCKED = 14, BEACON_ON_MAX = 15, BeaconEst = 16,
             BOOT = 17, CLOSED = 18, Cnaf = 19, CommNetworkEntryWithAuth = 20, ConfiguredDisabled = 21, ConfiguredEnabled = 22, Connected = 23,
             ConnectedToMobility = 24, CPE_DEREGISTERED = 25, CPE_DISABLED = 26, CPE_LINK = 27, CPE_REGISTERED = 28, CPE_STATE_L3_up = 29,
@@ -2283,15 +2285,15 @@ namespace WmuxCommonCS
             Disconnected = linkOff, DISSASSOCIATED = 46, Down = 47, E_STATE_ACTIVE = 48, eCDiscon = 49, eCDown = 50,
             enDSOper_WIMACI_LINK_STATUS_LINKED = 51, eRegistered = registered, eRegisteredPassive = registeredPassive, eRegPassive = 52,
             eUp = 53, FailedRegistration = 54, FailedRf = 55, HBSstandby = 56, HsuModeChange = 57, IDLE = 58, Idle = IDLE, IDLE_LINK = 59,
-            IN_REGISTRATION = 60, InheritedFromBts = 61, Inhibited = 62, Init = 63, InReset = 64, Installation = 65, Link = 66,
+            IN_REGISTRATION = 60, InheritedFromBts = 61, Inhibited = 62, Init = 63, InReset = 64, Installation = 65, Link = registered,
             LINK_ATTEMPTED = 67, LINK_OFF = linkOff, LINK_SENDING_DATA = 68, LINK_STARTING = 69, LINK_UP = 70, LINK_WAIT_RESPONSE = 71,
-            LinkDown = 72, LINKOK = 73, LinkRestricted = 74, LinkSync = 75, LinkUp = LINK_UP, LOCKED = 76, LogoutPending = 77, Low_Power = 78,
+            LinkDown = 72, LINKOK = 73, LinkRestricted = registeredAlp, LinkSync = 75, LinkUp = LINK_UP, LOCKED = 76, LogoutPending = 77, Low_Power = 78,
             Low_Security = 79, LS_DOWN = 80, NoConnectivity = 81, NOT_REGISTERED = 82, NotOperational = 83, NotResponding = 84, NotSynced = 85,
             Off = 86, Offline = 87, Online = 88, OPERATIONAL = 89, Operational = OPERATIONAL, operational = OPERATIONAL, OperationalArq = 90,
             OperationalLimited = 91, OperationalNoArq = 92, pendingNetworkID = 93, POWER_UP = 94, PreRegistered = 95,
             Previously_Registered = 96, Provisioned = 97, REGISTERED = registered, Registered = registered, RegisteredActive = 98,
             RegisteredAndPassive = 99, RegisteredPassive = registeredPassive, RegisteredRecovery = 100, RegisteredReset = 101,
-            RegisteredResuming = 102, RegisteredSuspending = 103, REGISTRATION = 104, RegistrationInProcess = 105, RegistrationPassive = 106,
+            RegisteredResuming = 102, RegisteredSuspending = 103, REGISTRATION = 104, RegistrationInProcess = swUpgradeRequired, RegistrationPassive = 106,
             RegNotPermitted = 107, Relinking = 108, REREGISTERED = 109, RestaringRf = 110, RF_SWEEP = 111, RfOff = 112, SCAN = 113,
             ScanOrLinkUp = 114, Service = registered, ServiceDown = 116, ServiceOff = 117, ServiceUp = 118, Shutdown = 119, STATE_ACTIVATED = 120,
             StgRegistered = 121, stHBS_IN_SERVICE = registered, stINITIALIZING = 123, stProvisioning = 124, stProvisioningFault = 125,

@@ -134,6 +134,30 @@ namespace UnitTests
             Assert.True(LoginFlowTests.Eventually(() => (_unit.Get(MibAttributes.ChangeBandCommandStr) ?? "").StartsWith("11;")), "the chosen band's command");
         }
 
+        /// <summary>
+        /// The selective backup of the sector with its HBS terminals chosen (009 ConfigurationUploadProvider5K.Backup, HbsTerminalsFeature):
+        /// its two registered fixed HSUs are recorded, each with the QoS (VoIP support) and VLAN mode that the unit holds for it.
+        /// </summary>
+        [Fact]
+        public void HbsTerminalsBackupRecordsTheRegisteredHsusWithTheirQosAndVlan()
+        {
+            foreach (string set in new[] { "MobilitySupport=2", "QosMode=2", "MobilTypeInBts.1=1", "MobilTypeInBts.2=1", "QoSConfVoIPSupport.1=2", "QoSConfVoIPSupport.2=1", "VlanTblMajorMode.1=8", "VlanTblMajorMode.2=2" })
+                _unit.Set(set.Split('=')[0], set.Split('=')[1]);
+            // They link (unregistered), then register: the sector reads their registration configuration.
+            RegisterAnHsu(BLConsts.eCpeStates.unregistered, 2);
+            Assert.True(LoginFlowTests.Eventually(() => _controller.Sector.Cpes.Count == 2), "the HSUs linked");
+            RegisterAnHsu(BLConsts.eCpeStates.registered, 2);
+            Assert.True(LoginFlowTests.Eventually(() => _controller.Sector.Cpes.Count(cpe => cpe.MobilityType == BLConsts.MobilityTypes.Fixed) == 2), "the HSUs registered");
+            IConfigurationUploadProvider provider = _controller.DataLayer.ConfigurationUploadProvider;
+            provider.Features.RemoveAll(feature => !(feature is WmuxDALImpl.HbsTerminalsFeature));
+
+            IBackupConfiguration backup = LoginFlowTests.Answer<IBackupConfiguration>(done => provider.Backup(Bts, new ResultCallback<IBackupConfiguration>(done))).Responce;
+
+            var terminals = backup.Features.Single().DataHolders.OfType<IFixDevices>().Single().FixDevicesSettings.Values.OrderBy(hsu => hsu.CpeId).ToList();
+            Assert.Equal(new[] { true, false }, terminals.Select(hsu => hsu.QosData.VoIpState));
+            Assert.Equal(new[] { 8, 2 }, terminals.Select(hsu => (int)hsu.VlanData.VlanPorts[0].VlanMode));
+        }
+
         /// <summary>016 LicensesTableViewModel's load: the number of keys (readAllLicenseKeys), then the keys (licensesList).</summary>
         [Fact]
         public void LicencesTableListsTheUnitsKeys()
