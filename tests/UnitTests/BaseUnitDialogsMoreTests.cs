@@ -1,3 +1,4 @@
+using System;
 using System.Collections.Generic;
 using System.Linq;
 using LogoFX.Async;
@@ -105,6 +106,7 @@ namespace UnitTests
         /// <summary>
         /// Change band on a unit with compressed change band (009 AdvancedChangeBandOperationService): the bands
         /// come from the unit's compressed band list and their details, and the chosen band's command is set on the unit.
+        /// The Change Band dialog (016 ChangeBandViewModel) opens with the unit's current band selected; its OK closes without a write.
         /// </summary>
         [Fact]
         public void CompressedChangeBandListsTheUnitsBandsAndSetsTheChosenOne()
@@ -122,6 +124,20 @@ namespace UnitTests
                 _unit.Set(MibAttributes.ComboBandDescription + "." + (band + 1), band == 0 ? "5.8 GHz FCC" : "5.4 GHz ETSI");
             }
             _unit.Set(MibAttributes.CompressedBandData + ".1", "0x" + System.BitConverter.ToString(bands).Replace("-", string.Empty));
+            _unit.Set(MibAttributes.ComboSwitchBand, "5.8 GHz FCC"); // the current band
+            string command = _unit.Get(MibAttributes.ChangeBandCommandStr);
+            var dialogType = typeof(PelveTro.Dialogs.ViewModels.UploadMobilitySettingsViewModel).Assembly.GetType("PelveTro.Dialogs.ViewModels.ChangeBandViewModel");
+            Caliburn.Micro.Screen dialog = null;
+            LoginFlowTests.WithoutRunnerContext(() => dialog = (Caliburn.Micro.Screen)System.Activator.CreateInstance(dialogType, Bts));
+            Func<LogoFX.ViewModels.SelectorViewModel<object, IBand>> list = () => (LogoFX.ViewModels.SelectorViewModel<object, IBand>)dialogType.GetProperty("BandMonitorData").GetValue(dialog);
+            Assert.True(LoginFlowTests.Eventually(() => list() != null && list().SelectedItem != null), "the current band selected");
+            Assert.Equal("5.8 GHz FCC", list().SelectedItem.Model.BandId);
+            var window = new Caliburn.Micro.Conductor<object>(); // what holds the dialog
+            window.ActivateItem(dialog);
+            LoginFlowTests.WithoutRunnerContext(() => ((System.Windows.Input.ICommand)dialogType.GetProperty("OkCommand").GetValue(dialog)).Execute(null));
+            Assert.Null(window.ActiveItem);
+            Assert.Equal(command, _unit.Get(MibAttributes.ChangeBandCommandStr));
+
             var service = new WmuxDALImpl.AdvancedChangeBandOperationService();
             var devices = new List<IDevice> { Bts };
             Assert.True(Bts.Support.CompressedChangeBandSupported);

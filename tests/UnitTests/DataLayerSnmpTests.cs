@@ -380,6 +380,17 @@ namespace UnitTests
                 Enum(module, "System.Windows.MessageBoxImage", "None", 0, "Error", 16, "Question", 32, "Warning", 48, "Information", 64);
                 Converter(module, "System.Windows.Data.IValueConverter", typeof(object));
                 Converter(module, "System.Windows.Data.IMultiValueConverter", typeof(object[]));
+                // 016's HSU list (SelectorPresenterViewModel) filters CollectionViewSource.GetDefaultView of its children: a view stand-in.
+                Type view = Type.GetType("System.ComponentModel.ICollectionView, WindowsBase, Version=4.0.0.0, Culture=neutral, PublicKeyToken=31bf3856ad364e35");
+                TypeBuilder views = module.DefineType("System.Windows.Data.CollectionViewSource", TypeAttributes.Public);
+                FieldBuilder make = views.DefineField("Make", typeof(Func<object>), FieldAttributes.Public | FieldAttributes.Static);
+                ILGenerator il = views.DefineMethod("GetDefaultView", MethodAttributes.Public | MethodAttributes.Static, view, new[] { typeof(object) }).GetILGenerator();
+                il.Emit(OpCodes.Ldsfld, make);
+                il.Emit(OpCodes.Callvirt, typeof(Func<object>).GetMethod("Invoke"));
+                il.Emit(OpCodes.Castclass, view);
+                il.Emit(OpCodes.Ret);
+                MethodInfo fake = typeof(BusinessLogicTests.Fake).GetMethod("Of").MakeGenericMethod(view);
+                views.CreateType().GetField("Make").SetValue(null, new Func<object>(() => fake.Invoke(null, null)));
             }
             return assembly;
         }

@@ -51,21 +51,29 @@ namespace LogoFX.ViewModels
 
     /// <summary>
     /// A view model over a list of models: Children holds one view model a model and follows the
-    /// list when it is an INotifyCollectionChanged.
+    /// list when it is an INotifyCollectionChanged. The children are built on first access (Children
+    /// or a ChildrenChanged subscriber), so a subscriber added right after construction sees them added.
     /// </summary>
     public class ObjectsListViewModel : ObjectViewModel
     {
         private readonly ViewModelsCollection<IObjectViewModel> _children = new ViewModelsCollection<IObjectViewModel>();
         private readonly IEnumerable _models;
         private readonly Func<object, IObjectViewModel> _creator;
+        private EventHandler<ChildEventArgs<IObjectViewModel>> _childrenChanged;
+        private bool _built;
 
         public ObjectsListViewModel(object model, IEnumerable models, Func<object, IObjectViewModel> creator)
             : base(model)
         {
             _models = models;
             _creator = creator;
-            if (_models == null)
+        }
+
+        private void BuildChildren()
+        {
+            if (_built || _models == null)
                 return;
+            _built = true;
             foreach (var item in _models)
                 AddChild(item, _children.Count);
             if (_models is INotifyCollectionChanged observable)
@@ -74,14 +82,18 @@ namespace LogoFX.ViewModels
 
         public IViewModelsCollection<IObjectViewModel> Children
         {
-            get { return _children; }
+            get { BuildChildren(); return _children; }
         }
 
-        public event EventHandler<ChildEventArgs<IObjectViewModel>> ChildrenChanged;
+        public event EventHandler<ChildEventArgs<IObjectViewModel>> ChildrenChanged
+        {
+            add { _childrenChanged += value; BuildChildren(); }
+            remove { _childrenChanged -= value; }
+        }
 
         protected virtual void OnChildrenChanged(ChildEventArgs<IObjectViewModel> args)
         {
-            ChildrenChanged?.Invoke(this, args);
+            _childrenChanged?.Invoke(this, args);
         }
 
         private void ModelsCollectionChanged(object sender, NotifyCollectionChangedEventArgs e)
