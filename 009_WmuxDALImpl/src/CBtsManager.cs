@@ -317,9 +317,9 @@ namespace WmuxDALImpl {
                             MibAttributes.QoSDownTtlMs,
                             MibAttributes.QoSConfVoIPSupport
                         };
-                        // QoS CPE attributes are queried for this single CPE index only (the helper keeps the stage's query under QosConfigData_Sector).
+                        // QoS CPE attributes are queried for this single CPE index only.
                         var indices = new List<string>() { index.ToString() };
-                        _queriesHelper.UpdateIndexes(GlobalConsts.eQueryStages.QosConfigData_Sector, qosCpeMibList, indices);
+                        _queriesHelper.UpdateIndexes(GlobalConsts.eQueryStages.daQosCPE, qosCpeMibList, indices);
                     }
                     break;
                 case BLConsts.eMPBLInterrupts.upServiceCategoriesAdvancedData:

@@ -391,7 +391,7 @@ namespace WmuxCommonCS
             POST_AGENT = PostAgent, Site, Links, ChangesCounter_Bts, ChangesCounter_Cpe, CpeRegister, CPERegisterQuery = CpeRegister,
             PortConnections, daPortConnectionTableInit = PortConnections, PortConnectionsQuery = PortConnections, CpeRegisterConfig, CPERegisterConfigQuery = CpeRegisterConfig,
             PerfMonThresholdsRemote_Bts, PerfMonThresholdsRemoteBtsQuery = PerfMonThresholdsRemote_Bts, GeoInformationAgent,
-            RegistrationTableView, QosConfigData_Sector, QosConfigData_Ptp, PtpServiceConfiguration,
+            RegistrationTableView, QosConfigData_Sector = eConfigDataQosStage, QosConfigData_Ptp = RegistrationTableView + 2, PtpServiceConfiguration,
             STAGE_PTP_SERVICE_CONFIGURATION = PtpServiceConfiguration, cOMMON_Configuration, Service_RemoteBts,
             Monitor_ChangesCounter, MONITOR_CHANGES_COUNTER = Monitor_ChangesCounter, Init_DeviceRemote, INIT_DEVICE_REMOTE = Init_DeviceRemote,
             PreConfiguration, Interface_Relations, ActiveAlarm_Summary, ActiveAlarms_Details, HistoryCounter, HistoryEvents,
