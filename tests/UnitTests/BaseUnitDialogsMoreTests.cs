@@ -1,3 +1,4 @@
+using System;
 using System.Collections.Generic;
 using System.Linq;
 using LogoFX.Async;
@@ -105,6 +106,7 @@ namespace UnitTests
         /// <summary>
         /// Change band on a unit with compressed change band (009 AdvancedChangeBandOperationService): the bands
         /// come from the unit's compressed band list and their details, and the chosen band's command is set on the unit.
+        /// The Change Band dialog (016 ChangeBandViewModel) opens with the unit's current band selected; its OK closes without a write.
         /// </summary>
         [Fact]
         public void CompressedChangeBandListsTheUnitsBandsAndSetsTheChosenOne()
@@ -122,6 +124,20 @@ namespace UnitTests
                 _unit.Set(MibAttributes.ComboBandDescription + "." + (band + 1), band == 0 ? "5.8 GHz FCC" : "5.4 GHz ETSI");
             }
             _unit.Set(MibAttributes.CompressedBandData + ".1", "0x" + System.BitConverter.ToString(bands).Replace("-", string.Empty));
+            _unit.Set(MibAttributes.ComboSwitchBand, "5.8 GHz FCC"); // the current band
+            string command = _unit.Get(MibAttributes.ChangeBandCommandStr);
+            var dialogType = typeof(PelveTro.Dialogs.ViewModels.UploadMobilitySettingsViewModel).Assembly.GetType("PelveTro.Dialogs.ViewModels.ChangeBandViewModel");
+            Caliburn.Micro.Screen dialog = null;
+            LoginFlowTests.WithoutRunnerContext(() => dialog = (Caliburn.Micro.Screen)System.Activator.CreateInstance(dialogType, Bts));
+            Func<LogoFX.ViewModels.SelectorViewModel<object, IBand>> list = () => (LogoFX.ViewModels.SelectorViewModel<object, IBand>)dialogType.GetProperty("BandMonitorData").GetValue(dialog);
+            Assert.True(LoginFlowTests.Eventually(() => list() != null && list().SelectedItem != null), "the current band selected");
+            Assert.Equal("5.8 GHz FCC", list().SelectedItem.Model.BandId);
+            var window = new Caliburn.Micro.Conductor<object>(); // what holds the dialog
+            window.ActivateItem(dialog);
+            LoginFlowTests.WithoutRunnerContext(() => ((System.Windows.Input.ICommand)dialogType.GetProperty("OkCommand").GetValue(dialog)).Execute(null));
+            Assert.Null(window.ActiveItem);
+            Assert.Equal(command, _unit.Get(MibAttributes.ChangeBandCommandStr));
+
             var service = new WmuxDALImpl.AdvancedChangeBandOperationService();
             var devices = new List<IDevice> { Bts };
             Assert.True(Bts.Support.CompressedChangeBandSupported);
@@ -132,6 +148,30 @@ namespace UnitTests
             Assert.Null(read.Error);
             Assert.Equal(new[] { "5.8 GHz FCC", "5.4 GHz ETSI" }, read.Responce.Select(band => band.BandId));
             Assert.True(LoginFlowTests.Eventually(() => (_unit.Get(MibAttributes.ChangeBandCommandStr) ?? "").StartsWith("11;")), "the chosen band's command");
+        }
+
+        /// <summary>
+        /// The selective backup of the sector with its HBS terminals chosen (009 ConfigurationUploadProvider5K.Backup, HbsTerminalsFeature):
+        /// its two registered fixed HSUs are recorded, each with the QoS (VoIP support) and VLAN mode that the unit holds for it.
+        /// </summary>
+        [Fact]
+        public void HbsTerminalsBackupRecordsTheRegisteredHsusWithTheirQosAndVlan()
+        {
+            foreach (string set in new[] { "MobilitySupport=2", "QosMode=2", "MobilTypeInBts.1=1", "MobilTypeInBts.2=1", "QoSConfVoIPSupport.1=2", "QoSConfVoIPSupport.2=1", "VlanTblMajorMode.1=8", "VlanTblMajorMode.2=2" })
+                _unit.Set(set.Split('=')[0], set.Split('=')[1]);
+            // They link (unregistered), then register: the sector reads their registration configuration.
+            RegisterAnHsu(BLConsts.eCpeStates.unregistered, 2);
+            Assert.True(LoginFlowTests.Eventually(() => _controller.Sector.Cpes.Count == 2), "the HSUs linked");
+            RegisterAnHsu(BLConsts.eCpeStates.registered, 2);
+            Assert.True(LoginFlowTests.Eventually(() => _controller.Sector.Cpes.Count(cpe => cpe.MobilityType == BLConsts.MobilityTypes.Fixed) == 2), "the HSUs registered");
+            IConfigurationUploadProvider provider = _controller.DataLayer.ConfigurationUploadProvider;
+            provider.Features.RemoveAll(feature => !(feature is WmuxDALImpl.HbsTerminalsFeature));
+
+            IBackupConfiguration backup = LoginFlowTests.Answer<IBackupConfiguration>(done => provider.Backup(Bts, new ResultCallback<IBackupConfiguration>(done))).Responce;
+
+            var terminals = backup.Features.Single().DataHolders.OfType<IFixDevices>().Single().FixDevicesSettings.Values.OrderBy(hsu => hsu.CpeId).ToList();
+            Assert.Equal(new[] { true, false }, terminals.Select(hsu => hsu.QosData.VoIpState));
+            Assert.Equal(new[] { 8, 2 }, terminals.Select(hsu => (int)hsu.VlanData.VlanPorts[0].VlanMode));
         }
 
         /// <summary>016 LicensesTableViewModel's load: the number of keys (readAllLicenseKeys), then the keys (licensesList).</summary>
