@@ -57,7 +57,7 @@ namespace BrireNor
         {
           // A unit of the tools' device list is no IDevice: its restore data is.
           return new BackupRestoreHelper((targetDevice as ISwuDeviceCpe)?.DeviceDataForRestore ?? (targetDevice as ISwuDeviceBts)?.DeviceDataForRestore
-            ?? (targetDevice as ISwuDeviceUlc)?.DeviceDataForRestore);
+            ?? (targetDevice as ISwuDeviceUlc)?.DeviceDataForRestore, targetDevice);
         }
         return new BackupRestoreHelper(targetDev);
       }

@@ -411,6 +411,11 @@ namespace BrireNor.WinForm
 					// The swu.xml is written beside the package folder and records whether all
 					// required files were obtained.
 					RestoreValidationService.ConstructXml(backUpParameters, str1, flag);
+					// The unit's configuration features, when read, go beside it (the package's ConfigurationData.bckp).
+					if (!string.IsNullOrEmpty(backUpParameters.BackupConfigurationXml))
+					{
+						File.WriteAllText(string.Concat(CSWUHandler.SwuDestinationPath, backUpParameters.IpAddress, str, CSWUHandler.SWU_PACKAGE_BACKUP_NAME), backUpParameters.BackupConfigurationXml);
+					}
 				}
 			}
 			catch (Exception exception)
@@ -611,6 +616,7 @@ namespace BrireNor.WinForm
 				case GlobalConsts.eProjectType.RENRELOR5000BS:
 				case GlobalConsts.eProjectType.RENRELOR5000SS:
 				case GlobalConsts.eProjectType.Hsu:
+				case GlobalConsts.eProjectType.BANDIT:
 				{
 					switch (siteData.CPUId)
 					{
@@ -1265,6 +1271,7 @@ namespace BrireNor.WinForm
 				case GlobalConsts.eProjectType.RENRELOR5000BS:
 				case GlobalConsts.eProjectType.RENRELOR5000SS:
 				case GlobalConsts.eProjectType.Hsu:
+				case GlobalConsts.eProjectType.BANDIT:
 				{
 					str = "\\SWU_5k";
 					break;

@@ -26,11 +26,11 @@ namespace UnitTests
     public partial class BaseUnitDialogsTests : IDisposable
     {
         private const int Wait = 30000;
-        private readonly Dictionary<Type, object> _services = new Dictionary<Type, object>();
+        internal readonly Dictionary<Type, object> _services = new Dictionary<Type, object>();
         private readonly Func<Type, string, object> _previousGetInstance = IoC.GetInstance;
         private readonly IRuntimeSettings _settings = BusinessLogicTests.Fake.Of<IRuntimeSettings>();
         private readonly CBLController _controller = new CBLController();
-        private readonly UnitAgent _unit;
+        internal readonly UnitAgent _unit;
 
         public BaseUnitDialogsTests()
         {
@@ -88,7 +88,7 @@ namespace UnitTests
             IoC.GetInstance = _previousGetInstance;
         }
 
-        private IBts Bts => _controller.Sector.Bts;
+        internal IBts Bts => _controller.Sector.Bts;
 
         /// <summary>
         /// 016 ConfigurationViewModel.SendDataRequest: its pages come from the unit; a page's Apply (the
@@ -392,7 +392,7 @@ namespace UnitTests
         }
 
         /// <summary>A dialog's load: its request comes back without error, with the data object.</summary>
-        private object Load(BLConsts.eMPBLInterrupts interrupt, int index = 0)
+        internal object Load(BLConsts.eMPBLInterrupts interrupt, int index = 0)
         {
             AsyncResponceEventArgs<IUIResponse> answer = Request(Bts, interrupt, index);
             Assert.Null(answer.Error);

@@ -9,6 +9,8 @@ using System.Reflection;
 using System.Reflection.Metadata;
 using System.Reflection.PortableExecutable;
 using BraveRo.Dialogs.ViewModels;
+using BraveRo.Dialogs.ViewModels.ConfigurationRestore;
+using LogoFX.ViewModels;
 using BraveRo.Helpers;
 using System.Threading;
 using BraneRex;
@@ -209,8 +211,9 @@ namespace UnitTests
 
         /// <summary>
         /// J56: the tools' restore lists the unit (015 ShellViewModel, SHOW_RESTORE_ALL_TAB); the VxWorks
-        /// restore window's helper (SwuStandAloneProvider, RestoreFull) backs it up over FTP and puts the
-        /// backup's cfg.ini back on it.
+        /// restore window's helper (SwuStandAloneProvider, RestoreFull) backs it up over FTP; it asks with the
+        /// backup's release; No leaves the unit as it is, Yes with "Keep Licenses" puts the backup's cfg.ini back
+        /// and keeps the unit's device.ini.
         /// </summary>
         [Fact]
         public void VxWorksRestorePutsTheBackupsCfgIniBack()
@@ -238,14 +241,78 @@ namespace UnitTests
             string cfg = Path.Combine(DefaultSettings.Settings.SwuFolderPath, "flashDisk", "HighLink", "CFG", "cfg.ini");
             File.WriteAllText(cfg, "changed");
 
+            string deviceIni = Path.Combine(DefaultSettings.Settings.SwuFolderPath, "flashDisk", "HighLink", "Config", "Odu", "device.ini");
+            File.WriteAllText(deviceIni, "unit's licences");
+            var questions = new List<string>();
+            helper.OnStartFtpRestore += (message, release, askToKeepLicenses) =>
+            {
+                // The window's question: No, then Yes with "Keep Licenses".
+                questions.Add(release + " " + askToKeepLicenses);
+                helper.IsCanceled = questions.Count == 1;
+                helper.KeepLicense = true;
+            };
+
             helper.FileToRestore = backup;   // the window's file (ProcessFileForRestore)
             Assert.NotEmpty(helper.GetBackupReleaseData());
+            helper.RestoreData(true);
+            Assert.True(finished.TryTake(out status, 60000));
+            Assert.Equal(BackupRestoreStatus.RestoreStoppedByUser, status);
+            Assert.Equal("changed", File.ReadAllText(cfg));
             helper.RestoreData(true);
 
             Assert.True(finished.TryTake(out status, 60000));
             Assert.Equal(BackupRestoreStatus.RestoreCompleted, status);
+            Assert.Equal(new[] { "4.9.35_b100_Jan 01 2024 True", "4.9.35_b100_Jan 01 2024 True" }, questions);
             Assert.Equal("unit CFG/cfg.ini", File.ReadAllText(cfg));
+            Assert.Equal("unit's licences", File.ReadAllText(deviceIni));
             provider.CleanUp();
+        }
+
+        /// <summary>
+        /// J58: the configuration dialog's Backup of a base unit (after a 019 login) keeps its configuration features
+        /// (005 IConfigurationUploadProvider); its Restore configuration (006 VxWorksRestoreViewModel, as 016 RestoreData
+        /// opens it) opens the per-feature window (004 WindowFactory) on them, and restoring the system feature writes
+        /// the backup's contact to the unit.
+        /// </summary>
+        [Fact]
+        public void ConfigurationRestoreOpensTheFeatureWindowAndRestoresAFeature()
+        {
+            StartFlashDisk();
+            using (var login = new BaseUnitDialogsTests())
+            {
+                var windows = new List<object>();
+                login._services[typeof(ISwuStandAloneProvider)] = new SwuStandAloneProvider();
+                login._services[typeof(IPelveTroProvider)] = new PelveTro.PelveTroProvider();
+                login._services[typeof(IWindowFactory)] = new WmuxLogin.WindowFactory();
+                login._services[typeof(IWindowManager)] = new Answers(windows);
+                login._unit.Set(MibAttributes.IpAddress, Loopback);
+                login._unit.Set(MibAttributes.GpsState, ((int)GpsStates.Undefined).ToString());
+                login._unit.Set("SwRevision", "4.9.35_b100_Jan 01 2024");
+                login.Load(BLConsts.eMPBLInterrupts.START_CONFIGURATION_MONITOR);   // the dialog's pages
+                var bts = (IRestorable)login.Bts;
+                var helper = IoC.Get<ISwuStandAloneProvider>().DeviceBackupRestoreHelper(bts, GlobalConsts.BackupRestoreModes.Backup);
+                var finished = new BlockingCollection<BackupRestoreStatus>();
+                helper.OnFinishBackupRestore += finished.Add;
+                string backup = Path.Combine(_dir, "bts.backup");
+                helper.DefaultBackupFilePath = backup;
+                LoginFlowTests.WithoutRunnerContext(helper.BackupData);
+                Assert.True(finished.TryTake(out BackupRestoreStatus status, 90000));
+                Assert.Equal(BackupRestoreStatus.BackupCompleted, status);
+                login._unit.Set("SysContact", "Mast 9");
+                login.Load(BLConsts.eMPBLInterrupts.START_CONFIGURATION_MONITOR);
+
+                var restore = RestoreViewModelHelper.GetRestoreViewModel(bts, true, false);
+                Call(restore, "ProcessFileForRestore", backup);
+                LoginFlowTests.WithoutRunnerContext(() => restore.RunCommand.Execute(null));
+                WaitFor(() => windows.OfType<ConfigurationRestoreViewModel>().Any(), 30);
+                var window = windows.OfType<ConfigurationRestoreViewModel>().Single();
+                Call(window, "OnViewLoaded", new object());
+                foreach (IObjectViewModel feature in window.FeatureData.Children)
+                    ((IFeature)feature.Model).IsSelected = ((IFeature)feature.Model).Name == GlobalResource.SystemFeatureTitle;
+                LoginFlowTests.WithoutRunnerContext(() => window.RunCommand.Execute(null));
+
+                WaitFor(() => login._unit.Get("SysContact") == "Mast 3", 60);
+            }
         }
 
         /// <summary>J53: an upgrade run copies the package to the unit's folder and keeps its HighLink tree (case-sensitive file system).</summary>
@@ -299,6 +366,32 @@ namespace UnitTests
         {
             _services[typeof(IRuntimeSettingsSnmpc)] = settings;
             _services[typeof(ISwuSettings)] = settings;
+        }
+
+        /// <summary>The window manager: records each window, in a host that closes it; a message box is answered Yes (OK where it has no Yes).</summary>
+        private sealed class Answers : IWindowManager
+        {
+            private readonly List<object> _windows;
+
+            public Answers(List<object> windows)
+            {
+                _windows = windows;
+            }
+
+            public bool? ShowDialog(object rootModel, object context = null, IDictionary<string, object> settings = null)
+            {
+                ShowWindow(rootModel);
+                var box = rootModel as MessageBoxViewModel;
+                if (box != null)
+                    (box.YesCommand.CanExecute(null) ? box.YesCommand : box.OkCommand).Execute(null);
+                return true;
+            }
+
+            public void ShowWindow(object rootModel, object context = null, IDictionary<string, object> settings = null)
+            {
+                _windows.Add(rootModel);
+                ((IChild)rootModel).Parent = new Conductor<object>();   // the window that hosts it (WPF's can't run here)
+            }
         }
 
         /// <summary>The unit; with a v3 user it answers no community of the tests.</summary>

@@ -184,7 +184,7 @@ namespace UnitTests
         }
 
         /// <summary>J55: recovery writes the unit's recovery data into its copy of the package and puts it and the
-        /// CPU's ODU image on the unit by FTP.</summary>
+        /// CPU's ODU image on the unit by FTP; a restart whose telnet login the unit refuses is reported as failed.</summary>
         [Fact]
         public void RecoveryFilesGoToTheUnitByFtp()
         {
@@ -200,6 +200,8 @@ namespace UnitTests
 
             Assert.Equal("new image", File.ReadAllText(Path.Combine(FlashDisk, "Bin", "oduCompPQ2")));
             Assert.Contains("SerialNumber=SN123", File.ReadAllLines(Path.Combine(FlashDisk, "Config", "Odu", "recovery.ini")));
+            using (new TelnetUnit.UnitServer(23, "not the recovery's password"))
+                Assert.False(helper.ResetDeviceViaTelnet(Loopback)); // the unit refuses the login
         }
 
         /// <summary>J83 (package side): a package opens to its settings and files.</summary>

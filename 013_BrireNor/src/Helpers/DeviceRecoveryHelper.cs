@@ -101,7 +101,12 @@ namespace BrireNor.Helpers
                     {
                         return false;
                     }
-                    telnet.Login(GlobalMethods.GetAppSettingsKey("swutelnetuser"), GlobalMethods.GetAppSettingsKey("swutelnetpassword"), 5000);
+                    string answer = telnet.Login(GlobalMethods.GetAppSettingsKey("swutelnetuser"), GlobalMethods.GetAppSettingsKey("swutelnetpassword"), 5000);
+                    // No answer, or a refusal (as 008 TelnetAuthentificationService reads it): not logged in, no reboot.
+                    if (string.IsNullOrEmpty(answer) || answer.Contains("Login incorrect"))
+                    {
+                        return false;
+                    }
                     telnet.WriteLine("reboot");
                     return true;
                 }
