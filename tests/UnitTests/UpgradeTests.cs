@@ -200,8 +200,11 @@ namespace UnitTests
 
             Assert.Equal("new image", File.ReadAllText(Path.Combine(FlashDisk, "Bin", "oduCompPQ2")));
             Assert.Contains("SerialNumber=SN123", File.ReadAllLines(Path.Combine(FlashDisk, "Config", "Odu", "recovery.ini")));
-            using (new TelnetUnit.UnitServer(23, "not the recovery's password"))
+            using (var unit = new TelnetUnit.UnitServer(23, "not the recovery's password"))
+            {
+                unit.Start();
                 Assert.False(helper.ResetDeviceViaTelnet(Loopback)); // the unit refuses the login
+            }
         }
 
         /// <summary>J83 (package side): a package opens to its settings and files.</summary>
