@@ -1745,7 +1745,9 @@ namespace WmuxCommonCS
                 POS_SERVICES_REMAINING_RATE, POS_SERVICES_TRUNK_COST,
                 // 019's 2000 site reflector writes the preferred channels as PREFERRED_RF_CHANNEL_LIST, which the table maps as eFOduPreferedChannels.
                 PREFERRED_RF_CHANNEL_LIST = eFOduPreferedChannels, ProductID = POS_SERVICES_TRUNK_COST + 2, ProductType, ProtectionSwitchingMode,
-                QOS_DSCP_PRIORTIES, QOS_MODE, QOS_PCP_PRIORTIES, QOS_Q_MIR, QOS_Q_WEIGHT, radio_aair_antenna_type, radio_aair_current_tx_power,
+                // 019's 2000 site reflector writes the QoS dialog's values under these names, which the table maps as eFODU_QOS_*.
+                QOS_DSCP_PRIORTIES = eFODU_QOS_DiffServ_Set, QOS_MODE = eFODU_QOS_Mode, QOS_PCP_PRIORTIES = eFODU_QOS_Vlan_Set, QOS_Q_MIR = eFODU_QOS_MIR,
+                QOS_Q_WEIGHT = eFODU_QOS_Weight, radio_aair_antenna_type = ProtectionSwitchingMode + 6, radio_aair_current_tx_power,
                 radio_aair_max_eirp, radio_opo_set_mode, radio_total_tx_power, rfpCfmLower, rfpFreqRange, rfpIsOnDemandSupporting, RfpTable,
                 RING_ID, RING_LINK_MODE, RING_MAX_ALLOWED_TIME_FROM_LAST_RPM, RING_MIN_REQUIRED_TIME_FOR_RECOVERY, RingIDs,
                 RingMaxAllowedTimeFromLastRPM, RingMinTimeRequiredForRecovery, RingRPLLinkMode, RingRPLMinLinkState, RingVLANID, rpl_status,

@@ -161,7 +161,8 @@ namespace WmuxCommonCS
             READ_COMM = LocalCommunity, eCommunity1_Set = eMILRT + 3, ATPCMinimized, eCommL16000, eCommR1800, eCommPublicSite1, eCommPublicSite2, ideviceWriteCom, rwCMD, rwGET,
             Link, IDU1COMMunity, IDU2COMMunity, eCTSlave, eCTMaster, Farend, HSS, LSS, Unknown,
             SNMP_CONFIGURATION = Unknown + 2, CT_MODEM, CT_TRAFFIC_SWITCH, SMU, IDU_4E, ARA_SUPPLIER_POLICE, ARA_PIPELINE,
-            eInvalidCommunity, INVALID = eInvalidCommunity, EthernetModem, NETMAN, TEST, ctManagedCommunity, ctProtectionCommunity, Transmitter,
+            // 019 starts a link's master community at INVALID, which it reads as not yet known (-1).
+            eInvalidCommunity, INVALID = -1, EthernetModem = eInvalidCommunity + 1, NETMAN, TEST, ctManagedCommunity, ctProtectionCommunity, Transmitter,
             COMMUNITY_GLOBAL_NEW, COMMUNITY_GLOBAL_OLD, eMasterCom,
             // The local and the remote site of the link's diagnostics (019 CGetDiagnosticsModel).
             eCommunityType_101 = Local, eCommunityType_102 = P2pRemoteWrite, eSlaveCom = eMasterCom + 3, eSNMP_COMMUNITY_NAME_SET,
@@ -369,7 +370,8 @@ namespace WmuxCommonCS
             SDM = TypeUGS, ePmW2EHOP = TypeUGS, ALTO = TypeUGS, eTMC = TypeUGS, eProjType_MCU = TypeUGS,
             prjGeneric = Gss, LrSc = Gss, ePmR2 = Gss, ALTO_AR = Gss, ePrjType_GSS = Gss,
             e1000 = TypeUGS, prjMilRT = TypeUGS, WMUX_1000 = TypeUGS, RENRELOR1000 = TypeUGS, BH_FDD = TypeUGS }
-        public enum eQoSDataArrays { eWeight, eVlanPriority, eDiffservDscpRange, eMir, itVLAN, itDiffServ, itMIR, itWei }
+        // 025 frmQosConfig reads 019 CQoSDataModel's arrays under the names eWeight ... eMir.
+        public enum eQoSDataArrays { itVLAN, itDiffServ, itMIR, itWei, eWeight = itWei, eVlanPriority = itVLAN, eDiffservDscpRange = itDiffServ, eMir = itMIR }
         public enum eQoSMode { None, NONE = None, eNone = None, Disabled, VLAN, Vlan = VLAN, eVlan = VLAN, VlanTagging, DiffServ,
             Diffserv = DiffServ, DIFFSERV = DiffServ, eDiffServ = DiffServ, eqmEnabled, LinkAggregation, DOT1P, TOS, MODE_STRICT, MODE_WEIGHTED,
             EthQosDscpVlanTunnelMode, EthQosSingleTommVlanMode, EthQosSingleTommDscp, E_802_11, AUTO, eNotActive, MIXED, eQoSMode_8Queues, Disable }

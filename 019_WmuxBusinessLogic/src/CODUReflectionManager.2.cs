@@ -204,10 +204,9 @@ namespace WmuxBusinessLogic
                     return;
                 }
 
-                // The service repair item goes to the end that is not the master. A local master
-                // queues it on the remote side, and a remote master queues it on the local side.
-                // With no master (NA), nothing is queued.
-                if (m_masterCommunityType == GlobalConsts.eCommunityType.LOCAL_COMMUNITY)
+                // The service repair item goes to the master, whose answer alone builds the service
+                // list (UpdateEthernetValues). With no master (NA), nothing is queued.
+                if (m_masterCommunityType == GlobalConsts.eCommunityType.REMOTE_COMMUNITY)
                 {
                     remote = true;
                 }

@@ -20,7 +20,7 @@ namespace SnmpUnit
         private readonly UnitTable _table;
         private readonly Agent _agent = new Agent();
         private readonly Stopwatch _upTime = Stopwatch.StartNew();
-        // Where the far end of the link (community NAME-remote) reads otherwise than the unit itself.
+        // Where the far end of the link (community NAME-remote) reads otherwise than the unit itself (and keeps its own sets).
         private readonly Dictionary<Cell, SnmpValue> _remote = new Dictionary<Cell, SnmpValue>();
 
         public UnitAgent(UnitOptions options)
@@ -113,6 +113,15 @@ namespace SnmpUnit
             UnitNode node;
             var cell = Instance(nameIndex, out node);
             _remote[cell] = UnitTable.Parse(node.SameAs ?? node, value);
+        }
+
+        /// <summary>The value of NAME[.INDEX] as the far end reads it.</summary>
+        public string GetRemote(string nameIndex)
+        {
+            UnitNode node;
+            var cell = Instance(nameIndex, out node);
+            SnmpValue far;
+            return (_remote.TryGetValue(cell, out far) ? far : cell.Value).ToString();
         }
 
         public string Command(string line)
@@ -311,10 +320,12 @@ namespace SnmpUnit
                 }
                 cells.Add(_table.GetOrCreate(node, suffix));
             }
+            var remote = request.Community != null && request.Community.EndsWith("-remote", StringComparison.Ordinal);
             for (var i = 0; i < cells.Count; i++)
             {
-                cells[i].Value = request.Variables[i].Value;
-                response.Variables.Add(new Variable(request.Variables[i].Id, cells[i].Value));
+                if (remote && _remote.ContainsKey(cells[i])) _remote[cells[i]] = request.Variables[i].Value;
+                else cells[i].Value = request.Variables[i].Value;
+                response.Variables.Add(new Variable(request.Variables[i].Id, request.Variables[i].Value));
             }
         }
 

@@ -21,15 +21,24 @@ Public Class LinkDialogsTests
         link.UseServices()
     End Sub
 
-    ''' <summary>The QoS dialog shows the unit's QoS mode and the ring dialog its ring link mode.</summary>
+    ''' <summary>The QoS dialog shows the unit's QoS mode, weights, priorities and MIR, and OK writes a changed
+    ''' weight; the ring dialog shows its ring link mode.</summary>
     <Fact>
     Public Sub QosAndRingDialogsLoadTheUnitsValues()
         Assert.True(m_link.LinkUp, LinkFixture.LinkDownMessage)
+        m_link.Unit.Set("winlink1000OduSrvQoSMaxRTQuePercent", "100")
+        ' The queues' weights 40, 30, 20, 10, their DSCP ranges from 48, 32, 16 and 0, and the RT queue's MIR 8192 (a preset).
+        For queue As Integer = 1 To 4
+            m_link.Unit.Set("winlink1000OduSrvConfQueWeight." & queue, (50 - 10 * queue).ToString())
+            m_link.Unit.Set("winlink1000OduSrvConfDiffservQGroups." & queue, (64 - 16 * queue).ToString())
+            m_link.Unit.Set("winlink1000OduSrvConfQueMir." & queue, If(queue = 1, "8192", "0"))
+        Next
         m_link.Unit.Set("winlink1000OduSrvQoSMode", CInt(GlobalConsts.eQoSMode.DiffServ).ToString())
         m_link.Unit.Set("winlink1000OduSrvRingLinkMode", "2")
         m_link.Unit.Set("winlink1000OduSrvRingMaxAllowedTimeFromLastRpm", "50")
         m_link.Unit.Set("winlink1000OduSrvRingWTR", "5000")
         Dim mode As Object = Nothing
+        Dim shown As String = Nothing
         Dim ringMode As Object = Nothing
         UiScript.RunOnUiThread(
             Sub()
@@ -39,7 +48,12 @@ Public Class LinkDialogsTests
                                    mode = Field(Of ComboBox)(qos, "cbxQosMode").SelectedValue
                                    Return mode IsNot Nothing AndAlso CInt(mode) = CInt(GlobalConsts.eQoSMode.DiffServ)
                                End Function)
-                    script.Do(Sub() qos.Close())
+                    ' The weights, the priorities' low bounds and the RT queue's MIR; then the BE weight 5 and OK.
+                    script.Do(Sub()
+                                  shown = String.Join(",", {"nudWeightRt", "nudWeightNRt", "nudWeightCl", "nudWeightBe", "ntxtPriorityLowRt", "ntxtPriorityLowNRt", "ntxtPriorityLowCl", "ntxtPriorityLowBe", "cbxMirRt"}.Select(Function(name) Field(Of Control)(qos, name).Text))
+                                  Field(Of NumericUpDown)(qos, "nudWeightBe").Value = 5
+                                  Field(Of Button)(qos, "btnOK").PerformClick()
+                              End Sub)
                     script.TimeoutMs = 30000
                     script.Start()
                     qos.ShowDialog()
@@ -62,6 +76,8 @@ Public Class LinkDialogsTests
                 End Using
             End Sub, 90000)
         Assert.Equal(CInt(GlobalConsts.eQoSMode.DiffServ), CInt(mode))
+        Assert.Equal("40,30,20,10,48,32,16,0,8192", shown)
+        Assert.True(LinkFixture.Eventually(Function() m_link.Unit.Get("winlink1000OduSrvConfQueWeight.4") = "5"), "the changed weight is written")
         Assert.Equal(2, CInt(ringMode))
     End Sub
 

@@ -35,9 +35,10 @@ Public NotInheritable Class LinkFixture
     Private ReadOnly m_services As New Dictionary(Of Type, Object)
     Private m_linkUp As Boolean?
 
-    ''' <summary>The unit is the link's master, offers Ethernet and has an IDU (IDU_MC_2) with its revisions.</summary>
+    ''' <summary>The unit is the link's master (its far end the slave), offers Ethernet and has an IDU (IDU_MC_2) with its revisions.</summary>
     Public Shared Sub SetMasterWithIdu(ByVal unit As UnitAgent)
         unit.Set("winlink1000OduAirMstrSlv", "1")
+        unit.SetRemote("winlink1000OduAirMstrSlv", "2")
         unit.Set("winlink1000IduSrvEthAvailable", "2")
         unit.Set("winlink1000IduAdmProductType", "IDU_MC_2")
         unit.Set("winlink1000IduAdmHwRev", "1")
@@ -76,8 +77,10 @@ Public NotInheritable Class LinkFixture
             Unit.Set("winlink1000OduAirChannelsAvail." & channel, "1")
             Unit.Set("winlink1000OduAirChannelsDefaultFreq." & channel, "1")
         Next
-        ' Read once at the login: the unit's MAC address and its two sub-bands (the band dialog's list).
+        ' Read once at the login: the unit's MAC address, its highest MIR (the QoS dialog's MIR presets up to it) and its two
+        ' sub-bands (the band dialog's list).
         Unit.Set("ifPhysAddress.1", "0x0020A6123456")
+        Unit.Set("winlink1000OduAirInternalMaxRate", "20000")
         Unit.Set("winlink1000OduAirComboNumberOfSubBands", "2")
         Unit.Set("winlink1000OduAirComboSwitchSubBand", "1")
         ' Its bandwidths, by the codes of 019's 2000 state table (1 not offered, 2 without ACS, 3 with ACS):

@@ -77,14 +77,17 @@ Public Class LinkLeftovers2000Tests
     End Sub
 
     ''' <summary>
-    ''' A line loopback chosen on the local site's E1/T1 ports (Select Maximum, then Line) is set on
-    ''' the unit by OK. The unit is the link's master and offers Ethernet with its two active trunks.
+    ''' A line loopback chosen on both sites' E1/T1 ports (Select Maximum, then Line) is set on both ends
+    ''' by OK. The unit is the link's master (its far end the slave) and offers Ethernet with its two active trunks.
     ''' </summary>
     <Fact>
     Public Sub LoopbackChosenIsSetOnTheUnit()
+        Dim ports As String() = {"winlink1000IduTdmLoopbackConfig.0", "winlink1000IduTdmLoopbackConfig.1"}
         LinkFixture.SetMasterWithIdu(m_link.Unit)
-        m_link.Unit.Set("winlink1000IduTdmLoopbackConfig.0", CInt(GlobalConsts.eLoopback.eLoopbackNormal).ToString())
-        m_link.Unit.Set("winlink1000IduTdmLoopbackConfig.1", CInt(GlobalConsts.eLoopback.eLoopbackNormal).ToString())
+        For Each port As String In ports
+            m_link.Unit.Set(port, CInt(GlobalConsts.eLoopback.eLoopbackNormal).ToString())
+            m_link.Unit.SetRemote(port, CInt(GlobalConsts.eLoopback.eLoopbackNormal).ToString())
+        Next
         Assert.True(LinkFixture.Eventually(Function() Link.LocalSiteReflector.ActiveService IsNot Nothing AndAlso Link.LocalSiteReflector.LoopbackTable.Count = 2), "the active service is known")
         Dim loopback As frmLoopback2000 = Nothing
         m_link.Post(Sub()
@@ -94,19 +97,60 @@ Public Class LinkLeftovers2000Tests
         Try
             Assert.True(m_link.WaitFor(Function() loopback IsNot Nothing AndAlso loopback.Visible AndAlso loopback.Enabled, 60))
             m_link.Ui(Sub()
-                          LinkSeries2000Tests.Member(Of ToolStripMenuItem)(loopback, "tlsMnuItmSelectLocal").PerformClick()
-                          LinkSeries2000Tests.Member(Of ToolStripMenuItem)(loopback, "mnuItmLineLocal").PerformClick()
+                          For Each item As String In {"tlsMnuItmSelectLocal", "mnuItmLineLocal", "tlsMnuItmSelectRemote", "mnuItmLineRemote"}
+                              LinkSeries2000Tests.Member(Of ToolStripMenuItem)(loopback, item).PerformClick()
+                          Next
                       End Sub)
             m_link.Post(Sub() LinkSeries2000Tests.Member(Of Button)(loopback, "cmdOk").PerformClick())
-            Assert.True(m_link.WaitFor(Function() m_link.Unit.Get("winlink1000IduTdmLoopbackConfig.0") = CInt(GlobalConsts.eLoopback.line).ToString(), 30), String.Join(" | ", m_link.Messages))
+            Dim line As String = CInt(GlobalConsts.eLoopback.line).ToString()
+            Assert.True(m_link.WaitFor(Function() m_link.Unit.Get(ports(0)) = line AndAlso m_link.Unit.GetRemote(ports(0)) = line, 30), String.Join(" | ", m_link.Messages))
         Finally
             m_link.CloseDialogs()
-            ' The collection's other tests run on the unit as it was (a lone slave ODU).
-            For Each name As String In {"winlink1000OduAirMstrSlv", "winlink1000IduSrvEthAvailable", "winlink1000IduAdmProductType", "winlink1000IduTdmLoopbackConfig.0", "winlink1000IduTdmLoopbackConfig.1"}
+            ' The collection's other tests run on the unit as it was (a master ODU without IDU).
+            For Each name As String In {"winlink1000IduSrvEthAvailable", "winlink1000IduAdmProductType", ports(0), ports(1)}
                 m_link.Unit.Set(name, "0")
             Next
             m_link.Unit.Set("winlink1000IduAdmHwRev", "")
             m_link.Unit.Set("winlink1000IduAdmSwRev", "")
         End Try
     End Sub
+End Class
+
+<Collection("SeltaVel link 2000 down")>
+Public Class LinkDown2000Tests
+    Private ReadOnly m_link As SeltaVelLink2000Down
+
+    Public Sub New(ByVal link As SeltaVelLink2000Down)
+        m_link = link
+        link.UseServices()
+    End Sub
+
+    ''' <summary>On a link that has not come up since the login, the site configuration's Apply writes the unit (its name).</summary>
+    <Fact>
+    Public Sub SiteConfigurationApplyWritesTheUnit()
+        Dim dialog As frmCnfgMilRT2000 = m_link.OpenFromMenu(Of frmCnfgMilRT2000)(Function() m_link.Screen.mnuCfgRtLocal)
+        Try
+            Assert.True(m_link.WaitFor(Function() dialog.Loaded, 90), "the dialog loaded the unit's data")
+            m_link.Ui(Sub() LinkSeries2000Tests.Member(Of Control)(dialog, "txtSysName").Text = "Unit Two")
+            m_link.Post(Sub() LinkSeries2000Tests.Member(Of Button)(dialog, "cmdApply").PerformClick())
+            Assert.True(m_link.WaitFor(Function() m_link.Unit.Get("sysName") = "Unit Two", 30), String.Join(" | ", m_link.Messages))
+        Finally
+            m_link.CloseDialogs()
+        End Try
+    End Sub
+End Class
+
+''' <summary>The main screen of a 2000-series link that has not come up since the login: the unit, master, reports no link.</summary>
+Public NotInheritable Class SeltaVelLink2000Down
+    Inherits SeltaVelLink
+
+    Public Sub New()
+        MyBase.New("odu2KIntegratedAntenna", "20", "97", "192.0.2.30", "winlink1000OduAirMstrSlv=1",
+                   "winlink1000OduAirSesState=" & CInt(GlobalConsts.eLinkStatus.eNoLink))
+    End Sub
+End Class
+
+<CollectionDefinition("SeltaVel link 2000 down")>
+Public Class SeltaVelLink2000DownCollection
+    Implements ICollectionFixture(Of SeltaVelLink2000Down)
 End Class

@@ -274,6 +274,12 @@ Public NotInheritable Class SeltaVelLink2000
                    "winlink1000OduAirSpectrumChannelCompressed.2=0x000016760200000000ABABABABABAB0100000000010000000001",
                    "winlink1000OduAgnLastEventsNumber=1", "winlink1000OduAgnLastEventsText.1=Link established")
     End Sub
+
+    Protected Overrides ReadOnly Property FarEndSlave As Boolean
+        Get
+            Return True
+        End Get
+    End Property
 End Class
 
 <CollectionDefinition("SeltaVel link 2000")>

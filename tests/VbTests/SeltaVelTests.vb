@@ -364,9 +364,8 @@ Public Class SeltaVelLink
         Start(product, version, minorVersion, address, unitValues)
     End Sub
 
-    ''' <summary>Whether the unit is master and its far end the slave from the start (the GSS link). The 1000 and
-    ''' 2000 links keep their two ends in one role, as their tests were written (the 2000 loopback test reads the
-    ''' local site's active service and loopback table only while the master changes; not joined); the 1000
+    ''' <summary>Whether the unit is master and its far end the slave from the start (the GSS and 2000 links). The 1000
+    ''' link keeps its two ends in one role, as its tests were written; the 1000
     ''' performance monitor test gives the far end the other role itself.</summary>
     Protected Overridable ReadOnly Property FarEndSlave As Boolean
         Get

@@ -181,8 +181,9 @@ Public Class WizardTests
     Public Sub ServicesPageIsReachedAndOpensQosAndRing()
         Assert.True(m_link.LinkUp, LinkFixture.LinkDownMessage)
         Dim opened As New List(Of String)
+        Dim messages As String = ""
         Dim walk As New WizardWalk()
-        ' The unit (answering for both sites) is the master, offers Ethernet and has an IDU with its revisions.
+        ' The unit is the master (its far end the slave), offers Ethernet and has an IDU with its revisions.
         LinkFixture.SetMasterWithIdu(m_link.Unit)
         Try
             RunInInstallationState(
@@ -229,17 +230,20 @@ Public Class WizardTests
                         manager = New CWizardMgr2000(m_link.Adapter, Nothing, Nothing, Nothing, GlobalConsts.eOperation.Install, "Manager", "Company", False, String.Empty)
                         manager.Init(Nothing)
                         wizard.Dispose()
+                        messages = String.Join(" | ", script.Messages)
                         Report(script)
                     End Using
                 End Sub, 180000)
         Finally
-            ' The collection's other tests run on the unit as it was (a lone slave ODU).
+            ' The collection's other tests run on the unit as it was (a slave ODU without IDU, its far end the master).
             For Each name As String In {"winlink1000OduAirMstrSlv", "winlink1000IduSrvEthAvailable", "winlink1000IduAdmProductType"}
                 m_link.Unit.Set(name, "0")
             Next
+            m_link.Unit.SetRemote("winlink1000OduAirMstrSlv", "1")
         End Try
         m_out.WriteLine("pages: " & String.Join(", ", walk.Pages))
         Assert.Equal({"QoS", "ring"}, opened)
+        Assert.DoesNotContain(GlobalResource.CPagePanelServicesMsg_FailedLoadSevicePage, messages)
     End Sub
 
     ''' <summary>
