@@ -374,7 +374,13 @@ namespace UnitTests
                 result.DefineLiteral("Yes", 6);
                 result.DefineLiteral("No", 7);
                 result.CreateType();
-                module.DefineType("System.Windows.Application", TypeAttributes.Public).CreateType();
+                // 006 VxWorksRestoreViewModel ends the program after a restore: Application.Current.Shutdown() (here a new one, and nothing).
+                TypeBuilder application = module.DefineType("System.Windows.Application", TypeAttributes.Public);
+                ILGenerator current = application.DefineMethod("get_Current", MethodAttributes.Public | MethodAttributes.Static, application, Type.EmptyTypes).GetILGenerator();
+                current.Emit(OpCodes.Newobj, application.DefineDefaultConstructor(MethodAttributes.Public));
+                current.Emit(OpCodes.Ret);
+                application.DefineMethod("Shutdown", MethodAttributes.Public, typeof(void), Type.EmptyTypes).GetILGenerator().Emit(OpCodes.Ret);
+                application.CreateType();
                 module.DefineType("System.Windows.StartupEventArgs", TypeAttributes.Public, typeof(EventArgs)).CreateType();
                 Enum(module, "System.Windows.MessageBoxButton", "OK", 0, "OKCancel", 1, "YesNoCancel", 3, "YesNo", 4);
                 Enum(module, "System.Windows.MessageBoxImage", "None", 0, "Error", 16, "Question", 32, "Warning", 48, "Information", 64);

@@ -212,14 +212,16 @@ namespace UnitTests
         /// <summary>
         /// J56: the tools' restore lists the unit (015 ShellViewModel, SHOW_RESTORE_ALL_TAB); the VxWorks
         /// restore window's helper (SwuStandAloneProvider, RestoreFull) backs it up over FTP; it asks with the
-        /// backup's release; No leaves the unit as it is, Yes with "Keep Licenses" puts the backup's cfg.ini back
-        /// and keeps the unit's device.ini.
+        /// backup's release; No leaves the unit as it is; the window's Yes with "Keep Licenses" puts the backup's
+        /// cfg.ini back, keeps the unit's device.ini and, as the unit reports two-step reset, resets it.
         /// </summary>
         [Fact]
         public void VxWorksRestorePutsTheBackupsCfgIniBack()
         {
             UseSettings(new RuntimeSettingsSnmpc());
             StartUnit("oduHSUIntegratedAntenna");
+            // One digit a feature in SwFeature's order: two-step reset there ('0', 008 TwoStepResetSupported), those before it off.
+            _unit.Set("SoftwareCapabilities", new string('0', (int)SwFeature.TwoStepReset + 1));
             StartFlashDisk();
             var provider = IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<IRestoreProvider>();
             var loaded = new ManualResetEvent(false);
@@ -229,7 +231,8 @@ namespace UnitTests
             Assert.True(loaded.WaitOne(30000));
             _services[typeof(ISwuStandAloneProvider)] = new SwuStandAloneProvider();   // 015 ShellBootstrapper
             var unit = (IRestorable)provider.DevicesForSwu[0];
-            Assert.IsType<VxWorksRestoreViewModel>(RestoreViewModelHelper.GetRestoreViewModel(unit, false, true));
+            var window = RestoreViewModelHelper.GetRestoreViewModel(unit, false, true);
+            Assert.IsType<VxWorksRestoreViewModel>(window);
             var helper = IoC.Get<ISwuStandAloneProvider>().DeviceBackupRestoreHelper(unit, GlobalConsts.BackupRestoreModes.RestoreFull);
             var finished = new BlockingCollection<BackupRestoreStatus>();
             helper.OnFinishBackupRestore += finished.Add;
@@ -246,10 +249,8 @@ namespace UnitTests
             var questions = new List<string>();
             helper.OnStartFtpRestore += (message, release, askToKeepLicenses) =>
             {
-                // The window's question: No, then Yes with "Keep Licenses".
                 questions.Add(release + " " + askToKeepLicenses);
-                helper.IsCanceled = questions.Count == 1;
-                helper.KeepLicense = true;
+                helper.IsCanceled = true;   // the window's question answered No
             };
 
             helper.FileToRestore = backup;   // the window's file (ProcessFileForRestore)
@@ -258,11 +259,14 @@ namespace UnitTests
             Assert.True(finished.TryTake(out status, 60000));
             Assert.Equal(BackupRestoreStatus.RestoreStoppedByUser, status);
             Assert.Equal("changed", File.ReadAllText(cfg));
-            helper.RestoreData(true);
+            var windows = new List<object>();
+            _services[typeof(IWindowManager)] = new Answers(windows);
+            Call(window, "ProcessFileForRestore", backup);
+            LoginFlowTests.WithoutRunnerContext(() => window.RunCommand.Execute(null));
 
-            Assert.True(finished.TryTake(out status, 60000));
-            Assert.Equal(BackupRestoreStatus.RestoreCompleted, status);
-            Assert.Equal(new[] { "4.9.35_b100_Jan 01 2024 True", "4.9.35_b100_Jan 01 2024 True" }, questions);
+            WaitFor(() => windows.Count == 2, 60);   // the question, then the status
+            WaitFor(() => _unit.Get("Reset") == "3");   // 008 SwuSnmpBasedDeviceBase.SetReset
+            Assert.Equal(new[] { "4.9.35_b100_Jan 01 2024 True" }, questions);
             Assert.Equal("unit CFG/cfg.ini", File.ReadAllText(cfg));
             Assert.Equal("unit's licences", File.ReadAllText(deviceIni));
             provider.CleanUp();
@@ -368,7 +372,7 @@ namespace UnitTests
             _services[typeof(ISwuSettings)] = settings;
         }
 
-        /// <summary>The window manager: records each window, in a host that closes it; a message box is answered Yes (OK where it has no Yes).</summary>
+        /// <summary>The window manager: records each window, in a host that closes it; a message box is answered Yes (OK where it has no Yes), its box ticked.</summary>
         private sealed class Answers : IWindowManager
         {
             private readonly List<object> _windows;
@@ -383,7 +387,10 @@ namespace UnitTests
                 ShowWindow(rootModel);
                 var box = rootModel as MessageBoxViewModel;
                 if (box != null)
+                {
+                    box.SaveResult = box.IsRememberVisible;   // its box ticked
                     (box.YesCommand.CanExecute(null) ? box.YesCommand : box.OkCommand).Execute(null);
+                }
                 return true;
             }
 
