@@ -400,7 +400,7 @@ namespace WmuxBusinessLogic
         #region Private Functions
 
         /// <summary>
-        /// Runs after every channel update. In state 1 only the local state is worked out.
+        /// Runs after every channel update and a site's air stage. In state 1 only the local state is worked out.
         /// Otherwise the link-wide state is worked out only once both ends report IsUpdated, so a
         /// half-filled pair never gives a mismatch.
         /// </summary>
@@ -627,6 +627,9 @@ namespace WmuxBusinessLogic
             try
             {
                 Link.LinkManager.ChannelsDataUpdated += new ChannelsDataUpdatedEventHandler(LinkManager_ChannelsDataUpdated);
+                // A site's ACS flag reaches its reflector after the channel lists: the link is judged again then.
+                Link.LocalSiteReflector.DataUpdated += SiteReflector_DataUpdated;
+                Link.RemoteSiteReflector.DataUpdated += SiteReflector_DataUpdated;
             }
             catch (Exception e)
             {
@@ -641,6 +644,8 @@ namespace WmuxBusinessLogic
                 // Removing a new delegate works because delegate equality compares target and
                 // method, so it takes off the handler that AddEvents added.
                 Link.LinkManager.ChannelsDataUpdated -= new ChannelsDataUpdatedEventHandler(LinkManager_ChannelsDataUpdated);
+                Link.LocalSiteReflector.DataUpdated -= SiteReflector_DataUpdated;
+                Link.RemoteSiteReflector.DataUpdated -= SiteReflector_DataUpdated;
             }
             catch (Exception e)
             {
@@ -678,6 +683,12 @@ namespace WmuxBusinessLogic
             {
                 ErrorLogger.addToLog(ex.StackTrace, ex.Message);
             }
+        }
+
+        private void SiteReflector_DataUpdated(GlobalConsts.eQueryStages p_queryStage)
+        {
+            if (p_queryStage == GlobalConsts.eQueryStages.AirQuery)
+                Refresh();
         }
         #endregion
     }

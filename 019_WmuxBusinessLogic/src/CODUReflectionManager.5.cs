@@ -388,9 +388,10 @@ namespace WmuxBusinessLogic
                 CCBWItemWrapper cbwItemW = null;
 
                 // Each bandwidth is checked against the site's current one, from its basic data (the
-                // monitor's answer); read before that answer, the stage is read again.
+                // monitor's answer); read before an answer that carried it, the stage is read again.
                 bool l_isLocal = p_communityType == GlobalConsts.eCommunityType.LocalCommunity;
-                if ((l_isLocal ? m_localBasicDataSiteObj : m_remoteBasicDataSiteObj) == null)
+                CBasicDataObj l_basicData = l_isLocal ? m_localBasicDataSiteObj : m_remoteBasicDataSiteObj;
+                if (l_basicData == null || (l_basicData.CBWObj.AttrValue == GlobalConsts.INIT_VALUE && (l_isLocal ? m_localProductIDRef : m_remoteProductIDRef).CBWSupported))
                 {
                     HandleQueryFailure(GlobalConsts.eQueryStages.AirQuery, l_isLocal);
                     return;

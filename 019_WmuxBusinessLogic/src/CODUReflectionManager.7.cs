@@ -361,6 +361,11 @@ namespace WmuxBusinessLogic
                     case GlobalConsts.eLinkStatus.eRadioActive:
                     case GlobalConsts.eLinkStatus.eEthLink:
                     case GlobalConsts.eLinkStatus.eLinkError:
+                    // the older line's installation states (as the frequency manager counts them)
+                    case GlobalConsts.eLinkStatus.TrunkConfigured:
+                    case GlobalConsts.eLinkStatus.RemoteTrunkConfigured:
+                    case GlobalConsts.eLinkStatus.Installed:
+                    case GlobalConsts.eLinkStatus.RemoteInstalled:
                         LinkTransitionState = eLinkTransitionsStates.eLinkTransitionsActive; break;
                     // These statuses count as installation mode.
                     case GlobalConsts.eLinkStatus.eRadioHW:

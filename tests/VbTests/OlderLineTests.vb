@@ -46,17 +46,31 @@ Public Class OlderLineTests
             m_link.Unit.Set("winlink1000OduAirSesState", CInt(GlobalConsts.eLinkStatus.eRadioActive).ToString())
         End Try
     End Sub
+End Class
+
+''' <summary>
+''' The older line's wizard on a link with one master and one slave whose unit is in TrunkConfigured from the
+''' login on (issue 49).
+''' </summary>
+<Collection("SeltaVel link in TrunkConfigured")>
+Public Class OlderLineInstallationTests
+    Private ReadOnly m_link As SeltaVelLinkTrunkConfigured
+
+    Public Sub New(ByVal link As SeltaVelLinkTrunkConfigured)
+        m_link = link
+        link.UseServices()
+    End Sub
 
     ''' <summary>
-    ''' Job 100: with the unit in TrunkConfigured, Install on the link screen opens the older line's
-    ''' wizard (LinkWiz), which Next walks page by page (system, DFS, ...) to Done.
+    ''' Job 100: Install on the link screen opens the older line's wizard (LinkWiz), whose DFS page lists the
+    ''' unit's channels, and which Next walks page by page (system, DFS, ...) to Done.
     ''' </summary>
     <Fact>
     Public Sub InstallationWizardWalksToDone()
         Dim walk As New WizardWalk()
         Dim wizard As WmuxWizard.LinkWiz = Nothing
+        Dim dfsChannels As String = Nothing
         Try
-            m_link.Unit.Set("winlink1000OduAirSesState", CInt(GlobalConsts.eLinkStatus.TrunkConfigured).ToString())
             Assert.True(m_link.WaitFor(Function() Link.BasicDataObj.LinkStatus = GlobalConsts.eLinkStatus.TrunkConfigured AndAlso m_link.Screen.mnuInstall.Enabled), "the link took TrunkConfigured")
             m_link.Post(Sub() m_link.Screen.mnuInstall.PerformClick())
             Assert.True(m_link.WaitFor(Function()
@@ -66,14 +80,35 @@ Public Class OlderLineTests
             ' Next (Done on the last page) until the wizard closes.
             m_link.WaitFor(Function()
                                If Not wizard.Visible Then Return True
+                               If wizard.WizardControl.CurrentPage Is wizard.wpDFSChannels Then dfsChannels = String.Join(" ", wizard.lstAvailableChannels.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text))
                                walk.NextOnce(wizard.WizardControl, AddressOf m_link.Post)
                                Return False
                            End Function, 150)
             Assert.False(m_link.Ui(Function() wizard.Visible), "Done closed the wizard; pages: " & String.Join(", ", walk.Pages) & "; messages: " & String.Join(" | ", m_link.Messages))
-            Assert.Contains("wpDFSChannels", walk.Pages)
+            ' The DFS page lists the unit's three channels (5.740 GHz on, 5 MHz apart).
+            Assert.Equal("5.740 5.745 5.750", dfsChannels)
         Finally
             m_link.CloseDialogs()
-            m_link.Unit.Set("winlink1000OduAirSesState", CInt(GlobalConsts.eLinkStatus.eRadioActive).ToString())
         End Try
     End Sub
+End Class
+
+''' <summary>The older line's link whose unit, master with its far end slave, is in TrunkConfigured from the login on.</summary>
+Public NotInheritable Class SeltaVelLinkTrunkConfigured
+    Inherits SeltaVelLink
+
+    Public Sub New()
+        MyBase.New({"winlink1000OduAirSesState=" & CInt(GlobalConsts.eLinkStatus.TrunkConfigured)})
+    End Sub
+
+    Protected Overrides ReadOnly Property FarEndSlave As Boolean
+        Get
+            Return True
+        End Get
+    End Property
+End Class
+
+<CollectionDefinition("SeltaVel link in TrunkConfigured")>
+Public Class SeltaVelLinkTrunkConfiguredCollection
+    Implements ICollectionFixture(Of SeltaVelLinkTrunkConfigured)
 End Class

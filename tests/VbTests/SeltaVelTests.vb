@@ -351,11 +351,16 @@ Public Class SeltaVelLink
     Private ReadOnly m_services As New Dictionary(Of Type, Object)
 
     Public Sub New()
+        Me.New(New String() {})
+    End Sub
+
+    ''' <summary>The older line's unit with further values (NAME=VALUE).</summary>
+    Protected Sub New(ByVal moreValues As String())
         ' Its bandwidths (as LinkFixture's: 10 MHz, and 20 MHz with ACS, the current one), whose channels
         ' are all admitted (the older line's installation wizard offers them on its DFS page).
         Me.New("oduIntegratedAntenna", "7", "95", "192.0.2.10",
-               "winlink1000OduAirCurrentRateCBW=20000", "winlink1000OduAirChannelBWAvail.1=1", "winlink1000OduAirChannelBWAvail.2=2",
-               "winlink1000OduAirChannelBWAvail.3=3", "winlink1000OduAirChannelsAdminState.2=111", "winlink1000OduAirChannelsAdminState.3=111")
+               {"winlink1000OduAirCurrentRateCBW=20000", "winlink1000OduAirChannelBWAvail.1=1", "winlink1000OduAirChannelBWAvail.2=2",
+               "winlink1000OduAirChannelBWAvail.3=3", "winlink1000OduAirChannelsAdminState.2=111", "winlink1000OduAirChannelsAdminState.3=111"}.Concat(moreValues).ToArray())
     End Sub
 
     ''' <summary>A link of another product and release (its unit's own address and further values, NAME=VALUE, given).</summary>
@@ -364,7 +369,7 @@ Public Class SeltaVelLink
         Start(product, version, minorVersion, address, unitValues)
     End Sub
 
-    ''' <summary>Whether the unit is master and its far end the slave from the start (the GSS link). The 1000 and
+    ''' <summary>Whether the unit is master and its far end the slave from the start (the GSS link, the older line's link in TrunkConfigured). The 1000 and
     ''' 2000 links keep their two ends in one role, as their tests were written (the 2000 loopback test reads the
     ''' local site's active service and loopback table only while the master changes; not joined); the 1000
     ''' performance monitor test gives the far end the other role itself.</summary>
