@@ -292,6 +292,8 @@ namespace WmuxBusinessLogic
                     {
                         m_localCurrentChannelBandwidthValue = Convert.ToInt32(m_localBasicDataSiteObj.CBWObj.AttrValue);
                         linkDetailsChanged = true;
+                        // The site's ACS flag and channel lists follow its current bandwidth (UpdateCBWValues).
+                        SetRepairItem(GlobalConsts.eQueryStages.AirQuery, true);
                     }
                 }
 
@@ -310,6 +312,7 @@ namespace WmuxBusinessLogic
                     {
                         m_remoteCurrentChannelBandwidthValue = Convert.ToInt32(m_remoteBasicDataSiteObj.CBWObj.AttrValue);
                         linkDetailsChanged = true;
+                        SetRepairItem(GlobalConsts.eQueryStages.AirQuery, false);
                     }
                 }
 

@@ -388,7 +388,8 @@ namespace WmuxBusinessLogic
                 CCBWItemWrapper cbwItemW = null;
 
                 // Each bandwidth is checked against the site's current one, from its basic data (the
-                // monitor's answer); read before an answer that carried it, the stage is read again.
+                // monitor's answer); read before an answer that carried it, the stage is read again, and
+                // once more when that answer comes (BasicDataUpdated).
                 bool l_isLocal = p_communityType == GlobalConsts.eCommunityType.LocalCommunity;
                 CBasicDataObj l_basicData = l_isLocal ? m_localBasicDataSiteObj : m_remoteBasicDataSiteObj;
                 if (l_basicData == null || (l_basicData.CBWObj.AttrValue == GlobalConsts.INIT_VALUE && (l_isLocal ? m_localProductIDRef : m_remoteProductIDRef).CBWSupported))

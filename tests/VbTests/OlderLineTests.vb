@@ -65,7 +65,7 @@ Public Class OlderLineInstallationTests
     ''' Job 100: Install on the link screen opens the older line's wizard (LinkWiz), whose DFS page lists the
     ''' unit's channels, and which Next walks page by page (system, DFS, ...) to Done.
     ''' </summary>
-    <Fact(Skip:="Issue 49: in about one full suite run in three the frequency manager stays at Error and the DFS page's Next shows General Failure (cause not found)")>
+    <Fact>
     Public Sub InstallationWizardWalksToDone()
         Dim walk As New WizardWalk()
         Dim wizard As WmuxWizard.LinkWiz = Nothing
