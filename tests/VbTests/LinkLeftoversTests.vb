@@ -145,7 +145,7 @@ Public NotInheritable Class SeltaVelLink2000Down
     Inherits SeltaVelLink
 
     Public Sub New()
-        MyBase.New("odu2KIntegratedAntenna", "20", "97", "192.0.2.30", "winlink1000OduAirMstrSlv=1",
+        MyBase.New(False, "odu2KIntegratedAntenna", "20", "97", "192.0.2.30", "winlink1000OduAirMstrSlv=1",
                    "winlink1000OduAirSesState=" & CInt(GlobalConsts.eLinkStatus.eNoLink))
     End Sub
 End Class

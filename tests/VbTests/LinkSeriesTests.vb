@@ -258,7 +258,7 @@ Public NotInheritable Class SeltaVelLink2000
     Inherits SeltaVelLink
 
     Public Sub New()
-        MyBase.New("odu2KIntegratedAntenna", "20", "97", "127.0.0.1",
+        MyBase.New(True, "odu2KIntegratedAntenna", "20", "97", "127.0.0.1",
                    "winlink1000OduAirComboNumberOfSubBands=2", "winlink1000OduAirComboSwitchSubBand=1",
                    "winlink1000OduAirComboSubBandId.0=1", "winlink1000OduAirComboSubBandDescription.0=5.8 GHz", "winlink1000OduAirComboSubBandInstallFreq.0=5745",
                    "winlink1000OduAirComboSubBandAdminState.0=1", "winlink1000OduAirComboSubBandInstallationAllowed.0=1",
@@ -274,12 +274,6 @@ Public NotInheritable Class SeltaVelLink2000
                    "winlink1000OduAirSpectrumChannelCompressed.2=0x000016760200000000ABABABABABAB0100000000010000000001",
                    "winlink1000OduAgnLastEventsNumber=1", "winlink1000OduAgnLastEventsText.1=Link established")
     End Sub
-
-    Protected Overrides ReadOnly Property FarEndSlave As Boolean
-        Get
-            Return True
-        End Get
-    End Property
 End Class
 
 <CollectionDefinition("SeltaVel link 2000")>
@@ -312,14 +306,8 @@ Public NotInheritable Class SeltaVelLinkGss
     Inherits SeltaVelLink
 
     Public Sub New()
-        MyBase.New("oduGSUExternalAntenna", "20", "97", "127.0.0.1", "winlink1000OduAirHssNumSatellites=7")
+        MyBase.New(True, "oduGSUExternalAntenna", "20", "97", "127.0.0.1", "winlink1000OduAirHssNumSatellites=7")
     End Sub
-
-    Protected Overrides ReadOnly Property FarEndSlave As Boolean
-        Get
-            Return True
-        End Get
-    End Property
 End Class
 
 <CollectionDefinition("SeltaVel link GSS")>

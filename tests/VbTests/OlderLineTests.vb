@@ -98,14 +98,8 @@ Public NotInheritable Class SeltaVelLinkTrunkConfigured
     Inherits SeltaVelLink
 
     Public Sub New()
-        MyBase.New({"winlink1000OduAirSesState=" & CInt(GlobalConsts.eLinkStatus.TrunkConfigured)})
+        MyBase.New(True, {"winlink1000OduAirSesState=" & CInt(GlobalConsts.eLinkStatus.TrunkConfigured)})
     End Sub
-
-    Protected Overrides ReadOnly Property FarEndSlave As Boolean
-        Get
-            Return True
-        End Get
-    End Property
 End Class
 
 <CollectionDefinition("SeltaVel link in TrunkConfigured")>

@@ -351,35 +351,29 @@ Public Class SeltaVelLink
     Private ReadOnly m_services As New Dictionary(Of Type, Object)
 
     Public Sub New()
-        Me.New(New String() {})
+        Me.New(False, New String() {})
     End Sub
 
     ''' <summary>The older line's unit with further values (NAME=VALUE).</summary>
-    Protected Sub New(ByVal moreValues As String())
+    Protected Sub New(ByVal farEndSlave As Boolean, ByVal moreValues As String())
         ' Its bandwidths (as LinkFixture's: 10 MHz, and 20 MHz with ACS, the current one), whose channels
         ' are all admitted (the older line's installation wizard offers them on its DFS page).
-        Me.New("oduIntegratedAntenna", "7", "95", "192.0.2.10",
+        Me.New(farEndSlave, "oduIntegratedAntenna", "7", "95", "192.0.2.10",
                {"winlink1000OduAirCurrentRateCBW=20000", "winlink1000OduAirChannelBWAvail.1=1", "winlink1000OduAirChannelBWAvail.2=2",
                "winlink1000OduAirChannelBWAvail.3=3", "winlink1000OduAirChannelsAdminState.2=111", "winlink1000OduAirChannelsAdminState.3=111"}.Concat(moreValues).ToArray())
     End Sub
 
-    ''' <summary>A link of another product and release (its unit's own address and further values, NAME=VALUE, given).</summary>
-    Protected Sub New(ByVal product As String, ByVal version As String, ByVal minorVersion As String, ByVal address As String, ByVal ParamArray unitValues As String())
+    ''' <summary>A link of another product and release (its unit's own address and further values, NAME=VALUE, given).
+    ''' farEndSlave: whether the unit is master and its far end the slave from the start (the GSS and 2000 links, the older
+    ''' line's link in TrunkConfigured). The 1000 link keeps its two ends in one role, as its tests were written; the 1000
+    ''' performance monitor test gives the far end the other role itself.</summary>
+    Protected Sub New(ByVal farEndSlave As Boolean, ByVal product As String, ByVal version As String, ByVal minorVersion As String, ByVal address As String, ByVal ParamArray unitValues As String())
         WpfTypesForMono.Offer()
-        Start(product, version, minorVersion, address, unitValues)
+        Start(farEndSlave, product, version, minorVersion, address, unitValues)
     End Sub
 
-    ''' <summary>Whether the unit is master and its far end the slave from the start (the GSS and 2000 links, the older line's
-    ''' link in TrunkConfigured). The 1000 link keeps its two ends in one role, as its tests were written; the 1000
-    ''' performance monitor test gives the far end the other role itself.</summary>
-    Protected Overridable ReadOnly Property FarEndSlave As Boolean
-        Get
-            Return False
-        End Get
-    End Property
-
     <MethodImpl(MethodImplOptions.NoInlining)>
-    Private Sub Start(ByVal product As String, ByVal version As String, ByVal minorVersion As String, ByVal address As String, ByVal unitValues As String())
+    Private Sub Start(ByVal farEndSlave As Boolean, ByVal product As String, ByVal version As String, ByVal minorVersion As String, ByVal address As String, ByVal unitValues As String())
         Unit = New UnitAgent(New UnitOptions With {
             .Port = 0,
             .MibFile = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Files", "Mib.txt"),
@@ -418,7 +412,7 @@ Public Class SeltaVelLink
             Unit.Set(value.Split("="c)(0), value.Substring(value.IndexOf("="c) + 1))
         Next
         ' The unit is the link's master; its far end (the same stand-in under the remote community) the slave.
-        If FarEndSlave Then
+        If farEndSlave Then
             Unit.Set("winlink1000OduAirMstrSlv", "1")
             Unit.SetRemote("winlink1000OduAirMstrSlv", "2")
         End If
