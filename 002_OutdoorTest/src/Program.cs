@@ -57,17 +57,17 @@ namespace OutdoorTest
             }
             try
             {
+                if (args.Count() > 1)
+                {
+                    m_sTestId = args[1];
+                }
+
                 string login = ReceiverConnect(ReceiverIP);
                 // ReceiverConnect returns "0" when the Telnet session is not connected. In that
                 // case no settings are read and no tables are written.
                 if (login == "0")
                 {
                     return;
-                }
-
-                if (args.Count() > 1)
-                {
-                    m_sTestId = args[1];
                 }
 
                 BuildPropeties();
@@ -116,6 +116,7 @@ namespace OutdoorTest
             if (!RxTelnet.IsConnected())
             {
                 string resStr = "";
+                BuildPathName("");
                 System.IO.File.WriteAllText(m_sTestPath + "\\NoTelnetConnection.csv", resStr);
                 return "0";
             }
@@ -343,10 +344,9 @@ namespace OutdoorTest
                 {
                     rss_temp = ch_temp[j].Split('|');
                     // Drops the text before the first '|'. The next line then drops the element
-                    // after the 21st value, so each row keeps 21 RSS cells. This count is fixed
-                    // and does not follow NUM_OF_ANGLES.
+                    // after the last angle value, so each row keeps NUM_OF_ANGLES RSS cells.
                     rss_temp = rss_temp.Take(0).Concat(rss_temp.Skip(1)).ToArray();
-                    rss_temp = rss_temp.Take(21).Concat(rss_temp.Skip(22)).ToArray();
+                    rss_temp = rss_temp.Take(NUM_OF_ANGLES).Concat(rss_temp.Skip(NUM_OF_ANGLES + 1)).ToArray();
 
                     for (int k = 0; k < NUM_OF_ANGLES; ++k)
                     {
@@ -407,17 +407,17 @@ namespace OutdoorTest
                     chain[w] = System.Text.RegularExpressions.Regex.Split(current_chain[w], "\r\n");
 
                 }
+                hbs_temp = HBS_START_ANGLE;
                 for (int k = 0; k < NUM_OF_ANGLES; k++) // iterates NUM_OF_ANGLE times
                 {
-                    hbs_temp = HBS_START_ANGLE;
                     for (int l = 1; l < current_chain.Length; l++)
                     {
                         // rss_temp[l] is chain 1 / chain2 on current angle
                         rss_temp[l] = chain[l][k].Split('|');
                         // Same trimming as in the median table: drop the leading cell, then keep
-                        // 21 values by removing the 22nd.
+                        // NUM_OF_ANGLES values by removing the element after them.
                         rss_temp[l] = rss_temp[l].Take(0).Concat(rss_temp[l].Skip(1)).ToArray();
-                        rss_temp[l] = rss_temp[l].Take(21).Concat(rss_temp[l].Skip(22)).ToArray();
+                        rss_temp[l] = rss_temp[l].Take(NUM_OF_ANGLES).Concat(rss_temp[l].Skip(NUM_OF_ANGLES + 1)).ToArray();
                     }
                     for (int m = 0; m < NUM_OF_ANGLES; m++)
                     {

@@ -35,6 +35,8 @@ namespace UnitTests
                     Assert.Contains(",20,40,5800,4,3,6,3,10,12,", File.ReadAllLines(Path.Combine(run, "TableProperties.csv"))[1]);
                     Assert.Equal(2 + 4, File.ReadAllLines(Path.Combine(run, "PeaksTable.csv")).Length);
                     Assert.Single(File.ReadAllLines(Path.Combine(run, "ThroughputTable.csv")), l => l.EndsWith(",YES"));
+                    // The raw RSS rows step through the HBS angles: 21 of them at the resolution of 3.
+                    Assert.Equal(21, File.ReadAllLines(Path.Combine(run, "RssTable.csv")).Skip(1).Select(l => l.Split(',')[2]).Distinct().Count());
                 }
                 finally
                 {
@@ -52,9 +54,9 @@ namespace UnitTests
             int freePort = ((IPEndPoint)probe.LocalEndpoint).Port;
             probe.Stop();
 
-            // Its own process and home folder: this path ends the program, and the code writes its
-            // "\NoTelnetConnection.csv" marker before any folder is set. Without MONO_IOMAP that
-            // name stays a file in the working folder instead of the root of the file system.
+            // Its own process and home folder: this path ends the program after writing its
+            // "\NoTelnetConnection.csv" marker into the test's folder. Without MONO_IOMAP the
+            // backslash stays part of the file's name.
             string home = Path.Combine(Path.GetTempPath(), "OutdoorTest_" + Guid.NewGuid().ToString("N"));
             Directory.CreateDirectory(home);
             try
@@ -74,7 +76,8 @@ namespace UnitTests
                     Assert.True(run.WaitForExit(60000));
                     Assert.Equal(0, run.ExitCode);
                 }
-                Assert.False(Directory.Exists(Path.Combine(home, "AlignmentDebugInfo")));
+                string folder = Path.Combine(home, "AlignmentDebugInfo", "AntennaAlignment_T1");
+                Assert.EndsWith("NoTelnetConnection.csv", Assert.Single(Directory.GetFiles(folder, "*", SearchOption.AllDirectories)));
             }
             finally
             {
