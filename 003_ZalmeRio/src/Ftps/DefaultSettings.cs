@@ -147,6 +147,11 @@ namespace ZalmeRio.Ftps
                 }
                 else
                 {
+                    if (userMode == 0)
+                    {
+                        ErrorLogger.addToLog("Illegal mode", "FTPS Server");
+                        return false;
+                    }
                     LoadParams(username, password, userMode);
                 }
                 LoadCertificate();
