@@ -75,6 +75,36 @@ namespace UnitTests
             }
         }
 
+        /// <summary>A start that fails (port 21 taken) leaves the server stopped, so that a later start runs it.</summary>
+        [Fact]
+        public void FtpsServerStartsAfterAFailedStart()
+        {
+            string password = Guid.NewGuid().ToString("N");
+            bool started = true;
+            var server = new FtpsServerWrapper();
+            var taken = new TcpListener(IPAddress.Parse(Loopback), 21);
+            taken.Start();
+            try
+            {
+                server.StartServer((ok, msg) => started = ok, FtpLibConst.SWU_AND_BAKUP_USER, password, FtpLibConst.USER_MODE_DEFAULT, Loopback);
+            }
+            finally
+            {
+                taken.Stop();
+            }
+            Assert.False(started);
+            try
+            {
+                server.StartServer((ok, msg) => started = ok, FtpLibConst.SWU_AND_BAKUP_USER, password, FtpLibConst.USER_MODE_DEFAULT, Loopback);
+                Assert.True(started);
+                Assert.True(server.IsRunning);
+            }
+            finally
+            {
+                server.StopServer();
+            }
+        }
+
         [Fact]
         public void FtpClientMovesAFileToAndFromTheServer()
         {

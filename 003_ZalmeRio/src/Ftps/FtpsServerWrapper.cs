@@ -63,6 +63,11 @@ namespace ZalmeRio.Ftps
             {
                 success = RunInitialization(onIp, username, password, userMode, out errMsg);
                 callback(success, errMsg);
+                if (!success)
+                {
+                    IsRunning = false;
+                    StopServer();
+                }
             }
             else
             {
