@@ -238,6 +238,8 @@ namespace ZalmeRio.Ftps
 			catch (Exception ex)
 			{
 				LanmeraCommonCS.ErrorLogger.addToLog(ex.Message, ex.StackTrace);
+				if (_client.Active)
+					_client.Close(true);
 				return false;
 			}
 			return true;
@@ -342,7 +344,7 @@ namespace ZalmeRio.Ftps
 			try
 			{
 				var fileInfos = new System.Collections.ArrayList();
-				string directory = Path.GetDirectoryName(fileName);
+				string directory = Path.GetDirectoryName(fileName)?.Replace('\\', '/');
 				string file = Path.GetFileName(fileName);
 				// Changes the working directory to list the parent, then returns to root. If the
 				// listing throws, the working directory stays where it was.
