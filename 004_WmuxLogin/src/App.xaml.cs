@@ -48,6 +48,7 @@ namespace WmuxLogin
             {
                 BraveRo.Dialogs.ViewModels.MessageBoxViewModel.Show(GlobalResource.modApplicationMsg_StandAloneApp, curAsembName, MessageBoxButton.OK, MessageBoxImage.Warning);
                 Current.Shutdown();
+                return;
             }
 
             ToolTipService.ShowDurationProperty.OverrideMetadata(
