@@ -68,6 +68,7 @@ namespace WmuxLogin.Shell.ViewModels
             // Set on activation, so the localized texts are only present once the screen is shown.
             DisplayName = GlobalResource.UnsupportedVersion;
             MessageText = GlobalResource.UnsupportedVersionMessage;
+            NotifyOfPropertyChange(() => MessageText);
         }
 
         private void Navigate(string url)
