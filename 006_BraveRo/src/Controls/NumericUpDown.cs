@@ -275,6 +275,7 @@ namespace BraveRo.Controls
             {
                 DecreaseInternal();
             }
+            e.Handled = true;
         }
 
         /// <summary>
@@ -309,9 +310,9 @@ namespace BraveRo.Controls
 
             if (control.Increment.GetDecimalPlaces() > control.DecimalPlaces)
             {
-                // This rounds _internalValue, not the incoming value. Math.Round rounds midpoints
+                // This rounds the incoming value. Math.Round rounds midpoints
                 // to even: 2.25 at one place gives 2.2.
-                return System.Math.Round(control._internalValue, control.DecimalPlaces);
+                return System.Math.Round((double)value, control.DecimalPlaces);
             }
 
             return value;
@@ -456,11 +457,20 @@ namespace BraveRo.Controls
         {
             // Empty text on leaving is replaced with Minimum and pushed to the source. The
             // MultiBinding must exist here, as expression is used without a null check.
+            // Other text is pushed to the source as typed.
             if (string.IsNullOrEmpty(_textBox.Text))
             {
                 _textBox.Text = Minimum.ToString();
                 var expression = BindingOperations.GetMultiBindingExpression(_textBox, TextBox.TextProperty);
                 expression.UpdateSource();
+            }
+            else
+            {
+                var expression = BindingOperations.GetMultiBindingExpression(_textBox, TextBox.TextProperty);
+                if (expression != null)
+                {
+                    expression.UpdateSource();
+                }
             }
         }
         #endregion
@@ -500,7 +510,7 @@ namespace BraveRo.Controls
             double backValue = 0;
             try
             {
-                backValue = double.Parse(value.ToString());
+                backValue = double.Parse(value.ToString().Replace(".", System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator));
             }
             catch (Exception)
             {
