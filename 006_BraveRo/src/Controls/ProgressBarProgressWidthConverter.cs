@@ -32,17 +32,17 @@ namespace BraveRo.Controls
             if (fromRight)
             {
                 //ProgressBar minimum value < 0
-                perc = (System.Math.Abs(currentValue) - System.Math.Abs(-1)) / ((double)(maxValue - minValue));
-                // Example: min -100, max 0, current -26, width 200: perc = (26 - 1) / 100 = 0.25,
-                // so the width is 150.
+                perc = (System.Math.Abs(currentValue) - System.Math.Abs(maxValue)) / ((double)(maxValue - minValue));
+                // Example: min -100, max 0, current -26, width 200: perc = (26 - 0) / 100 = 0.26,
+                // so the width is 148.
                 width = actualWidth * (1d - perc);
             }
             else
 
             {
                 // calculates the percentage on how much progress the progress bar needs
-                perc = currentValue / ((double)(maxValue - minValue));
-                // The minimum is not subtracted here. Example: min 0, max 50, current 10, width
+                perc = (currentValue - minValue) / ((double)(maxValue - minValue));
+                // The minimum is subtracted first. Example: min 0, max 50, current 10, width
                 // 200 gives 40.
                 width = actualWidth * perc;
             }
