@@ -180,21 +180,20 @@ namespace BraveRo.Dialogs.ViewModels.ConfigurationRestore
 
         public override void CanClose(Action<bool> callback)
         {
-            // This runs before the busy check, so the factory window close and the helper detach
-            // happen even when the close is then refused.
-            if (_windowKey.IsKey)
-            {
-                IoC.Get<IWindowFactory>().CloseWindow(_windowKey);
-                ClearBackupRestoreHelper();
-            }
-
-
             // The callback is never invoked here, which keeps the window open for the whole
             // restore.
             if (IsBusy)
             {
                 MessageBoxViewModel.Show(GlobalResource.WindowCannotBeClosedWhileRestoreProcess, DisplayName);
                 return;
+            }
+
+            // This runs after the busy check, so the factory window close and the helper detach
+            // happen only when the close is allowed.
+            if (_windowKey.IsKey)
+            {
+                IoC.Get<IWindowFactory>().CloseWindow(_windowKey);
+                ClearBackupRestoreHelper();
             }
             base.CanClose(callback);
         }
@@ -223,6 +222,18 @@ namespace BraveRo.Dialogs.ViewModels.ConfigurationRestore
             var backupaAync = new Action(BackupDevice);
             backupaAync.BeginInvoke(ar =>
                 {
+                    try
+                    {
+                        backupaAync.EndInvoke(ar);
+                    }
+                    catch (Exception ex)
+                    {
+                        GlobalMethods.Log(ex.Message);
+                        IsBusy = false;
+                        RestoreButtonDisable = false;
+                        Dispatch.BeginOnUiThread(() => MessageBoxViewModel.Show(ex.Message, "MessageBox"));
+                        return;
+                    }
                     Restore();
                 }, null);
         }
