@@ -24,7 +24,7 @@ namespace BraveRo.Helpers
             FrameworkElement fe = dp as FrameworkElement;
             if (fe != null)
             {
-                fe.IsEnabled = value;
+                fe.IsEnabled = !value;
             }
 
         }
