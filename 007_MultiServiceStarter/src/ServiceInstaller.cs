@@ -91,22 +91,23 @@ namespace MultiServiceStarter
         public static void InstallService(string svcPath, string svcName, string svcDispName, string svcUserName, string svcPassword, bool start, bool IsManualStartType)
         {
             IntPtr sc_handle = IntPtr.Zero;
+            IntPtr sh = IntPtr.Zero;
             try
             {
                 IntPtr sc_hndl = sc_handle = OpenSCManager(null, null, SC_MANAGER_CREATE_SERVICE);
                 // A zero handle means the manager could not be opened, usually for lack of admin
                 // rights.
-                if (sc_hndl.ToInt32() == 0)
+                if (sc_hndl == IntPtr.Zero)
                 {
                     throw new Exception("OpenSCManager failed");
                 }
 
                 // Null account and password make the service run as LocalSystem.
-                var sh = CreateService(sc_handle, svcName, svcDispName,
+                sh = CreateService(sc_handle, svcName, svcDispName,
                                        SERVICE_ALL_ACCESS, SERVICE_WIN32_OWN_PROCESS, IsManualStartType ? SERVICE_MANUAL_START : SERVICE_AUTO_START, SERVICE_ERROR_NORMAL,
                                        svcPath, null, 0, null, svcUserName, svcPassword);
 
-                if (sh.ToInt32() == 0)
+                if (sh == IntPtr.Zero)
                 {
                     throw new Exception("CreateService failed : " + svcName);
                 }
@@ -126,7 +127,10 @@ namespace MultiServiceStarter
             }
             finally
             {
-                // Only the manager handle is released here; the service handle sh is not closed.
+                if (sh != IntPtr.Zero)
+                {
+                    CloseServiceHandle(sh);
+                }
                 if (sc_handle != IntPtr.Zero)
                 {
                     CloseServiceHandle(sc_handle);
@@ -142,22 +146,33 @@ namespace MultiServiceStarter
         {
 
             IntPtr sc_hndl = OpenSCManager(null, null, SC_MANAGER_ALL_ACCESS);
-            if (sc_hndl.ToInt32() == 0)
+            if (sc_hndl == IntPtr.Zero)
             {
                 throw new Exception();
             }
 
-            IntPtr svc_hndl = OpenService(sc_hndl, svcName, SERVICE_DELETE);
-            if (svc_hndl.ToInt32() == 0)
+            IntPtr svc_hndl = IntPtr.Zero;
+            try
             {
-                throw new Exception();
-            }
+                svc_hndl = OpenService(sc_hndl, svcName, SERVICE_DELETE);
+                if (svc_hndl == IntPtr.Zero)
+                {
+                    throw new Exception();
+                }
 
-            if (DeleteService(svc_hndl) == 0)
-            {
-                throw new Exception();
+                if (DeleteService(svc_hndl) == 0)
+                {
+                    throw new Exception();
+                }
             }
-            CloseServiceHandle(sc_hndl);
+            finally
+            {
+                if (svc_hndl != IntPtr.Zero)
+                {
+                    CloseServiceHandle(svc_hndl);
+                }
+                CloseServiceHandle(sc_hndl);
+            }
 
         }
 
@@ -177,6 +192,7 @@ namespace MultiServiceStarter
 
             if (service == IntPtr.Zero)
             {
+                CloseServiceHandle(scm);
                 throw new ExternalException("Open Service Error");
             }
 
@@ -197,6 +213,8 @@ namespace MultiServiceStarter
 
             if (!result)
             {
+                CloseServiceHandle(service);
+                CloseServiceHandle(scm);
                 throw new ExternalException("Could not change service start type");
             }
 
