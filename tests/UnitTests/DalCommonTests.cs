@@ -437,6 +437,16 @@ namespace UnitTests
                     SwuUlcEventIds.TransferingFinished, SwuUlcEventIds.Select));
         }
 
+        // ---- job 5: the software-upgrade provider ----
+
+        /// <summary>013's upgrade controller picks the VxWorks-to-Linux run by VersionGreatOrEqual(package, 4.9.34).</summary>
+        [Fact]
+        public void ReleasesCompareByTheFirstNumberThatDiffers()
+        {
+            Assert.True(BLMethods.VersionGreatOrEqual(new VersionNumber(5, 0, 10), new VersionNumber(4, 9, 34)));
+            Assert.True(BLMethods.VersionLessOrEqual(new VersionNumber(4, 9, 34), new VersionNumber(5, 0, 10)));
+        }
+
         // ---- job 1: the console telnet relay ----
 
         [Fact]

@@ -256,9 +256,9 @@ namespace WmuxDALCommon
                 return true;
             }
 
-            return  v1.FirstNumber >= v2.FirstNumber            &&
-                    v1.SecondNumber >= v2.SecondNumber          &&
-                    v1.ThirdNumber >= v2.ThirdNumber            &&
+            return  v1.FirstNumber != v2.FirstNumber ? v1.FirstNumber > v2.FirstNumber :
+                    v1.SecondNumber != v2.SecondNumber ? v1.SecondNumber > v2.SecondNumber :
+                    v1.ThirdNumber != v2.ThirdNumber ? v1.ThirdNumber > v2.ThirdNumber :
                     v1.BuildNumber >= v2.BuildNumber;
         }
 
@@ -269,9 +269,9 @@ namespace WmuxDALCommon
                 return true;
             }
 
-            return v1.FirstNumber <= v2.FirstNumber &&
-                    v1.SecondNumber <= v2.SecondNumber &&
-                    v1.ThirdNumber <= v2.ThirdNumber &&
+            return v1.FirstNumber != v2.FirstNumber ? v1.FirstNumber < v2.FirstNumber :
+                    v1.SecondNumber != v2.SecondNumber ? v1.SecondNumber < v2.SecondNumber :
+                    v1.ThirdNumber != v2.ThirdNumber ? v1.ThirdNumber < v2.ThirdNumber :
                     v1.BuildNumber <= v2.BuildNumber;
         }
 
