@@ -301,6 +301,7 @@ namespace WmuxDALCommon
         /// <param name="p_counter">Specifies in how many timer events to initiate action</param>
         public void addAction(CAction.eScheduleActions p_actionName, int p_counter)
         {
+            lock (m_actionsLock)
             try
             {
                 // An existing entry is replaced only when the new counter is larger. An equal or
@@ -346,6 +347,7 @@ namespace WmuxDALCommon
         /// </summary>
         internal void removeAction(CAction.eScheduleActions p_actionName)
         {
+            lock (m_actionsLock)
             try
             {
                 if (m_actionsList != null)
@@ -377,6 +379,7 @@ namespace WmuxDALCommon
         /// </summary>
         public void removeAllActions()
         {
+            lock (m_actionsLock)
             try
             {
                 if (m_actionsList != null)
@@ -444,8 +447,8 @@ namespace WmuxDALCommon
             try
             {
                 // Skips the tick when a handler is still running, because System.Timers.Timer can
-                // raise Elapsed concurrently on pool threads. syncPoint is static, so this applies
-                // across every CTimer instance.
+                // raise Elapsed concurrently on pool threads. syncPoint is kept per CTimer
+                // instance, so other instances keep ticking.
                 if (System.Threading.Interlocked.CompareExchange(ref syncPoint, 1, 0) != 0)
                 {
                     return;
@@ -456,6 +459,7 @@ namespace WmuxDALCommon
                 CAction actionObj = null;
                 if (m_actionsList != null)
                 {
+                    lock (m_actionsLock)
                     if (m_actionsList.Count > 0)
                     {
                         try
@@ -571,6 +575,7 @@ namespace WmuxDALCommon
         /// Hold a list of all schaduled actions
         /// </summary>
         private System.Collections.ArrayList m_actionsList;
+        private readonly object m_actionsLock = new object();
 
         /// <summary>
         /// Hold an instance of the main timer that callsback events on 1 seconds interval
@@ -590,9 +595,9 @@ namespace WmuxDALCommon
         private CAction m_monitorAction;
         private int m_monitorInterval;
         /// <summary>
-        /// Static, so it is shared by all instances rather than being kept per timer.
+        /// Kept per timer, so one instance's running handler does not skip another's ticks.
         /// </summary>
-        private static int syncPoint = 0;
+        private int syncPoint = 0;
         #endregion
     }
 
