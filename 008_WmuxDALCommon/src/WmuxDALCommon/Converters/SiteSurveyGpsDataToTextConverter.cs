@@ -88,7 +88,7 @@ namespace WmuxDALCommon.Converters
             string seconds;
 
             int tmp = (int)coord;
-            degree = tmp.ToString();
+            degree = (tmp == 0 && coord < 0) ? "-0" : tmp.ToString();
 
             coord = nTmp * 60;
             nTmp = coord % 1;
