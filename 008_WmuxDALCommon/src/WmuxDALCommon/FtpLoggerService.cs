@@ -114,10 +114,15 @@ namespace WmuxDALCommon
                 // The time is taken when the message is added, not when it is flushed, so buffered
                 // lines keep their real time.
                 string timestamp = DateTime.Now.ToShortDateString() + " " + DateTime.Now.ToLongTimeString() + " ==> ";
-                _logBuffer.Add(new LogMessage { Exception = error, Message = string.Empty, Level = LogLevel.Error, TimeStamp = timestamp });
+                bool bufferFull;
+                lock (_logBuffer)
+                {
+                    _logBuffer.Add(new LogMessage { Exception = error, Message = string.Empty, Level = LogLevel.Error, TimeStamp = timestamp });
+                    bufferFull = _logBuffer.Count > 49;
+                }
                 // Flushes once 50 messages are held, which bounds memory and loses at most that
                 // many on a crash.
-                if (_logBuffer.Count > 49)
+                if (bufferFull)
                 {
                     FlushBuffer();
                 }
