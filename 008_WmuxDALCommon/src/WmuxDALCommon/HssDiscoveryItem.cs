@@ -36,11 +36,13 @@ namespace WmuxDALCommon
         public HssDiscoveryItem() { Delimiter = ","; }
 
         /// <summary>
-        /// The delimiter argument is not used; the header is built with the shared Delimiter, so it
-        /// matches rows only if both use the same current value.
+        /// The delimiter argument becomes the shared Delimiter, so the header and the rows that
+        /// ToString writes after it use the same separator.
         /// </summary>
         public static string GenerateHeader(string delimiter = ",")
         {
+            Delimiter = delimiter;
+
             var sb = new StringBuilder();
             // Column order here must match the field order in ToString, or rows and headers
             // misalign.

@@ -5,8 +5,7 @@ namespace WmuxDALCommon
     public class HssDiscoveryList : CTableDataList<IHssDiscoveryItem>
     {
         /// <summary>
-        /// The delimiter is passed on, but the header still uses whatever shared delimiter was last
-        /// set on HssDiscoveryItem.
+        /// The delimiter is passed on and becomes HssDiscoveryItem's shared delimiter.
         /// </summary>
         public override string GetTitle(string delimeter = "\t")
         {
