@@ -249,7 +249,7 @@ namespace WmuxDALCommon.Services
                     ? IoC.Get<IRuntimeSettings>().SnmpUserName
                     : ((SwuDeviceUlcBase) _device).SnmpUserName;
                  var snmpPassword = IoC.Get<IRuntimeSettings>() != null
-                    ? IoC.Get<IRuntimeSettings>().SnmpUserName
+                    ? IoC.Get<IRuntimeSettings>().SnmpPassword
                     : ((SwuDeviceUlcBase) _device).SnmpPassword;
 
                 string httpToken;
