@@ -93,19 +93,19 @@ namespace WmuxDALCommon.SoftwareUpgrade
             trDownloadedErr3.Actions.Add(_service.OnTimeoutOccured);
             _downloadingFile.Transitions.Add((int)Signals.SignalId.TimeoutDetected, trDownloadedErr3);
 
-            // Only a reset from Finished goes back to Init; the next Success signal then starts a
+            // A reset from Finished goes back to Init; the next Success signal then starts a
             // new metadata read.
             var trReset = new Transition(_init);
             trReset.Actions.Add(t => _service.OnInit());
             _finished.Transitions.Add((int)Signals.SignalId.ResetSignal, trReset);
 
-            // A reset after an error or timeout skips Init and goes straight to GettingMetadata,
-            // though the service is still told OnInit.
-            var trResetErr1 = new Transition(_gettingMetadata);
+            // A reset after an error or timeout also goes back to Init, and the service is told
+            // OnInit.
+            var trResetErr1 = new Transition(_init);
             trResetErr1.Actions.Add(t => _service.OnInit());
             _errorOccured.Transitions.Add((int)Signals.SignalId.ResetSignal, trResetErr1);
 
-            var trResetErr2 = new Transition(_gettingMetadata);
+            var trResetErr2 = new Transition(_init);
             trResetErr2.Actions.Add(t => _service.OnInit());
             _timeoutOccured.Transitions.Add((int)Signals.SignalId.ResetSignal, trResetErr2);
 
