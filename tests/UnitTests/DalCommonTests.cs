@@ -447,6 +447,24 @@ namespace UnitTests
             Assert.True(BLMethods.VersionLessOrEqual(new VersionNumber(4, 9, 34), new VersionNumber(5, 0, 10)));
         }
 
+        /// <summary>The upgrade window opens with no units (RADIUS mode, 019 CBLController); loading must end.</summary>
+        [Fact]
+        public void RadiusProviderEndsLoadingWhenNoUnitIsListed()
+        {
+            Func<Type, string, object> previousGetInstance = IoC.GetInstance;
+            IoC.GetInstance = (type, key) => null;
+            try
+            {
+                var provider = new SoftwareUpgradeProviderRadius(null);
+                provider.InitDevicesForSwu(new List<BLConsts.IpCommunityPair>());
+                Assert.False(provider.IsLoadingDevices);
+            }
+            finally
+            {
+                IoC.GetInstance = previousGetInstance;
+            }
+        }
+
         // ---- job 1: the console telnet relay ----
 
         [Fact]

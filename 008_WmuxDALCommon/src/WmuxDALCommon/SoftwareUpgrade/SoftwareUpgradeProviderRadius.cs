@@ -77,7 +77,12 @@ namespace WmuxDALCommon.SoftwareUpgrade
             }
 
             // Starts the chain with the first queued device. On an empty queue nothing is
-            // contacted and IsLoadingDevices stays true.
+            // contacted and loading ends at once.
+            if (_devicesForInit.Count == 0)
+            {
+                IsLoadingDevices = false;
+            }
+
             DequeueDeviceForInit();
         }
 
@@ -102,6 +107,11 @@ namespace WmuxDALCommon.SoftwareUpgrade
             foreach (IpCommunityPair p in initials)
             {
                 _devicesForInit.Enqueue(new DeviceForInit(p.Ip, p.Community, p.SnmpUserName, p.SnmpPassword));
+            }
+
+            if (_devicesForInit.Count == 0)
+            {
+                IsLoadingDevices = false;
             }
 
             DequeueDeviceForInit();
@@ -386,7 +396,32 @@ namespace WmuxDALCommon.SoftwareUpgrade
 
         private void ConnectViaSNMP(string ipAddress, string community, string snmpUserName, string snmpPassword)
         {
-            this.RegisterDeviceToSnmpService(ipAddress);
+            bool inProgress;
+            lock (_resultLockObject)
+            {
+                inProgress = _resultsDictionary.ContainsKey(ipAddress);
+                if (!inProgress)
+                {
+                    this.RegisterDeviceToSnmpService(ipAddress);
+                }
+            }
+
+            // The same IP is already being queried, so this request is dropped and the queue
+            // advances.
+            if (inProgress)
+            {
+                lock (_lockObject)
+                {
+                    if (_devicesCounter > 0)
+                    {
+                        _devicesCounter--;
+                    }
+                }
+
+                DequeueDeviceForInit();
+                return;
+            }
+
             // Only an explicit V2 setting uses V2. Every other setting, including V1, starts with
             // V3 without privacy. The V1 case is then retried as V2 when the reply fails.
             var snmpVersion = (_swuSettings.SwuSnmpVersion == GlobalConsts.SnmpMode.V2) ?
