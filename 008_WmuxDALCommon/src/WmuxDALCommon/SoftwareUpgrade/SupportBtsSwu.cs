@@ -21,7 +21,7 @@ namespace WmuxDALCommon.SoftwareUpgrade
         private bool _accurateSpectrumAnalyzer;
 
         #region Properties
-        public bool HssSupported { get; private set; }
+        public bool HssSupported { get { return _hssSupported; } private set { _hssSupported = value; } }
 
         public bool RadioFrameSynchSupported { get; private set; }
 
@@ -31,13 +31,13 @@ namespace WmuxDALCommon.SoftwareUpgrade
 
         public bool UCBPFeatureSupported { get; private set; }
 
-        public bool EthHssSupported { get; private set; }
+        public bool EthHssSupported { get { return _ethHssSupported; } private set { _ethHssSupported = value; } }
 
-        public bool SingleHsuModeSupported { get; private set; }
+        public bool SingleHsuModeSupported { get { return _singleHsuModeSupported; } private set { _singleHsuModeSupported = value; } }
 
         public bool WiMaxSupported { get; private set; }
 
-        public bool AtpcSupported { get; private set; }
+        public bool AtpcSupported { get { return _atpcSupported; } private set { _atpcSupported = value; } }
 
         public bool RadiusSupported { get; private set; }
 
@@ -49,11 +49,11 @@ namespace WmuxDALCommon.SoftwareUpgrade
 
         public bool ULCSupported { get; private set; }
 
-        public bool LinkQualityDetectionSupported { get; private set; }
+        public bool LinkQualityDetectionSupported { get { return _linkQualityDetectionSupported; } private set { _linkQualityDetectionSupported = value; } }
 
-        public bool StormProtectionSupported { get; private set; }
+        public bool StormProtectionSupported { get { return _stormProtectionSupported; } private set { _stormProtectionSupported = value; } }
 
-        public bool AccurateSpectrumAnalyzer { get; private set; }
+        public bool AccurateSpectrumAnalyzer { get { return _accurateSpectrumAnalyzer; } private set { _accurateSpectrumAnalyzer = value; } }
 
         public bool CommunityFileSupported { get; private set; }
 
@@ -69,7 +69,7 @@ namespace WmuxDALCommon.SoftwareUpgrade
 
         public bool Mir250Supported { get; private set; }
 
-        public bool LimitedEhssSupported { get; private set; }
+        public bool LimitedEhssSupported { get { return _limitedEhssSupported; } private set { _limitedEhssSupported = value; } }
 
         public bool BsaAzimuthSupported { get; protected set; }
 
