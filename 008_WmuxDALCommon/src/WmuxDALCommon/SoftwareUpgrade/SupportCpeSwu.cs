@@ -92,6 +92,7 @@ namespace WmuxDALCommon.SoftwareUpgrade
 
                 this._igmpSupported = Convert.ToBoolean((_supportedFeatures.SupportedMask & Convert.ToInt64(SupportedFeaturesMp.eSupportedFeatures5K.Supported_4_9_35)));
                 this._frequencyShortListSupported = Convert.ToBoolean((_supportedFeatures.SupportedMask & Convert.ToInt64(SupportedFeaturesMp.eSupportedFeatures5K.Supported_4_9_35)));
+                this.FrequencyShortListSupported = this._frequencyShortListSupported;
                 this._httpsSupported = Convert.ToBoolean((_supportedFeatures.SupportedMask & Convert.ToInt64(SupportedFeaturesMp.eSupportedFeatures5K.Supported_4_9_35)));
                 this.Sha1Supported = Convert.ToBoolean((_supportedFeatures.SupportedMask & Convert.ToInt64(SupportedFeaturesMp.eSupportedFeatures5K.Supported_4_9_35)));
                 _pppoeAndDhcpFilteringSupported = Convert.ToBoolean((_supportedFeatures.SupportedMask & Convert.ToInt64(SupportedFeaturesMp.eSupportedFeatures5K.Supported_4_9_35)));
