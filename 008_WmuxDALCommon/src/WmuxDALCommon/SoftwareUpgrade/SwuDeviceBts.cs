@@ -107,7 +107,7 @@ namespace WmuxDALCommon.SoftwareUpgrade
                 if (_residentialIds.Contains(i))
                     resList += "2,";
                 else
-                    resList += _hsuResources[i-1] > 0 ? "0," : "-1,";
+                    resList += _hsuResources != null && i - 1 < _hsuResources.Count && _hsuResources[i-1] > 0 ? "0," : "-1,";
             }
 
             return string.Format("\"{0}\"", resList);
@@ -552,7 +552,7 @@ namespace WmuxDALCommon.SoftwareUpgrade
                     string linkCommunity = tokensInStrLinkConfig[5];
 
                     if(!string.IsNullOrEmpty(linkIpAddress) && !string.IsNullOrEmpty(linkCommunity))
-                        HsusDict.Add(linkCommunity, linkIpAddress);
+                        HsusDict[linkCommunity] = linkIpAddress;
                 }
             }
 
