@@ -178,10 +178,9 @@ namespace WmuxDALCommon.SoftwareUpgrade
         /// </summary>
         public void ValidateRestoreData(string filePath, Action<bool, string> callbackAction)
         {
-            // The service is created lazily and then reused, so validation, metadata and restore
-            // all share one state machine until it is disposed.
-            if (_changeService == null)
-                _changeService = GetChangeService();
+            // Validation (like GetRestoreMetadata) creates a new service, so a service left by an
+            // earlier run is not reused, and the restore that follows shares its state machine.
+            _changeService = GetChangeService();
 
             GlobalMethods.Log("Restore validation Started", false);
             _callbackAction = callbackAction;
@@ -190,8 +189,7 @@ namespace WmuxDALCommon.SoftwareUpgrade
 
         public void GetRestoreMetadata(Action<bool, string> callbackAction)
         {
-            if (_changeService == null)
-                _changeService = GetChangeService();
+            _changeService = GetChangeService();
 
             GlobalMethods.Log("Enter to GetRestoreMetadata", false);
 
@@ -230,6 +228,8 @@ namespace WmuxDALCommon.SoftwareUpgrade
         {
             GlobalMethods.Log("Restore Started", false);
             _callbackAction = callbackAction;
+            if (!(_changeService is RestoreService))
+                _changeService = GetChangeService();
             ((RestoreService) _changeService).PreserveIp = preserveIp;
             if (FullBackupRestoreSupported)
             {
