@@ -881,9 +881,9 @@ namespace WmuxDALCommon.SoftwareUpgrade
             // Stages with no variables send nothing.
             if (variables.Count > 0)
             {
-                // A "-remote" session id is appended to the stored community, and the suffix stays
-                // on m_community for later queries.
-                if (sessionId.Equals("-remote"))
+                // A "-remote" session id is appended once to the stored community, and the suffix
+                // stays on m_community for later queries.
+                if (sessionId.Equals("-remote") && (m_community == null || !m_community.EndsWith(sessionId, StringComparison.Ordinal)))
                 {
                     m_community += sessionId;
                 }
