@@ -14,7 +14,7 @@ namespace WmuxDALCommon
 
         /// <summary>
         /// Unlike the Savanna class, this enum holds a mask, not agent versions;
-        /// GetLastSupportedVersion reads it, so its value 1 is treated as version 1.
+        /// GetLastSupportedVersion reads eSNMPAgentVersions2K instead.
         /// </summary>
         public enum eSupportedFeatures2K : long
         {
@@ -45,8 +45,7 @@ namespace WmuxDALCommon
         #endregion
 
         /// <summary>
-        /// Reads eSupportedFeatures2K, whose only value is 1, so 1 / 100 is 0 and any major of 1 or
-        /// more returns 1.
+        /// Reads eSNMPAgentVersions2K, whose values are the agent versions keyed in the table.
         /// </summary>
         protected override int GetLastSupportedVersion(int majorAgentVersion)
         {
@@ -54,9 +53,8 @@ namespace WmuxDALCommon
             {
                 int lastVer = majorAgentVersion * 100;
 
-                // This yields 1 rather than 2085, so UpdateSupportedFeatures caps versions to 1,
-                // which is absent from the table.
-                Array versionArray = Enum.GetValues(typeof(eSupportedFeatures2K));
+                // This yields the agent versions, matching the table's keys.
+                Array versionArray = Enum.GetValues(typeof(eSNMPAgentVersions2K));
 
                 int arrSize = versionArray.Length;
 
@@ -69,7 +67,7 @@ namespace WmuxDALCommon
                 }
 
                 //all other cases
-                foreach (eSupportedFeatures2K val in versionArray)
+                foreach (eSNMPAgentVersions2K val in versionArray)
                 {
                     int arrItem = Convert.ToInt32(val);
                     if (arrItem/
