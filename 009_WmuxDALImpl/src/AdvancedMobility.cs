@@ -252,15 +252,15 @@ namespace WmuxDALImpl
         {
             try
             {
-                // Limits and step are truncated to int here, so fractional resolutions give
-                // different positions than the double loop that built the string.
-                int minFreq = (int)channelManager.MinFrequency;
-                int maxFreq = (int)channelManager.MaxFrequency;
-                int freqStep = (int)channelManager.Resolution;
+                // Limits and step are stepped as doubles here, matching the loop that built the
+                // string.
+                double minFreq = channelManager.MinFrequency;
+                double maxFreq = channelManager.MaxFrequency;
+                double freqStep = channelManager.Resolution;
                 int channelNumberInStr = 0;
                 char[] allowableChannels = allowableChannelsStr.ToCharArray();
                 
-                for (int freq = minFreq; freq <= maxFreq; freq += freqStep)
+                for (double freq = minFreq; freq <= maxFreq; freq += freqStep)
                 {
                     // An index past the end of the string throws; the exception is logged and the
                     // current frequency is returned.
@@ -418,7 +418,13 @@ namespace WmuxDALImpl
                 bts = devices.OfType<IBts>().First();
             }
 
-            // Throws if the device list holds no base station, since bts stays null.
+            // Reports false if the device list holds no base station.
+            if (bts == null)
+            {
+                callback.Invoke(false);
+                return;
+            }
+
             bts.GetDataRequest(BLConsts.eMPBLInterrupts.eGetChangeSpecificBands, delegate(AsyncResponceEventArgs<IUIResponse> bandResponse)
             {
                 if (bandResponse.Error != null)
