@@ -119,7 +119,7 @@ namespace WmuxDALImpl.AntennaAlignment
                 res = new AimingElement(nebAngle) { Index = 8 };
 
                 //Add new angle to the collection
-                int nebIndex = 0;
+                int nebIndex = -1;
 
                 // Finds the last element below the new angle; the list is kept in ascending angle
                 // order.
@@ -131,9 +131,8 @@ namespace WmuxDALImpl.AntennaAlignment
                     }
                 }
 
-                // Index 0 also results when only the first element is lower, so an angle above it
-                // is still inserted before it.
-                if (nebIndex == 0)
+                // Index -1 results when no element is lower, so the new angle goes first.
+                if (nebIndex == -1)
                 {
                     AimingElementsCollection.Insert(0, res);
                 }
