@@ -110,7 +110,7 @@ namespace WmuxDALImpl.AntennaAlignment
         public Double WeightedSum
         {
             // CurrentTxRatio is a percent, so 50 halves the sum, e.g. DL 100 and UL 40 give 70.
-            get { return DownlinkTput*(CurrentTxRatio/100) + UplinkTput*(CurrentTxRatio/100); }
+            get { return DownlinkTput*(CurrentTxRatio/100) + UplinkTput*((100 - CurrentTxRatio)/100); }
         }
 
         public Double DownLinkRatio
@@ -206,9 +206,9 @@ namespace WmuxDALImpl.AntennaAlignment
         {
             get
             {
-                // 129 and -129 are excluded from the min and max. If every value is excluded, Max
-                // on the empty sequence throws.
-                return ElectronicAngles.Count == 0 ? 0 : ElectronicAngles.Where(a => a != 129 && a != -129).Max() + ElectronicAngles.Where(a => a != 129 && a != -129).Min();
+                // 129 and -129 are excluded from the min and max. If every value is excluded, the
+                // sum is 0.
+                return ElectronicAngles.Count == 0 ? 0 : ElectronicAngles.Where(a => a != 129 && a != -129).DefaultIfEmpty().Max() + ElectronicAngles.Where(a => a != 129 && a != -129).DefaultIfEmpty().Min();
             }
         }
 
