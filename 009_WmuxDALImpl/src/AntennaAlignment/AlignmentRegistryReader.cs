@@ -39,9 +39,9 @@ namespace WmuxDALImpl.AntennaAlignment
                 // Opened keys are not disposed here.
                 RegistryKey key = Registry.CurrentUser.OpenSubKey(subKeyPath);
                 if (key == null) return 45;
-                // The cast requires a string (REG_SZ) value; a DWORD value throws
-                // InvalidCastException.
-                var stringValue = (String)key.GetValue(ELECTRONIC_ANGLE_FIX_THRESHOLD);
+                // The value is read as text, so both string (REG_SZ) and DWORD values
+                // are accepted.
+                var stringValue = Convert.ToString(key.GetValue(ELECTRONIC_ANGLE_FIX_THRESHOLD));
                 if (String.IsNullOrEmpty(stringValue)) return 45;
                 if (Int32.TryParse(stringValue, out intValue))
                 {
@@ -64,7 +64,7 @@ namespace WmuxDALImpl.AntennaAlignment
                 RegistryKey key = Registry.CurrentUser.OpenSubKey(subKeyPath);
                 // 0 means no polling interval override.
                 if (key == null) return 0;
-                var stringValue = (String)key.GetValue(POLLING_INTERVAL);
+                var stringValue = Convert.ToString(key.GetValue(POLLING_INTERVAL));
                 if (String.IsNullOrEmpty(stringValue)) return 0;
                 if (Int32.TryParse(stringValue, out intValue))
                 {
@@ -100,7 +100,7 @@ namespace WmuxDALImpl.AntennaAlignment
             RegistryKey key = Registry.CurrentUser.OpenSubKey(subKeyPath);
             if (key == null) return false;
 
-            var stringValue = (String)key.GetValue(keyName);
+            var stringValue = Convert.ToString(key.GetValue(keyName));
             if (String.IsNullOrEmpty(stringValue)) return false;
 
             // Only the exact lowercase "true" enables a flag; "True" or "1" read as false.
@@ -129,7 +129,7 @@ namespace WmuxDALImpl.AntennaAlignment
                 RegistryKey key = Registry.CurrentUser.OpenSubKey(subKeyPath);
                 // Default averaging range is 3.
                 if (key == null) return 3;
-                var stringValue = (String)key.GetValue(ALIGNMENT_AVERAGE_RANGE);
+                var stringValue = Convert.ToString(key.GetValue(ALIGNMENT_AVERAGE_RANGE));
                 if (String.IsNullOrEmpty(stringValue)) return 3;
                 if (Int32.TryParse(stringValue, out intValue))
                 {
@@ -149,7 +149,7 @@ namespace WmuxDALImpl.AntennaAlignment
                 // Default electronic correction limit is 10; it is the clamp used by
                 // ClculateElectronicAngleAvg.
                 if (key == null) return 10;
-                var stringValue = (String)key.GetValue(ALIGNMENT_ELECTRONIC_ANGLE_RANGE);
+                var stringValue = Convert.ToString(key.GetValue(ALIGNMENT_ELECTRONIC_ANGLE_RANGE));
                 if (String.IsNullOrEmpty(stringValue)) return 10;
                 if (Int32.TryParse(stringValue, out intValue))
                 {
