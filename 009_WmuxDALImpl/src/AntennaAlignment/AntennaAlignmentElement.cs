@@ -220,14 +220,14 @@ namespace WmuxDALImpl.AntennaAlignment
                     SendEvent(AlignmentEventIds.UnstableAntenna);
                     break;
 
-                // Stop, failure and abort reports send MeasuringFinished, the same event as a
-                // stable result, even though the log text says MeasuringAborted. The final data is
-                // therefore still requested for this aim.
+                // Stop, failure and abort reports stop the progress polling and send
+                // MeasuringAborted, so the abort handling runs for this aim.
                 case AlignmentReportStates.StatStoping:
                 case AlignmentReportStates.StatAlignmentFailure:
                 case AlignmentReportStates.StatAbort:
+                    RemoveActionFromScheduler(eMpScheduleActions.eMpActionAlignmentMeasuringPollingDataMonitoring);
                     GlobalMethods.Log("ALIGNMENT DEBUG: Sending Event to SM: MeasuringAborted from AlignmentMeasuringPollingDataReceived()");
-                    SendEvent(AlignmentEventIds.MeasuringFinished);
+                    SendEvent(AlignmentEventIds.MeasuringAborted);
                     break;
             }
         }
@@ -279,8 +279,13 @@ namespace WmuxDALImpl.AntennaAlignment
 
         private void LastAlignmentFinalDataReceived(AsyncResponceEventArgs<IUIResponse> ev)
         {
-            // Unlike AlignmentFinalDataReceived, this callback assumes ev and ev.Responce are
-            // non-null.
+            // An empty response ends the run in Failure.
+            if (ev == null || ev.Responce == null)
+            {
+                GlobalMethods.Log("ERROR::AntennaAlignmentElement: Last Alignment Final Data data is null");
+                OverallProcessState = AlignmentStates.Failure;
+                return;
+            }
             GlobalMethods.Log("Last Alignment Final data received: " + ev.Responce.DataObject);
             var data = ev.Responce.DataObject as IAlignmentFinalData;
 
