@@ -61,11 +61,11 @@ namespace WmuxDALImpl
 				if (isSelectableMaxPower && calcPower > 36.0)
 				{
 					// This is the highest transmit power that keeps EIRP at 36. For example, gain
-					// 160, loss 20 and coefficient 0 give 36 + 2 - 16 - 0 = 22. Convert.ToInt32
-					// rounds to the nearest whole number, with halves going to even.
+					// 160, loss 20 and coefficient 0 give 36 + 2 - 16 - 0 = 22. The result is
+					// rounded down to a whole number, so EIRP never goes above 36.
 					var max = Convert
-						.ToInt32(36.0 + m_antenna.FeederLoss / 10.0 -
-						         Convert.ToDouble(m_antenna.AntennaGain / 10.0) - TX);
+						.ToInt32(Math.Floor(Math.Round(36.0 + m_antenna.FeederLoss / 10.0 -
+						         Convert.ToDouble(m_antenna.AntennaGain / 10.0) - TX, 1)));
 					m_antenna.MaxTxPower = max;
 				}
                 
