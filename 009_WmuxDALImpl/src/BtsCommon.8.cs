@@ -106,9 +106,11 @@ namespace WmuxDALImpl
                     AvgText = string.Format("Average: {0} ({1})", avgVal, avgDeviceName)
                 };
                 aChannelsList.Add(spectrumChannel);
-                // Only the peak is reset before the B pass; avgVal and both device names still
-                // hold the A pass results until a B device overwrites them.
+                // The peak, average and both device names are reset before the B pass.
                 maxVal = -100;
+                avgVal = -100;
+                maxDeviceName = string.Empty;
+                avgDeviceName = string.Empty;
                 list.ForEach(a =>
                 {
                     if (a.AntenaB.Channels.Any(x => x.Frequency == j))
