@@ -939,8 +939,9 @@ namespace WmuxDALImpl
                 // The monitor query runs only while the ICS page is open for a remote unit. All
                 // MRC attributes are switched on here, and RunConfigMonitor checks CurrentTxPower
                 // to decide whether to fire.
-                foreach (var singleAttribute in _queries[GlobalConsts.eQueryStages.BTSMonitor_MRC])
-                    singleAttribute.Value.Activated = true;
+                if (_queries.ContainsKey(GlobalConsts.eQueryStages.BTSMonitor_MRC))
+                    foreach (var singleAttribute in _queries[GlobalConsts.eQueryStages.BTSMonitor_MRC])
+                        singleAttribute.Value.Activated = true;
                 ActivateWiFiMonitorAttributes(m_ethernet.WiFiPowerMode != WiFiPowerModes.Off);
                 var data = new SchedulerData(eMpScheduleActions.RunMonitorQueryInterval);
                 m_service.AddActionToScheduler(data, IoC.Get<IRuntimeSettings>().MonitorInterval, ServiceScheduleTimerFired);
