@@ -278,7 +278,7 @@ namespace WmuxDALImpl.BulkConfig
             // The user is always written to row 3. The name is staged as empty first, so without a
             // name in the file the row is sent with an empty name.
             int index = 3;
-            var userProfile = SnmpUserProfile.NoAccess;
+            var userProfile = SnmpUserProfile.ReadOnly;
             _device.SetAttributeData(MibAttributes.SnmpUserName, string.Empty, index);
             _device.SetAttributeData(MibAttributes.SnmpProfile, (int)SnmpUserProfile.ReadOnly, index);
 
