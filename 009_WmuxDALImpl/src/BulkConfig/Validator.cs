@@ -497,9 +497,12 @@ namespace WmuxDALImpl.BulkConfig
             }
 
 
-            // Throws FormatException on a non-numeric value; the try block below does not cover
-            // this line.
-            _desiredFrequency = double.Parse(mibValue);
+            // A non-numeric value is reported as a validation error.
+            if (!double.TryParse(mibValue, out _desiredFrequency))
+            {
+                _errorDescription = string.Format(Validator.VALUE_IS_NOT_NUMERIC, mibValue);
+                return;
+            }
 
             try
             {
@@ -611,7 +614,7 @@ namespace WmuxDALImpl.BulkConfig
 
             // One character per step from MinFrequency to MaxFrequency inclusive, "1" only at the
             // requested channel; e.g. min 5, max 5.02, step 0.01 gives three characters.
-            // Accumulated floating-point steps can miss the exact match.
+            // Each step is matched to the requested channel within half a step.
             string bitMap = BuildFreqString(freq);
 
             // First throws if no allowability order exists; reaching here requires one, since this
@@ -631,9 +634,11 @@ namespace WmuxDALImpl.BulkConfig
 
             var sb = new StringBuilder();
 
-            for (double d = minValue; d <= maxValue; d += resolution)
+            int steps = (int)Math.Round((maxValue - minValue) / resolution);
+            for (int i = 0; i <= steps; i++)
             {
-                sb.Append(d.Equals(requiredChannel) ? "1" : "0");
+                double d = minValue + i * resolution;
+                sb.Append(Math.Abs(d - requiredChannel) < resolution / 2 ? "1" : "0");
             }
             return sb.ToString();
         }
