@@ -64,6 +64,12 @@ namespace WmuxDALImpl
             // band; a null FreqId throws here.
             return FreqId.GetHashCode();
         }
+
+        public override bool Equals(object obj)
+        {
+            var other = obj as IBand;
+            return other != null && Equals(other);
+        }
         #endregion
 
         #region Interfacce implementations
