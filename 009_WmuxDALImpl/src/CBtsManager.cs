@@ -279,9 +279,8 @@ namespace WmuxDALImpl {
                     }
                     break;
                 case BLConsts.eMPBLInterrupts.upServiceCategoriesAdvancedData:
-                    // The advanced service categories interrupt queues the HSU link quality query,
-                    // not the advanced categories stage.
-                    InsertQueryToQueue(GlobalConsts.eQueryStages.daLinkQualityDetectionHsuData, SessionId);
+                    // The advanced service categories interrupt queues the advanced categories stage.
+                    InsertQueryToQueue(GlobalConsts.eQueryStages.daServiceCategoriesAdvancedData, SessionId);
                     queriesCounter = 1;
                     break;
                 case BLConsts.eMPBLInterrupts.LinkQualityDetection:
