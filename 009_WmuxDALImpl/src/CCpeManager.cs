@@ -893,7 +893,7 @@ namespace WmuxDALImpl
 				return true;
 			if (SessionId.Equals(other.SessionId) && !SessionId.Equals(Definitions.ManagerSessionId))
 				return true;
-			if (CpeId == -1 & SessionId.Equals("-1"))
+			if (CpeId == -1 & SessionId.Equals("-1") & other.CpeId == -1 & "-1".Equals(other.SessionId))
 				return true;
 			return false;
 		}
