@@ -698,15 +698,15 @@ namespace WmuxDALImpl
                           MibAttributes.ulcWifiClients
                       };
 
-            // When active, this still deactivates one attribute group. ULC products drop RSSI and
-            // MAC, and other products drop the ULC client count. The requested group is never
-            // switched on here.
+            // When active, all attributes are switched on and then one group is deactivated. ULC
+            // products drop RSSI and MAC, and other products drop the ULC client count.
             if (!isActive)
             {
                 _queriesHelper.UpdateActivation(GlobalConsts.eQueryStages.WIFI_MONITOR, ass, false);
             }
             else
             {
+                _queriesHelper.UpdateActivation(GlobalConsts.eQueryStages.WIFI_MONITOR, ass, true);
                 _queriesHelper.UpdateActivation(GlobalConsts.eQueryStages.WIFI_MONITOR,
                                    !IsUlcProduct ? new List<string> { MibAttributes.ulcWifiClients }
                                                  : new List<string> { MibAttributes.WifiRSSI, MibAttributes.WifiMac }, false);
@@ -859,9 +859,9 @@ namespace WmuxDALImpl
 
         private void SendGpsRequest()
         {
-            // No GPS query is sent when GPS is enabled. In every other state one is queued on each
-            // monitor update.
-            if (GeoInformation.GpsState == GpsStates.Enable)
+            // A GPS query is queued on each monitor update unless GPS is disabled, as the direct
+            // unit's GPS monitoring is.
+            if (GeoInformation.GpsState == GpsStates.Disabled)
             {
                 return;
             }
@@ -896,10 +896,11 @@ namespace WmuxDALImpl
 
             if (!String.IsNullOrEmpty(data.MacAddrInBts))
             {
+                ((ProductDataCpe)m_productObj).AirMacAddressInBts = string.Empty;
                 foreach (string macStr in data.MacAddrInBts.Split(new[] { ":" }, StringSplitOptions.RemoveEmptyEntries))
                 {
-                    // Single-digit MAC octets are padded, so "a:1b" becomes "0a1b". The result is
-                    // appended to the existing value, not assigned.
+                    // Single-digit MAC octets are padded, so "a:1b" becomes "0a1b". The value is
+                    // rebuilt from empty on each call.
                     if (macStr.Length == 1)
                     {
                         ((ProductDataCpe)m_productObj).AirMacAddressInBts += "0" + macStr;
