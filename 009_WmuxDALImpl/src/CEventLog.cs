@@ -31,11 +31,10 @@ namespace WmuxDALImpl
         public SolidColorBrush ForeColor
         {
             get { return m_foreColor; }
-            // Any assignment, including null, stores a new red brush; the value passed in is
-            // ignored.
+            // Any assignment, including null, stores the value passed in.
             set
             {
-                m_foreColor = new SolidColorBrush(Colors.Red);
+                m_foreColor = value;
                 OnPropertyChanged(() => this.ForeColor);
             }
         }
