@@ -1434,9 +1434,10 @@ namespace WmuxDALImpl
 					continue;
 				}
 				
-				// This reads both keys directly. The guard above only ensures one of them exists,
-				// so a row with just one destination key throws here.
-				if (string.IsNullOrEmpty(Results[desString].Value) && string.IsNullOrEmpty(Results[desIPv6String].Value))
+				// The guard above only ensures one of the destination keys exists, so a missing
+				// key is treated as an empty destination.
+				if ((!Results.ContainsKey(desString) || string.IsNullOrEmpty(Results[desString].Value)) &&
+				    (!Results.ContainsKey(desIPv6String) || string.IsNullOrEmpty(Results[desIPv6String].Value)))
 				{
 					continue;
 				}
@@ -1471,7 +1472,7 @@ namespace WmuxDALImpl
 						ipAddress = Results[desIPv6String].Value;
 					}
 				}
-				if (Results[desString].Value != "0.0.0.0")
+				if (Results.ContainsKey(desString) && Results[desString].Value != "0.0.0.0")
 				{
 					ipAddress = Results[desString].Value;
 				}
