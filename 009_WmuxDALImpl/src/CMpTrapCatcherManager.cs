@@ -319,6 +319,7 @@ namespace WmuxDALImpl
             }
 
             //Log To File
+            lock (_lockObj)
             if (m_settings.LogToFile)
             {
                 //for savings resource will use only one string builder for trap log
@@ -525,9 +526,9 @@ namespace WmuxDALImpl
         {
             try
             {
-                // Uses the service catcher left by the worker's attempt; if that attempt never
-                // created one, this throws and is logged as a failure.
-                _trapCatcher.ClearTrapCatcher();
+                // Clears the service catcher left by the worker's attempt, if that attempt
+                // created one.
+                _trapCatcher?.ClearTrapCatcher();
                 _trapCatcher = _trapCatcherProvider.GetInstanceTrapCatcherDart(_prefix);
 
                 if (_trapCatcher == null)
