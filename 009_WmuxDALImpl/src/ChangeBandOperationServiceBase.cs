@@ -57,6 +57,15 @@ namespace WmuxDALImpl
                 Thread.Sleep(2000);
             }
 
+            // Every first-pass response is counted before the retry list is read.
+            lock (_dataLockObject)
+            {
+                while (_countThroughProgress > 0)
+                {
+                    Monitor.Wait(_dataLockObject);
+                }
+            }
+
             // Units that failed on the first pass are asked once more. With _retryAllowed false, a
             // second failure becomes the final error instead of another retry.
             if (_retryList.Any())
@@ -85,6 +94,10 @@ namespace WmuxDALImpl
                     GlobalMethods.Log("ChangeBand DEBUG: device CPE ID: " + cpeLocal.CpeId + " entered the lock", false);
                     _countThroughProgress -= 1;
                     GlobalMethods.Log("ChangeBand DEBUG: device CPE ID: " + cpeLocal.CpeId + " . Counter decreased to " + _countThroughProgress, false);
+                    if (_countThroughProgress == 0)
+                    {
+                        Monitor.PulseAll(_dataLockObject);
+                    }
                     // Once _errorOccured is set, later responses only count down and no longer
                     // change the result. Nothing shown here ever sets it.
                     if (cpeResponse.Error != null && !_errorOccured)
@@ -177,62 +190,70 @@ namespace WmuxDALImpl
                     OnProgressValueChanged(0);
                     int secondsProgress = 0;
                     bool? finished = null;
+                    object timersLock = new object();
                     Timer progressTimer = new Timer(1000);
                     Timer timer = new Timer(_timeToWaitForFinish);
                     progressTimer.Elapsed += (s, e) =>
                     {
-                        // The progress bar fills over the wait window. For example, with 30000 ms,
-                        // tick 15 gives 15 * 1000 / 30000 * 100 = 50.
-                        OnProgressValueChanged(++secondsProgress * 1000d / _timeToWaitForFinish * 100d);
-
-                        if (countersValidationRequired && finished != true)
+                        lock (timersLock)
                         {
-                            var currentCounters = GetCounters(devices);
-                            if (currentCounters != null && currentCounters.Count > 0)
+                            if (progressTimer == null)
                             {
-                                finished = CheckCountersForFinish(formerCounters, currentCounters);
-                                // A null result means the counter sets cannot be compared. The
-                                // change is then reported as failed and a reset is required.
-                                if (finished == null)
+                                return;
+                            }
+                            // The progress bar fills over the wait window. For example, with 30000 ms,
+                            // tick 15 gives 15 * 1000 / 30000 * 100 = 50.
+                            OnProgressValueChanged(++secondsProgress * 1000d / _timeToWaitForFinish * 100d);
+
+                            if (countersValidationRequired && finished != true)
+                            {
+                                var currentCounters = GetCounters(devices);
+                                if (currentCounters != null && currentCounters.Count > 0)
                                 {
-                                    ErrorLogger.addToLog("current counters not match former", "Change Band", LogLevel.Error);
+                                    finished = CheckCountersForFinish(formerCounters, currentCounters);
+                                    // A null result means the counter sets cannot be compared. The
+                                    // change is then reported as failed and a reset is required.
+                                    if (finished == null)
+                                    {
+                                        ErrorLogger.addToLog("current counters not match former", "Change Band", LogLevel.Error);
+                                        StopTimers(ref progressTimer, ref timer);
+                                        changeBandResponse.Error = new Error(GlobalResource.ChangeBandNumberOfLinksChanged);
+                                        changeBandResponse.Responce.ResetRequired = true;
+                                        PostChangeBandOperations(bts, selectedBand);
+                                        callback();
+                                    }
+                                    else if (finished == true && currentCounters.Count == bts.NumberOfLinks + 1)
+                                    {
+                                        ErrorLogger.addToLog("all devices finished change band", "Change Band", LogLevel.Info);
+                                        StopTimers(ref progressTimer, ref timer);
+                                        OnProgressValueChanged(100);
+                                        if (numOfOpenLinks != bts.NumberOfLinks)
+                                        {
+                                            changeBandResponse.Responce.Warnings.Add(GlobalResource.ChangeBandNumberOfLinksChanged);
+                                        }
+                                        PostChangeBandOperations(bts, selectedBand);
+                                        callback();
+                                    }
+                                    else
+                                    {
+                                        if (!bts.IsLocal)
+                                        {
+                                            // Asks a remote base station for fresh back-link counters
+                                            // so the next tick has new values to compare.
+                                            bts.GetDataRequest(BLConsts.eMPBLInterrupts.MPBL_INTERRUPT_WMUX_CHANGE_BAND_GET_BACK_LINK_COUNTER);
+                                        }
+                                        ErrorLogger.addToLog("not all devices finished change band. finished result " + finished, "Change Band", LogLevel.Info);
+                                    }
+                                }
+                                else
+                                {
+                                    ErrorLogger.addToLog("no current counters received", "Change Band", LogLevel.Error);
                                     StopTimers(ref progressTimer, ref timer);
                                     changeBandResponse.Error = new Error(GlobalResource.ChangeBandNumberOfLinksChanged);
                                     changeBandResponse.Responce.ResetRequired = true;
                                     PostChangeBandOperations(bts, selectedBand);
                                     callback();
                                 }
-                                else if (finished == true && currentCounters.Count == bts.NumberOfLinks + 1)
-                                {
-                                    ErrorLogger.addToLog("all devices finished change band", "Change Band", LogLevel.Info);
-                                    StopTimers(ref progressTimer, ref timer);
-                                    OnProgressValueChanged(100);
-                                    if (numOfOpenLinks != bts.NumberOfLinks)
-                                    {
-                                        changeBandResponse.Responce.Warnings.Add(GlobalResource.ChangeBandNumberOfLinksChanged);
-                                    }
-                                    PostChangeBandOperations(bts, selectedBand);
-                                    callback();
-                                }
-                                else
-                                {
-                                    if (!bts.IsLocal)
-                                    {
-                                        // Asks a remote base station for fresh back-link counters
-                                        // so the next tick has new values to compare.
-                                        bts.GetDataRequest(BLConsts.eMPBLInterrupts.MPBL_INTERRUPT_WMUX_CHANGE_BAND_GET_BACK_LINK_COUNTER);
-                                    }
-                                    ErrorLogger.addToLog("not all devices finished change band. finished result " + finished, "Change Band", LogLevel.Info);
-                                }
-                            }
-                            else
-                            {
-                                ErrorLogger.addToLog("no current counters received", "Change Band", LogLevel.Error);
-                                StopTimers(ref progressTimer, ref timer);
-                                changeBandResponse.Error = new Error(GlobalResource.ChangeBandNumberOfLinksChanged);
-                                changeBandResponse.Responce.ResetRequired = true;
-                                PostChangeBandOperations(bts, selectedBand);
-                                callback();
                             }
                         }
                     };
@@ -241,21 +262,28 @@ namespace WmuxDALImpl
                     // has already ended the operation on its own path.
                     timer.Elapsed += (s, e) =>
                     {
-                        ErrorLogger.addToLog(string.Format("time To Wait For Finish elapsed {0} seconds", _timeToWaitForFinish),
-                            "Change Band",
-                            LogLevel.Info);
-                        StopTimers(ref progressTimer, ref timer);
-                        if (numOfOpenLinks != bts.NumberOfLinks)
+                        lock (timersLock)
                         {
-                            changeBandResponse.Responce.Warnings.Add(GlobalResource.ChangeBandNumberOfLinksChanged);
+                            if (timer == null)
+                            {
+                                return;
+                            }
+                            ErrorLogger.addToLog(string.Format("time To Wait For Finish elapsed {0} seconds", _timeToWaitForFinish),
+                                "Change Band",
+                                LogLevel.Info);
+                            StopTimers(ref progressTimer, ref timer);
+                            if (numOfOpenLinks != bts.NumberOfLinks)
+                            {
+                                changeBandResponse.Responce.Warnings.Add(GlobalResource.ChangeBandNumberOfLinksChanged);
+                            }
+                            if (countersValidationRequired && finished == false)
+                            {
+                                changeBandResponse.Error = new Error(GlobalResource.ChangeBandNumberOfLinksChanged);
+                                changeBandResponse.Responce.ResetRequired = true;
+                            }
+                            PostChangeBandOperations(bts, selectedBand);
+                            callback();
                         }
-                        if (countersValidationRequired && finished == false)
-                        {
-                            changeBandResponse.Error = new Error(GlobalResource.ChangeBandNumberOfLinksChanged);
-                            changeBandResponse.Responce.ResetRequired = true;
-                        }
-                        PostChangeBandOperations(bts, selectedBand);
-                        callback();
                     };
 
                     timer.Start();
