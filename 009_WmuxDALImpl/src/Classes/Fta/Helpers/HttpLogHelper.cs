@@ -113,18 +113,27 @@ namespace WmuxDALImpl.Classes.Fta.Helpers
             Trace.WriteLine(string.Format("Thread {0} started work.", _workerThread.Name));
 
             // Messages still queued when IsActive turns false are never written.
-            while (_instance.IsActive)
+            while (IsActive)
             {
                 // The thread polls once a second while idle. A new message may wait up to about a
                 // second before it is written.
-                if (_instance.LoggerData.IsEmpty)
+                if (LoggerData.IsEmpty)
                     Thread.Sleep(1000);
 
-                while (!_instance.LoggerData.IsEmpty)
+                while (!LoggerData.IsEmpty)
                 {
                     string data;
-                    if (_instance.LoggerData.TryDequeue(out data) && !string.IsNullOrEmpty(data))
-                        File.AppendAllText(_httpLogFileFullName, string.Format("{0}: {1}.{2}", DateTime.Now.ToString(_sharedData.TimeFormat), data, Environment.NewLine));
+                    if (LoggerData.TryDequeue(out data) && !string.IsNullOrEmpty(data))
+                    {
+                        try
+                        {
+                            File.AppendAllText(_httpLogFileFullName, string.Format("{0}: {1}.{2}", DateTime.Now.ToString(_sharedData.TimeFormat), data, Environment.NewLine));
+                        }
+                        catch (Exception ex)
+                        {
+                            ErrorLogger.addToLog(ex.Message, ex.StackTrace);
+                        }
+                    }
                 }
             }
 
