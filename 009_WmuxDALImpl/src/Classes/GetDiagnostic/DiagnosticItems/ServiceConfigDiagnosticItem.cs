@@ -97,11 +97,11 @@ namespace WmuxDALImpl.Classes.GetDiagnostic.DiagnosticItems
         {
             #region - Error Hendling - 
 
-            // This returns without calling CollectSiteInformation, so no further request is made
-            // and no finish report is sent from this path.
+            // The error is recorded and the chain moves on through CollectSiteInformation.
             if (response == null || response.Error != null)
             {
                 BreakAndEnter(GlobalResource.ERROR_3021_ErrorOccured);
+                CollectSiteInformation(_bts);
                 return;
             }
 
@@ -116,11 +116,11 @@ namespace WmuxDALImpl.Classes.GetDiagnostic.DiagnosticItems
 
                         var vlanConfig = response.Responce.DataObject as IVlanConfig;
 
-                        // A missing VLAN object also stops the chain, because it breaks before
-                        // CollectSiteInformation is reached.
+                        // A missing VLAN object is recorded and the chain still moves on.
                         if (vlanConfig == null)
                         {
                             BreakAndEnter(WRONG_DATA);
+                            CollectSiteInformation(_bts);
                             break;
                         }
 
@@ -170,6 +170,7 @@ namespace WmuxDALImpl.Classes.GetDiagnostic.DiagnosticItems
                         if (responseDataObject == null)
                         {
                             BreakAndEnter(WRONG_DATA);
+                            CollectSiteInformation(_bts);
                             break;
                         }
 
@@ -242,10 +243,12 @@ namespace WmuxDALImpl.Classes.GetDiagnostic.DiagnosticItems
         /// <param name="bts">Active BTS PTP.</param>
         private void CollectSiteInformation(IBtsPtp bts)
         {
-            // An unreachable BTS ends the chain without a finish report being sent.
+            // An unreachable BTS ends the chain and the finish report is sent.
             if( !bts.IsAccessible ) 
             {
                 BreakAndEnter(UNREACHABLE);
+                IsCollectDataFinished = true;
+                SendFinishReport(_reportCallback);
                 return;
             }
 
