@@ -58,13 +58,13 @@ namespace WmuxDALImpl.Classes.Helpers
                         // Radius token comes with checksum, so we have to cut it off here
                         tokenLine = sr.ReadLine().Substring(0, TOKEN_LENGTH);
                     }
-                    // Delete is skipped if reading throws, so the plain text file can remain in
-                    // the temp folder.
+                    // If reading throws, the plain text file is deleted in the catch block.
                     File.Delete(_decryptedPath);
                 }
                 catch (Exception ex)
                 {
                     ErrorLogger.addToLog(ex.StackTrace, ex.Message);
+                    DeleteDecryptedFile();
                     return String.Empty;
                 }
             }
@@ -101,6 +101,7 @@ namespace WmuxDALImpl.Classes.Helpers
             catch (Exception ex)
             {
                 ErrorLogger.addToLog(ex.StackTrace, ex.Message);
+                DeleteDecryptedFile();
                 return String.Empty;
             }
 
@@ -123,6 +124,18 @@ namespace WmuxDALImpl.Classes.Helpers
             if (validitySize >= 2) return validityString;
 
             return validityString.PadLeft(validitySize + 1, '0');
+        }
+
+        private void DeleteDecryptedFile()
+        {
+            try
+            {
+                File.Delete(_decryptedPath);
+            }
+            catch (Exception ex)
+            {
+                ErrorLogger.addToLog(ex.StackTrace, ex.Message);
+            }
         }
 
         /// <summary>
