@@ -523,7 +523,16 @@ namespace WmuxDALImpl
                 SetDataRequest(BLConsts.eMPBLInterrupts.mpblAnyWriteAttrRequest, mirResult =>
                 {
                     // Set QOS configuration parameters
-                    SetModelParameters(levelSettings.QosData, newCpes);
+                    try
+                    {
+                        SetModelParameters(levelSettings.QosData, newCpes);
+                    }
+                    catch (Exception ex)
+                    {
+                        ErrorLogger.addToLog(ex.StackTrace, ex.Message);
+                        callback.Invoke();
+                        return;
+                    }
 
                     SetDataRequest(BLConsts.eMPBLInterrupts.mpblAnyWriteAttrRequest, qosResult =>
                     {

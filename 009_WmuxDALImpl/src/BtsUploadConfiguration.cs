@@ -699,7 +699,16 @@ namespace WmuxDALImpl
                     }
 
                     // 2. QOS 
-                    SetModelParameters(levelSettings.QosData, newCpes);
+                    try
+                    {
+                        SetModelParameters(levelSettings.QosData, newCpes);
+                    }
+                    catch (Exception ex)
+                    {
+                        ErrorLogger.addToLog(ex.StackTrace, ex.Message);
+                        callback(false);
+                        return;
+                    }
                     SetDataRequest(BLConsts.eMPBLInterrupts.SetHSUData2, qosResult =>
                     {
                         if (qosResult.Error != null)

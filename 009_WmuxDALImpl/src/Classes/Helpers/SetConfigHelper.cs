@@ -28,7 +28,7 @@ namespace WmuxDALImpl.Classes.Helpers
             if (qosCpeData.Mode == GlobalConsts.eAdminState.Activate)
             {
                 // Any failure while building or writing the per-queue lists is logged and
-                // swallowed, so the caller is never told. The admin state above has already been
+                // rethrown, so the caller is told. The admin state above has already been
                 // written by then, so a failure can leave the device activated with only some of
                 // its queue attributes set.
                 try
@@ -48,8 +48,8 @@ namespace WmuxDALImpl.Classes.Helpers
 
                     // Each builder ends with one trailing comma, so dropping the last character
                     // leaves a list like "3,5,7". If the list is empty, Length - 1 is -1, so
-                    // Remove throws. The catch below then logs it, and none of that direction's
-                    // attributes are written.
+                    // Remove throws. The catch below then logs and rethrows it, and none of that
+                    // direction's attributes are written.
                     mirStr.Remove(mirStr.Length - 1, 1);
                     weightStr.Remove(weightStr.Length - 1, 1);
                     strict.Remove(strict.Length - 1, 1);
@@ -85,17 +85,16 @@ namespace WmuxDALImpl.Classes.Helpers
                     if (_device.Support.TtlSupported)
                         _device.SetAttributeData(MibAttributes.QoSDownTtlMs, ttl.ToString(), mibIndexes);
                     _device.SetAttributeData(MibAttributes.QosDownWeight, weightStr.ToString(), mibIndexes);
-                    // The cast requires the device to also implement IBts. If it does not, the
-                    // cast throws after every QoS rate, strict, TTL and weight attribute has
-                    // already been written, and the catch only logs it. Voice support is written
-                    // as 2 when enabled and 1 when disabled.
-                    if (((IBts)_device).Support.VoiceOverIp)
+                    // Voice support is written only for a device that is also an IBts (not for
+                    // BtsUploadConfiguration), as 2 when enabled and 1 when disabled.
+                    if (_device is IBts bts && bts.Support.VoiceOverIp)
                         _device.SetAttributeData(MibAttributes.QoSConfVoIPSupport,
                             qosCpeData.VoIpState ? 2 : 1, mibIndexes);
                 }
                 catch (Exception e)
                 {
                     ErrorLogger.addToLog(e.Message, e.StackTrace);
+                    throw;
                 }
             }
         }
