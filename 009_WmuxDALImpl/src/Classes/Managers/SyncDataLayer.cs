@@ -166,13 +166,8 @@ namespace WmuxDALImpl.Classes.Managers
 
         public override List<string> GetDevicesForSWU()
         {
-            // The address is listed once always and again when the device is reachable.
+            // The address is listed once, as the other data layers list their local unit.
             var ips = new List<String> { SyncDevice.IpParams.IPAddress };
-
-            if (SyncDevice.IsAccessible)
-            {
-                ips.Add(SyncDevice.IpParams.IPAddress);
-            }
             return ips;
         }
 
