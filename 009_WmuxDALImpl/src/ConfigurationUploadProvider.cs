@@ -55,8 +55,8 @@ namespace WmuxDALImpl
                 Formatting = Formatting.Indented
             })
             {
-                // A serialization failure is only logged, and whatever the writer has received so
-                // far is returned, which may be empty.
+                // A serialization failure is logged and then rethrown, so no partial output is
+                // returned.
                 try
                 {
                     serializer.WriteObject(writer, backupConfiguration);
@@ -64,6 +64,7 @@ namespace WmuxDALImpl
                 catch (Exception ex)
                 {
                     ErrorLogger.addToLog(ex.StackTrace, ex.Message);
+                    throw;
                 }
             }
             return sw.ToString();
@@ -203,13 +204,14 @@ namespace WmuxDALImpl
                         if (result.Error == null)
                         {
                             // The follow-up restore is queued to run after the reset that the band
-                            // change needs. When the band change fails, the error is only shown
-                            // and the callback is never called.
+                            // change needs. When the band change fails, the error is shown and
+                            // passed to the callback.
                             dal.AfterResetActions.Add(() => AfterResetCallback(device, backupConfiguration, callback));
                             dal.ResetDevice(new List<IDevice>() { device });
                             return;
                         }
                         Dispatch.OnUiThread(() => Messages.Add(result.Error.Description));
+                        callback.Invoke(new AsyncResponceEventArgs(result.Error.Description));
                     },
                                                                 true);
                 return;
