@@ -201,8 +201,11 @@ namespace WmuxDALImpl
         protected override void RemoveEvents()
         {
             base.RemoveEvents();
-            m_cpe.StateMachine.TransitionCompleted -= new TransitionCompletedEventHandler(CpeStateMachineTransitionCompleted);
-            m_cpe.CpeDirectDataUpdated -= CpeOnMonitorDataUpdated;
+            if (m_cpe != null)
+            {
+                m_cpe.StateMachine.TransitionCompleted -= new TransitionCompletedEventHandler(CpeStateMachineTransitionCompleted);
+                m_cpe.CpeDirectDataUpdated -= CpeOnMonitorDataUpdated;
+            }
         }
 
         void CpeOnMonitorDataUpdated()
