@@ -466,10 +466,10 @@ namespace WmuxDALImpl
         public void CleanInternalData()
         {
             _queries.Clear();
-            // Deregistration uses the device address, not the proxy address that
-            // LinkOnStateRemoteAction may have registered with.
+            // Deregistration uses the same address, device or proxy, that
+            // LinkOnStateRemoteAction registered with.
             if (m_service != null)
-                m_service.ResultsDeRegistration(m_settings.IpAddress, SessionId);
+                m_service.ResultsDeRegistration(m_settings.WithProxy ? m_settings.ProxyIpAddress : m_settings.IpAddress, SessionId);
             m_tput.Clear();
             m_txRxRate.Clear();
             m_rss.Clear();
@@ -500,8 +500,9 @@ namespace WmuxDALImpl
             if (!string.IsNullOrEmpty(data.MacAddrInBts))
             {
                 // Each colon-separated octet is padded to two characters and appended with no
-                // separator. For example, "0:1a:b" becomes "001a0b". The result is concatenated
-                // onto the current AirMacAddressInBts value and does not replace it.
+                // separator. For example, "0:1a:b" becomes "001a0b". The result replaces the
+                // current AirMacAddressInBts value.
+                ((ProductDataCpe)m_productObj).AirMacAddressInBts = string.Empty;
                 foreach (string str in data.MacAddrInBts.Split(new[] { ":" }, StringSplitOptions.RemoveEmptyEntries))
                     if (str.Length == 1)
                         ((ProductDataCpe)m_productObj).AirMacAddressInBts += '0' + str;
@@ -675,11 +676,10 @@ namespace WmuxDALImpl
                                    MibAttributes.ulcWifiClients
                                };
 
-            // Deactivation turns all four WiFi attributes off. Activation still passes false, for
-            // a list chosen by whether the product is ULC.
-            if (!isActive)
-                _queriesHelper.UpdateActivation(GlobalConsts.eQueryStages.eConfigurationMonitor, attributes, false);
-            else
+            // Deactivation turns all four WiFi attributes off. Activation turns them on, then turns
+            // off a list chosen by whether the product is ULC.
+            _queriesHelper.UpdateActivation(GlobalConsts.eQueryStages.eConfigurationMonitor, attributes, isActive);
+            if (isActive)
                 _queriesHelper.UpdateActivation(GlobalConsts.eQueryStages.eConfigurationMonitor,
                     !IsUlcProduct ? new List<string>() {MibAttributes.ulcWifiClients} 
                     : new List<string>() {MibAttributes.WifiRSSI, MibAttributes.WifiMac}, false);
