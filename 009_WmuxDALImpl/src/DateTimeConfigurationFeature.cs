@@ -65,7 +65,7 @@ namespace WmuxDALImpl
 
                         // An address of neither family is marked dirty but writes no server
                         // attribute.
-                        switch (ipServ.AddressFamily)
+                        switch (ipServ != null ? ipServ.AddressFamily : System.Net.Sockets.AddressFamily.Unknown)
                         {
                             case (System.Net.Sockets.AddressFamily.InterNetwork):
                                 device.SetAttributeData(MibAttributes.NtpServerIp,
