@@ -48,7 +48,7 @@ namespace WmuxDALImpl.Fta.Data
             this.HostName = sharedData.HostName;
             this.Latitude = siteSurveyor.Latitude;
             this.Longitude = siteSurveyor.Longitude;
-            this.Altitude = siteSurveyor.Longitude;
+            this.Altitude = siteSurveyor.Altitude ?? 0;
             this.Frequency = siteSurveyor.LocalDevice.ChannelManager.Frequency;
             this.TestID = sharedData.CurrentOrder.ID;
             this.TputDown = outputData.TputDown;
