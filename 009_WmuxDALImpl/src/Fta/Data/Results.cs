@@ -55,7 +55,7 @@ namespace WmuxDALImpl.Fta.Data
             HostName = ftaData.HostName;
             Latitude = siteSurveyor.Latitude;
             Longitude = siteSurveyor.Longitude;
-            Altitude = siteSurveyor.Longitude;
+            Altitude = siteSurveyor.Altitude ?? 0;
             // Channels are appended, not replaced, so calling this twice keeps the earlier
             // channels.
             dataList.ForEach(
