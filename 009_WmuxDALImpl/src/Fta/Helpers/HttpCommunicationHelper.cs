@@ -523,9 +523,20 @@ namespace WmuxDALImpl.Fta.Helpers
                 }
             }
 
+            lock (this._dictLockObj)
+            {
+                foreach (string key in this._uploadFilesWithStatus.Keys.ToList())
+                {
+                    if (!File.Exists(Path.Combine(this._sharedData.ResultsPath, key)))
+                    {
+                        this._uploadFilesWithStatus.Remove(key);
+                    }
+                }
+            }
+
             if (this._uploadFilesWithStatus.Any())
             {
-                this._currentUploadingFile = this._uploadFilesWithStatus.First().Key;
+                this._currentUploadingFile = this._uploadFilesWithStatus.OrderBy(entry => entry.Value).First().Key;
                 this._uploadFilesWithStatus[this._currentUploadingFile]++;
                 try
                 {
@@ -560,8 +571,10 @@ namespace WmuxDALImpl.Fta.Helpers
                 this._isInProcess = false;
                 this.CheckFilesToSend();
             }
-
-            this._isInProcess = false;
+            else
+            {
+                this._isInProcess = false;
+            }
         }
     }
 
