@@ -115,10 +115,15 @@ namespace WmuxDALImpl
                 return false;
             }
             
-            // RemoveEmptyEntries drops the empty pieces that ToString's leading and trailing dots
-            // produce. ".3.x." splits to {"3","x"}, matching the order of the enum values.
-            var cookieArr = cookieString.Split(new char[] { COOKIE_VALUES_DELIMITER },
-                                            StringSplitOptions.RemoveEmptyEntries);
+            // One leading and one trailing dot from ToString are dropped and empty pieces are kept,
+            // so ".3.x." splits to {"3","x"} and "..x." to {"","x"}, matching the order of the enum values.
+            var trimmed = cookieString[0] == COOKIE_VALUES_DELIMITER ? cookieString.Substring(1) : cookieString;
+            if (trimmed.Length > 0 && trimmed[trimmed.Length - 1] == COOKIE_VALUES_DELIMITER)
+            {
+                trimmed = trimmed.Substring(0, trimmed.Length - 1);
+            }
+            var cookieArr = trimmed.Split(new char[] { COOKIE_VALUES_DELIMITER },
+                                            StringSplitOptions.None);
             _values[Consts.eGeneralCookie5K.SubProjectType] = cookieArr[0];
             // A cookie with a single value updates only SubProjectType and keeps the previous
             // WiMaxConfiguration.
