@@ -144,6 +144,7 @@ namespace WmuxDALImpl
                 GpsState = GpsState,
                 GpsTime = GpsTime,
                 NumOfSatellites = NumOfSatellites,
+                BsaAzimuth = BsaAzimuth,
             };
            
         }
