@@ -382,7 +382,7 @@ namespace WmuxDALImpl
         /// <summary>
         /// Hides the base Clone with new, so a call made through a CGlobalData or IGlobalData
         /// reference runs the base version and returns a CGlobalData without the BTS fields.
-        /// IsSiteSurveyActive and IsSiteSurveySupported are not copied here, unlike in the base
+        /// IsSiteSurveyActive and IsSiteSurveySupported are copied here, as in the base
         /// Clone.
         /// </summary>
         public new IGlobalDataBts Clone()
@@ -396,6 +396,8 @@ namespace WmuxDALImpl
                 IsDFSOn = IsDFSOn,
                 DfsType = DfsType,
                 OduSetMode = OduSetMode,
+                IsSiteSurveyActive = IsSiteSurveyActive,
+                IsSiteSurveySupported = IsSiteSurveySupported,
                 MobilityMaxDistance = MobilityMaxDistance,
                 DelaySensitivity = DelaySensitivity,
                 SharingPercentage = SharingPercentage,
