@@ -184,6 +184,11 @@ namespace WmuxDALImpl
                 callback.Invoke(false);
                 return;
             }
+            if (!DataHolders.Any(m => m is IFixDevices))
+            {
+                callback.Invoke(true);
+                return;
+            }
             foreach (IModel model in DataHolders)
             {
                 if (model is IFixDevices)
