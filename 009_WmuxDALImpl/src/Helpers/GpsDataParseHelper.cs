@@ -147,9 +147,8 @@ namespace WmuxDALImpl.Helpers
             if (results.ContainsKey(keyString))
             {
                 double val;
-                // Parses with the current culture, so a comma-decimal locale reads "31.5"
-                // differently from an invariant one.
-                if (double.TryParse(results[keyString].Value, out val))
+                // Parses with the invariant culture, so "31.5" reads the same under any host locale.
+                if (double.TryParse(results[keyString].Value, NumberStyles.Float | NumberStyles.AllowThousands, CultureInfo.InvariantCulture, out val))
                 {
                     outVal = val;
                     return true;
