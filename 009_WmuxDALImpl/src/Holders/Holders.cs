@@ -321,7 +321,8 @@ namespace WmuxDALImpl.Holders
                 SyncEState = this.SyncEState,
                 SsmGenerationEnabled = this.SsmGenerationEnabled,
                 ReferenceClock = this.ReferenceClock,
-                ReferenceClockList = this.ReferenceClockList
+                ReferenceClockList = this.ReferenceClockList,
+                IsSupported = this.IsSupported
             };
         }
         #endregion
