@@ -58,8 +58,8 @@ namespace WmuxDALImpl
             }
 
 
-            // When nothing changed the callback is never invoked here, unlike SetModelEc, so a
-            // caller waiting on it gets no reply.
+            // When nothing changed the callback reports success right away, as in SetModelEc, so
+            // a caller waiting on it always gets a reply.
             if (ok)
             {
                 device.SetDataRequest(BLConsts.eMPBLInterrupts.BL_HSSd_INT, (AsyncResponceEventArgs<IUIResponse> result) =>
@@ -69,7 +69,9 @@ namespace WmuxDALImpl
                     AsyncResponceEventArgs error = result.Error != null ? new AsyncResponceEventArgs(result.Error.Description, result.Error.Exception) : new AsyncResponceEventArgs();
                     callback(error);
                 });
+                return;
             }
+            callback(new AsyncResponceEventArgs());
         }
         public override void SetModelEc(IDevice device, ResultCallback callback)
         {
