@@ -105,6 +105,8 @@ namespace WmuxDALImpl
 
             // The list starts with X_MAX_VALUE+1 = 300 entries. Dropping one before adding one
             // keeps it at 300, which is the 5-minute window.
+            lock (AllocationHistoryUp) lock (AllocationHistoryDown)
+            {
             if (AllocationHistoryUp.Count > UtilizationElement.X_MAX_VALUE)
             {
                 AllocationHistoryUp.RemoveAt(0);
@@ -128,6 +130,7 @@ namespace WmuxDALImpl
             if (!IsPaused)
             {
                 Dispatch.BeginOnUiThread(() => OnPropertyChanged(() => UpdatedAllocationDown));
+            }
             }
         }
 
