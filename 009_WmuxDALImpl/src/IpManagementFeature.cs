@@ -78,8 +78,9 @@ namespace WmuxDALImpl
                 ok = true;
             if (ok)     //any sunc parameters were changed
             {
-                // The collected command is not written to the device before this request is sent,
-                // unlike the other EC paths, which call SetAttributeData first.
+                // The collected command is written to the device before this request is sent,
+                // as the other EC paths do with SetAttributeData.
+                device.SetAttributeData(MibAttributes.SetEcCommandStr, cmd.ToString());
                 device.SetDataRequest(BLConsts.eMPBLInterrupts.BL_UCSERVICEd_INT, (AsyncResponceEventArgs<IUIResponse> result) =>
                 {
                     AsyncResponceEventArgs error = result.Error != null ? new AsyncResponceEventArgs(result.Error.Description, result.Error.Exception) : new AsyncResponceEventArgs();
