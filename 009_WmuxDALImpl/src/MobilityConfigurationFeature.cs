@@ -90,11 +90,13 @@ namespace WmuxDALImpl
 				callback.Invoke(false);
 				return;
 			}
+			bool hasMobilitySettings = false;
 			foreach (IModel model in DataHolders)
 			{
 				if(model is IMobilitySettings)
 				{
 					var mobilitySettings = model as IMobilitySettings;
+					hasMobilitySettings = true;
 					// The service is created on first use and reused afterwards.
 					if(_mobilitySettingsService == null) _mobilitySettingsService = new MobilitySettingsService();
 					int mobilityCount = 0;
@@ -109,6 +111,10 @@ namespace WmuxDALImpl
 					// callback.
 					_mobilitySettingsService.RegisterMobilityDevices(mobilitySettings, device, mobilityCount, 2, callback);
 				}
+			}
+			if (!hasMobilitySettings)
+			{
+				callback.Invoke(false);
 			}
 		}
 	}
