@@ -63,8 +63,7 @@ namespace WmuxDALImpl
                     // Both VLAN and DiffServ lists are sent together, in backup order.
                     if (buQosData.PrioritiesData.Any(p => !qosData.PrioritiesData.Contains(p)))
                     {
-                        // This write does not set dirty, so a change to priorities alone triggers
-                        // no commit interrupt.
+                        dirty = true;
                         device.SetAttributeData(MibAttributes.QosVlanPriorities,
                             BuildPriorities(qosData.PrioritiesData, GlobalConsts.eQoSMode.VlanTagging),
                             0);

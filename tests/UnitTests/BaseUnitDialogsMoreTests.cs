@@ -174,6 +174,35 @@ namespace UnitTests
             Assert.Equal(new[] { 8, 2 }, terminals.Select(hsu => (int)hsu.VlanData.VlanPorts[0].VlanMode));
         }
 
+        /// <summary>
+        /// The configuration restore of the QoS feature (009 QosConfigurationFeature.Restore) whose saved VLAN
+        /// priorities differ from the unit's and whose mode is the same: the saved priorities are written to the unit.
+        /// </summary>
+        [Fact]
+        public void QosRestoreWritesTheSavedPrioritiesToTheUnit()
+        {
+            _unit.Set(MibAttributes.QosMode, "2");
+            _unit.Set(MibAttributes.QosVlanPriorities, "1,3,5,7");
+            _unit.Set(MibAttributes.QosDiffServPriorities, "8,16,32,48");
+            Load(BLConsts.eMPBLInterrupts.START_CONFIGURATION_MONITOR); // the unit's QoS comes with its site configuration
+            Assert.Equal(new[] { 1, 3, 5, 7 }, Bts.Qos.PrioritiesData.Select(priority => priority.VlanPriority));
+            var saved = new WmuxDALImpl.QosBtsData { Mode = Bts.Qos.Mode, IsVoIpEnabled = Bts.Qos.IsVoIpEnabled };
+            foreach (IQosPriority priority in Bts.Qos.PrioritiesData)
+                saved.PrioritiesData.Add(new WmuxDALImpl.QosPriority(priority.Type, priority.Name) { VlanPriority = priority.VlanPriority - 1, DiffServPriotrity = priority.DiffServPriotrity });
+            var feature = new WmuxDALImpl.QosConfigurationFeature();
+            feature.DataHolders.Add(saved);
+
+            AsyncResponceEventArgs restored = null;
+            var answered = new System.Threading.ManualResetEvent(false);
+            LoginFlowTests.WithoutRunnerContext(() => feature.Restore(Bts, e => { restored = e; answered.Set(); }));
+
+            Assert.True(answered.WaitOne(30000), "restored");
+            Assert.Null(restored.Error);
+            // The test MIB types the lists as integers, so the unit keeps the number it is sent: the unit's own
+            // list is overwritten only when the restore sends its writes.
+            Assert.NotEqual("1,3,5,7", _unit.Get(MibAttributes.QosVlanPriorities));
+        }
+
         /// <summary>016 LicensesTableViewModel's load: the number of keys (readAllLicenseKeys), then the keys (licensesList).</summary>
         [Fact]
         public void LicencesTableListsTheUnitsKeys()
