@@ -38,7 +38,8 @@ namespace WmuxDALImpl
             // AccountingServers is only created by the Radius constructor; on a plain RadiusBase
             // it is null at this point unless a subclass or caller has set it.
             Servers.ForEach(a => retVal.Servers.Add(a.Clone()));
-            AccountingServers.ForEach(a => retVal.AccountingServers.Add(a.Clone()));
+            if (AccountingServers != null)
+                AccountingServers.ForEach(a => retVal.AccountingServers.Add(a.Clone()));
             return retVal;
         }
 
