@@ -496,6 +496,11 @@ namespace WmuxDALImpl
 						for (int i = 0; i < count; i++)
 						{
 							_cpes.Remove(oldItems[i]);
+							CCpeManagerRemote registered;
+							if (_cpesRegistered.TryGetValue(oldItems[i].CpeId, out registered) && registered == oldItems[i])
+							{
+								_cpesRegistered.Remove(oldItems[i].CpeId);
+							}
 							oldItems[i].Dispose();
 						}
 					}
@@ -511,7 +516,8 @@ namespace WmuxDALImpl
 				    if (!IsInitialized)
 					{
 						// If this returns 0, no timer is armed on this cycle, which happens while
-						// an empty sector is still counting its first cycles.
+						// an empty sector is still counting its first cycles or once every unit is
+						// initialized.
 						int timeout = WaitForAllCpesToInitialize();
 						if (_initializeDataTimer == null && timeout > 0)
 						{
@@ -562,8 +568,8 @@ namespace WmuxDALImpl
 		}
 
 		/// <summary>
-		/// Returns 0 for the first five empty cycles. After that it returns a timeout sized by unit
-		/// count, and it raises Initialized early if every unit is already initialized.
+		/// Returns 0 for the first five empty cycles. After that it raises Initialized and returns 0
+		/// if every unit is already initialized, and otherwise returns a timeout sized by unit count.
 		/// </summary>
 		internal int WaitForAllCpesToInitialize()
 	    {
@@ -580,7 +586,9 @@ namespace WmuxDALImpl
 	            // stop timer
 	            _firstMonitorsCounter = 0;
 	            KillInitializeDataTimer();
+	            IsInitialized = true;
 	            OnInitializedInvocator();
+	            return 0;
 	        }
 	        return GetInitializationTimeout();
 	    }
@@ -1017,7 +1025,7 @@ namespace WmuxDALImpl
 
         private void CalculateGeoDataFromCpe(AsyncResponceEventArgs<IUIResponse> geoInfo, IDevice device)
         {
-            if (geoInfo.Responce.ErrorStatus != GlobalConsts.ErrorStatusSNMP.SnmpNoError)
+            if (geoInfo.Responce != null && geoInfo.Responce.ErrorStatus != GlobalConsts.ErrorStatusSNMP.SnmpNoError)
             {
                 GlobalMethods.Log(string.Format("ERROR: GeoInformation received with Error: {0}, CpeId: {1}, CPE Name {2}",
                                           geoInfo.Responce.ErrorStatus,
