@@ -190,10 +190,8 @@ namespace WmuxDALImpl
         /// <returns>True if the objects are identical</returns>
         public bool Equals(IServiceCategory other)
         {
-            // Throws if this CategoryName or either of this object's QoS lists is null. The QoS
-            // lists are compared with List.Equals, which checks reference identity, so a clone
-            // whose lists hold equal items still compares unequal.
-            return CategoryName.Equals(other.CategoryName)
+            // The QoS lists are compared item by item, in order.
+            return String.Equals(CategoryName, other.CategoryName)
                    && CategoryId == other.CategoryId
                    && CategoryUlResources == other.CategoryUlResources
                    && CategoryDlResources == other.CategoryDlResources
@@ -201,11 +199,22 @@ namespace WmuxDALImpl
                    && CategoryDlMir == other.CategoryDlMir
                    && DelaySensitivity == other.DelaySensitivity
                    && HsuResourceType == other.HsuResourceType
-                   && CategoryQosUl.Equals(other.CategoryQosUl)
+                   && QosListsEqual(CategoryQosUl, other.CategoryQosUl)
                    && VoIpEnabled == other.VoIpEnabled
-                   && CategoryQosDl.Equals(other.CategoryQosDl)
+                   && QosListsEqual(CategoryQosDl, other.CategoryQosDl)
                    && PppoeFiltering == other.PppoeFiltering
                    && DhcpFiltering == other.DhcpFiltering;
+        }
+
+        private static bool QosListsEqual(List<IQosMpData> a, List<IQosMpData> b)
+        {
+            if (ReferenceEquals(a, b)) return true;
+            if (a == null || b == null || a.Count != b.Count) return false;
+            for (int i = 0; i < a.Count; i++)
+            {
+                if (a[i] == null ? b[i] != null : !a[i].Equals(b[i])) return false;
+            }
+            return true;
         }
 
         /// <summary>
