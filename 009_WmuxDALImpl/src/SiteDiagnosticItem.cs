@@ -401,7 +401,8 @@ namespace WmuxDALImpl
                 }
                 // Clears whichever dictionary is current. After a config response, this is the
                 // object received from the device.
-                _fullSiteData.Clear();
+                if (_fullSiteData != null)
+                    _fullSiteData.Clear();
                 FillCpeSiteRequests();
                 // Recursion starts the first queued request for the new device. Skipping or
                 // unreachable devices also recurse, so a long list means a deep call stack.
