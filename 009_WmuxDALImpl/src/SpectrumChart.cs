@@ -54,11 +54,11 @@ namespace WmuxDALImpl
 
 		public List<ISpectrumChannel> CloneChannels()
 		{
-			// The array is sized from Count outside the lock, so a concurrent AddChannelsRange
-			// before the copy makes CopyTo throw for lack of room.
-			ISpectrumChannel[] tmpChannels = new ISpectrumChannel[_channels.Count];
+			// The array is sized from Count inside the lock, so it matches the list being copied.
+			ISpectrumChannel[] tmpChannels;
 			lock (lockObj)
 			{
+				tmpChannels = new ISpectrumChannel[_channels.Count];
 				_channels.CopyTo(tmpChannels);
 			}
 
