@@ -125,13 +125,13 @@ namespace WmuxDALImpl
 		}
 
 		/// <summary>
-		/// Empties the channel lists directly rather than through ClearChannels, so it bypasses the
-		/// chart lock. CBWHeight is reset to -100.
+		/// Empties the channel lists through ClearChannels, under the chart lock. CBWHeight is
+		/// reset to -100.
 		/// </summary>
 		public void Clear()
 		{
-			AntenaA.Channels.Clear();
-			AntenaB.Channels.Clear();
+			AntenaA.ClearChannels();
+			AntenaB.ClearChannels();
 			AntenaA.CBWHeight = -100;
 			AntenaB.CBWHeight = -100;
 		}
