@@ -823,41 +823,56 @@ namespace WmuxDALImpl
                         m_asymmetricConfig.CurrentRatio = Convert.ToInt32(tempstr1 + tempstr2, 16);
 
 
-                        tempstr1 = String.Format("{0:x2}", Convert.ToUInt32(monitorData[33].ToString()));
-                        tempstr2 = String.Format("{0:x2}", Convert.ToUInt32(monitorData[34].ToString()));
-                        tempstr3 = String.Format("{0:x2}", Convert.ToUInt32(monitorData[35].ToString()));
-                        tempstr4 = String.Format("{0:x2}", Convert.ToUInt32(monitorData[36].ToString()));
-                        // Bytes 33 to 36 hold the receive rate and bytes 37 to 40 the transmit
-                        // rate. Both are read unsigned and then converted with GetInMbps.
-                        m_txRxRate.RxRateBytes = CTxRxRate.GetInMbps(Convert.ToUInt32(tempstr1 + tempstr2 + tempstr3 + tempstr4, 16));
-
-                        tempstr1 = String.Format("{0:x2}", Convert.ToUInt32(monitorData[37].ToString()));
-                        tempstr2 = String.Format("{0:x2}", Convert.ToUInt32(monitorData[38].ToString()));
-                        tempstr3 = String.Format("{0:x2}", Convert.ToUInt32(monitorData[39].ToString()));
-                        tempstr4 = String.Format("{0:x2}", Convert.ToUInt32(monitorData[40].ToString()));
-                        m_txRxRate.TxRateBytes = CTxRxRate.GetInMbps(Convert.ToUInt32(tempstr1 + tempstr2 + tempstr3 + tempstr4, 16));
-
-                        tempstr1 = String.Format("{0:x2}", Convert.ToUInt32(monitorData[41].ToString()));
-                        tempstr2 = String.Format("{0:x2}", Convert.ToUInt32(monitorData[42].ToString()));
-                        tempstr3 = String.Format("{0:x2}", Convert.ToUInt32(monitorData[43].ToString()));
-                        tempstr4 = String.Format("{0:x2}", Convert.ToUInt32(monitorData[44].ToString()));
-                        // Bytes 41 to 48 hold the receive and transmit frame counts as two
-                        // unsigned 32-bit values, stored as decimal strings.
-                        m_txRxRate.RxRateFrames = Convert.ToUInt32(tempstr1 + tempstr2 + tempstr3 + tempstr4, 16).ToString();
-
-                        tempstr1 = String.Format("{0:x2}", Convert.ToUInt32(monitorData[45].ToString()));
-                        tempstr2 = String.Format("{0:x2}", Convert.ToUInt32(monitorData[46].ToString()));
-                        tempstr3 = String.Format("{0:x2}", Convert.ToUInt32(monitorData[47].ToString()));
-                        tempstr4 = String.Format("{0:x2}", Convert.ToUInt32(monitorData[48].ToString()));
-                        m_txRxRate.TxRateFrames = Convert.ToUInt32(tempstr1 + tempstr2 + tempstr3 + tempstr4, 16).ToString();
-
-                        var odu = (GlobalConsts.eOduSetModes)monitorData[49];
-                        // ReadOnlyModeState is derived from OduSetMode, so its change is raised
-                        // only when the mode really changes.
-                        if (m_globalData.OduSetMode != odu)
+                        if (monitorData.Length >= 37)
                         {
-                            m_globalData.OduSetMode = odu;
-                            OnPropertyChanged(() => ReadOnlyModeState);
+                            tempstr1 = String.Format("{0:x2}", Convert.ToUInt32(monitorData[33].ToString()));
+                            tempstr2 = String.Format("{0:x2}", Convert.ToUInt32(monitorData[34].ToString()));
+                            tempstr3 = String.Format("{0:x2}", Convert.ToUInt32(monitorData[35].ToString()));
+                            tempstr4 = String.Format("{0:x2}", Convert.ToUInt32(monitorData[36].ToString()));
+                            // Bytes 33 to 36 hold the receive rate and bytes 37 to 40 the transmit
+                            // rate. Both are read unsigned and then converted with GetInMbps.
+                            m_txRxRate.RxRateBytes = CTxRxRate.GetInMbps(Convert.ToUInt32(tempstr1 + tempstr2 + tempstr3 + tempstr4, 16));
+                        }
+
+                        if (monitorData.Length >= 41)
+                        {
+                            tempstr1 = String.Format("{0:x2}", Convert.ToUInt32(monitorData[37].ToString()));
+                            tempstr2 = String.Format("{0:x2}", Convert.ToUInt32(monitorData[38].ToString()));
+                            tempstr3 = String.Format("{0:x2}", Convert.ToUInt32(monitorData[39].ToString()));
+                            tempstr4 = String.Format("{0:x2}", Convert.ToUInt32(monitorData[40].ToString()));
+                            m_txRxRate.TxRateBytes = CTxRxRate.GetInMbps(Convert.ToUInt32(tempstr1 + tempstr2 + tempstr3 + tempstr4, 16));
+                        }
+
+                        if (monitorData.Length >= 45)
+                        {
+                            tempstr1 = String.Format("{0:x2}", Convert.ToUInt32(monitorData[41].ToString()));
+                            tempstr2 = String.Format("{0:x2}", Convert.ToUInt32(monitorData[42].ToString()));
+                            tempstr3 = String.Format("{0:x2}", Convert.ToUInt32(monitorData[43].ToString()));
+                            tempstr4 = String.Format("{0:x2}", Convert.ToUInt32(monitorData[44].ToString()));
+                            // Bytes 41 to 48 hold the receive and transmit frame counts as two
+                            // unsigned 32-bit values, stored as decimal strings.
+                            m_txRxRate.RxRateFrames = Convert.ToUInt32(tempstr1 + tempstr2 + tempstr3 + tempstr4, 16).ToString();
+                        }
+
+                        if (monitorData.Length >= 49)
+                        {
+                            tempstr1 = String.Format("{0:x2}", Convert.ToUInt32(monitorData[45].ToString()));
+                            tempstr2 = String.Format("{0:x2}", Convert.ToUInt32(monitorData[46].ToString()));
+                            tempstr3 = String.Format("{0:x2}", Convert.ToUInt32(monitorData[47].ToString()));
+                            tempstr4 = String.Format("{0:x2}", Convert.ToUInt32(monitorData[48].ToString()));
+                            m_txRxRate.TxRateFrames = Convert.ToUInt32(tempstr1 + tempstr2 + tempstr3 + tempstr4, 16).ToString();
+                        }
+
+                        if (monitorData.Length >= 50)
+                        {
+                            var odu = (GlobalConsts.eOduSetModes)monitorData[49];
+                            // ReadOnlyModeState is derived from OduSetMode, so its change is raised
+                            // only when the mode really changes.
+                            if (m_globalData.OduSetMode != odu)
+                            {
+                                m_globalData.OduSetMode = odu;
+                                OnPropertyChanged(() => ReadOnlyModeState);
+                            }
                         }
 
                         GlobalMethods.Log("Sync monitor data updated.", false);
@@ -1268,8 +1283,9 @@ namespace WmuxDALImpl
                 string pass = string.Empty;
                 // A trap host row is used when it has a port and either an IPv4 or an IPv6
                 // destination.
-                if ((Results.ContainsKey(varIp) || Results.ContainsKey(varIp6)) && Results.ContainsKey(varPort) &&
-                    (!string.IsNullOrEmpty(Results[varIp].Value) || !string.IsNullOrEmpty(Results[varIp6].Value)) &&
+                if (((Results.ContainsKey(varIp) && !string.IsNullOrEmpty(Results[varIp].Value)) ||
+                     (Results.ContainsKey(varIp6) && !string.IsNullOrEmpty(Results[varIp6].Value))) &&
+                    Results.ContainsKey(varPort) &&
                     !string.IsNullOrEmpty(Results[varPort].Value))
                 {
                     if (int.TryParse(Results[MibAttributes.TrapSecurityModel + i].Value, out tempInt))
@@ -1286,7 +1302,7 @@ namespace WmuxDALImpl
                         ip = Results[varIp6].Value;
                     }
 
-                    if(Results[varIp].Value != "0.0.0.0")
+                    if(Results.ContainsKey(varIp) && !string.IsNullOrEmpty(Results[varIp].Value) && Results[varIp].Value != "0.0.0.0")
                     {
                         ip = Results[varIp].Value;
                     }
