@@ -1,6 +1,7 @@
 using System;
 using System.Collections.Generic;
 using System.Runtime.Serialization;
+using System.Globalization;
 using LogoFX.Async;
 using WmuxDALIntefaces;
 using WmuxCommonCS;
@@ -107,9 +108,9 @@ namespace WmuxDALImpl
                     }
                     else
                     {
-                        // The numbers are formatted with the current culture, so a culture using a
-                        // comma for decimals would make the pair ambiguous.
-                        device.SetAttributeData(MibAttributes.GeoLocation, string.Format("{0},{1}", currentDataHolder.DeviceLatitude, currentDataHolder.DeviceLongitude));
+                        // The numbers are formatted with the invariant culture, so the decimal
+                        // separator is always a dot and the pair stays unambiguous.
+                        device.SetAttributeData(MibAttributes.GeoLocation, string.Format(CultureInfo.InvariantCulture, "{0},{1}", currentDataHolder.DeviceLatitude, currentDataHolder.DeviceLongitude));
                         snmpOngoingRequest = true;
                         continue;
                     }
