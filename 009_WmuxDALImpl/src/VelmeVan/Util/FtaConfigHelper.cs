@@ -637,9 +637,9 @@ namespace VelmeVan.Util
             {             
                 var channelMan = (IChannelManagerHR) _device.ChannelManager;           
                 // High-resolution radios report the frequency scaled by 1000, so CurrentFreq is
-                // divided down, while the list keeps the raw value.
+                // divided down, and the list uses the same divided value.
                 CurrentFreq = channelMan.Frequency / 1000;
-                FrequencysList = new List<double> { channelMan.Frequency };
+                FrequencysList = new List<double> { CurrentFreq };
                 // High-resolution and multipoint modes have a single channel, so start and stop
                 // both equal that channel.
                 StartFrequency = MinFrequency;               
