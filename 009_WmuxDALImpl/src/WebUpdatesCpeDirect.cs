@@ -20,8 +20,8 @@ namespace WmuxDALImpl
                 _values.Add(GlobalConsts.eServerParams.DLLimit, Device.Throughput.DLThroughput.ToString());
                 _values.Add(GlobalConsts.eServerParams.ULLimit, Device.Throughput.ULThroughput.ToString());
 
-                _values.Add(GlobalConsts.eServerParams.RSSBTS, Device.RssData.RssCpe.ToString());
-                _values.Add(GlobalConsts.eServerParams.RSSCPE, Device.RssData.RssBts.ToString());
+                _values.Add(GlobalConsts.eServerParams.RSSBTS, Device.RssData.RssBts.ToString());
+                _values.Add(GlobalConsts.eServerParams.RSSCPE, Device.RssData.RssCpe.ToString());
                 _values.Add(GlobalConsts.eServerParams.ATPCData, Device.Atpc.RowData);
             }
             catch (Exception ex)
