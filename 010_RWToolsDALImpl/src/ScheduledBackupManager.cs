@@ -69,8 +69,15 @@ namespace RW_ToolsDALImpl
                 IApiHelper helper = serviceLocator.ServiceFactory<ISingletoneServiceFactory>().Service<IApiHelper>();
                 if (System.IO.File.Exists(outPath))
                 {
-                    var param = helper.LoadJson(outPath);
-                    System.IO.File.Delete(outPath);
+                    ApiParams param;
+                    try
+                    {
+                        param = helper.LoadJson(outPath);
+                    }
+                    finally
+                    {
+                        System.IO.File.Delete(outPath);
+                    }
                     InitializeProcess(param);
                 }
                 else

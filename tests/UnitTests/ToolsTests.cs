@@ -115,6 +115,19 @@ namespace UnitTests
             Assert.Single(Directory.GetFiles(_settings.BulkBakupFolder, "127.0.0.1_*.backup"));
         }
 
+        /// <summary>J: a job file cut short does not load, and its decrypted copy (the units' communities) is deleted.</summary>
+        [Fact]
+        public void ScheduledBackupDeletesTheDecryptedJobThatDoesNotLoad()
+        {
+            Directory.CreateDirectory(GlobalConsts.NmsTempFolderRnmsPath);
+            string json = "{\"version\":\"v1\",\"feature\":\"backup\",\"devicesAccess\":[{\"deviceType\":\"su\",\"ip\":\"" + Loopback + "\",\"writeCommunity\":\"private\"";
+            File.WriteAllText(GlobalConsts.NmsTempFolderRnmsPath + "inapi.json.backup", DesCrypto.Encrypt(json, GlobalMethods.GetAppSettingsKey("mdapi")));
+
+            IoC.Get<IToolAccess>().ScheduledBackupManager.StartProcess();
+
+            Assert.False(File.Exists(GlobalConsts.NmsTempFolderRnmsPath + "outapi.json"));
+        }
+
         /// <summary>J: the KPI collection writes the unit's day file and the aggregate of all units.</summary>
         [Fact]
         public void KpiCollectionWritesTheKpiFiles()
