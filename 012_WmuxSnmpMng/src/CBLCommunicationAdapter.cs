@@ -33,7 +33,7 @@ namespace WmuxSnmpMng
         private GlobalConsts.ErrorStatusSNMP m_lastSNMPError;
         private ISynchronizeInvoke m_synchObject;
         private Dictionary<int, SNMPVariables> m_lastResultTable;
-        private static Semaphore m_pool;
+        private Semaphore m_pool;
         private CMultiRequestsController m_multiRequestsController;
         #endregion private members
 
@@ -62,9 +62,8 @@ namespace WmuxSnmpMng
                 m_synchObject = p_BLControllerParams.SynchronizeObject;
 
                 // The semaphore starts at zero with a maximum of 1: each synchronous request
-                // blocks until its single reply or failure releases it. Being static, it is shared
-                // by every adapter instance, so a reply for one instance can release a waiter in
-                // another.
+                // blocks until its single reply or failure releases it. Each adapter instance has
+                // its own semaphore, so a reply releases only a waiter of this instance.
                 m_pool = new Semaphore(0, 1);
                 m_lastResultsAsynchRequest = new SNMPVariables();
                 m_lastResultTable = new Dictionary<int, SNMPVariables>();

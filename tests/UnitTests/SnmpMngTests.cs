@@ -44,11 +44,11 @@ namespace UnitTests
 
         /// <summary>The adapter pointed at the unit, after the detection read of sysObjectID that a login
         /// (019 ProjectDetector) starts with; the manager's receive loop waits for that first exchange.</summary>
-        private CBLCommunicationAdapter Connect()
+        private CBLCommunicationAdapter Connect(UnitAgent unit = null)
         {
             var adapter = new CBLCommunicationAdapter(new SBLControllerParams
             {
-                ODUIPENDPoint = new IPEndPoint(IPAddress.Loopback, _unit.Port),
+                ODUIPENDPoint = new IPEndPoint(IPAddress.Loopback, (unit ?? _unit).Port),
                 ReadOnlyCommunity = "public",
                 ReadWriteCommunity = "private",
                 Prefix = Prefix,
@@ -99,6 +99,37 @@ namespace UnitTests
             finally
             {
                 adapter.Dispose();
+            }
+        }
+
+        /// <summary>A read that waits for its unit still ends when another adapter is made meanwhile: each
+        /// adapter waits on its own reply semaphore (it was static, and a new adapter replaced it).</summary>
+        [Fact]
+        public void WaitingReadEndsWhenAnotherAdapterIsMade()
+        {
+            CBLCommunicationAdapter first, second = null;
+            using (var gone = new UnitAgent(new UnitOptions { Port = 0, MibFile = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Files", "Mib.txt") }))
+            {
+                gone.Start();
+                first = Connect(gone);
+            }
+            try
+            {
+                var read = System.Threading.Tasks.Task.Run(() =>
+                {
+                    SNMPVariables values = null;
+                    return first.GetData(new List<string> { "sysName|0" }, GlobalConsts.eCommunityType.Local, GlobalConsts.eBusinessLogicTypes.Other, ref values);
+                });
+                Thread.Sleep(500);
+                second = Connect();
+                Assert.True(read.Wait(30000), "the first adapter's read ended");
+                Assert.Equal(GlobalConsts.ErrorStatusSNMP.SNMPERR_NoResponse, read.Result);
+            }
+            finally
+            {
+                first.Dispose();
+                if (second != null)
+                    second.Dispose();
             }
         }
 
