@@ -177,6 +177,7 @@ namespace WmuxSnmpMng
             {
                 // On an exception the listener gets a null table, which it has to treat as a
                 // failed batch.
+                ClearAll();
                 if (MultiRequestsResponse != null)
                     MultiRequestsResponse(this, new ResponseTableEventArgs<Dictionary<int, SNMPVariables>>(null, e));
                 ErrorLogger.addToLog(ex.StackTrace, ex.Message);
@@ -222,11 +223,11 @@ namespace WmuxSnmpMng
                     // A packet that has used up its retries counts as done and keeps its
                     // unanswered variables in the final result.
                     m_numberOfPacketsDone++;
-                    // When no packets are left to send, the response is sent straight away, even
-                    // if other packets are still in flight.
+                    // When no packets are left to send, the response is sent once every packet
+                    // has been answered or given up.
                     if (m_multiEnumerator.MoveNext())
                         m_clManager.GetData(m_multiEnumerator.Current.Value);
-                    else
+                    else if (m_numberOfPacketsDone == m_multiRequestDict.Count)
                         this.SendResponse();
                 }
 
@@ -234,6 +235,7 @@ namespace WmuxSnmpMng
             }
             catch (Exception ex)
             {
+                ClearAll();
                 if (MultiRequestsResponse != null)
                     MultiRequestsResponse(this, new ResponseTableEventArgs<Dictionary<int, SNMPVariables>>(null, e));
                 ErrorLogger.addToLog(ex.StackTrace, ex.Message);
