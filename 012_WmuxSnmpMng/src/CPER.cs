@@ -301,10 +301,15 @@ namespace WmuxSnmpMng
                 //Handle Grad Cases:
                 /* Wasn't Enough Data to achieve Average:     For Cases of Grad When PER very small:   RFD: 1,000,000  where Min is 9000=8 sec */
                 CUInt32 buff = (CUInt32)1000;
+                if ((object)temp == null)
+                {
+                    return -1;
+                }
                 if (m_qualityMinFramesNum - temp < buff) //If The Diff Is considrable - The Amount of Framess Needed is not sufficianet and it will be OK 
                 {
                     return 0;
                 }
+                return -1;
 
             }
             catch (Exception exc)
