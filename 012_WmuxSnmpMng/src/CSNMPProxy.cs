@@ -64,7 +64,7 @@ namespace WmuxSnmpMng
 
         ~CSNMPProxy()
         {
-            if (m_instance != null)
+            if (m_instance == this)
             {
                 m_instance.Dispose();
             }
@@ -97,8 +97,8 @@ namespace WmuxSnmpMng
 
                     // Each receive is started once here. Every callback posts the next one, so
                     // relaying goes on until the sockets are closed.
-                    m_proxySocket.BeginReceiveFrom(m_bufferProxy, 0, m_bufferProxy.Length, SocketFlags.None, ref m_NMSEndPoint, new AsyncCallback(ProxySocket_EndReceive), m_bufferProxy);
-                    m_targetSocket.BeginReceiveFrom(m_bufferTarget, 0, m_bufferTarget.Length, SocketFlags.None, ref m_RemoteEndPoint, new AsyncCallback(Target_EndReceive), m_bufferTarget);
+                    m_proxySocket.BeginReceiveFrom(m_bufferProxy, 0, m_bufferProxy.Length, SocketFlags.None, ref m_NMSEndPoint, new AsyncCallback(ProxySocket_EndReceive), m_proxySocket);
+                    m_targetSocket.BeginReceiveFrom(m_bufferTarget, 0, m_bufferTarget.Length, SocketFlags.None, ref m_RemoteEndPoint, new AsyncCallback(Target_EndReceive), m_targetSocket);
                 }
                 catch (Exception exc)
                 {
@@ -154,12 +154,13 @@ namespace WmuxSnmpMng
 
         private void ProxySocket_EndReceive(IAsyncResult ar)
         {
-            byte[] buffer = (byte[])ar.AsyncState;
+            Socket sock = (Socket)ar.AsyncState;
+            byte[] buffer = m_bufferProxy;
             try
             {
                 // EndReceiveFrom overwrites m_NMSEndPoint with the sender, so replies go to
                 // whoever sent last.
-                int ret = m_proxySocket.EndReceiveFrom(ar, ref m_NMSEndPoint);
+                int ret = sock.EndReceiveFrom(ar, ref m_NMSEndPoint);
                 m_targetSocket.BeginSendTo(buffer, 0, ret, SocketFlags.None, m_RemoteEndPoint, new AsyncCallback(EndSend), null);
             }
             catch (SocketException exc)
@@ -172,10 +173,18 @@ namespace WmuxSnmpMng
             }
             finally
             {
-                // Dispose sets the socket to null, which stops the receive loop here.
-                if (m_proxySocket != null)
+                // Dispose sets the socket to null and a restart replaces it; either stops this
+                // socket's receive loop here.
+                if (sock == m_proxySocket)
                 {
-                    m_proxySocket.BeginReceiveFrom(buffer, 0, buffer.Length, SocketFlags.None, ref m_NMSEndPoint, new AsyncCallback(ProxySocket_EndReceive), buffer);
+                    try
+                    {
+                        sock.BeginReceiveFrom(buffer, 0, buffer.Length, SocketFlags.None, ref m_NMSEndPoint, new AsyncCallback(ProxySocket_EndReceive), sock);
+                    }
+                    catch (Exception exc)
+                    {
+                        ErrorLogger.addToLog(exc.StackTrace, exc.Message);
+                    }
                 }
             }
         }
@@ -186,7 +195,8 @@ namespace WmuxSnmpMng
 
         private static void Target_EndReceive(IAsyncResult ar)
         {
-            byte[] buffer = (byte[])ar.AsyncState;
+            Socket sock = (Socket)ar.AsyncState;
+            byte[] buffer = m_bufferTarget;
             try
             {
                
@@ -195,7 +205,7 @@ namespace WmuxSnmpMng
                 EndPoint Tmp = (EndPoint)TmpEndPoint;
                 // A fresh endpoint is used for each receive, so m_RemoteEndPoint keeps the
                 // configured destination and is not replaced by the reply's source.
-                ret = m_targetSocket.EndReceiveFrom(ar, ref Tmp);
+                ret = sock.EndReceiveFrom(ar, ref Tmp);
                 m_ActualRemoteEndPoint = Tmp;               
                 m_proxySocket.BeginSendTo(buffer, 0, ret, SocketFlags.None, m_NMSEndPoint, new AsyncCallback(EndSend), null);
             }
@@ -211,9 +221,16 @@ namespace WmuxSnmpMng
             {
                 IPEndPoint TmpEndPoint = new IPEndPoint(IPAddress.Any, 0);
                 EndPoint Tmp = (EndPoint)TmpEndPoint;
-                if (m_targetSocket != null)
+                if (sock == m_targetSocket)
                 {
-                    m_targetSocket.BeginReceiveFrom(buffer, 0, buffer.Length, SocketFlags.None, ref Tmp, new AsyncCallback(Target_EndReceive), buffer);
+                    try
+                    {
+                        sock.BeginReceiveFrom(buffer, 0, buffer.Length, SocketFlags.None, ref Tmp, new AsyncCallback(Target_EndReceive), sock);
+                    }
+                    catch (Exception exc)
+                    {
+                        ErrorLogger.addToLog(exc.StackTrace, exc.Message);
+                    }
                 }
             }
         }
