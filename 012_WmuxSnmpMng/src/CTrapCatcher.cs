@@ -300,7 +300,8 @@ namespace WmuxSnmpMng
                             e.Message = getValueFromTrapRow(p_trapRows[2]);                                              
                             // Convert.ToInt32 throws on a non-numeric index, which the outer catch
                             // logs, and the trap is dropped.
-                            e.PortIndex = Convert.ToInt32(portIndex).ToString();
+                            p_specificTrapID = Convert.ToInt32(portIndex);
+                            e.PortIndex = p_specificTrapID.ToString();
                             //try to get message for BII trap
                             if (p_specificTrapID > 0)
                             {
