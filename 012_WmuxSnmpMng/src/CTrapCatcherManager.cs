@@ -88,6 +88,13 @@ namespace WmuxSnmpMng
 
             try
             {
+                // Must run before the reassignment, while m_pCatcher still refers to the previous
+                // catcher.
+                if (this.m_pCatcher != null)
+                {
+                    this.m_pCatcher.RecievedTrap -= new RecievedTrapEventHandler(this.TrapCatcherOnTrapRecieved);
+                    m_pCatcher.ClearTrapCatcher();
+                }
                 if ((this.m_pCatcher = CTrapCatcherFromTrapService.GetInstance()) == null)
                 {
                     return false;
