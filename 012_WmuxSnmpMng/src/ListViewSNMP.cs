@@ -164,7 +164,7 @@ namespace WmuxSnmpMng
         
 
         /// <summary>
-        /// Returns the OID of the first row whose OID contains this control's OID as a substring,
+        /// Returns the name of the first row whose OID contains this control's OID as a substring,
         /// not the stored name; rows whose OID is "-1" are skipped.
         /// </summary>
         [Description("Variable.Name")]
@@ -178,9 +178,8 @@ namespace WmuxSnmpMng
                 ListViewItemSNMP oLVI = (ListViewItemSNMP)Items[loopIndex];
                 if (oLVI.get_VarOID() != "-1" && (oLVI.get_VarOID().IndexOf(get_VarOID()) != -1))
                 {
-                    // The row index is passed as the column index, so row 2 reads that row's
-                    // column 2 OID.
-                    return oLVI.get_VarOID(loopIndex);
+                    // Returns the name that belongs to the row OID that matched.
+                    return oLVI.get_VarName();
                 }
             }
 
