@@ -74,6 +74,7 @@ namespace WmuxSnmpMng
             catch (Exception exc)
             {
                 WmuxCommonCS.ErrorLogger.addToLog(exc.StackTrace, exc.Message);
+                throw;
             }
         }
 
