@@ -265,6 +265,10 @@ namespace WmuxSnmpMng
                     if (ReceivedTrap != null)
                         ReceivedTrap(sTrappedMessage, sContext, trapVarsArray);
                 }
+                else
+                {
+                    SnmpApi.SnmpFreeVbl(h_svb);
+                }
             }
             catch (Exception ex)
             {
@@ -420,12 +424,14 @@ namespace WmuxSnmpMng
 
                     case SNMPAPI_SYNTAX.SNMP_SYNTAX_IPADDR:
                     case SNMPAPI_SYNTAX.SNMP_SYNTAX_NSAPADDR:
-                        // The address bytes are read as one number, and IPAddress.Parse reads its
-                        // decimal form back into an address. The result is also kept in
+                        // Only the four address bytes are read. They are given in reverse order,
+                        // as the little-endian read always gave them: CTrapCatcher.ReverseSenderIp
+                        // turns the originating address back. The result is also kept in
                         // m_TrapSourceIPAddress.
-                        UInt32 _ip = (UInt32)(Int32)Marshal.ReadIntPtr(sval.val.str.octets);
-                        Int64 longIP = _ip;
-                        m_TrapSourceIPAddress = IPAddress.Parse(longIP.ToString());
+                        byte[] ipBytes = new byte[4];
+                        Marshal.Copy(sval.val.str.octets, ipBytes, 0, 4);
+                        Array.Reverse(ipBytes);
+                        m_TrapSourceIPAddress = new IPAddress(ipBytes);
                         str = m_TrapSourceIPAddress.ToString();
                         SnmpApi.SnmpFreeDescriptor((int)sval.type, ref sval.val.str);
                         break;
