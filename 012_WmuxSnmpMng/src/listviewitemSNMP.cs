@@ -163,14 +163,14 @@ namespace WmuxSnmpMng
         }
         /// <summary>
         /// Unlike the other accessors, this one is range-checked and never throws. It returns "-1"
-        /// for a null array or an index outside 1 to length-1, and it also returns "-1" when the
-        /// identifier itself is still unassigned.
+        /// for a null array or an index outside 0 to length-1, and null for a slot whose
+        /// identifier is still unassigned.
         /// </summary>
         [Description("Variable.OID"), Category("SNMP")]
         public string get_VarOID(int Index)
         {
             try {
-                if (m_VariableOID != null && Index < m_VariableOID.Length && Index > 0)
+                if (m_VariableOID != null && Index < m_VariableOID.Length && Index >= 0)
                 {
                     return m_VariableOID[Index];
                 }
@@ -191,12 +191,12 @@ namespace WmuxSnmpMng
             return get_VarOID(Index);
         }
         /// <summary>
-        /// Ignores the call without error when the index is outside 1 to length-1, so slot 0 and -1
-        /// are never written.
+        /// Ignores the call without error when the index is outside 0 to length-1, so -1 is never
+        /// written.
         /// </summary>
         public void set_VarOID(int Index, string Value)
         {
-            if (m_VariableOID != null && Index < m_VariableOID.Length && Index > 0)
+            if (m_VariableOID != null && Index < m_VariableOID.Length && Index >= 0)
             {
                 this.m_VariableOID[Index] = Value;
             }
