@@ -100,6 +100,7 @@ namespace BrireNor.UpgradeTools
                 return;
             }
 
+            bool ulcBackupStarted = false;
             try
             {
                 device.IsInProcess = true;
@@ -128,9 +129,9 @@ namespace BrireNor.UpgradeTools
                     else
                     {
                         // Returns without clearing IsInProcess; the finally block still runs, but
-                        // only the TwoStepResetSupported branch calls BtsFinished here, otherwise
-                        // BackupFinished completes the device.
+                        // once the backup has started BackupFinished completes the device.
                         DoUlcDeviceBackup(ulc);
+                        ulcBackupStarted = true;
                         return;
                     }
                 }
@@ -152,15 +153,16 @@ namespace BrireNor.UpgradeTools
             }
             catch (Exception ex)
             {
-                // The exception is only logged: Status and IsInProcess keep their values from
-                // inside the try.
+                // The exception is logged and the device is reported as a failed backup.
                 ErrorLogger.addToLog(ex.Message, ex.StackTrace);
+                device.Status = SwuStatus.SwDowngradeFailed;
+                device.IsInProcess = false;
                 return;
             }
             finally
             {
                 // Runs on every path, including early returns and exceptions, so the pool always
-                // learns the device finished; a one-step ULC without two-step reset is left to
+                // learns the device finished; a one-step ULC whose backup was started is left to
                 // BackupFinished.
                 if (!oneStepUlc)
                 {
@@ -174,7 +176,7 @@ namespace BrireNor.UpgradeTools
                         _swuThreadPoolMechanism.DeviceFinish(device);
                     }
                 }
-                else if (device.TwoStepResetSupported)
+                else if (device.TwoStepResetSupported && !ulcBackupStarted)
                 {
                     //Special case for ULC which first needs to change config only
                     BtsFinished();
