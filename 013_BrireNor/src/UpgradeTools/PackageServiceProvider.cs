@@ -301,6 +301,15 @@ namespace BrireNor.UpgradeTools
                 // dispatched assignment above having already run.
                 ReleaseNumber = VersionNumber.TryParse(AvailableRelease);
 
+                _cpuIdSupported = false;
+                _webIntSupported = false;
+                _litePackageSupported = false;
+                ExtendedImageSwuSupported = false;
+                IsUploadFilesFromFile = false;
+                IsNewSu2Handling = false;
+                RenameFileSupported = false;
+                RecoverySupported = false;
+
                 // Each family has a highest format version that this code can handle. A newer
                 // major version returns false with isVersionCompatible left false.
                 switch (_projectType)
@@ -320,7 +329,7 @@ namespace BrireNor.UpgradeTools
                     }
                     case GlobalConsts.eProjectType.GEOS3:
                     {
-                        // Example: major 3 enables CPU-ID, majors 0 to 2 leave it as it was, and 4
+                        // Example: major 3 enables CPU-ID, majors 0 to 2 leave it off, and 4
                         // or higher is rejected.
                         if (majorVersionPerPackage > 3)
                         {
