@@ -109,14 +109,15 @@ namespace BrireNor.UpgradeTools
             }
             catch (Exception ex)
             {
+                device.IsInProcess = false;
                 SysLogger.Log(string.Format("Backup could not be performed for device {0}", device.IpAddress), GlobalConsts.SysLogLevel.Error, GlobalConsts.SysLogFacility.LocalUse0);
                 ErrorLogger.addToLog(ex.Message, ex.StackTrace);
                 return;
             }
             finally
             {
-                // Runs even after an exception, while IsInProcess may still be true; then the
-                // finish event is not raised by this device.
+                // Runs even after an exception; IsInProcess has been cleared by then, so this
+                // device does not block the finish event.
                 WaitForAll(device);
             }
 
