@@ -159,6 +159,12 @@ namespace BrireNor.UpgradeTools
             catch (Exception ex)
             {
                 ErrorLogger.addToLog(ex.Message, ex.StackTrace);
+                device.Status = SwuStatus.DataPackageTransferFailure;
+                device.IsInProcess = false;
+                if (isUlcDevice)
+                {
+                    DeviceFinishedDoUpgradeAsYouCan(device, isUlcDevice);
+                }
             }
             finally
             {
@@ -204,7 +210,7 @@ namespace BrireNor.UpgradeTools
             }
 
             // A read-only device must first be made configurable. The upgrade then continues in
-            // the callback. If the mode change fails, only the status and log are updated, and no
+            // the callback. If the mode change fails, the status and log are updated, and
             // completion is reported from this path.
             if (device.OduSetMode == GlobalConsts.eOduSetModes.readOnly)
             {
@@ -214,6 +220,7 @@ namespace BrireNor.UpgradeTools
                     {
                         device.Status = SwuStatus.FailedToSetReadWrite;
                         ErrorLogger.addToLog("ERROR - To remove readonly", "DoUpgradeAsYouCan", LogLevel.CriticalError);
+                        DeviceFinishedDoUpgradeAsYouCan(device, isUlcDevice);
                     }
                     else
                     {
@@ -409,6 +416,8 @@ namespace BrireNor.UpgradeTools
                         // A successful backup followed by a cancel is reported as cancelled. A
                         // failed backup is reported as a transfer failure.
                         device.Status = isSucceded ? SwuStatus.CanceledByUser : SwuStatus.DataPackageTransferFailure;
+                        device.IsInProcess = false;
+                        SwuFinished(device);
                         return;
                     }
                     StartSwu(device);
@@ -712,9 +721,9 @@ namespace BrireNor.UpgradeTools
                     if (File.Exists(ltdPackageFileName))
                     {
                         string remoteFileLtd = string.Format("firmwareT_{0}.bin", Process.GetCurrentProcess().Id); // will put the file inside the server's directory
-                        // When the limited package exists, its result overwrites succeed, so a
-                        // failed full upload can still count as success.
-                        succeed = uploadSingleFile(ltdPackageFileName, remoteFileLtd, ftpUploadHelper);
+                        // When the limited package exists, its result is combined with succeed, so
+                        // both uploads must succeed.
+                        succeed = uploadSingleFile(ltdPackageFileName, remoteFileLtd, ftpUploadHelper) && succeed;
                     }
                 }
                 else
@@ -840,6 +849,7 @@ namespace BrireNor.UpgradeTools
                 if (!isSucceded || IsCanceled)
                 {
                     device.Status = isSucceded ? SwuStatus.CanceledByUser : SwuStatus.DataPackageTransferFailure;
+                    device.IsInProcess = false;
                     return;
                 }
                 device.Progress = 20;
@@ -848,8 +858,8 @@ namespace BrireNor.UpgradeTools
             VxWorks2LinuxUpgradeHelper vxWorks2LinuxUpgradeHelper = new VxWorks2LinuxUpgradeHelper(device, m_packageSevice);
             vxWorks2LinuxUpgradeHelper.DoVxWorks2LinuxUpgrade();
 
-            // IsInProcess is cleared only on the success path. An early return after a failed
-            // backup leaves it set.
+            // IsInProcess is cleared here on the success path. An early return after a failed
+            // backup clears it before returning.
             device.IsInProcess = false;
         }
 
