@@ -22,8 +22,8 @@ namespace WmuxSpectrum
             _chartService.ZoomChanged += _chartService_ZoomChanged;
             _chartService.ScrollOccured += _chartService_ScrollOccured;
 
-            // Charts without an X axis still receive service events, and the handlers below index
-            // AxesX[0] for them.
+            // Charts without an X axis still receive service events; the handlers below ignore
+            // them for such charts.
             if (AssociatedObject.AxesX.Count > 0)
             {
                 AssociatedObject.AxesX[0].OnZoom += ChartZoomBehavior_OnZoom;
@@ -59,6 +59,9 @@ namespace WmuxSpectrum
             // charts show the same window.
             Axis chartAx = sender as Axis;
 
+            if (AssociatedObject.AxesX.Count == 0)
+                return;
+
             AssociatedObject.AxesX[0].Zoom(min, max);
             AssociatedObject.AxesX[0].ScrollBarOffset = chartAx.ScrollBarOffset;
         }
@@ -74,6 +77,9 @@ namespace WmuxSpectrum
         private void _chartService_ScrollOccured(object sender)
         {
             Axis chartAx = sender as Axis;
+
+            if (AssociatedObject.AxesX.Count == 0)
+                return;
 
             AssociatedObject.AxesX[0].ScrollBarOffset = chartAx.ScrollBarOffset;
         }
