@@ -134,7 +134,20 @@ namespace WmuxSpectrum.ViewModels
         }
         #endregion
 
-        public string SignalTitle { get; set; }
+        private string _signalTitle;
+        public string SignalTitle
+        {
+            get { return _signalTitle; }
+            set
+            {
+                _signalTitle = value;
+                _chartA.SignalTitle = value;
+                if (_chartB != null)
+                {
+                    _chartB.SignalTitle = value;
+                }
+            }
+        }
 
         public SpectrumElementViewModel(ISpectrumElement spectrumElement,bool isActive=false,bool isDataRequestRequired=false) : base(spectrumElement)
         {
@@ -151,7 +164,7 @@ namespace WmuxSpectrum.ViewModels
             });
             Title = Model.Title;
             // SignalTitle is still null here, because the object initializer in the panel sets it
-            // only after the constructor returns.
+            // only after the constructor returns; its setter then passes it on to the charts.
             _chartA = new ChartControlViewModel(Model.AntenaA) { SignalTitle = SignalTitle };
             if (Model.DualMode)
             {
