@@ -309,9 +309,10 @@ namespace RW_Tools.Helpers
                 string json = r.ReadToEnd();
                 pms = Newtonsoft.Json.JsonConvert.DeserializeObject<ApiParams>(json);
             }
+            if (pms.DevicesAccess != null)
             foreach (var p in pms.DevicesAccess)
             {
-                if (p.AuthType.Equals("SHA"))
+                if (p.AuthType != null && (p.AuthType.Trim().Equals("SHA", StringComparison.OrdinalIgnoreCase) || p.AuthType.Trim().Equals("SHA1", StringComparison.OrdinalIgnoreCase)))
                 {
                     p.AuthType = "sha1";
                 }
