@@ -454,11 +454,10 @@ namespace PelveTro.Dialogs.ViewModels
             {
                 m_device.StateMachine.TransitionCompleted += StateMachineTransitionCompletedHandler;
             }
-            // Only the standard channel page is subscribed, because the cast would fail for the HR
-            // page.
-            if (m_channelVM != null && !((IProduct)m_device.Product).IsHighResolution)
+            // Both the standard and the HR channel page are subscribed through the base page.
+            if (m_channelVM != null)
             {
-                ((ChannelViewModel)m_channelVM).PropertyChanged += ChannelVMPropertyChangedHandler;
+                m_channelVM.PropertyChanged += ChannelVMPropertyChangedHandler;
             }
             if (m_antennaVM != null)
             {
