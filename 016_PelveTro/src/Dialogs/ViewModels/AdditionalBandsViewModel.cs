@@ -82,7 +82,7 @@ namespace PelveTro.Dialogs.ViewModels
 
         private void CopyToClipboard()
         {
-            Clipboard.SetData(DataFormats.Text, Serials);
+            Clipboard.SetData(DataFormats.Text, Serials ?? string.Empty);
         }
 
         protected override void OnActivate()
