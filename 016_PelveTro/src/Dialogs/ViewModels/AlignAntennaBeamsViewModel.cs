@@ -266,7 +266,7 @@ namespace PelveTro.Dialogs.ViewModels
             UpdateProcessState(data);
 
             // Success and error both fetch the final data; the result decides the outcome there.
-            // AbortFinished returns before the timer is stopped, so polling keeps going. Any other
+            // AbortFinished ends the run without a final status and stops polling. Any other
             // report state ends the run as unsuccessful.
             switch (data.ReportStat)
             {
@@ -277,7 +277,8 @@ namespace PelveTro.Dialogs.ViewModels
                     break;
 
                 case AlignmentReportStates.AbortFinished:
-                    return;
+                    Dispatch.OnUiThread(() => IsInProcess = false);
+                    break;
 
                 default:
                     // The response can arrive off the UI thread; message boxes and bound property
@@ -293,9 +294,10 @@ namespace PelveTro.Dialogs.ViewModels
 
         private void AlignmentFinalDataReceived(AsyncResponceEventArgs<IUIResponse> ev)
         {
-            if (ev == null || (ev.Error != null && ev.Responce.DataObject == null))
+            if (ev == null || (ev.Error != null && (ev.Responce == null || ev.Responce.DataObject == null)))
             {
                 ErrorLogger.AddToLog("ERROR::AlignAntennaBeamsViewModel Final data received with error", string.Empty);
+                Dispatch.OnUiThread(() => RiseFinalStatus(null));
                 return;
             }
 
@@ -340,6 +342,12 @@ namespace PelveTro.Dialogs.ViewModels
             // Failures while closing are logged instead of propagating back into the device event.
             try
             {
+                if (_timer != null)
+                {
+                    _timer.Elapsed -= TimerFiredCallback;
+                    _timer.Stop();
+                }
+
                 RemoveEvents();
                 TryClose();
             }
@@ -359,6 +367,12 @@ namespace PelveTro.Dialogs.ViewModels
             // event.
             try
             {
+                if (_timer != null)
+                {
+                    _timer.Elapsed -= TimerFiredCallback;
+                    _timer.Stop();
+                }
+
                 RemoveEvents();
                 TryClose();
             }
