@@ -108,7 +108,7 @@ namespace PelveTro.Dialogs.ViewModels
             {
                 _bts = IoC.Get<IDataAccess>().Sector.Bts;
             }
-            if (IoC.Get<IDataAccess>().PtpDataLayer != null)
+            if (IoC.Get<IDataAccess>().PtpDataLayer != null && IoC.Get<IDataAccess>().PtpDataLayer.Bts.IsAccessible)
             {
                 _bts = IoC.Get<IDataAccess>().PtpDataLayer.Bts;
             }
