@@ -82,9 +82,9 @@ namespace PelveTro.Dialogs.ViewModels
             
             if (!CurrentBand.IsValid)
             {
-                // An invalid band gets the first bandwidth on its own manager, not the clone, so
-                // this default sticks even if the user cancels.
-                CurrentBand.ChannelManager.ChannelBW = CurrentBand.ChannelManager.CbwList.First().CbwValue;
+                // An invalid band gets the first bandwidth on the clone, so this default reaches
+                // the band only when OK hands the clone back.
+                ChannelManager.ChannelBW = ChannelManager.CbwList.First().CbwValue;
             }
 
             // Lazy projection: values are divided by 1000 each time the list is enumerated, e.g.
