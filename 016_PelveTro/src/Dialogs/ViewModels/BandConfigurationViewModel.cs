@@ -263,6 +263,7 @@ namespace PelveTro.Dialogs.ViewModels
                     // ACS off means one fixed channel: the lowest in the current bandwidth is
                     // picked and any alert is cleared.
                     CurrentChannelBandWidthFrequency = CurrentAllowableChannelsMinimum;
+                    _isACSEnabled = value;
                     IsAlertNeeded = false;
                 }
 			    NotifyOfPropertyChange(() => IsACSEnabled);
@@ -292,9 +293,9 @@ namespace PelveTro.Dialogs.ViewModels
 
             if (!band.IsValid)
             {
-                // An invalid band is reset to its first bandwidth on the original manager, after
-                // the clone is made, so the clone keeps the old setting.
-                band.ChannelManager.ChannelBW = band.ChannelManager.CbwList.First().CbwValue;
+                // An invalid band is reset to its first bandwidth on the edited clone, so the
+                // band itself changes only on OK.
+                ChannelManager.ChannelBW = ChannelManager.CbwList.First().CbwValue;
             }
 
 			// DFS forces ACS on, whatever the manager's own ACS setting.
