@@ -648,6 +648,12 @@ namespace PelveTro.Dialogs.ViewModels
 			// window again.
 			if (_device != null && _device.StateMachine != null)
 				_device.StateMachine.TransitionCompleted -= StateMachineTransitionCompletedHandler;
+
+			if (BandMonitorData != null)
+			{
+				BandMonitorData.ChildrenChanged -= BandMonitorDataChildrenChanged;
+				BandMonitorData.Dispose();
+			}
 		}
 		#endregion
 	}
