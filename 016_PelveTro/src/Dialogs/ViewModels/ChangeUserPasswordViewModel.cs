@@ -102,6 +102,7 @@ namespace PelveTro.Dialogs.ViewModels
             catch (System.Exception ex)
             {
                 ErrorLogger.addToLog(ex.StackTrace, ex.Message);
+                errorMsg = GlobalResource.genMsg_WmuxPaswordOld;
                 return false;
             }
         }
