@@ -473,10 +473,9 @@ namespace PelveTro.Dialogs.ViewModels
 
                 NotifyOfPropertyChange(() => ChannelBandwidthView);
 
-                // Channel values are divided by 1000 for the "Other" range, for example 5805000
-                // becomes 5805. This matches the scale of the default list, which is formatted as
-                // value / 1000 with three decimals.
-                UpdateAllowedValues(m_channelsList.Select(c => (c.Value / 1000)).ToList());
+                // Channel values are used unscaled for the "Other" range. This matches the scale
+                // of the operation channel and of the internal default list.
+                UpdateAllowedValues(m_channelsList.Select(c => c.Value).ToList());
             }
         }
 
