@@ -88,7 +88,7 @@ namespace PelveTro.Dialogs.ViewModels
         {
             get
             {
-                return ActionCommand<object>.Do(a =>
+                return ActionCommand<object>.When(a => !string.IsNullOrEmpty(UpdatesLink)).Do(a =>
                 {
                     Navigate();
                 });
