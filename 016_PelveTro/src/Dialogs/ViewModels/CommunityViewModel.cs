@@ -206,7 +206,11 @@ namespace PelveTro.Dialogs.ViewModels
                 // through m_device.
                 RemoveEvents();
 
-                m_device = null;
+                // While queued sets are running, their callbacks still use the device.
+                if (!IsBusy)
+                {
+                    m_device = null;
+                }
 
                 Dispatch.OnUiThread(delegate()
                 {
@@ -808,7 +812,7 @@ namespace PelveTro.Dialogs.ViewModels
                 {
                     
                     case "CurrentRWCommunity":
-                        m_isErrorOnPage = CheckRwCommunity(CurrentRWCommunity, out errMessage);
+                        m_isErrorOnPage = !CheckRwCommunity(CurrentRWCommunity, out errMessage);
                         break;
                     
                     case "WriteCommNew":
@@ -816,7 +820,7 @@ namespace PelveTro.Dialogs.ViewModels
                         {
                             break;
                         }
-                        m_isErrorOnPage = IsCommunityValid(WriteCommNew, WriteCommConfirm, out errMessage);
+                        m_isErrorOnPage = !IsCommunityValid(WriteCommNew, WriteCommConfirm, out errMessage);
                         break;
                     
                     case "WriteCommConfirm":
@@ -824,7 +828,7 @@ namespace PelveTro.Dialogs.ViewModels
                         {
                             break;
                         }
-                        m_isErrorOnPage = IsCommunityValid(WriteCommConfirm, WriteCommNew, out errMessage);
+                        m_isErrorOnPage = !IsCommunityValid(WriteCommConfirm, WriteCommNew, out errMessage);
                         break;
                     
                     case "ReadCommNew":
@@ -832,7 +836,7 @@ namespace PelveTro.Dialogs.ViewModels
                         {
                             break;
                         }
-                        m_isErrorOnPage = IsCommunityValid(ReadCommNew, ReadCommConfirm, out errMessage);
+                        m_isErrorOnPage = !IsCommunityValid(ReadCommNew, ReadCommConfirm, out errMessage);
                         break;
                     
                     case "ReadCommConfirm":
@@ -840,7 +844,7 @@ namespace PelveTro.Dialogs.ViewModels
                         {
                             break;
                         }
-                        m_isErrorOnPage = IsCommunityValid(ReadCommConfirm, ReadCommNew, out errMessage);
+                        m_isErrorOnPage = !IsCommunityValid(ReadCommConfirm, ReadCommNew, out errMessage);
                         break;
                     
                     case "TrapCommNew":
@@ -848,13 +852,13 @@ namespace PelveTro.Dialogs.ViewModels
                         {
                             break;
                         }
-                        m_isErrorOnPage = IsCommunityValid(TrapCommNew, TrapCommConfirm, out errMessage);
+                        m_isErrorOnPage = !IsCommunityValid(TrapCommNew, TrapCommConfirm, out errMessage);
                         break;
                     
                     case "TrapCommConfirm":
                         if (IsTrapCommunityEnabled)
                         {
-                            m_isErrorOnPage = IsCommunityValid(TrapCommConfirm, TrapCommNew, out errMessage);
+                            m_isErrorOnPage = !IsCommunityValid(TrapCommConfirm, TrapCommNew, out errMessage);
                         }
                         break;
                     
