@@ -708,6 +708,8 @@ namespace PelveTro.Dialogs.ViewModels
                         timer.Enabled = false;
                         timer.Close();
                         timer = null;
+                        if (m_device == null)
+                            return;
                         if (m_activationScreens.Any(a => a.IsResetRequired))
                         {
                             SetReset(m_device);
@@ -896,7 +898,7 @@ namespace PelveTro.Dialogs.ViewModels
         protected void CheckIfPossibleToDoBackupRestoreAndStart(string type, bool isFullRestore = false)
         {
             // Busy is set before the uptime request so the dialog shows progress at once. A failed
-            // request callback only logs and returns, so IsBusy stays set on that path.
+            // request callback logs, clears IsBusy and tells the user before returning.
             IsBusy = true;
             try
             {
@@ -912,6 +914,9 @@ namespace PelveTro.Dialogs.ViewModels
                             Trace.WriteLine(error);
                             ErrorLogger.addToLog(error, "", LogLevel.Error);
                             GlobalMethods.Log(error, true);
+                            IsBusy = false;
+                            Dispatch.OnUiThread(() => MessageBoxViewModel.Show(GlobalResource.ERROR_3021_ErrorOccured,
+                                                     DisplayName, MessageBoxButton.OK, MessageBoxImage.None));
                             return;
                         }
 
