@@ -85,6 +85,27 @@ namespace UnitTests
         }
 
         /// <summary>
+        /// 016 CoordinatesViewModel on the base unit: a latitude typed in degrees (with fractional seconds) keeps the
+        /// south direction that the position had, so the dialog holds -32.51653, not 32.51653.
+        /// </summary>
+        [Fact]
+        public void ALatitudeTypedInDegreesKeepsItsSouthDirection()
+        {
+            System.Type type = typeof(UploadMobilitySettingsViewModel).Assembly.GetType("PelveTro.Dialogs.ViewModels.CoordinatesViewModel");
+            object dialog = null;
+            LoginFlowTests.WithoutRunnerContext(() => dialog = System.Activator.CreateInstance(type, Bts, true, null));
+            System.Action<string, object> set = (name, value) => type.GetProperty(name).SetValue(dialog, value);
+
+            set("Latitude", "-32.5");
+            set("IsDegrees", true);
+            set("Latitude", "32 30 59.5");
+            set("IsDegrees", false);
+
+            Assert.False((bool)type.GetProperty("LatitudeNorthDirection").GetValue(dialog));
+            Assert.Equal("-32.51653", type.GetProperty("Latitude").GetValue(dialog));
+        }
+
+        /// <summary>
         /// The sector's HSU actions (016 SelectorPresenterViewModel, the HSU grid's presenter) on the unit's states: a
         /// registered HSU offers Deregister and Update Service, and its Deregister dialog's command reaches the unit; an
         /// unregistered, aligned HSU offers Register; the registered HSU off link offers Replace.

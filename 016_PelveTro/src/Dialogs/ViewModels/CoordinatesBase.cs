@@ -74,7 +74,7 @@ namespace PelveTro.Dialogs.ViewModels
                 {
                     if (IsDegrees)
                     {
-                        _currentLocation.Latitude = GetLocationFromDegrees(value);
+                        _currentLocation.Latitude = GetLocationFromDegrees(value) * (_currentLocation.Latitude < 0 ? -1 : 1);
                         // Update current cache to last user input 
                         _latitudeErrors = value;
                     }
@@ -115,7 +115,7 @@ namespace PelveTro.Dialogs.ViewModels
                 {
                     if (IsDegrees)
                     {
-                        _currentLocation.Longitude = GetLocationFromDegrees(value);
+                        _currentLocation.Longitude = GetLocationFromDegrees(value) * (_currentLocation.Longitude < 0 ? -1 : 1);
                         // Update current cache to last user input 
                         _longitudeErrors = value;
                     }
@@ -435,8 +435,8 @@ namespace PelveTro.Dialogs.ViewModels
         }
 
         /// <summary>
-        /// Degree mode checks whole degrees in 0..range, minutes in 0..59 and seconds in 0..59
-        /// (fractional seconds allowed). Decimal mode checks -range..range. A null input throws in
+        /// Degree mode checks whole degrees in 0..range, minutes in 0..59 and seconds from 0 up to
+        /// but not including 60 (fractional seconds allowed). Decimal mode checks -range..range. A null input throws in
         /// degree mode.
         /// </summary>
         protected bool IsLatLongValid(string input, int range, out string errorMsg)
@@ -482,7 +482,7 @@ namespace PelveTro.Dialogs.ViewModels
                     errorMsg = "Invalid input value";
                     return false;
                 }
-                if (seconds < 0 || seconds > 59)
+                if (seconds < 0 || seconds >= 60)
                 {
                     errorMsg = "Value not in range";
                     return false;
