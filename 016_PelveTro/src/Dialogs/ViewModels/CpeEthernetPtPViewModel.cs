@@ -168,11 +168,10 @@ namespace PelveTro.Dialogs.ViewModels
                                     // Only if we succeeded in performing the action, then we update the Initial Values. from the cpe data.
                                     UpdateInitialValues();
                                 }
+                                // The callback reports the CPE result once the CPE request
+                                // completes, after the base station set has succeeded.
+                                callback(cpeArgs);
                             });
-                        // The callback reports only the base station result and fires without
-                        // waiting for the CPE request, whose outcome only decides whether the
-                        // baseline is updated.
-                        callback(btsArgs);
                     });
             }
             else
