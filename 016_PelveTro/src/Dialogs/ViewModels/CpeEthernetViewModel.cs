@@ -379,7 +379,7 @@ namespace PelveTro.Dialogs.ViewModels
                 if (MaximumInformationRate.CurrentMIRUpLink != net.MIRUpLink ||
                                 MaximumInformationRate.CurrentMIRDownLink != net.MIRDownLink)
                 {
-                    if (((ICpeRemote)m_device).IsMobilityDevice)
+                    if (m_device is ICpeRemote && ((ICpeRemote)m_device).IsMobilityDevice)
                     {
                         ConfigurationViewModel.MultipleAlertsManager.AddAlert(GlobalConsts.eAlertIds.MIR_SET_FOR_MOBILITY_CPE,
                                     GlobalConsts.eNodeNames.Cn, GlobalConsts.eSeverities.Minor, string.Empty);
@@ -419,11 +419,10 @@ namespace PelveTro.Dialogs.ViewModels
                         {
                             UpdateInitialValues();
                         }
-                    });
 
-                    // The callback reports only the base station result; the CPE result only moves
-                    // the CPE baseline and is not reported.
-                    callback(btsArgs);
+                        // The callback reports the CPE result once the CPE request completes.
+                        callback(cpeArgs);
+                    });
                 }); return;
             }
 
@@ -478,7 +477,10 @@ namespace PelveTro.Dialogs.ViewModels
             concreteModel.MIRUpLink = MaximumInformationRate.CurrentMIRUpLink;
             // Bridging is stored together with the MIR values because both are written to the base
             // station in the same request.
-            concreteModel.LanPortsConnection = EthernetPortsData.IsBridgingEnabled;
+            if (EthernetPortsData != null)
+            {
+                concreteModel.LanPortsConnection = EthernetPortsData.IsBridgingEnabled;
+            }
 
             if (PppoeAndDhcpFilteringSupported && m_device is ICpeRemote)
             {
