@@ -141,13 +141,13 @@ namespace PelveTro.Dialogs.ViewModels
 
         public bool IsStrictQosDirty
         {
-            // The hard cast throws if any row is a plain CpeQosQueueViewModel, which happens when
-            // the base station lacks strict QoS support.
-            get { return _queues.Any(a => ((CpeStrictQosTtlQueueViewModel)a).IsStrictQosDirty); }
+            // Plain CpeQosQueueViewModel rows, used when the base station lacks strict QoS
+            // support, are skipped.
+            get { return _queues.OfType<CpeStrictQosTtlQueueViewModel>().Any(a => a.IsStrictQosDirty); }
         }
         public bool IsTtlDirty
         {
-            get { return _queues.Any(a => ((CpeStrictQosTtlQueueViewModel)a).IsTtlDirty); }
+            get { return _queues.OfType<CpeStrictQosTtlQueueViewModel>().Any(a => a.IsTtlDirty); }
         }
 
         public string GetMirValues()
