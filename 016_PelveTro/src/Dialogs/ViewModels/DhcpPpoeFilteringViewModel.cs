@@ -169,17 +169,18 @@ namespace PelveTro.Dialogs.ViewModels
         /// <param name="cpe"></param>
         public void InitValues(ICpeRemote cpe)
         {
-            // Writes the backing field directly, so no change notification is raised and
-            // FilteringModeSelected is not updated.
+            // Writes through the property, so change notification is raised and
+            // FilteringModeSelected is updated; the initial value follows the unit.
             IEthernetCpe cpeEthernet = (IEthernetCpe)cpe.Ethernet;
             if (cpeEthernet.DhcpFiltering == BLConsts.DhcpPpoeFiltering.DhcpOnly && cpeEthernet.PppoeFiltering != BLConsts.PpoeFiltering.AllowAll)
             {
-                _filteringMode = BLConsts.DhcpPpoeFiltering.AllowAll;
+                FilteringMode = BLConsts.DhcpPpoeFiltering.AllowAll;
             }
             else
             {
-                _filteringMode = cpeEthernet.DhcpFiltering;
+                FilteringMode = cpeEthernet.DhcpFiltering;
             }
+            _filteringModeInitial = _filteringMode;
         }
 
         /// <summary>
@@ -338,9 +339,11 @@ namespace PelveTro.Dialogs.ViewModels
             }
             catch (Exception ex)
             {
-                // Failures are logged only; the user gets no message and local state may be partly
+                // Failures are logged and reported to the user; local state may be partly
                 // updated.
                 ErrorLogger.addToLog(ex.StackTrace, ex.Message);
+                MessageBoxViewModel.Show("Failed to apply the configuration for all the HSUs", "PPPoE/DHCP Filtering",
+                    MessageBoxButton.OK, MessageBoxImage.Error);
             }
         }
 
