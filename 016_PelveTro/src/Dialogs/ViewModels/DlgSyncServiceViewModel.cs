@@ -189,6 +189,7 @@ namespace PelveTro.Dialogs.ViewModels
             SyncEState = _initialValues.SyncEState;
             IsSsmGenerationEnabled = _initialValues.SsmGenerationEnabled;
             ReferenceClockList = GetDisplayRefClockList(_initialValues.ReferenceClockList);
+            NotifyOfPropertyChange(() => ReferenceClockList);
             ReferenceClock = _initialValues.ReferenceClock;
             CheckAndUpdateSynceNotSupportedAlert();
             CheckAndUpdate1588TcNotSupportedAlert();
