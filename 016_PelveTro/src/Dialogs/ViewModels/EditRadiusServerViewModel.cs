@@ -401,8 +401,8 @@ namespace PelveTro.Dialogs.ViewModels
                 return;
             }
 
-            // Returns false, so nothing is applied, when the device is not a BtsCommon or when the
-            // user declines sharing an IP and port with another server type.
+            // Returns false, so nothing is applied, when the user declines sharing an IP and port
+            // with another server type; a device that is not a BtsCommon has no such list.
             if (!HandleServersOfOtherTypes())
             {
                 return;
@@ -730,7 +730,7 @@ namespace PelveTro.Dialogs.ViewModels
         {
             if (_btsDevice == null)
             {
-                return false;
+                return true;
             }
 
             RadiusServerCollectionItem itemToProcess;
