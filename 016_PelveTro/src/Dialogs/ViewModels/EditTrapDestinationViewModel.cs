@@ -481,7 +481,8 @@ namespace PelveTro.Dialogs.ViewModels
                 return;
 
             IPAddress currentIp;
-            IPAddress.TryParse(trapHosts[index - 1].IP, out currentIp);
+            if (!IPAddress.TryParse(trapHosts[index - 1].IP, out currentIp))
+                currentIp = IPAddress.Any;
 
             device.SetAttributeData(MibAttributes.TrapPort, "162", index);
             switch (currentIp.AddressFamily)
