@@ -52,7 +52,7 @@ namespace PelveTro.Dialogs.ViewModels
         /// </summary>
         public bool IsDual
         {
-            get { return _bts.Antenna.AntennaType == eAntennaType.DualTx && _cpe.Antenna.AntennaType == eAntennaType.DualTx && LinkStateIsRegisteredOrRegPassive; }
+            get { return _bts.Antenna.AntennaType == eAntennaType.DualTx && LinkStateIsRegisteredOrRegPassive && _cpe.Antenna.AntennaType == eAntennaType.DualTx; }
         }
         #endregion
 
