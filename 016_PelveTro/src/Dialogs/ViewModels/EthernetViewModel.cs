@@ -241,7 +241,7 @@ namespace PelveTro.Dialogs.ViewModels
                     }
                 }
 
-                if (m_initialValues.SectorMulticastMirValue != SectorMulticastMirValue)
+                if (Device.Support.AsymmetricSupported && m_initialValues.SectorMulticastMirValue != SectorMulticastMirValue)
                 {
                     return true;
                 }
@@ -930,23 +930,23 @@ namespace PelveTro.Dialogs.ViewModels
                 {
                     m_device.SetAttributeData(MibAttributes.HbsBridgeSectorMulticastMIR, _sectorMulticastMirValue, 0);
                 }
+            }
 
-                if (DhcpOption82Supported)
+            if (DhcpOption82Supported)
+            {
+                if (_circuitIdSource != m_initialValues.CircuitIdSource)
                 {
-                    if (_circuitIdSource != m_initialValues.CircuitIdSource)
-                    {
-                        m_device.SetAttributeData(MibAttributes.DhcpRelayAgentCircuitIdSource, (int)_circuitIdSource, 0);
-                    }
+                    m_device.SetAttributeData(MibAttributes.DhcpRelayAgentCircuitIdSource, (int)_circuitIdSource, 0);
+                }
 
-                    if (_remoteIdSource != m_initialValues.RemoteIdSource)
-                    {
-                        m_device.SetAttributeData(MibAttributes.DhcpRelayAgentRemoteIdSource, (int)_remoteIdSource, 0);
-                    }
+                if (_remoteIdSource != m_initialValues.RemoteIdSource)
+                {
+                    m_device.SetAttributeData(MibAttributes.DhcpRelayAgentRemoteIdSource, (int)_remoteIdSource, 0);
+                }
 
-                    if (DhcpConcatenatedSourcesSupported && _isConcatenateSources != m_initialValues.ConcatenateSources)
-                    {
-                        m_device.SetAttributeData(MibAttributes.ConcatenatedSources, _isConcatenateSources ? CONCATENATION_ENABLED : CONCATENATION_DISABLED, 0);
-                    }
+                if (DhcpConcatenatedSourcesSupported && _isConcatenateSources != m_initialValues.ConcatenateSources)
+                {
+                    m_device.SetAttributeData(MibAttributes.ConcatenatedSources, _isConcatenateSources ? CONCATENATION_ENABLED : CONCATENATION_DISABLED, 0);
                 }
             }
         }
