@@ -150,6 +150,9 @@ namespace PelveTro.Dialogs.ViewModels
             _time = device.LinkQualityDetection.DetectionTime;
             _thresholdInitial = _threshold;
             _timeInitial = _time;
+            NotifyOfPropertyChange(() => LinkQualityDetectionEnabled);
+            NotifyOfPropertyChange(() => DetectionThreshold);
+            NotifyOfPropertyChange(() => DetectionTime);
         }
     }
 }
