@@ -64,6 +64,7 @@ namespace PelveTro.Dialogs.ViewModels
                     return;
                 }
 
+                RestoreOption = restoreDefaultsViewModel.RestoreOption;
                 BLMethods.SendReportSwOperationToDevice(m_device, "Restore Default");
                 var trapCatcher = IoC.Get<IDataAccess>().MpTrapCatcherManager;
 
