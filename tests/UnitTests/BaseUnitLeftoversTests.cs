@@ -257,6 +257,28 @@ namespace UnitTests
         }
 
         /// <summary>
+        /// 016 RegisterCpePointToPointViewModel on a point-to-point HSU with an external antenna: the antenna type is
+        /// written to the unit, and once the wait for the unit's resync is over the caller is told and the dialog closes.
+        /// </summary>
+        [Fact]
+        public void PtpRegistrationWithAnExternalAntennaFinishesAfterTheWait()
+        {
+            _login.LogIn("oduHSUIntegratedAntenna", "ActualConnectMode=2", "AntennaConnectionType=" + (int)GlobalConsts.eAntennaConnectionType.externalConnector);
+            Assert.True(LoginFlowTests.Eventually(() => _login._controller.PtpDataLayer.Cpe != null && _login._controller.PtpDataLayer.Cpe.Antenna.AntennaConnectionType == GlobalConsts.eAntennaConnectionType.externalConnector), "the HSU's antenna");
+            bool completed = false;
+            var dialogType = typeof(RegisterGen4CpeViewModel).Assembly.GetType("PelveTro.Dialogs.ViewModels.PointToPoint.RegisterCpePointToPointViewModel");
+            var dialog = (Screen)System.Activator.CreateInstance(dialogType, (System.Action)(() => completed = true));
+            ((IActivate)dialog).Activate();
+            dialogType.GetProperty("DeviceAntennaType").SetValue(dialog, GlobalConsts.eAntennaType.single);
+
+            LoginFlowTests.WithoutRunnerContext(() => ((System.Windows.Input.ICommand)dialogType.GetProperty("RegisterCommand").GetValue(dialog)).Execute(null));
+
+            Assert.True(LoginFlowTests.Eventually(() => completed), "the caller told");
+            Assert.Equal(((int)GlobalConsts.eAntennaType.single).ToString(), _login._unit.Get(MibAttributes.AntennaType));
+            Assert.False((bool)dialogType.GetProperty("IsAntennaTypeInProcess").GetValue(dialog));
+        }
+
+        /// <summary>
         /// The point-to-point base unit as the far end of an HSU's link (009 BtsPointToPoint): once the HSU's monitor
         /// reports the link up, it reads the remote's init data (PTP_RemoteInitData, the catalogue's remote init stage)
         /// and, while the configuration dialog's monitoring page is on, its current Tx power (BTSMonitor_MRC).

@@ -245,8 +245,9 @@ namespace PelveTro.Dialogs.ViewModels.PointToPoint
                     return;
                 }
                 // After the antenna is set, a resync value is written and an air-fail request
-                // sent; the progress wait follows.
-                _cpe.StateMachine.TransitionCompleted -= CpeStateMachineTransitionCompleted;
+                // sent; the progress wait follows. The link drop that the resync causes is
+                // expected, so the disconnection handler is detached first.
+                _remoteDevice.StateMachine.TransitionCompleted -= CpeStateMachineTransitionCompleted;
                 _cpe.SetAttributeData(MibAttributes.AirResync, RESYNC_VALUE);
                 _cpe.SetDataRequest(BLConsts.eMPBLInterrupts.AirFail, null);
                 WaitForAntennaProcess();
@@ -265,6 +266,14 @@ namespace PelveTro.Dialogs.ViewModels.PointToPoint
             timer.Elapsed += delegate {
                                              // Raised on a thread-pool thread, not the UI thread.
                                              AntennaTypeProgress = progressChunk * (timeToWaitForFinish - i);
+                                             if (--i != 0)
+                                             {
+                                                 return;
+                                             }
+                                             timer.Stop();
+                                             IsAntennaTypeInProcess = false;
+                                             _antennaDefenitionComplited();
+                                             Dispatch.BeginOnUiThread(TryClose);
             };
 
             timer.Start();
@@ -274,6 +283,11 @@ namespace PelveTro.Dialogs.ViewModels.PointToPoint
         {
             base.OnActivate();
             DisplayName = "Device Registration";
+            if (_remoteDevice.StateMachine != null)
+            {
+                // Watches the remote device for a link loss while the dialog is open.
+                _remoteDevice.StateMachine.TransitionCompleted += CpeStateMachineTransitionCompleted;
+            }
         }
 
         protected override void OnDeactivate(bool close)
