@@ -141,10 +141,9 @@ namespace PelveTro.Dialogs.ViewModels
             // the dirty flag is left unchanged.
             if (IsNotifying)
             {
-                // Each toggle sets dirty from its own field alone, so turning one flag back can
-                // clear dirty while another still differs; PutLocalSettings recomputes all of
-                // them.
-                IsLocalDirty = RuntimeSettings.LogToFile != m_logToFile;
+                // Each toggle recomputes dirty across all local values, so turning one flag back
+                // does not clear dirty while another still differs.
+                IsLocalDirty = UpdateDirtyProperty();
             }
         }
 
@@ -168,7 +167,7 @@ namespace PelveTro.Dialogs.ViewModels
         {
            if (IsNotifying) 
            {
-               IsLocalDirty=RuntimeSettings.MonitorToFile != _monitorToFile; 
+               IsLocalDirty = UpdateDirtyProperty(); 
            }
         }
 
@@ -192,7 +191,7 @@ namespace PelveTro.Dialogs.ViewModels
         {
           if (IsNotifying)
           {
-              IsLocalDirty = RuntimeSettings.UtilizationToFile != _utilizationToFile;
+              IsLocalDirty = UpdateDirtyProperty();
           }
         }
 
@@ -300,9 +299,9 @@ namespace PelveTro.Dialogs.ViewModels
 
         private void MapBackgroundStorage_PropertyChanged(object sender, PropertyChangedEventArgs e)
         {
-            // Compares the stored background with the local clone, so editing the clone marks the
-            // dialog dirty.
-            IsLocalDirty = !RuntimeSettings.MapBackgroundStorage.Equals(MapBackgroundStorage);
+            // Recomputes dirty across all local values, so editing the clone marks the dialog
+            // dirty and turning the map back does not clear dirty while a log flag still differs.
+            IsLocalDirty = UpdateDirtyProperty();
         }
         #endregion
         #region  Commands
@@ -445,10 +444,10 @@ namespace PelveTro.Dialogs.ViewModels
                         const bool expectedResult = true;
                         if (dialogResult == expectedResult)
                         {
-                            // The extension check is case-sensitive, so a file ending in ".JPG"
-                            // falls into this branch.
-                            if (!openFileDialog.FileName.EndsWith(".jpg") &&
-                                !openFileDialog.FileName.EndsWith(".png"))
+                            // The extension check ignores case, so a file ending in ".JPG"
+                            // is accepted.
+                            if (!openFileDialog.FileName.EndsWith(".jpg", StringComparison.OrdinalIgnoreCase) &&
+                                !openFileDialog.FileName.EndsWith(".png", StringComparison.OrdinalIgnoreCase))
                             {
                                 MapBackgroundStorage.MapBackgroundPath = "Default Image";
                                 return;
