@@ -36,7 +36,7 @@ namespace PelveTro.Dialogs.ViewModels
             double lon = _currentLocation.Longitude;
             // Five decimal places, so 32.1234567,34.9 is sent as "32.12346,34.90000"; the device
             // receives the text while GeoInformation keeps the full doubles.
-            string latLon = string.Format("{0:0.00000},{1:0.00000}", lat, lon);
+            string latLon = string.Format(System.Globalization.CultureInfo.InvariantCulture, "{0:0.00000},{1:0.00000}", lat, lon);
 
             // With GPS on, the device reports its own position, so the typed latitude and
             // longitude are never written; azimuth and beamwidth below still are.
