@@ -115,9 +115,9 @@ namespace PelveTro.Dialogs.ViewModels
         }
         protected override void ApplyChanges()
         {
-            // Throws if the queue data never loaded, for example after a failed read in
+            // Does nothing if the queue data never loaded, for example after a failed read in
             // OnActivate.
-            if (!QosViewModelData.IsValid) return;
+            if (QosViewModelData == null || !QosViewModelData.IsValid) return;
 
             // Nothing changed: the dialog closes without sending anything.
             if (!IsDirty)
@@ -279,7 +279,7 @@ namespace PelveTro.Dialogs.ViewModels
         protected override void OnActivate()
         {
             DisplayName = "QoS Configuration";
-            // Stays busy until the reply comes; on failure the callback resets it.
+            // Stays busy until the reply comes; the callback resets it.
             IsBusy = true;
             
             _bts.GetDataRequest(BLConsts.eMPBLInterrupts.QOS_QUEUES_DATA, e =>
@@ -298,6 +298,7 @@ namespace PelveTro.Dialogs.ViewModels
                         InitView(objectCollection[0] as IQosCpeData, objectCollection[1] as IQosBtsData);
                         // Takes the loaded values as the baseline for the dirty checks.
                         QosViewModelData.UpdateInitialValues();
+                        IsBusy = false;
                     }
                     else
                     {
