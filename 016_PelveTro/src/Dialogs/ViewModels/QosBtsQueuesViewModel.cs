@@ -307,12 +307,12 @@ namespace PelveTro.Dialogs.ViewModels
 
                         for (int i = 0; !allSame && i < queuesEnabled.Count - 1; i++)
                         {
-                            // int.Parse throws on a non-numeric field; the boundary check above
-                            // only looks at the outer ends.
-                            int min = int.Parse(queuesEnabled[i].QosMinPriority);
-                            int max = int.Parse(queuesEnabled[i + 1].QosMaxPriority);
-
-                            if (min != max + 1)
+                            // A non-numeric field counts as a priority error; the boundary check
+                            // above only looks at the outer ends.
+                            int min, max;
+                            if (!int.TryParse(queuesEnabled[i].QosMinPriority, out min) ||
+                                !int.TryParse(queuesEnabled[i + 1].QosMaxPriority, out max) ||
+                                min != max + 1)
                             {
                                 allSame = true;
                             }
