@@ -241,6 +241,7 @@ namespace PelveTro.Dialogs.ViewModels
                 {
                     if (ev == null || ev.Error != null)
                     {
+                        TestInProcess = false;
                         MessageBoxViewModel.Show(
                             "Set check connectivity failed.",
                             "Radius Server");
