@@ -137,6 +137,10 @@ namespace PelveTro.Dialogs.ViewModels.RadiusUserAuthentication
 
         void CopyTokenString()
         {
+            if (string.IsNullOrEmpty(AuthenticationTokenNew))
+            {
+                return;
+            }
             Clipboard.SetText(AuthenticationTokenNew);
         }
 
@@ -229,7 +233,7 @@ namespace PelveTro.Dialogs.ViewModels.RadiusUserAuthentication
 
                             // The confirm field also reports a wrong length of the new token, so
                             // both fields flag it.
-                            if (AuthenticationTokenNew.Length != TokenLength)
+                            if (AuthenticationTokenNew == null || AuthenticationTokenNew.Length != TokenLength)
                             {
                                 m_isErrorOnPage = true;
                                 return string.Format("Token length should be exactly {0} characters", TokenLength);
