@@ -119,6 +119,7 @@ namespace PelveTro.Dialogs.ViewModels
         {
             if (table == null || table.Error != null ||table.Responce == null || table.Responce.DataObject == null)
             {
+                m_eventsCounter = 0;
                 IsBusy = false;
                 UnableToCommunicateMesage();
                 return;
