@@ -288,7 +288,7 @@ namespace PelveTro.Dialogs.ViewModels
 
                                 // No downlink slots means a new unit, so it gets a full Register
                                 // operation. An existing unit only receives changed attributes.
-                                if (m_cpe.NumOfResources.DownLink == 0)
+                                if (m_cpe.NumOfResources.DownLink <= 0)
                                 {
                                     if (_geoLocation == null && m_cpe.GeoInformation != null)
                                     {
