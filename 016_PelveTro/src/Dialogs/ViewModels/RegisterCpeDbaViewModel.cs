@@ -106,6 +106,7 @@ namespace PelveTro.Dialogs.ViewModels
             // the lookup in range for ids that are too high.
             if (!IsRegisterWindow &&
                 IsInRadiusMode &&
+                m_cpe.ServiceCategoryId > 0 &&
                 m_bts.HsuCategories.ServiceCategories.Count > m_cpe.ServiceCategoryId - 1)
             {
                 IServiceCategory hsuCat = m_bts.HsuCategories.ServiceCategories[m_cpe.ServiceCategoryId - 1];
