@@ -563,7 +563,7 @@ namespace PelveTro.Dialogs.ViewModels
             }
             if (m_cpe.DelaySensitivity != DesiredSensitivityMode)
             {
-                m_bts.SetAttributeData(MibAttributes.HsuDelaySensitivity, (int)HsuDelaySensitivities.NotSensitive, m_cpe.CpeId);
+                m_bts.SetAttributeData(MibAttributes.HsuDelaySensitivity, (int)DesiredSensitivityMode, m_cpe.CpeId);
                 updateNeeded = true;
             }
             if (_linkQualityDetection != null && IsLinkQualityDetectionSupported && _linkQualityDetection.IsDirty)
