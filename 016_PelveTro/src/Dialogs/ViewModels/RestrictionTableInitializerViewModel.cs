@@ -75,11 +75,14 @@ namespace PelveTro.Dialogs.ViewModels
                     for (var j = i + 1; j < PortConnections.Count; j++)
                         MasterCollection[j].Connections.Add(new Connection(PortConnections[i].Connections[j]));
                 }
-                // These lines assume at least two ports. With one port the last list is empty and
-                // the index becomes -1.
-                MasterCollection[MasterCollection.Count - 1].Connections[MasterCollection[MasterCollection.Count - 1].Connections.Count - 1].IsBlocked = true;
-                MasterCollection[MasterCollection.Count - 1].Tooltip = GlobalResource.HsuConnectionTableTooltipUser;
-                MasterCollection[MasterCollection.Count - 2].Tooltip = GlobalResource.HsuConnectionTableTooltipManagement;
+                // These lines need at least two ports. With one port the last list is empty, so
+                // they are skipped.
+                if (MasterCollection.Count > 1)
+                {
+                    MasterCollection[MasterCollection.Count - 1].Connections[MasterCollection[MasterCollection.Count - 1].Connections.Count - 1].IsBlocked = true;
+                    MasterCollection[MasterCollection.Count - 1].Tooltip = GlobalResource.HsuConnectionTableTooltipUser;
+                    MasterCollection[MasterCollection.Count - 2].Tooltip = GlobalResource.HsuConnectionTableTooltipManagement;
+                }
             }
             // Raised for an empty table too, in which case MasterCollection is left empty.
             if (DataInitialized != null)
