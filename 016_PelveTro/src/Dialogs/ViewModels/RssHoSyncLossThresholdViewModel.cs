@@ -41,9 +41,8 @@ namespace PelveTro.Dialogs.ViewModels
 
         private void ConfigurationPagesServiceOnOnMobilityRegistrationFinished()
         {
-            // Only availability is refreshed here, and the displayed values are left alone. A
-            // level that becomes enabled still shows -100 or its last value, while _thresholdsList
-            // now holds the device value, so IsDirty can turn true at once.
+            // Availability is refreshed here. A level that becomes enabled takes its device value,
+            // and levels that were already enabled keep their displayed value.
             InitThresholdsAvailability();
         }
 
@@ -234,6 +233,23 @@ namespace PelveTro.Dialogs.ViewModels
         {
             _thresholdsList = IoC.Get<IDataAccess>().Sector.GetHoRssThresholdPerLevel().
                 ToDictionary(pair => pair.Key, pair => pair.Value);
+
+            if (!IsEnabledThresholdA && _thresholdsList.ContainsKey(BLConsts.MobilityLevels.A))
+            {
+                RssThresholdA = _thresholdsList[BLConsts.MobilityLevels.A];
+            }
+            if (!IsEnabledThresholdB && _thresholdsList.ContainsKey(BLConsts.MobilityLevels.B))
+            {
+                RssThresholdB = _thresholdsList[BLConsts.MobilityLevels.B];
+            }
+            if (!IsEnabledThresholdC && _thresholdsList.ContainsKey(BLConsts.MobilityLevels.C))
+            {
+                RssThresholdC = _thresholdsList[BLConsts.MobilityLevels.C];
+            }
+            if (!IsEnabledThresholdD && _thresholdsList.ContainsKey(BLConsts.MobilityLevels.D))
+            {
+                RssThresholdD = _thresholdsList[BLConsts.MobilityLevels.D];
+            }
 
             IsEnabledThresholdA = _thresholdsList.ContainsKey(BLConsts.MobilityLevels.A);
             IsEnabledThresholdB = _thresholdsList.ContainsKey(BLConsts.MobilityLevels.B);
