@@ -1085,7 +1085,7 @@ namespace PelveTro.Dialogs.ViewModels
                     {
                         // The RADIUS servers come from the Radius entry, even though the guard
                         // checks for Authorization.
-                        var tmpRadius = value[eConfigPages.Radius] as IRadiusBase;
+                        var tmpRadius = value.ContainsKey(eConfigPages.Radius) ? value[eConfigPages.Radius] as IRadiusBase : null;
                         _mRradiusInitialValues = tmpRadius;
 
                         InitAthenticator8021xFields();
