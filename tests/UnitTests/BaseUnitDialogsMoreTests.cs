@@ -203,6 +203,27 @@ namespace UnitTests
             Assert.NotEqual("1,3,5,7", _unit.Get(MibAttributes.QosVlanPriorities));
         }
 
+        /// <summary>
+        /// 016 ServiceCategoriesViewModel on the Gen4 base unit: a packet-switch category set to delay sensitive is written
+        /// to the unit with the chosen sensitivity.
+        /// </summary>
+        [Fact]
+        public void ServiceCategoriesWriteTheChosenDelaySensitivity()
+        {
+            for (int category = 2; category <= 8; category++)
+                _unit.Set(MibAttributes.ServiceCategoryName + "." + category, "Category " + category); // an unnamed category is refused
+            _unit.Set(MibAttributes.ServiceCategoryResourceType + ".1", ((int)BLConsts.HsuResourceTypes.PacketSwitch).ToString());
+            _unit.Set(MibAttributes.ServiceCategoryDelaySensitivity + ".1", ((int)BLConsts.HsuDelaySensitivities.Insensitive).ToString());
+            var dialog = new PelveTro.Dialogs.ViewModels.ServiceCategory.ServiceCategoriesViewModel();
+            LoginFlowTests.WithoutRunnerContext(() => ((Caliburn.Micro.IActivate)dialog).Activate());
+            Assert.True(LoginFlowTests.Eventually(() => dialog.ServiceCategories.Count == 8), "the categories");
+
+            dialog.ServiceCategories[0].Model.DelaySensitivity = BLConsts.HsuDelaySensitivities.Sensitive;
+            LoginFlowTests.WithoutRunnerContext(() => dialog.OkCommand.Execute(null));
+
+            Assert.True(LoginFlowTests.Eventually(() => _unit.Get(MibAttributes.ServiceCategoryDelaySensitivity + ".1") == "1"), "written: " + _unit.Get(MibAttributes.ServiceCategoryDelaySensitivity + ".1"));
+        }
+
         /// <summary>016 LicensesTableViewModel's load: the number of keys (readAllLicenseKeys), then the keys (licensesList).</summary>
         [Fact]
         public void LicencesTableListsTheUnitsKeys()

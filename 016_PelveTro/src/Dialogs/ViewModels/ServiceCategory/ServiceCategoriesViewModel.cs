@@ -191,7 +191,7 @@ namespace PelveTro.Dialogs.ViewModels.ServiceCategory
         private void ApplyChanges()
         {
             // Nothing is sent while any row is invalid; the dialog simply stays open.
-            if (!ServiceCategories.All(a => a.IsConfigurationValid))
+            if (_initialServiceCategories == null || !ServiceCategories.All(a => a.IsConfigurationValid))
             {
                 return;
             }
@@ -227,7 +227,7 @@ namespace PelveTro.Dialogs.ViewModels.ServiceCategory
 
                     if (updatePsDetails && (initialCategory.DelaySensitivity != category.DelaySensitivity))
                     {
-                        Bts.SetAttributeData(MibAttributes.ServiceCategoryDelaySensitivity, 2, categoryId);
+                        Bts.SetAttributeData(MibAttributes.ServiceCategoryDelaySensitivity, (int)category.DelaySensitivity, categoryId);
                         relevant = true;
                     }
 	            }
