@@ -207,10 +207,11 @@ namespace PelveTro.Dialogs.ViewModels
             
             Manager.GetThresholds((e) =>
             {
-                // On a failed or empty response IsBusy is left true and Thresholds keeps its
+                // On a failed or empty response IsBusy is cleared and Thresholds keeps its
                 // previous value.
                 if (e == null || e.Error != null || e.Responce == null)
                 {
+                    IsBusy = false;
                     UnableToCommunicateMesage();
                     return;
                 }
