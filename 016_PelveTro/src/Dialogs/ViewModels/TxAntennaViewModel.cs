@@ -240,8 +240,7 @@ namespace PelveTro.Dialogs.ViewModels
         {
             get
             {
-                if (m_antennaConnectionType == GlobalConsts.eAntennaConnectionType.eExternalFlex ||
-                    m_antennaConnectionType == GlobalConsts.eAntennaConnectionType.eEmbedded)
+                if (m_antennaConnectionType == GlobalConsts.eAntennaConnectionType.eExternalFlex)
                     return true;
                 return false;
             }
@@ -443,7 +442,7 @@ namespace PelveTro.Dialogs.ViewModels
         /// <summary>
         /// Sends changed values in two steps: unit attributes first, then the antenna transmit mode
         /// to the base station. The base station step is skipped if the unit request fails. The
-        /// callback is called once for every request that completes.
+        /// callback is called once, with the result of the last request sent.
         /// </summary>
         internal override void SetDirtyAttributes(ResultCallback<IUIResponse> callback)
         {
@@ -476,11 +475,11 @@ namespace PelveTro.Dialogs.ViewModels
                                                                                        {
                                                                                            if (hbsArgs != null && hbsArgs.Error == null)
                                                                                                UpdateBtsInitialValues();
-                                                                                           // The callback fires here and again below, so it can
-                                                                                           // run twice when the base station step runs.
-                                                                                           callback(hsuArgs);
+                                                                                           // The base station result completes the save.
+                                                                                           callback(hbsArgs);
                                                                                            
                                                                                        });
+                                                                                   return;
                                                                                }
 
                                                                                callback(hsuArgs);
