@@ -428,8 +428,7 @@ namespace PelveTro.Dialogs.ViewModels
             {
                 _bts.SetDataRequest(BLConsts.eMPBLInterrupts.nmsiCMD_NMS_IM_HSU_UPDATE_CONFIGURATION, new ResultCallback<IUIResponse>((AsyncResponceEventArgs<IUIResponse> result) =>
                 {
-                    // There is no return after the failure close, so the code goes on to the
-                    // resource update even though the set failed.
+                    // A failed set closes the dialog and skips the resource update.
                     if (result == null || result.Error != null)
                     {
                         IsBusy = false;
@@ -437,6 +436,7 @@ namespace PelveTro.Dialogs.ViewModels
                                                                         MessageBoxButton.OK, MessageBoxImage.Asterisk);
 
                         TryClose();
+                        return;
                     }
         
                     if (RequiredLevelResourcesDl != _device.NumOfResources.DownLink ||
@@ -512,6 +512,7 @@ namespace PelveTro.Dialogs.ViewModels
                                                         MessageBoxButton.OK, MessageBoxImage.Asterisk));
 
                     TryClose(); //I think that we had better to finish.
+                    return;
                 }
 
                 cpeIds.RemoveAt(0);
