@@ -323,15 +323,16 @@ namespace PelveTro.Dialogs.ViewModels
       var update = false;
       var resync = false;
       List<int> cpeIds = _sector.GetMobilityCpeIds(_device.MobilityType, _device.MobilityLevel);
-      // SelectedRateItem is dereferenced without a null check, unlike IsDirty. It is set once the
+      // SelectedRateItem may be null, so it is checked as in IsDirty. It is set once the
       // antenna mode is first assigned, but only when the rate tables were built.
+      var rateChanged = SelectedRateItem != null && SelectedRateItem.RateIndex != _initialRateIndex;
       if (AntennaMode != _device.Antenna.AntennaTxMode || // if antenna is not the same OR 
         RequiredLevelTimeSlots != _device.NumOfResources.DownLink || // if timeslots are not the same OR
-        SelectedRateItem.RateIndex != _initialRateIndex)  // rate index is not the same
+        rateChanged)  // rate index is not the same
       {
         // The resync note is shown only when the rate changes, although an antenna change also
         // triggers a resync further down.
-        if (!WarningMessageRequest(SelectedRateItem.RateIndex != _initialRateIndex)) return; //If user cancels the operation 
+        if (!WarningMessageRequest(rateChanged)) return; //If user cancels the operation 
       }
 
       IsBusy = true;
@@ -345,7 +346,7 @@ namespace PelveTro.Dialogs.ViewModels
         update = true;
         resync = true;
       }
-      if (SelectedRateItem.RateIndex != _initialRateIndex)
+      if (rateChanged)
       {
         _bts.SetAttributeData(MibAttributes.CpeDesiredRateIndex, SelectedRateItem.RateIndex, cpeIds);
         update = true;
