@@ -852,14 +852,14 @@ namespace PelveTro.Dialogs.ViewModels
                     device.IsValid = false;
                 }
 
-                // If the uplink check failed but the downlink fits, this else-branch resets the
-                // status to OK and valid again, because both checks share the same status value.
+                // The else-branch resets the status to OK and valid again only when the uplink
+                // also fits, because both checks share the same status value.
                 if (neededTimeslots > device.AvailableResourcesDl)
                 {
                     device.Status = UploadMobilitySettingsStatus.DYNAMIC_BANDWIDTH_ALLOCATION_LIMIT;
                     device.IsValid = false;
                 }
-                else if (!device.IsValid)
+                else if (!device.IsValid && !(device.Support.DynamicBandwidthAllocation && neededTimeslotsUL > device.AvailableResourcesUl))
                 {
                     if (device.Status.Equals(UploadMobilitySettingsStatus.DYNAMIC_BANDWIDTH_ALLOCATION_LIMIT))
                     {
