@@ -185,11 +185,11 @@ namespace PelveTro.Dialogs.ViewModels
                     return;
                 }
 
-                // With nothing changed the dialog closes, but the method goes on to the prompts
-                // and the write below.
+                // With nothing changed the dialog closes without the prompts or the write below.
                 if (!LanOneConfig.IsDirty && !LanTwoConfig.IsDirty)
                 {
                     Cancel();
+                    return;
                 }
             }
 
