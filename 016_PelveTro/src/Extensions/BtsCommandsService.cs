@@ -196,7 +196,6 @@ namespace PelveTro.Extensions
             ErrorLogger.addToLog("Open dialog", "Restriction table");
 
             RestrictionTableInitializerViewModel tempWindow = new RestrictionTableInitializerViewModel((IBtsSector)_device);
-            IoC.Get<IWindowManager>().ShowWindow(tempWindow);
             // When the initializer finishes loading, the table window opens and the initializer
             // closes after the table reports its data loaded.
             tempWindow.DataInitialized += () =>
