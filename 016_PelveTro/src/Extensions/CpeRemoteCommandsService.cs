@@ -352,7 +352,7 @@ namespace PelveTro.Extensions
             {
                 return false;
             }
-            if (_bts.Support.RadiusSupported && _bts.Radius.AuthorizationEnabled)
+            if (_bts == null || (_bts.Support.RadiusSupported && _bts.Radius.AuthorizationEnabled))
             {
                 return false;
             }
@@ -609,7 +609,7 @@ namespace PelveTro.Extensions
                     _commandsList.Insert(2, new CommandItem(AlignAntennaBeamsCommand, "Align Antenna Beams...", new AntenaIcon())); 
                 }
             }
-            if (_bts.Support.RadiusSupported && _bts.Radius.IsFeatureAllowed)
+            if (_bts != null && _bts.Support.RadiusSupported && _bts.Radius.IsFeatureAllowed)
             {
                 // Count - 2 places the item just before Reset and Deregister, the last two
                 // entries. For example, 12 items with Align give index 10.
@@ -648,8 +648,8 @@ namespace PelveTro.Extensions
             // transceiving.
             return IsSingleSelection && LinkStateIsRegisteredOrRegPassive 
                 && !GlobalMethods.IsResidentialHsu(((ICpeRemote)_device).MobilityTypeInCpe)
-                && _bts.HbsType != HbsOperationType.HbsDr
-                && BtsTranceiving && (_device.ReadOnlyModeState & st) == eReadOnlyStates.Available;
+                && BtsTranceiving && _bts.HbsType != HbsOperationType.HbsDr
+                && (_device.ReadOnlyModeState & st) == eReadOnlyStates.Available;
         }
 
         /// <summary>
