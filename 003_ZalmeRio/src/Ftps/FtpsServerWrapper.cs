@@ -143,9 +143,10 @@ namespace ZalmeRio.Ftps
                 {
                     DefaultSettings.Settings.Load();
                 }
-                else
+                else if (!DefaultSettings.Settings.Load(username, password, userMode))
                 {
-                    DefaultSettings.Settings.Load(username, password, userMode);
+                    errMsg = "Failed to init FTPS server";
+                    return false;
                 }
             }
             catch (Exception exc)
