@@ -42,8 +42,15 @@ namespace RW_ToolsDALImpl
 
                 if (System.IO.File.Exists(outPath))
                 {
-                    var param = IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<IApiHelper>().LoadJson(outPath);
-                    System.IO.File.Delete(outPath);
+                    ApiParams param;
+                    try
+                    {
+                        param = IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<IApiHelper>().LoadJson(outPath);
+                    }
+                    finally
+                    {
+                        System.IO.File.Delete(outPath);
+                    }
                     SnmpcDataKPICallBack(param);
                 }
                 else
