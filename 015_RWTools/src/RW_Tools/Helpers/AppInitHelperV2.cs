@@ -236,8 +236,15 @@ namespace RW_Tools.Helpers
                 }
                 if (File.Exists(outApiPath))
                 {
-                    var apiParams = LoadJson(outApiPath);
-                    File.Delete(outApiPath);
+                    ApiParams apiParams;
+                    try
+                    {
+                        apiParams = LoadJson(outApiPath);
+                    }
+                    finally
+                    {
+                        File.Delete(outApiPath);
+                    }
                     if (apiParams.Feature.Equals("backup"))
                     {
                         var backuppath = GlobalConsts.NmsTempFolderRnmsPath + "inapi.json.backup";
