@@ -23,9 +23,10 @@ namespace RW_ToolsDALImpl.Helpers
 
             foreach (DevicesAccess devicesAccess in apiParams.DevicesAccess)
             {
-                // Only the exact, case-sensitive "SHA" maps to sha1; any other value, even "sha",
-                // becomes md5. A null AuthType throws here.
-                if (devicesAccess.AuthType.Equals("SHA") == true)
+                // "SHA" and "SHA1", in any case or padding, map to sha1; any other value, or none,
+                // becomes md5.
+                string authType = (devicesAccess.AuthType ?? string.Empty).Trim();
+                if (authType.Equals("SHA", StringComparison.OrdinalIgnoreCase) || authType.Equals("SHA1", StringComparison.OrdinalIgnoreCase))
                 {
                     devicesAccess.AuthType = "sha1";
                 }
