@@ -241,7 +241,7 @@ namespace WmuxDALCommon.Services
                     ? IoC.Get<IRuntimeSettings>().SnmpUserName
                     : SwuDevice.SnmpUserName;
                 var password = IoC.Get<IRuntimeSettings>() != null
-                    ? IoC.Get<IRuntimeSettings>().SnmpUserName
+                    ? IoC.Get<IRuntimeSettings>().SnmpPassword
                     : SwuDevice.SnmpPassword;
 
                 try
