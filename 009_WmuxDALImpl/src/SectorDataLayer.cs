@@ -130,9 +130,12 @@ namespace WmuxDALImpl
 		protected override void RemoveEvents()
 		{
 			base.RemoveEvents();
-			_bts.BtsDataUpdated -= BtsDataUpdated;
-			_bts.HbsBitFailedDetected -= HbsBitFailedDetectedHandler;
-			_bts.StateMachine.TransitionCompleted -= BtsStateMachineTransitionCompleted;
+			if (_bts != null)
+			{
+				_bts.BtsDataUpdated -= BtsDataUpdated;
+				_bts.HbsBitFailedDetected -= HbsBitFailedDetectedHandler;
+				_bts.StateMachine.TransitionCompleted -= BtsStateMachineTransitionCompleted;
+			}
 		}
         #region Helpers
 
