@@ -1291,7 +1291,7 @@ namespace WmuxDALImpl
             {
                 return;
             }
-            m_service.ResultsDeRegistration(IoC.Get<IRuntimeSettings>().IpAddress, SessionId);
+            m_service.ResultsDeRegistration(m_settings.WithProxy ? m_settings.ProxyIpAddress : m_settings.IpAddress, SessionId);
             LinkState = BLConsts.eCpeStates.Init;
             m_tput.Clear();
             m_rss.Clear();
