@@ -912,7 +912,7 @@ namespace WmuxDALImpl
 
 			if (null != m_service && null != IpParams && null != IpParams.IPAddress)
 			{
-				m_service.ResultsDeRegistration(IpParams.IPAddress, SessionId);
+				m_service.ResultsDeRegistration(m_settings.WithProxy ? m_settings.ProxyIpAddress : IpParams.IPAddress, SessionId);
 				m_service = null;
 			}
 
