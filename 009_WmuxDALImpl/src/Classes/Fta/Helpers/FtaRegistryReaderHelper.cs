@@ -48,8 +48,8 @@ namespace WmuxDALImpl.Classes.Fta.Helpers
                 if (key == null)
                     return DEFAULT_STABILITY_SAMPLES_COUNT;
 
-                // The value must be stored as a string. A DWORD value would make this cast throw.
-                string registryValue = (string)(key.GetValue(STABILITY_SAMPLES_COUNT));
+                // The value is read as text, so both string and DWORD values are accepted.
+                string registryValue = Convert.ToString(key.GetValue(STABILITY_SAMPLES_COUNT));
                 if (string.IsNullOrEmpty(registryValue))
                     return DEFAULT_STABILITY_SAMPLES_COUNT;
 
@@ -145,7 +145,7 @@ namespace WmuxDALImpl.Classes.Fta.Helpers
                 return false;
             }
 
-            var registryValue = (string)(key.GetValue(keyName));
+            var registryValue = Convert.ToString(key.GetValue(keyName));
             if (string.IsNullOrEmpty(registryValue))
             {
                 return false;
@@ -170,7 +170,7 @@ namespace WmuxDALImpl.Classes.Fta.Helpers
                 if (key == null)
                     return DEFAULT_OUT_OF_SYNC_TIME;
 
-                var registryValue = (string)(key.GetValue(OUT_OF_SYN_TIME));
+                var registryValue = Convert.ToString(key.GetValue(OUT_OF_SYN_TIME));
                 if (string.IsNullOrEmpty(registryValue))
                     return DEFAULT_OUT_OF_SYNC_TIME;
 
@@ -203,7 +203,7 @@ namespace WmuxDALImpl.Classes.Fta.Helpers
                 if (key == null)
                     return false;
 
-                var registryValue = (string)(key.GetValue(REDIRECT_TO_TESTING_SERVER));
+                var registryValue = Convert.ToString(key.GetValue(REDIRECT_TO_TESTING_SERVER));
                 if (string.IsNullOrEmpty(registryValue))
                     return false;
 
@@ -233,7 +233,7 @@ namespace WmuxDALImpl.Classes.Fta.Helpers
                 if (key == null)
                     return false;
 
-                var registryValue = (string)(key.GetValue(IS_HTTP_LOGGER_ACTIVE));
+                var registryValue = Convert.ToString(key.GetValue(IS_HTTP_LOGGER_ACTIVE));
                 if (string.IsNullOrEmpty(registryValue))
                     return false;
                 
