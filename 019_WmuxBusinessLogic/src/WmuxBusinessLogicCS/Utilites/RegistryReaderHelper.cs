@@ -34,7 +34,7 @@ namespace WmuxBusinessLogicCS.Utilites
 
         /// <summary>
         /// Returns 0 if the key or value is missing, empty, not an integer, or not positive. The
-        /// value must be stored as a string, because the cast throws for other registry types.
+        /// value is read as text, so string and DWORD values are both accepted.
         /// </summary>
         public static int DesiredNumberOfHsusViaRegistry()
         {
@@ -48,7 +48,7 @@ namespace WmuxBusinessLogicCS.Utilites
                     return DEFAULT_NUMBER_OF_HSUS;
                 }
 
-                var data = (string)subKey.GetValue(DESIRED_NUMBER_OF_HSUS);
+                var data = Convert.ToString(subKey.GetValue(DESIRED_NUMBER_OF_HSUS));
 
                 if (string.IsNullOrEmpty(data))
                 {
@@ -98,7 +98,7 @@ namespace WmuxBusinessLogicCS.Utilites
                 return false;
             }
 
-            var data = (string)subKey.GetValue(keyName);
+            var data = Convert.ToString(subKey.GetValue(keyName));
 
             if (string.IsNullOrEmpty(data))
             {
