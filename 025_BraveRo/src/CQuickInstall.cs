@@ -72,9 +72,9 @@ namespace BraveRo
                 // try to open user registry key.
                 if (hkcuRegKey != null)
                 {
-                    // The cast assumes a string value; a value of another registry type would
-                    // throw here, since this method has no catch.
-                    strGetRegValue_QuickInstall = (string)hkcuRegKey.GetValue("QuickInstall");
+                    // The value is read as text, so a value of another registry type does not
+                    // throw; only "enabled" turns the mode on.
+                    strGetRegValue_QuickInstall = Convert.ToString(hkcuRegKey.GetValue("QuickInstall"));
 
                     // A missing or empty per-user value falls through to the machine-wide value,
                     // so a per-user setting overrides the machine one only when it is non-empty.
@@ -95,7 +95,7 @@ namespace BraveRo
 
                     if (lmRegKey != null)
                     {
-                        strGetRegValue_QuickInstall = (string)lmRegKey.GetValue("QuickInstall");
+                        strGetRegValue_QuickInstall = Convert.ToString(lmRegKey.GetValue("QuickInstall"));
                     }
                 }
 
