@@ -200,21 +200,22 @@ namespace WmuxDALImpl
                     // Builds one indicator character per frequency step from minimum to maximum
                     // inclusive. With min 5000, max 5010 and resolution 5 this yields three
                     // characters, for 5000, 5005 and 5010.
-                    while (minFreq <= maxFreq)
+                    double resolution = selectedBand.ChannelManager.Resolution;
+                    int steps = (int)Math.Round((maxFreq - minFreq) / resolution);
+                    for (int step = 0; step <= steps; step++)
                     {
-                        // Frequencies not present in the channel list are marked as not allowed.
-                        if (channelsList.Any(c => c.Value.Equals(minFreq)))
+                        // Each step is matched to a listed channel within half a step; frequencies
+                        // not present in the channel list are marked as not allowed.
+                        double freq = minFreq + step * resolution;
+                        if (channelsList.Any(c => Math.Abs(c.Value - freq) < resolution / 2))
                         {
-                            var channel = channelsList.First(c => c.Value.Equals(minFreq));
+                            var channel = channelsList.First(c => Math.Abs(c.Value - freq) < resolution / 2);
                             allowChannelIndicatorStr.Append(channel.IsAllowable ? "1" : "0");
                         }
                         else
                         {
                             allowChannelIndicatorStr.Append("0");
                         }
-                        // Stepping a double by the resolution can accumulate rounding, so the
-                        // final step may be skipped and Equals may miss a listed channel.
-                        minFreq += selectedBand.ChannelManager.Resolution;
                     }
 
                     string allowableChannelsStr = allowChannelIndicatorStr.ToString();
@@ -252,23 +253,22 @@ namespace WmuxDALImpl
         {
             try
             {
-                // Limits and step are stepped as doubles here, matching the loop that built the
-                // string.
+                // The steps are counted as in the loop that built the string, so each character
+                // maps to its own frequency.
                 double minFreq = channelManager.MinFrequency;
                 double maxFreq = channelManager.MaxFrequency;
                 double freqStep = channelManager.Resolution;
-                int channelNumberInStr = 0;
+                int steps = (int)Math.Round((maxFreq - minFreq) / freqStep);
                 char[] allowableChannels = allowableChannelsStr.ToCharArray();
                 
-                for (double freq = minFreq; freq <= maxFreq; freq += freqStep)
+                for (int channelNumberInStr = 0; channelNumberInStr <= steps; channelNumberInStr++)
                 {
                     // An index past the end of the string throws; the exception is logged and the
                     // current frequency is returned.
                     if (allowableChannels[channelNumberInStr].Equals('1'))
                     {
-                        return freq;
+                        return minFreq + channelNumberInStr * freqStep;
                     }
-                    channelNumberInStr++;
                 }  
             }
             catch (Exception ex)
