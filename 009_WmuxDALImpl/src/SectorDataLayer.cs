@@ -1008,11 +1008,11 @@ namespace WmuxDALImpl
                 if (data.Length > 0)
                 {
                     double number;
-                    if (Double.TryParse(data[0], out number))
+                    if (Double.TryParse(data[0], NumberStyles.Float | NumberStyles.AllowThousands, CultureInfo.InvariantCulture, out number))
                     {
                         cpe.GeoInformation.DeviceLatitude = number;
                     }
-                    if (data.Length > 1 && Double.TryParse(data[1], out number))
+                    if (data.Length > 1 && Double.TryParse(data[1], NumberStyles.Float | NumberStyles.AllowThousands, CultureInfo.InvariantCulture, out number))
                     {
                         cpe.GeoInformation.DeviceLongitude = number;
                     }
@@ -1045,7 +1045,7 @@ namespace WmuxDALImpl
                     device.GeoInformation.DeviceLongitude = 0.0106;
                     device.GeoInformation.BaseLatitude = 51.47885;
                     device.GeoInformation.BaseLongitude = 0.0106;
-                    device.SetAttributeData(MibAttributes.GeoLocation, String.Format("{0:0.00000},{1:0.00000}", device.GeoInformation.DeviceLatitude, device.GeoInformation.DeviceLongitude));
+                    device.SetAttributeData(MibAttributes.GeoLocation, String.Format(CultureInfo.InvariantCulture, "{0:0.00000},{1:0.00000}", device.GeoInformation.DeviceLatitude, device.GeoInformation.DeviceLongitude));
                     device.SetDataRequest(BLConsts.eMPBLInterrupts.FaGetGeoInformation);
                 }
                 else
