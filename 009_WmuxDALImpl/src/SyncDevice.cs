@@ -2,6 +2,7 @@ using System;
 using System.Collections.Generic;
 using System.ComponentModel;
 using System.Diagnostics;
+using System.Globalization;
 using System.Linq;
 using System.Linq.Expressions;
 using System.Text;
@@ -1119,13 +1120,13 @@ namespace WmuxDALImpl
                 if (splitStr.Length != 0)
                 {
                     double tempprm;
-                    if (double.TryParse(splitStr[0], out tempprm))
+                    if (double.TryParse(splitStr[0], NumberStyles.Float | NumberStyles.AllowThousands, CultureInfo.InvariantCulture, out tempprm))
                     {
                         _geoInformation.DeviceLatitude = tempprm;
                         _geoInformation.BaseLatitude = tempprm;
                     }
 
-                    if (splitStr.Length > 1 && double.TryParse(splitStr[1], out tempprm))
+                    if (splitStr.Length > 1 && double.TryParse(splitStr[1], NumberStyles.Float | NumberStyles.AllowThousands, CultureInfo.InvariantCulture, out tempprm))
                     {
                         _geoInformation.DeviceLongitude = tempprm;
                         _geoInformation.BaseLongitude = tempprm;
