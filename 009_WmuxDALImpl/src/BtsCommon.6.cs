@@ -1,6 +1,7 @@
 using System;
 using System.Collections.Generic;
 using System.Diagnostics;
+using System.Globalization;
 using System.Linq;
 using LogoFX.Data;
 using WmuxCommonCS;
@@ -594,12 +595,12 @@ namespace WmuxDALImpl
 				double tempVal;
 				if (tempArr.Length > 0)
 				{
-					if (double.TryParse(tempArr[0], out tempVal))
+					if (double.TryParse(tempArr[0], NumberStyles.Float | NumberStyles.AllowThousands, CultureInfo.InvariantCulture, out tempVal))
 					{
 						_geoInformation.DeviceLatitude = tempVal;
 						_geoInformation.BaseLatitude = tempVal;
 					}
-					if (tempArr.Length > 1 && double.TryParse(tempArr[1], out tempVal))
+					if (tempArr.Length > 1 && double.TryParse(tempArr[1], NumberStyles.Float | NumberStyles.AllowThousands, CultureInfo.InvariantCulture, out tempVal))
 					{
 						_geoInformation.DeviceLongitude = tempVal;
 						_geoInformation.BaseLongitude = tempVal;
