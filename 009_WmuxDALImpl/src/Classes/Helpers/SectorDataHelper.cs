@@ -1,5 +1,6 @@
 using System;
 using System.Collections.Generic;
+using System.Globalization;
 using System.Linq;
 using Caliburn.Micro;
 using WmuxCommonCS;
@@ -159,7 +160,7 @@ namespace WmuxDALImpl.Classes.Helpers
             //Set data to real device
             if (cpe.Support.GeoInformationSupported)
             {
-                cpe.SetAttributeData(MibAttributes.GeoLocation, string.Format("{0:0.00000},{1:0.00000}", cpe.GeoInformation.DeviceLatitude, cpe.GeoInformation.DeviceLongitude));
+                cpe.SetAttributeData(MibAttributes.GeoLocation, string.Format(CultureInfo.InvariantCulture, "{0:0.00000},{1:0.00000}", cpe.GeoInformation.DeviceLatitude, cpe.GeoInformation.DeviceLongitude));
                 cpe.SetDataRequest(BLConsts.eMPBLInterrupts.SET_DEVICE_GEO_LOCATION);
             }
             // If the BTS cannot take the CPE position it is kept in settings storage instead.
@@ -168,7 +169,7 @@ namespace WmuxDALImpl.Classes.Helpers
                 // The BTS is told only while the CPE link is up.
                 if (CheckLinkState(cpe))
                 {
-                    _bts.SetAttributeData(MibAttributes.CpeGeoLocationInBts, string.Format("{0:0.00000},{1:0.00000}", cpe.GeoInformation.DeviceLatitude, cpe.GeoInformation.DeviceLongitude), cpe.CpeId);
+                    _bts.SetAttributeData(MibAttributes.CpeGeoLocationInBts, string.Format(CultureInfo.InvariantCulture, "{0:0.00000},{1:0.00000}", cpe.GeoInformation.DeviceLatitude, cpe.GeoInformation.DeviceLongitude), cpe.CpeId);
                     _bts.SetDataRequest(BLConsts.eMPBLInterrupts.SET_REMOTE_DEVICE_GEO_LOCATION);
                 }
             }
