@@ -1,6 +1,7 @@
 using System;
 using System.Collections.Generic;
 using System.ComponentModel;
+using System.Globalization;
 using System.IO;
 using System.Linq;
 using System.Threading;
@@ -940,7 +941,7 @@ namespace WmuxDALImpl
 				// Falls back to the air MAC reported by the BTS when the CPE's own MAC is empty.
 				fixSettings.MacAddress = String.IsNullOrEmpty(cpe.Product.MacAddress) ? ((IProductDataCpe)cpe.Product).AirMacAddressInBts : cpe.Product.MacAddress;
 				fixSettings.Location = cpe.Location;
-				fixSettings.GeoLocation = cpe.GeoInformation.DeviceLatitude + "," + cpe.GeoInformation.DeviceLongitude;
+				fixSettings.GeoLocation = string.Format(CultureInfo.InvariantCulture, "{0},{1}", cpe.GeoInformation.DeviceLatitude, cpe.GeoInformation.DeviceLongitude);
 				fixSettings.TimeSlots = cpe.NumOfResources.DownLink;
 				fixSettings.TimeSlotsUL = cpe.NumOfResources.UpLink;
 				fixSettings.AntennaMode = cpe.Antenna.AntennaTxMode;
@@ -954,7 +955,7 @@ namespace WmuxDALImpl
 				fixSettings.Name = cpe.Name;
 				fixSettings.MacAddress = String.IsNullOrEmpty(cpe.Product.MacAddress) ? ((IProductDataCpe)cpe.Product).AirMacAddressInBts : cpe.Product.MacAddress;
 				fixSettings.Location = cpe.Location;
-				fixSettings.GeoLocation = cpe.GeoInformation.DeviceLatitude + "," + cpe.GeoInformation.DeviceLongitude;
+				fixSettings.GeoLocation = string.Format(CultureInfo.InvariantCulture, "{0},{1}", cpe.GeoInformation.DeviceLatitude, cpe.GeoInformation.DeviceLongitude);
 				fixSettings.TimeSlots = cpe.NumOfResources.DownLink;
 				fixSettings.TimeSlotsUL = cpe.NumOfResources.UpLink;
 				fixSettings.AntennaMode = cpe.Antenna.AntennaTxMode;
