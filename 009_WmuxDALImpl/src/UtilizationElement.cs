@@ -138,6 +138,8 @@ namespace WmuxDALImpl
 
            
             // Trimming one item per side before adding keeps each list at a fixed 300 entries.
+            lock (SectorHistoryUp) lock (SectorHistoryDown)
+            {
             if (SectorHistoryUp.Count > UtilizationElement.X_MAX_VALUE)
             {
                 SectorHistoryUp.RemoveAt(0);
@@ -159,6 +161,7 @@ namespace WmuxDALImpl
             if (!IsPaused)
             {
                 Dispatch.BeginOnUiThread(() => OnPropertyChanged(() => UpdatedSectorDown));
+            }
             }
         }
 
@@ -214,8 +217,7 @@ namespace WmuxDALImpl
         }
 
         /// <summary>
-        /// Callers lock on the list instance. Update itself takes no lock, so concurrent callers
-        /// must use the same lock to avoid races.
+        /// Locks each list instance, as Update does, so a clear does not race with an update.
         /// </summary>
         public virtual void ClearHistory()
         {
