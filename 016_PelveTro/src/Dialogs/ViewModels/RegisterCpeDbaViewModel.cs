@@ -156,7 +156,7 @@ namespace PelveTro.Dialogs.ViewModels
                             {
                                 IsEvaluationInProcess = false;
 
-                                if (m_cpe.NumOfResources.DownLink == 0)
+                                if (m_cpe.NumOfResources.DownLink <= 0)
                                 {
                                     PerformSetOperation();
                                 }
