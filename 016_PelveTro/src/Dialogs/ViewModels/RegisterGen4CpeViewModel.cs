@@ -278,7 +278,7 @@ namespace PelveTro.Dialogs.ViewModels
             base.OnActivate();
             // ServiceCategoryId is 1-based. The Count check keeps the 0-based lookup in range for
             // ids above the list size.
-            if (!IsRegisterWindow && IsInRadiusMode &&
+            if (!IsRegisterWindow && IsInRadiusMode && m_cpe.ServiceCategoryId > 0 &&
                 m_bts.HsuCategories.ServiceCategories.Count > (m_cpe.ServiceCategoryId - 1))
             {
                 var serviceCategory = m_bts.HsuCategories.ServiceCategories[m_cpe.ServiceCategoryId - 1];
