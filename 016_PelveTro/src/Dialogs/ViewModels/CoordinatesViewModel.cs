@@ -28,7 +28,7 @@ namespace PelveTro.Dialogs.ViewModels
             var longitude = _currentLocation.Longitude;
             // Five decimal places in the "lat,lon" string sent to the device. For example, 32.1
             // and 34.8 become "32.10000,34.80000".
-            string newLocation = string.Format("{0:0.00000},{1:0.00000}", latitude, longitude);
+            string newLocation = string.Format(System.Globalization.CultureInfo.InvariantCulture, "{0:0.00000},{1:0.00000}", latitude, longitude);
 
             // Writes happen only when GPS does not supply the position and the value actually
             // changed.
