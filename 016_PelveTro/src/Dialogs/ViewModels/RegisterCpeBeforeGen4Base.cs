@@ -294,7 +294,7 @@ namespace PelveTro.Dialogs.ViewModels
                                     {
                                         // The geo location is built once, as "latitude,longitude",
                                         // and only if no value was supplied already.
-                                        _geoLocation = string.Concat(m_cpe.GeoInformation.DeviceLatitude, ",",
+                                        _geoLocation = string.Format(System.Globalization.CultureInfo.InvariantCulture, "{0},{1}", m_cpe.GeoInformation.DeviceLatitude,
                                                                      m_cpe.GeoInformation.DeviceLongitude);
                                     }
 
