@@ -186,7 +186,7 @@ namespace PelveTro.Dialogs.ViewModels
         {
             if (_geoLocation == null && m_cpe.GeoInformation != null)
             {
-                _geoLocation = string.Concat(m_cpe.GeoInformation.DeviceLatitude, ",",
+                _geoLocation = string.Format(System.Globalization.CultureInfo.InvariantCulture, "{0},{1}", m_cpe.GeoInformation.DeviceLatitude,
                                              m_cpe.GeoInformation.DeviceLongitude);
             }
 
