@@ -508,7 +508,7 @@ namespace PelveTro.Dialogs.ViewModels
             // Coordinates are formatted as "latitude,longitude", and only when no location has
             // been set yet.
             if (_geoLocation == null && m_cpe.GeoInformation != null)
-                _geoLocation = m_cpe.GeoInformation.DeviceLatitude + "," + m_cpe.GeoInformation.DeviceLongitude;
+                _geoLocation = string.Format(System.Globalization.CultureInfo.InvariantCulture, "{0},{1}", m_cpe.GeoInformation.DeviceLatitude, m_cpe.GeoInformation.DeviceLongitude);
 
             DeviceMonitorViewModelBase.SetOperation(m_bts, SetRegisterCallback, new CpeOperationCmd()
                 {
