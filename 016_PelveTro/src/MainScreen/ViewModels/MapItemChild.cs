@@ -270,7 +270,7 @@ namespace PelveTro.MainScreen.ViewModels
 			}
 
             // Sent as "lat,long" text, e.g. "32.12346,34.80001".
-            var ltgtCordinates = Model.GeoInformation.DeviceLatitude + "," + Model.GeoInformation.DeviceLongitude;
+            var ltgtCordinates = string.Format(System.Globalization.CultureInfo.InvariantCulture, "{0},{1}", Model.GeoInformation.DeviceLatitude, Model.GeoInformation.DeviceLongitude);
 
             //CPE location update
             if (Model is ICpeRemote && bts.Support.GeoInformationSupported && CheckLinkState((ICpeRemote)Model))
