@@ -383,9 +383,7 @@ namespace PelveTro.MainScreen.ViewModels
 
             ErrorLogger.addToLog("Open dialog", "Restriction table", LogLevel.Info);            
             RestrictionTableInitializerViewModel tempWindow = new RestrictionTableInitializerViewModel(Model);
-            // The loader window is shown before the handler is attached and again afterwards, so
-            // DataInitialized may fire with the handler not yet subscribed.
-            IoC.Get<IWindowManager>().ShowWindow(tempWindow);
+            // The loader window is shown once, after the handler is attached.
             tempWindow.DataInitialized += () =>
             {
                 if (!tempWindow.IsCanceled)
