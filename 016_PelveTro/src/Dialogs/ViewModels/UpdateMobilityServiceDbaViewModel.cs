@@ -125,14 +125,16 @@ namespace PelveTro.Dialogs.ViewModels
             bool update = false;
             var resync = false;
             var cpeIds = _sector.GetMobilityCpeIds(_device.MobilityType, _device.MobilityLevel);
+            // SelectedRateItem may be null, so it is checked as in IsDirty.
+            var rateChanged = SelectedRateItem != null && SelectedRateItem.RateIndex != _initialRateIndex;
 
             if (!_bts.Support.AcSupported)
             {
                 if ((AntennaMode != _device.Antenna.AntennaTxMode
                     || RequiredLevelTimeSlots != _device.NumOfResources.DownLink
                     || RequiredLevelTimeSlotsUL != _device.NumOfResources.UpLink
-                    || SelectedRateItem.RateIndex != _initialRateIndex)
-                    && !WarningMessageRequest(SelectedRateItem.RateIndex != _initialRateIndex))
+                    || rateChanged)
+                    && !WarningMessageRequest(rateChanged))
                 {
                     return;
                 }
@@ -160,7 +162,7 @@ namespace PelveTro.Dialogs.ViewModels
                 resync = true;
             }
 
-            if (!_bts.Support.AcSupported && SelectedRateItem.RateIndex != _initialRateIndex)
+            if (!_bts.Support.AcSupported && rateChanged)
             {
                 _bts.SetAttributeData(MibAttributes.CpeDesiredRateIndex, SelectedRateItem.RateIndex, cpeIds);
                 update = true;
