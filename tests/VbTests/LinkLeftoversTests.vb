@@ -128,6 +128,8 @@ Public Class LinkDown2000Tests
     ''' <summary>On a link that has not come up since the login, the site configuration's Apply writes the unit (its name).</summary>
     <Fact>
     Public Sub SiteConfigurationApplyWritesTheUnit()
+        ' The dialog lists the unit's channels as they stand when it opens (each 0 until read), and Apply checks the chosen one.
+        Assert.True(m_link.WaitFor(Function() Not Link.FrequencyManager.GetDefaultFrequencies(GlobalConsts.eCommunityType.eLocal).Contains("0"), 60), "the unit's channels read")
         Dim dialog As frmCnfgMilRT2000 = m_link.OpenFromMenu(Of frmCnfgMilRT2000)(Function() m_link.Screen.mnuCfgRtLocal)
         Try
             Assert.True(m_link.WaitFor(Function() dialog.Loaded, 90), "the dialog loaded the unit's data")
