@@ -16,6 +16,8 @@ namespace BraveRo
         private StringBuilder m_stringBuilder = new StringBuilder();
         private IGetDiagnosticsViewAdapter m_controller;
         private ICollectData m_frmLogger = null;
+        // The row whose answer the run waits for (-1: none).
+        private int m_runningStep = -1;
 
         public frmGetDiagnostics(ICollectData p_frmLogger)
         {
@@ -281,6 +283,7 @@ namespace BraveRo
 
         private void StartAnimation(int Index)
         {
+            m_runningStep = Index;
             try
             {
                 // Value is the 1-based position of this row among the checked rows only, so
@@ -670,6 +673,12 @@ namespace BraveRo
         {
             int arrivedStep = p_step;
 
+            // The model also answers queries that other screens start (a site's discovery or
+            // spectrum); only the answer of the running row moves the run on, once, or such an
+            // answer would write the file before the run's rows are read.
+            if (!InvokeRequired && arrivedStep != m_runningStep)
+                return;
+
             try
             {
                 // Responses may arrive on a worker thread. The call is re-posted to the UI thread
@@ -681,6 +690,7 @@ namespace BraveRo
                         new object[] { p_strBuilder, p_step, p_isSucceed });
                     return;
                 }
+                m_runningStep = -1;
 
                 if (p_isSucceed == false)
                 {
