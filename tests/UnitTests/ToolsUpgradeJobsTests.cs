@@ -420,6 +420,9 @@ namespace UnitTests
         /// <summary>The unit's flash disk: the FTPS server's folder with the files a backup reads.</summary>
         private void StartFlashDisk()
         {
+            // The unit's FTP server runs in this process on the thread pool, where the restore's own transfers block
+            // pool threads too; Mono grows the pool slowly, so a transfer's final reply could come after the client's timeout.
+            ThreadPool.SetMinThreads(32, 32);
             _ftps = new FtpsServerWrapper();
             _services[typeof(FtpsServerWrapper)] = _ftps;
             bool started = false;
