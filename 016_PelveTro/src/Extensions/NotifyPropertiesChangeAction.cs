@@ -23,10 +23,15 @@ namespace PelveTro.Extensions
 
 
         /// <summary>
-        /// The default list instance is shared by every instance of this action that never sets
-        /// Properties, so adding to it in place affects all of them.
+        /// The default list instance would be shared by every instance of this action, so each
+        /// instance sets its own list in the constructor.
         /// </summary>
         public static readonly DependencyProperty PropertiesProperty = DependencyProperty.Register("Properties", typeof(List<string>), typeof(NotifyPropertiesChangeAction), new UIPropertyMetadata(new List<string>()));
+
+        public NotifyPropertiesChangeAction()
+        {
+            SetValue(PropertiesProperty, new List<string>());
+        }
 
         public List<string> Properties
         {
