@@ -57,7 +57,8 @@ namespace PelveTro.Extensions
 
         void AssociatedObjectLoaded(object sender, RoutedEventArgs e)
         {
-            // Unsubscribes first so a later Loaded never registers the same Key a second time.
+            // Unsubscribes first so a later Loaded never registers the same Key a second time
+            // while it is still registered; Unloaded subscribes again.
             AssociatedObject.Loaded -= AssociatedObjectLoaded;
             // Without a reporter or a key nothing is registered and no Unloaded handler is added;
             // cleanup on detach still deregisters Key.
@@ -76,17 +77,21 @@ namespace PelveTro.Extensions
                  AssociatedObject.ProgressBarValue = (int)value;
              })
             );
+            _isClean = false;
             AssociatedObject.Unloaded += AssociatedObjectUnloaded;
         }
 
         void AssociatedObjectUnloaded(object sender, RoutedEventArgs e)
         {
             AssociatedObject.Unloaded -= AssociatedObjectUnloaded;
+            AssociatedObject.Loaded += AssociatedObjectLoaded;
             CLeanUp();
         }
 
         protected override void OnDetaching()
         {
+            AssociatedObject.Loaded -= AssociatedObjectLoaded;
+            AssociatedObject.Unloaded -= AssociatedObjectUnloaded;
             CLeanUp();
             base.OnDetaching();
         }
