@@ -444,7 +444,8 @@ namespace PelveTro.MainScreen.ViewModels
 		{
 			if (SelectedItems.Count != 1) return false;
 
-			ICpeRemote cpe = ((ICpeRemote)SelectedItem.Model);
+			ICpeRemote cpe = SelectedItem.Model as ICpeRemote;
+			if (cpe == null) return false;
 			// Replace applies only to a disconnected, fixed unit, and only while RADIUS
 			// authorization is off. Nomadic and mobile units are excluded.
 			return cpe.LinkState == BLConsts.eCpeStates.Disconnected && BtsTranceiving && _bts.Support.VlanSuppoted && !IoC.Get<IDataAccess>().Sector.Bts.Radius.AuthorizationEnabled && cpe.MobilityType != BLConsts.MobilityTypes.Nomadic && cpe.MobilityType != BLConsts.MobilityTypes.Mobile && (SelectedItem.Model.ReadOnlyModeState & st) == 0;
@@ -597,8 +598,8 @@ namespace PelveTro.MainScreen.ViewModels
 			}
 			else
 			{
-				// rowIndex indexes SelectedItems, not the full device list, and every selected
-				// item is cast as a remote unit.
+				// rowIndex indexes SelectedItems, not the full device list, and the item at it
+				// is cast as a remote unit.
 				var cpe = ((ICpeRemote)SelectedItems[rowIndex].Model);
 				data.Add("Name", cpe.Name);
 				data.Add("IP Address", cpe.IpParams.IPAddress);
@@ -661,7 +662,7 @@ namespace PelveTro.MainScreen.ViewModels
 			var valuess = new StringBuilder();
 
 			// Tab-separated text. The first line holds the column names, the second the station
-			// values, then one line per selected item. With three units selected, that gives five
+			// values, then one line per selected remote unit. With three units selected, that gives five
 			// lines.
 			var data = GetDataGridRowData(-1);
 
@@ -675,6 +676,7 @@ namespace PelveTro.MainScreen.ViewModels
 			csv.AppendLine(valuess.ToString().Substring(0, valuess.Length - 1));
 			for (int i = 0; i < SelectedItems.Count; i++)
 			{
+				if (!(SelectedItems[i].Model is ICpeRemote)) continue;
 				csv.AppendLine(GetDataGridRowString(i));
 			}
 			// Clearing first means nothing from an earlier copy remains if SetText throws.
@@ -829,7 +831,11 @@ namespace PelveTro.MainScreen.ViewModels
 				return false;
 			}
 
-			var cpe = (ICpeRemote)SelectedItem.Model;
+			var cpe = SelectedItem.Model as ICpeRemote;
+			if (cpe == null)
+			{
+				return false;
+			}
 			// Returns false as soon as the item is busy with any of the masked operations.
 			if ((SelectedItem.Model.ReadOnlyModeState & state) != 0)
 			{
