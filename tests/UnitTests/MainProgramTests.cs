@@ -64,6 +64,20 @@ namespace UnitTests
             Assert.Contains("Fade margin", page);
         }
 
+        /// <summary>The HSU-direct screen's interference scan (016) whose script cannot start: the run ends, so a scan can start again.</summary>
+        [Fact]
+        public void AScanWhoseScriptCannotStartEndsTheRun()
+        {
+            var cancellation = new PelveTro.MainScreen.ViewModels.InterferenceCancellationViewModel();
+            int changes = 0;
+            cancellation.PropertyChanged += (s, e) => { if (e.PropertyName == "IsInProcess") System.Threading.Interlocked.Increment(ref changes); };
+
+            cancellation.StartScanCommand.Execute(null);
+
+            Assert.True(LoginFlowTests.Eventually(() => changes == 2 && !cancellation.IsInProcess), "the run ended");
+            Assert.True(cancellation.StartScanCommand.CanExecute(null));
+        }
+
         [Fact]
         public void ServiceLocatorCreatesEachFactoryOnceThroughTheModuleProvider()
         {

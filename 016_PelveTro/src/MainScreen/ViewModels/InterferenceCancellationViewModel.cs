@@ -154,8 +154,9 @@ namespace PelveTro.MainScreen.ViewModels
             }
             catch (Exception ex)
             {
-                // Failures are only logged, and the UI is not told.
+                // Failures are logged, and the run is marked as finished.
                 ErrorLogger.addToLog(ex.StackTrace, ex.Message);
+                Dispatch.OnUiThread(() => IsInProcess = false);
             }
         }
 
