@@ -330,7 +330,7 @@ namespace PelveTro.MainScreen.ViewModels
 
         private BingMapProvider InitializeBingMapProvider()
         {
-            var bingMap = new BingMapProvider(GetMapMode(_mapBgProvider.DefaultMapMode), true, GetBingMapKey());
+            var bingMap = new BingMapProvider(GetMapMode(_settings.MapBackgroundStorage.DefaultMapMode), true, GetBingMapKey());
             bingMap.IsTileCachingEnabled = _settings.MapBackgroundStorage.CacheMapEnabled;
             bingMap.MapSourceChanged += ProviderOnMapSourceChanged;
             return bingMap;
