@@ -131,8 +131,8 @@ namespace PelveTro.MainScreen.ViewModels
         {
             // BtsTranceiving is evaluated before the read-only check and returns false for a null
             // base unit, so the base unit is not dereferenced there when it is null.
-            return CheckLinkStateFoDeregister()
-                   && BtsTranceiving
+            return BtsTranceiving
+                   && CheckLinkStateFoDeregister()
                    && (_bts.ReadOnlyModeState & st) == 0;
         }
 
