@@ -500,6 +500,15 @@ namespace PelveTro.MainScreen.ViewModels
 			if (_presenter != null)
 			{
 				_presenter.ChildrenChanged -= PresenterChildrenChanged;
+
+				_presenter.Children.ForEach(child =>
+				{
+					ICpeRemote cpe = ((CpeViewModel) child).Model as ICpeRemote;
+					if (cpe != null && cpe.StateMachine != null)
+					{
+						cpe.StateMachine.TransitionCompleted -= CpeStateMachineOnTransitionCompleted;
+					}
+				});
 			}
 
 			if (Items != null && Items.Count > 0)
