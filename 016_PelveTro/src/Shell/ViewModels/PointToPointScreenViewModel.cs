@@ -302,11 +302,11 @@ namespace PelveTro.Shell.ViewModels
                     m_settings.PrivacyMode,locSn,locBand,
                     locCpuId, locSectorId,locBw)
             };
-            string remIp = RemoteDevice.IpParams.IPAddress;
+            string remIp = RemoteDevice != null ? RemoteDevice.IpParams.IPAddress : string.Empty;
 
             // The IPv6 address is used only when the stack is IPv6 and that address is non-empty;
             // otherwise the IPv4 address stays.
-            if (RemoteDevice.IpParams.IPStack == GlobalConsts.IpStack.IpV6 &&
+            if (RemoteDevice != null && RemoteDevice.IpParams.IPStack == GlobalConsts.IpStack.IpV6 &&
                 !string.IsNullOrEmpty(RemoteDevice.IpParams.IPv6Address))
             {
                 remIp = RemoteDevice.IpParams.IPv6Address;
