@@ -117,7 +117,7 @@ namespace PelveTro.Utilization
             // The Y value is scaled by 10 and truncated. For example, 25.78 becomes 257.
             intValue = (int)(Double.Parse(value, CultureInfo.InvariantCulture) * 10);
             //possible scenarios - labeled on 30.3.2015
-            if (intValue < 1 || (intValue >= 1 && intValue <= 120)) { return multipleStr + 0.1; }
+            if (intValue < 1 || (intValue >= 1 && intValue < 130)) { return multipleStr + 0.1; }
             // Example: Y = 25.7 gives 257. GetRounded(257, false) returns 25, so the label is "x
             // 0.25".
             if (intValue >= 130 && intValue <= 1000) { return multipleStr + GetRounded(intValue,false) /100.0; }
