@@ -35,13 +35,13 @@ namespace mshtml
     [ComImport]
     [Guid("332C4427-26CB-11D0-B483-00C04FD90119")]
     [TypeIdentifier]
-    [InterfaceType(ComInterfaceType.InterfaceIsDual)]
+    [InterfaceType(ComInterfaceType.InterfaceIsIDispatch)]
     [DefaultMember("item")]
     public interface IHTMLWindow2 : IHTMLFramesCollection2
     {
         /// <summary>
-        /// Redeclared with the same DispId 0 so the member keeps its slot in this dual interface's
-        /// vtable.
+        /// Redeclared with the same DispId 0 so the member stays reachable through this interface's
+        /// dispatch calls.
         /// </summary>
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)]
         [return: MarshalAs(UnmanagedType.Struct)]
