@@ -160,24 +160,33 @@ namespace BrireNor.WinForm
 				for (int i = 0; i < (int)strArrays.Length; i++)
 				{
 					string str = strArrays[i];
-					// The stored time is read without the lock. An entry removed meanwhile just
+					// The stored time is read under the lock. An entry removed meanwhile just
 					// fails TryGetValue and is skipped.
-					if (!string.IsNullOrEmpty(str) && CSWUHandler.m_IPAddressesSecurityTimes.TryGetValue(str, out dateTime) && (DateTime.Now - dateTime).TotalMinutes > 9)
+					lock (CSWUHandler.m_IPAddressesSecurityTimes)
 					{
-						strs.Add(str);
+						if (!string.IsNullOrEmpty(str) && CSWUHandler.m_IPAddressesSecurityTimes.TryGetValue(str, out dateTime) && (DateTime.Now - dateTime).TotalMinutes > 9)
+						{
+							strs.Add(str);
+						}
 					}
 				}
 				foreach (string str1 in strs)
 				{
 					// The time is refreshed only when the ping call returns without throwing and
 					// the IP is still registered. An IP removed during the ping is not re-added.
-					if (string.IsNullOrEmpty(str1) || !CSWUHandler.RunOpenSecurity(str1) || !CSWUHandler.m_IPAddressesSecurityTimes.ContainsKey(str1))
+					if (string.IsNullOrEmpty(str1) || !CSWUHandler.RunOpenSecurity(str1))
 					{
 						continue;
 					}
-					Dictionary<string, DateTime> mIPAddressesSecurityTimes = CSWUHandler.m_IPAddressesSecurityTimes;
-					DateTime now = DateTime.Now;
-					mIPAddressesSecurityTimes[str1] = now;
+					lock (CSWUHandler.m_IPAddressesSecurityTimes)
+					{
+						if (CSWUHandler.m_IPAddressesSecurityTimes.ContainsKey(str1))
+						{
+							Dictionary<string, DateTime> mIPAddressesSecurityTimes = CSWUHandler.m_IPAddressesSecurityTimes;
+							DateTime now = DateTime.Now;
+							mIPAddressesSecurityTimes[str1] = now;
+						}
+					}
 				}
 			}
 			catch (Exception exception)
@@ -206,7 +215,10 @@ namespace BrireNor.WinForm
 			}
 			CSWUHandler.m_timerSecurity.Stop();
 			// Stopping also forgets every registered IP, so a restart begins with an empty set.
-			CSWUHandler.m_IPAddressesSecurityTimes.Clear();
+			lock (CSWUHandler.m_IPAddressesSecurityTimes)
+			{
+				CSWUHandler.m_IPAddressesSecurityTimes.Clear();
+			}
 		}
 
 		public static void AddIPForSecurityRelease(string p_ipAddress)
@@ -372,11 +384,11 @@ namespace BrireNor.WinForm
 						flag = false;
 					}
 					// When an SWUpgrade folder already exists for this IP, the downloaded ini is
-					// also copied there. File.Copy without overwrite throws if the copy already
-					// exists, which sends the whole backup to the catch block.
-					if (Directory.Exists(string.Concat(CSWUHandler.SwuDestinationPath, backUpParameters.IpAddress, "\\SWUpgrade")))
+					// also copied there. An existing copy is overwritten, and nothing is copied
+					// when the ini was not obtained.
+					if (Directory.Exists(string.Concat(CSWUHandler.SwuDestinationPath, backUpParameters.IpAddress, "\\SWUpgrade")) && File.Exists(str3))
 					{
-						File.Copy(str3, string.Concat(CSWUHandler.SwuDestinationPath, backUpParameters.IpAddress, "\\SWUpgrade\\device.ini"));
+						File.Copy(str3, string.Concat(CSWUHandler.SwuDestinationPath, backUpParameters.IpAddress, "\\SWUpgrade\\device.ini"), true);
 					}
 					d = "/flashDisk/HighLink/Config/Defaults/defaults.ini";
 					str3 = string.Concat(str1, CSWUHandler.SWU_ODU_DEFAULTS_INI_PATH.Replace("/", "\\\\"));
@@ -389,9 +401,9 @@ namespace BrireNor.WinForm
 					{
 						flag = false;
 					}
-					if (Directory.Exists(string.Concat(CSWUHandler.SwuDestinationPath, backUpParameters.IpAddress, "\\SWUpgrade")))
+					if (Directory.Exists(string.Concat(CSWUHandler.SwuDestinationPath, backUpParameters.IpAddress, "\\SWUpgrade")) && File.Exists(str3))
 					{
-						File.Copy(str3, string.Concat(CSWUHandler.SwuDestinationPath, backUpParameters.IpAddress, "\\SWUpgrade\\defaults.ini"));
+						File.Copy(str3, string.Concat(CSWUHandler.SwuDestinationPath, backUpParameters.IpAddress, "\\SWUpgrade\\defaults.ini"), true);
 					}
 					d = "/flashDisk/HighLink/Config/Defaults/ComboBands.ini";
 					str3 = string.Concat(str1, CSWUHandler.SWU_ODU_COMBOBANDS_INI_PATH.Replace("/", "\\\\"));
@@ -401,7 +413,7 @@ namespace BrireNor.WinForm
 						IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<IFtpLoggerService>().AddToLog("{0} downloading file. {1}", ftpClientExt.Host, d);
 						if (Directory.Exists(string.Concat(CSWUHandler.SwuDestinationPath, backUpParameters.IpAddress, "\\SWUpgrade")))
 						{
-							File.Copy(str3, string.Concat(CSWUHandler.SwuDestinationPath, backUpParameters.IpAddress, "\\SWUpgrade\\ComboBands.ini"));
+							File.Copy(str3, string.Concat(CSWUHandler.SwuDestinationPath, backUpParameters.IpAddress, "\\SWUpgrade\\ComboBands.ini"), true);
 						}
 					}
 					// The IP is released before the xml is written. The catch block releases it
@@ -1055,12 +1067,13 @@ namespace BrireNor.WinForm
 			string str = GlobalConsts.NmsTempFolderPath + "\\SWU\\" + Path.GetFileName(p_filePath);
 			File.Copy(p_filePath, str, true);
 			// The copied package is deleted only on a successful extraction. The method returns
-			// true even when extraction fails.
-			if (CSWUHandler.ExtractSWUDir(str, CSWUHandler.SwuSourcePath) && File.Exists(str))
+			// whether extraction succeeded.
+			bool flag = CSWUHandler.ExtractSWUDir(str, CSWUHandler.SwuSourcePath);
+			if (flag && File.Exists(str))
 			{
 				File.Delete(str);
 			}
-			return true;
+			return flag;
 		}
 
 		private static bool ExtractSWUDir(string p_encryptedFileSWU, string p_destinationDir)
