@@ -203,13 +203,13 @@ namespace BrireNor.WinForm
                         break;
                     case "copy":
                         // The checks run in this order: the .ini extension first, then .txt or a
-                        // name containing "wicomp", then "odu", then "idu". A name that fits none
+                        // name containing "wicomp", then "odu" or vxcomp, then "idu". A name that fits none
                         // of these is not copied, although its order was still computed.
                         if (name.EndsWith(".ini"))
                             m_listOfConfigFiles.Add(order, pathAction.Key);
                         else if (name.EndsWith(".txt") || name.Contains("wicomp"))
                             m_listOfTextFiles.Add(order, pathAction.Key);
-                        else if (name.Contains("odu"))
+                        else if (name.Contains("odu") || name == "vxcomp")
                             m_listOfOduBinFiles.Add(order, pathAction.Key);
                         else if(name.Contains("idu"))
                             m_listOfIduBinFiles.Add(order, pathAction.Key);

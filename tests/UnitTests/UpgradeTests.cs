@@ -207,6 +207,15 @@ namespace UnitTests
             }
         }
 
+        /// <summary>A package's copy list naming the vxComp ODU image puts it with the ODU images to copy.</summary>
+        [Fact]
+        public void CopyListPutsVxCompWithTheOduImages()
+        {
+            var site = new BrireNor.WinForm.SiteForSWU(new BrireNor.WinForm.SiteDataSwu());
+            site.UpdateFilesList(new Dictionary<string, string> { { "/Bin/vxComp", "copy" } });
+            Assert.Equal("/Bin/vxComp", site.OduBinFiles[BrireNor.WinForm.SiteForSWU.FilesOrder.vxComp]);
+        }
+
         /// <summary>J83 (package side): a package opens to its settings and files.</summary>
         [Fact]
         public void PackageOpensToItsSettings()
