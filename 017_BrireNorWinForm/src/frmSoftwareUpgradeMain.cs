@@ -865,11 +865,11 @@ namespace BrireNor.WinForm
         #region Form Menu
         private void btExit_Click(object sender, EventArgs e)
         {
-            RemoveSNMPHandlers();
             if (!CanClose())
             {
                 return;
             }
+            RemoveSNMPHandlers();
             InvokeWinFormMesage(new WinFormMainEventArgs() { IsCloseRequired = true });
         }
 
@@ -1592,6 +1592,11 @@ namespace BrireNor.WinForm
         {
             try
             {
+                if (InvokeRequired)
+                {
+                    Invoke(new Action<int, int, eColumnNames, string>(UpdateSWUCell), p_linkIndex, p_siteIndex, p_column, p_newString);
+                    return;
+                }
                 int newValue = 0;
                 string valueToAdd = p_newString;
                 //setting on link
@@ -2218,7 +2223,7 @@ namespace BrireNor.WinForm
                 string remoteWriteCommunity = string.Empty;
                 string sessionType = treeGVJobs.Nodes[l_LinkIndex].Nodes[l_SiteIndex].Cells[0].Value.ToString();
                 string ipAfterChange = treeGVJobs.Nodes[l_LinkIndex].Nodes[l_SiteIndex].Cells[8].Value.ToString();
-                string sectortId = treeGVJobs.Nodes[l_LinkIndex].Nodes[l_SiteIndex].Cells[12].Value.ToString();
+                string sectortId = treeGVJobs.Nodes[l_LinkIndex].Nodes[l_SiteIndex].Cells[13].Value.ToString();
 
                 //extract write community from ODU
                 string writeCommunity = m_IPAddressesDictionary[l_ipAddress].Split('|')[2];
@@ -2896,7 +2901,7 @@ namespace BrireNor.WinForm
                     for (int siteIndex = 0; siteIndex < treeGVJobs.Nodes[linkIndex].Nodes.Count && m_currentWorkerIndex < (m_maxNumerberOfWorkers - 1); siteIndex++)
                     {
                         m_currentWorkerIndex++;
-                        m_currentSiteIndex++;
+                        m_currentSiteIndex = siteIndex;
                         m_workersList[m_currentWorkerIndex].RunWorkerAsync(new int[] { linkIndex, siteIndex });
                         Thread.Sleep(500);
                     }
