@@ -36,11 +36,11 @@ namespace WmuxCommonCS
                     {
                         return (Double)(number / 10.0);
                     }
-                // Formats the value as given, without dividing by ten, and keeps a trailing space.
+                // Formats the value as a percentage and keeps a trailing space.
                 case "Presentation":
                     {
                         // Formatting uses the current thread culture, not the culture argument.
-                        return String.Format("{0:0.0}% ", number);
+                        return String.Format("{0:0.0}% ", (Double)(number / 10.0));
                     }
                 case "PresentationInMobility":
                     {
