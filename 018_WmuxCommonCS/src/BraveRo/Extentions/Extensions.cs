@@ -23,7 +23,7 @@ namespace BraveRo.Extentions
                                                               NumberDecimalSeparator
                                                       },
                                                       StringSplitOptions.None);
-            if (splitted.Length == 2)
+            if (splitted.Length == 2 && !splitted[1].Contains("E"))
             {
                 string fraction = splitted[1];
                 return fraction.Length;
@@ -44,7 +44,7 @@ namespace BraveRo.Extentions
                                                                NumberDecimalSeparator
                                                        },
                                                        StringSplitOptions.None);
-            if (splitted.Length == 2)
+            if (splitted.Length == 2 && !splitted[1].Contains("E"))
             {
                 string fraction = splitted[1];
                 return Int32.Parse(fraction);
