@@ -162,13 +162,14 @@ namespace WmuxCommonCS
         {
             FileStream fsIn = null;
             CryptoStream cs = null;
+            FileStream fsOut = null;
             try
             {
                 if (File.Exists(fileOut))
                     File.Delete(fileOut);
 
                 fsIn = new FileStream(fileIn, FileMode.Open, FileAccess.Read);
-                FileStream fsOut = new FileStream(fileOut, FileMode.OpenOrCreate, FileAccess.Write);
+                fsOut = new FileStream(fileOut, FileMode.OpenOrCreate, FileAccess.Write);
                 PasswordDeriveBytes pdb = new PasswordDeriveBytes(Password, Salt);
                 Rijndael alg = Rijndael.Create();
                 alg.Key = pdb.GetBytes(32);
@@ -192,6 +193,12 @@ namespace WmuxCommonCS
             catch (CryptographicException cryptEx)
             {
                 ErrorLogger.addToLog(cryptEx.StackTrace, cryptEx.Message);
+                // A wrong password or corrupt data leaves no output file: the callers look for it.
+                cs = null;
+                if (fsOut != null)
+                    fsOut.Dispose();
+                if (File.Exists(fileOut))
+                    File.Delete(fileOut);
             }
             catch (Exception ex)
             {

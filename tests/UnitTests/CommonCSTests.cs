@@ -74,6 +74,16 @@ namespace UnitTests
         }
 
         [Fact]
+        public void AesFileDecryptedWithAWrongPasswordLeavesNoOutput()
+        {
+            string dir = NewTempDir();
+            File.WriteAllText(Path.Combine(dir, "plain.txt"), "Read-WriteComm:private");
+            CAESCryptoNEW.EncryptFile(Path.Combine(dir, "plain.txt"), Path.Combine(dir, "enc.dat"), "pw");
+            CAESCryptoNEW.DecryptFile(Path.Combine(dir, "enc.dat"), Path.Combine(dir, "out.txt"), "not the pw");
+            Assert.False(File.Exists(Path.Combine(dir, "out.txt")));
+        }
+
+        [Fact]
         public void ProductInfoReadsBrandAndProductKeysFromInfoDat()
         {
             // Info reads Application.StartupPath\Files\info.dat; under the test host that folder
