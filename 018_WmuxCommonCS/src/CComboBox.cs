@@ -195,6 +195,7 @@ namespace WmuxCommonCS
                         m_initialValue = value;
                     }
                     m_currentValue = value;
+                    base.Text = value;
                 }
             }
         }

@@ -150,6 +150,17 @@ namespace UnitTests
         }
 
         [Fact]
+        public void ComboBoxShowsTheItemThatCodeLoadsIntoText()
+        {
+            using (CComboBox combo = new CComboBox())
+            {
+                combo.Items.AddRange(new object[] { "Enabled", "Disabled" });
+                combo.Text = "Disabled";
+                Assert.Equal(1, combo.SelectedIndex);
+            }
+        }
+
+        [Fact]
         public void TdmServicesPanelMapsPortsToTheServicesBitmap()
         {
             using (ctlTDMPortsServices panel = new ctlTDMPortsServices(32))
