@@ -137,9 +137,9 @@ namespace WmuxCommonCS
             }
             set
             {
-                // The getter returns the padded text, so reading Text and assigning it back adds
-                // another seven spaces. "Ready" becomes seven spaces plus "Ready", then fourteen.
-                base.Text = LABEL_SPACE + value;
+                // The getter returns the padded text (the label paints and measures it), so a
+                // value that already starts with the padding is not padded again.
+                base.Text = value != null && value.StartsWith(LABEL_SPACE) ? value : LABEL_SPACE + value;
             }
         }
 
