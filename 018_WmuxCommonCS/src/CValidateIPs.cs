@@ -113,9 +113,12 @@ namespace WmuxCommonCS
 
             ipParts = IPaddress.Split('.');
 
+            int nPart;
             for (int i = ipParts.Length - 1; i >= 0; i--)
             {
-                retval += ((System.Int32.Parse(ipParts[i]) % 256) * System.Convert.ToInt64(System.Math.Pow(256, (3 - i))));
+                if (!System.Int32.TryParse(ipParts[i], out nPart))
+                    return (-1);
+                retval += ((nPart % 256) * System.Convert.ToInt64(System.Math.Pow(256, (3 - i))));
             }
 
             return retval;
@@ -193,6 +196,15 @@ namespace WmuxCommonCS
             long IP = IPAddressToNumber(p_sIPAddress);
             long SN = IPAddressToNumber(p_sNetmask);
             long GW = IPAddressToNumber(p_sGateWay);
+
+            if (IP == -1 || SN == -1 || GW == -1)
+            {
+                p_sMsg = GlobalResource.frmLoginMsg_InvalidIp;
+                p_ErrControl = (IP == -1) ? 0 : ((SN == -1) ? 1 : 2);
+                if (p_withMsgBox)
+                    MessageBox.Show(p_sMsg, GlobalResource.genTxtError, MessageBoxButtons.OK, MessageBoxIcon.Warning);
+                return false;
+            }
 
             if (((IP | ~SN) ^ IP) == 0)
             {
@@ -393,10 +405,13 @@ namespace WmuxCommonCS
 
 		static public string GetLocalIPAddress()
 		{
-			IPHostEntry host = Dns.GetHostEntry(Dns.GetHostName());
             try 
             {
-                return host.AddressList[0].ToString();
+                IPHostEntry host = Dns.GetHostEntry(Dns.GetHostName());
+                foreach (IPAddress ip in host.AddressList)
+                    if (ip.AddressFamily == AddressFamily.InterNetwork)
+                        return ip.ToString();
+                return "0.0.0.0";
 			}
 			catch (Exception ex)
 			{

@@ -267,6 +267,7 @@ namespace UnitTests
             Assert.Equal(1, CheckIp("10.0.0.5", "255.0.255.0", "10.0.0.1"));        // mask not contiguous
             Assert.Equal(2, CheckIp("10.0.0.5", "255.255.255.0", "10.0.1.1"));      // gateway elsewhere
             Assert.Equal(-1, CheckIp("10.0.0.5", "255.255.255.0", "0.0.0.0"));      // no gateway
+            Assert.Equal(1, CheckIp("10.0.0.5", "255.255..0", "10.0.0.1"));         // empty octet
         }
 
         [Fact]
