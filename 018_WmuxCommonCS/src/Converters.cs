@@ -103,6 +103,11 @@ namespace WmuxCommonCS
 
         public object ConvertBack(object value, Type targetType, object parameter, CultureInfo culture)
         {
+            if ((value is bool) && !(bool)value)
+            {
+                return Binding.DoNothing;
+            }
+
             if ((parameter != null) && (parameter is string))
             {
                 switch (parameter.ToString())
