@@ -141,10 +141,13 @@ namespace WmuxCommonCS
 		/// </summary>
 		public static void EmptyTheBuffer()
 		{
-			if (Singleton<ErrorLogger>.Instance._logBuffer.Count > 0)
+			lock (Singleton<ErrorLogger>.Instance._logBuffer)
 			{
-				Singleton<ErrorLogger>.Instance.WriteErrorLog(Singleton<ErrorLogger>.Instance._logBuffer);
-				Singleton<ErrorLogger>.Instance._logBuffer.Clear();
+				if (Singleton<ErrorLogger>.Instance._logBuffer.Count > 0)
+				{
+					Singleton<ErrorLogger>.Instance.WriteErrorLog(Singleton<ErrorLogger>.Instance._logBuffer);
+					Singleton<ErrorLogger>.Instance._logBuffer.Clear();
+				}
 			}
 		}
 		//***for private use only ***//
@@ -214,7 +217,10 @@ namespace WmuxCommonCS
 			if (CanWriteToFile(message.Level) || 
 				(m_alwaysWrtiteToFile && message.Level != LogLevel.LL_INFO))
 			{
-				_logBuffer.Add(message);
+				lock (_logBuffer)
+				{
+					_logBuffer.Add(message);
+				}
 			}
 		}
 
