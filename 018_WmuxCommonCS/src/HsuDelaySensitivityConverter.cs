@@ -37,6 +37,7 @@ namespace WmuxCommonCS
                     return BLConsts.HsuDelaySensitivities.Unknown;
                 case "Not Sensitive":
                     return BLConsts.HsuDelaySensitivities.Insensitive;
+                case "Sensitive":
                 case "Auto Selection":
                     return BLConsts.HsuDelaySensitivities.Sensitive;
                 default:
