@@ -1,5 +1,6 @@
 using System;
 using System.ComponentModel;
+using System.Globalization;
 using System.Windows.Forms;
 
 namespace WmuxCommonCS
@@ -75,7 +76,7 @@ namespace WmuxCommonCS
 					}
 					else
 					{
-						PatternFull = _patternFloatingPointPartialPrecisionMulti;
+						PatternPartial = _patternFloatingPointPartialPrecisionMulti;
 					}
 					break;
 				case NumericalTypes.FloatingPointNonNegative:
@@ -169,12 +170,12 @@ namespace WmuxCommonCS
 					string msg = "The Value property is not accessible when the contents are invalid.";
 					throw new InvalidOperationException(msg);
 				}
-				double val = Convert.ToDouble(Text);
+				double val = Convert.ToDouble(Text, CultureInfo.InvariantCulture);
 				return val;
 			}
 			set
 			{
-				string str = value.ToString();
+				string str = value.ToString(CultureInfo.InvariantCulture);
 				// Throws if the value's text fails the full pattern. For example, 2.5 fails while
 				// NumberType is Integer.
 				if(! ValidateString(str, true))

@@ -1,11 +1,13 @@
 using System;
 using System.Collections.Generic;
 using System.Diagnostics;
+using System.Globalization;
 using System.IO;
 using System.Linq;
 using System.Reflection;
 using System.Security.Cryptography;
 using System.Text;
+using System.Threading;
 using System.Windows.Forms;
 using Microsoft.Win32;
 using WmuxCommonCS;
@@ -268,6 +270,25 @@ namespace UnitTests
             Assert.Equal(2, CheckIp("10.0.0.5", "255.255.255.0", "10.0.1.1"));      // gateway elsewhere
             Assert.Equal(-1, CheckIp("10.0.0.5", "255.255.255.0", "0.0.0.0"));      // no gateway
             Assert.Equal(1, CheckIp("10.0.0.5", "255.255..0", "10.0.0.1"));         // empty octet
+        }
+
+        [Fact]
+        public void NumericalValueIsTheSameUnderACommaLocale()
+        {
+            CultureInfo culture = Thread.CurrentThread.CurrentCulture;
+            Thread.CurrentThread.CurrentCulture = new CultureInfo("de-DE");
+            try
+            {
+                using (NumericalTextBox box = new NumericalTextBox())
+                {
+                    box.Value = 2.5;
+                    Assert.Equal(2.5, box.Value);
+                }
+            }
+            finally
+            {
+                Thread.CurrentThread.CurrentCulture = culture;
+            }
         }
 
         [Fact]
