@@ -26,7 +26,7 @@ namespace WmuxCommonCS
         /// Takes a severity in place of a session id.
         /// </summary>
         public ResponseEventArgs(GlobalConsts.ErrorStatusSNMP p_res, SNMPVariables p_results, GlobalConsts.eCommunityType p_community, GlobalConsts.eBusinessLogicTypes p_blType, GlobalConsts.eQueryStages p_queryStage, bool p_isAsynch, int p_packetIndex, int p_packetsTotal, IPEndPoint p_remoteIPEndPoint, string p_communityString, int p_Id, GlobalConsts.eFails p_severity, string p_snmpUserName, string p_snmpPassword)
-            : this(p_res, p_results, p_community, p_blType, p_queryStage, p_isAsynch, p_packetIndex, p_packetsTotal, p_remoteIPEndPoint, p_communityString, p_Id, p_severity, p_snmpUserName, p_snmpPassword, "-1")
+            : this(p_res, p_results, p_community, p_blType, p_queryStage, p_isAsynch, p_packetIndex, p_packetsTotal, p_remoteIPEndPoint, p_communityString, p_Id, p_severity, "-1", p_snmpUserName, p_snmpPassword)
         {
         }
 
