@@ -150,7 +150,7 @@ namespace WmuxCommonCS
 							}
 							if (modeExact)
 							{
-								if (m_SectionRemote[i].IndexOf(Name, StringComparison.Ordinal) == -1)
+								if (m_SectionRemote[i].IndexOf(Name + "=", StringComparison.Ordinal) == 0)
 								{
 									Result = m_SectionRemote[i].Replace(Name + "=", "");
 									if (m_SectionRemote[i].IndexOf("\"", StringComparison.Ordinal) != -1)
@@ -214,7 +214,7 @@ namespace WmuxCommonCS
 							}
 							else
 							{
-								if (m_SectionLocal[i].IndexOf(Name, StringComparison.Ordinal) > 0)
+								if (m_SectionLocal[i].IndexOf(Name, StringComparison.Ordinal) != -1)
 								{
 									Result = m_SectionLocal[i].Replace(Name + "=", "");
 									if (m_SectionLocal[i].IndexOf("\"", StringComparison.Ordinal) != -1)
