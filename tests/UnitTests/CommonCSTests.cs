@@ -292,6 +292,16 @@ namespace UnitTests
         }
 
         [Fact]
+        public void BrandWithoutAProductNamesHeaderIsReported()
+        {
+            bool failed = false;
+            GlobalConsts.eErrorsNumbers err = GlobalConsts.eErrorsNumbers.eNoError;
+            new OEM("OTHER", new[] { "[productsname-renrelor]", "F58=Radio", "[generalparamter-renrelor]", "Date=1.1.2020", "Version=1" }, ref failed, ref err);
+            Assert.True(failed);
+            Assert.Equal(GlobalConsts.eErrorsNumbers.eOEMSectionFailure, err);
+        }
+
+        [Fact]
         public void RoundedRatiosStayInsideTheirLimits()
         {
             Assert.Equal(15, GlobalMethods.GetRounded(12, GlobalMethods.eRoundTypes.eRoundUpToFloor));

@@ -114,6 +114,13 @@ namespace WmuxCommonCS
 						break;
 					}
 				}
+				if (i1 == 0 && (vEnd < 0 ||
+				    IniF[0].ToLower(CultureInfo.InvariantCulture).IndexOf(ProductName + m_OEM.ToLower(CultureInfo.InvariantCulture) + "]") < 0))
+				{
+					p_failureOccurred = true;
+					p_errNumber = GlobalConsts.eErrorsNumbers.eOEMSectionFailure;
+					return false;
+				}
 				// With no end found, every line after the product-name header is taken; vEnd 9 and
 				// i1 2 give 7 lines, 3..9.
 				if (i2 == 0)
