@@ -273,6 +273,13 @@ namespace UnitTests
         }
 
         [Fact]
+        public void ProductSectionLastInTheFileIsRead()
+        {
+            Product product = new Product(new[] { "[generalparamter-renrelor]", "[F24]", "MaxTX=20", "[F58]", "MaxTX=25" }, "F58");
+            Assert.Equal(new[] { "MaxTX=25" }, product.Ini);
+        }
+
+        [Fact]
         public void NumericalValueIsTheSameUnderACommaLocale()
         {
             CultureInfo culture = Thread.CurrentThread.CurrentCulture;

@@ -26,6 +26,8 @@ namespace WmuxCommonCS
 						break;
 					}
 				}
+				if (i1 > 0 && i2 == 0)
+					i2 = iEnd + 1;
 				if ((i2 - i1 - 2) >= 0)
 				{
 					m_ProductSection = new String[i2 - i1 - 1];
