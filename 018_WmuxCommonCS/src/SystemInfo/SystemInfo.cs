@@ -263,7 +263,7 @@ namespace SystemInfo
                     else
                         isProduct = " Professional";
                 }
-                else if (osvi.wProductType == VER_NT_SERVER)
+                else if (osvi.wProductType == VER_NT_SERVER || osvi.wProductType == VER_NT_DOMAIN_CONTROLLER)
                 {
                     // Minor 0 uses the "Server" names; any other 5.x minor uses the "Edition"
                     // names.
