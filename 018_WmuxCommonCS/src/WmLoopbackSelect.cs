@@ -365,6 +365,7 @@ namespace WmuxCommonCS
 				// The combo is sized to the whole control on every resize.
 				LoopbackCbx1.Width = this.Width;
 				LoopbackCbx1.Height = this.Height;
+				base.OnResize(e);
 			}
 			catch (Exception ex)
 			{
