@@ -51,9 +51,9 @@ namespace WmuxCommonCS
                 try
                 {
                     bool l_valueChanged = false;
-                    // eLoopbackNone on either side means no change is reported, even if the other
-                    // side holds a different value.
-                    if ((this.m_initialLoopbackState != GlobalConsts.eLoopback.eLoopbackNone) && (this.m_currentLoopbackState != GlobalConsts.eLoopback.eLoopbackNone))
+                    // Any difference between the initial and current state, eLoopbackNone
+                    // included, is reported as a change.
+                    if (this.m_initialLoopbackState != this.m_currentLoopbackState)
                     {
                         l_valueChanged = !(this.m_initialLoopbackState == this.m_currentLoopbackState);
                     }
@@ -76,7 +76,7 @@ namespace WmuxCommonCS
             {
                 // Returns the user's choice only while it counts as a change, otherwise the
                 // initial state. E.g. initial eLoopbackNone with any other current value gives
-                // eLoopbackNone.
+                // the current value.
                 if (this.IsDirty)
                 {
                     return this.m_currentLoopbackState;
@@ -120,6 +120,9 @@ namespace WmuxCommonCS
         internal void UpdateInitialValue(GlobalConsts.eLoopback p_newState)
         {
             this.m_initialLoopbackState = p_newState;
+            // The current state starts from the module's too, so a port the user leaves alone
+            // stays clean.
+            this.m_currentLoopbackState = p_newState;
         }
         #endregion
 

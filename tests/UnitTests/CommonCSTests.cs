@@ -219,6 +219,19 @@ namespace UnitTests
         }
 
         [Fact]
+        public void TdmLoopbackPanelAppliesALoopbackChosenOnATrunkWithoutOne()
+        {
+            using (ctlTDMPortsLoopback panel = new ctlTDMPortsLoopback(2, true))
+            {
+                var current = new SortedList<GlobalConsts.eTrunkIndices, GlobalConsts.eLoopback> { { (GlobalConsts.eTrunkIndices)0, GlobalConsts.eLoopback.eLoopbackNone } };
+                panel.InitLoopbackValues(0x1, current, true);
+                panel.SelectMaxActivated(0x1);
+                panel.SetSelectedLoopbackValue(GlobalConsts.eLoopback.eLoopbackLine, true);
+                Assert.True(panel.IsDirty);
+            }
+        }
+
+        [Fact]
         public void AesToolDecryptsInfoDatOnlyWithTheKey()
         {
             MethodInfo main = Assembly.Load("aes").GetType("aes.Program").GetMethod("Main", BindingFlags.Static | BindingFlags.NonPublic);
