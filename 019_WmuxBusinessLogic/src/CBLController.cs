@@ -78,8 +78,8 @@ namespace WmuxBusinessLogic
                 var isUserDataLayer = sender as IUserDataLayer != null;
                 if (isUserDataLayer)
                 {
-                    this.DataLayer.OnDisconnected -= this.OnDisconnected;
-                    this.m_dataLayer.Dispose();
+                    ((IUserDataLayer)sender).OnDisconnected -= this.OnDisconnected;
+                    ((IUserDataLayer)sender).Dispose();
                 }
             }
             catch (Exception exc)
@@ -951,6 +951,7 @@ namespace WmuxBusinessLogic
                 // validation are not carried over.
                 result = new LoginResult
                 {
+                    IsIpValid = true,
                     IsReadWriteCommunityValid = true,
                     ErrorMessage = this.m_ProjectDetector.ErrorMessage,
                     ErrorType = this.m_ProjectDetector.ErrorIcon,
