@@ -505,8 +505,8 @@ namespace WmuxBusinessLogic
 
                         for (i = 0; i <= nNumberOfBands; i++)
                         {
+                            floatFreqValue = Convert.ToSingle(p_minFrequency + (double)i * floatFreqResolution);
                             m_extTransitionList[i] = new CExtBRSFreqItem(floatFreqValue.ToString(), floatFreqValue);
-                            floatFreqValue += floatFreqResolution;
                         }
                     }
                 }
