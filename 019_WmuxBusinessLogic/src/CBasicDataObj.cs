@@ -376,7 +376,7 @@ namespace WmuxBusinessLogic
                     }
                     else if (len > 32)
                     {
-                        return p_sValue.Substring(8, 32);
+                        return p_sValue.Substring(8, (int)Math.Min(32, len - 8));
                     }
                     else
                     {

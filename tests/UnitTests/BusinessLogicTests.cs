@@ -76,6 +76,21 @@ namespace UnitTests
             Assert.True(Link.LocalDeviceReflector.setObjData());
         }
 
+        [Fact]
+        public void SlaveSsidOfThirtyEightCharactersIsShownWithoutTheMarker()
+        {
+            string ssid = _session.Unit.Get("winlink1000OduAirSSID");
+            _session.Unit.Set("winlink1000OduAirSSID", "SELUCREHLINK2027LINK2027LINK2027LINK20");
+            try
+            {
+                Assert.True(Eventually(() => Link.BasicDataObj.Details.SSID == "LINK2027LINK2027LINK2027LINK20"), "SSID read");
+            }
+            finally
+            {
+                _session.Unit.Set("winlink1000OduAirSSID", ssid);
+            }
+        }
+
         private static bool Eventually(Func<bool> condition)
         {
             for (int i = 0; i < 100; i++)
