@@ -93,9 +93,9 @@ namespace WmuxBusinessLogic
 
         /// <summary>
         /// Key of the manual-entry item in the default list. Defaults are keyed by channel index,
-        /// so a channel index of 99 would collide with it and Add would throw.
+        /// so this key lies past the last channel index and sorts the manual entry last.
         /// </summary>
-        private const int OTHER_INDEX = 99;
+        private const int OTHER_INDEX = MAX_CHANNELS_INDEX + 1;
 
         #endregion
 
@@ -177,8 +177,9 @@ namespace WmuxBusinessLogic
         {
             try
             {
-                // m_isMaster is set to true only when the community matches the master type and is
-                // never set back to false, so it stays true after it is set once.
+                // m_isMaster is set to true only when the community matches the master type, and
+                // is set back to false on every update where it does not match.
+                m_isMaster = false;
                 if (m_communityStr == GlobalConsts.eCommunityType.GENERAL &&
                     m_siteReflectionObj.MasterCommunityType == GlobalConsts.eCommunityType.GENERAL)
                 {
@@ -264,7 +265,7 @@ namespace WmuxBusinessLogic
             try
             {
                 // Returns null when no defaults exist. The order follows the sorted channel index,
-                // so the manual entry at index 99 sits among the real channels by key.
+                // so the manual entry comes last.
                 if (m_channelsDefaultList != null && m_channelsDefaultList.Count > 0)
                 {
                     defaultList = new string[m_channelsDefaultList.Count];
@@ -685,8 +686,7 @@ namespace WmuxBusinessLogic
                     {
                         m_channelsDefaultList.Clear();
                     }
-                    // The manual entry is added before the channels, and a default channel with
-                    // index 99 would make Add throw.
+                    // The manual entry is added before the channels; its key is no channel index.
                     m_channelsDefaultList.Add(OTHER_INDEX, new ChannelValue(GlobalConsts.MANUAL_STR, -1));
 
                     if (m_channelsCBWList == null)
