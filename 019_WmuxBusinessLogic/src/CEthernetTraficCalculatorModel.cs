@@ -149,7 +149,7 @@ namespace WmuxBusinessLogic
 
                     // The byte limit is 12500000 per second, scaled by the background interval in
                     // milliseconds.
-                    if (delta > (MAX_NUMBER_BYTES_IN_SECOND * LinkManager.CLAdapter.BackgroundInterval / 1000))
+                    if (delta > ((long)MAX_NUMBER_BYTES_IN_SECOND * LinkManager.CLAdapter.BackgroundInterval / 1000))
                     {
                         p_ODUMonitorObj.TxRateKBps = "-1";
                         p_previusPortInBytes = 0;
@@ -209,7 +209,7 @@ namespace WmuxBusinessLogic
                 // On the receive side only the size limit is checked for a backward counter. A
                 // small backward step produces a large wrapped delta, and that delta is rejected
                 // here only if it exceeds the limit.
-                if (fromFWbytes < p_previusPortOutBytes && delta > (MAX_NUMBER_BYTES_IN_SECOND * LinkManager.CLAdapter.BackgroundInterval / 1000))
+                if (fromFWbytes < p_previusPortOutBytes && delta > ((long)MAX_NUMBER_BYTES_IN_SECOND * LinkManager.CLAdapter.BackgroundInterval / 1000))
                 {
                     p_ODUMonitorObj.RxRateKBps = "-1";
                     p_previusPortOutBytes = 0;
@@ -394,6 +394,10 @@ namespace WmuxBusinessLogic
                 if (p_ArrListLast == null && p_ArrListReceived == null)
                 {
                     return true;
+                }
+                if (p_ArrListLast.Count != p_ArrListReceived.Count)
+                {
+                    return false;
                 }
                 //checking if array is the same size
                  if (p_ArrListLast.Count == p_ArrListReceived.Count)

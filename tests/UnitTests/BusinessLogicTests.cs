@@ -91,6 +91,12 @@ namespace UnitTests
             }
         }
 
+        [Fact]
+        public void RateListsOfDifferentLengthsAreNotEqual()
+        {
+            Assert.False(CEthernetTraficCalculatorModel.CompareArrays(new List<double> { 10, 20 }, new List<double> { 10, 20, 30 }, 0.5));
+        }
+
         private static bool Eventually(Func<bool> condition)
         {
             for (int i = 0; i < 100; i++)
