@@ -446,7 +446,7 @@ namespace WmuxBusinessLogic
                             if (MismatchDetected != null)
                                 MismatchDetected();
                         }
-                        else if (RadarDetectionOff != null)
+                        else if (m_currentState != eStates.DFSOn && RadarDetectionOff != null)
                             RadarDetectionOff();
 
                         break;
