@@ -617,7 +617,7 @@ namespace WmuxBusinessLogic
                         // The TryParseExact result is ignored. A failed parse leaves newTime at
                         // DateTime.MinValue, so the displayed time becomes 00:00:00 rather than
                         // the previous reading.
-                        DateTime.TryParseExact(s[0], "HHmmss", null, DateTimeStyles.AssumeUniversal, out newTime);
+                        DateTime.TryParseExact(s[0], "HHmmss", null, DateTimeStyles.AssumeUniversal | DateTimeStyles.AdjustToUniversal, out newTime);
                         m_gpsTime = newTime.TimeOfDay.ToString();
                     }
                     else
