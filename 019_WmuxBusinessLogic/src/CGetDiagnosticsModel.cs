@@ -126,7 +126,7 @@ namespace WmuxBusinessLogic
                     foreach (SystemInfo.DiskCollection.LogicalDriveInfo ldi in SysInfo.DiskColl)
                     {
                         outText.Append(DT).Append(ldi.Name.ToString()).Append(": ").Append(NL);
-                        outText.Append(DT).Append(T).Append(GlobalResource.frmInventoryMsg_FreeSpace + ": ").Append(ldi.FreeSpace.ToString("x")).Append(NL);
+                        outText.Append(DT).Append(T).Append(GlobalResource.frmInventoryMsg_FreeSpace + ": ").Append(ldi.FreeSpace.ToString("d")).Append(NL);
                         outText.Append(DT).Append(T).Append(GlobalResource.frmInventoryMsg_Size + ": ").Append(ldi.Size.ToString("d")).Append(NL);
                     }
                 }
@@ -2147,7 +2147,7 @@ namespace WmuxBusinessLogic
                         // the history tables.
                         if (null == m_frmLogger)
                         {
-                            return;
+                            break;
                         }
                         StringBuilder tmpStrBld = this.CollectFormLoggerData();
                         if (null != tmpStrBld)
