@@ -550,6 +550,12 @@ namespace WmuxBusinessLogic
 
                 if (e.MessageData == null)
                 {
+                    if (this.m_synchObject.InvokeRequired)
+                    {
+                        this.m_synchObject.BeginInvoke(new EventHandler<ResponseTableEventArgs<Dictionary<int, SNMPVariables>>>(this.TableAsynchResponse), new object[] { sender, e });
+                        return;
+                    }
+
                     this.m_controller.ResponseData(null, 3, false);
                     this.RemoveAAEvents();
                 }
@@ -671,6 +677,12 @@ namespace WmuxBusinessLogic
         {
             try
             {
+                if (this.m_synchObject != null && m_synchObject.InvokeRequired == true)
+                {
+                    m_synchObject.BeginInvoke(new Action<GlobalConsts.eCommunityType, GlobalConsts.eQueryStages>(SiteReflector_FailedGetData), new object[] { p_communityType, p_queryStage });
+                    return;
+                }
+
                 if (p_queryStage == GlobalConsts.eQueryStages.GetHistoryEvents)
                 {
                     this.m_controller.ResponseData(null, 1, false);
