@@ -38,8 +38,7 @@ namespace WmuxBusinessLogic
                 }
 
                 // With only one field, nothing is parsed and the load flags stay unchanged. With
-                // exactly two fields, reading the trunk count throws; the exception is logged and
-                // the type code is kept.
+                // exactly two fields, the trunk count is marked as not fetched yet.
                 if (str_data.GetUpperBound(0) > 0)
                 {
                     switch (str_data[1])
@@ -65,7 +64,7 @@ namespace WmuxBusinessLogic
                             break;
                     }
 
-                    if (GlobalMethods.IsNumeric(str_data[2]))
+                    if (str_data.Length > 2 && GlobalMethods.IsNumeric(str_data[2]))
                         m_TrunksNumber = Int32.Parse(str_data[2]);
                     else
                         m_TrunksNumber = -1; // Means number of Trunks that were not fetched yet.
