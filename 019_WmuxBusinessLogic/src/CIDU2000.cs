@@ -50,7 +50,7 @@ namespace WmuxBusinessLogic
                             break;
                     }
 
-                    if (GlobalMethods.IsNumeric(str_data[2]))
+                    if (str_data.Length > 2 && GlobalMethods.IsNumeric(str_data[2]))
                         m_TrunksNumber = Int32.Parse(str_data[2]);
                     else
                         m_TrunksNumber = -1; // Means number of Trunks that were not fetched yet.

@@ -92,6 +92,24 @@ namespace UnitTests
         }
 
         [Fact]
+        public void IduOfATwoFieldProductTypeIsLoaded()
+        {
+            // The unit's IDU: product type "IDU_MC" (no trunk count), with its revisions.
+            string[] names = { "winlink1000IduAdmProductType", "winlink1000IduAdmHwRev", "winlink1000IduAdmSwRev" };
+            string[] values = names.Select(_session.Unit.Get).ToArray();
+            string[] idu = { "IDU_MC", "1", "2.1" };
+            for (int i = 0; i < names.Length; i++) _session.Unit.Set(names[i], idu[i]);
+            try
+            {
+                Assert.True(Eventually(() => Link.LocalDeviceReflector.IDUObj.IsLoaded), "IDU read");
+            }
+            finally
+            {
+                for (int i = 0; i < names.Length; i++) _session.Unit.Set(names[i], values[i]);
+            }
+        }
+
+        [Fact]
         public void RateListsOfDifferentLengthsAreNotEqual()
         {
             Assert.False(CEthernetTraficCalculatorModel.CompareArrays(new List<double> { 10, 20 }, new List<double> { 10, 20, 30 }, 0.5));
