@@ -85,8 +85,8 @@ namespace WmuxBusinessLogic
                 // The two RX power entries are bound to the antenna attributes exactly as listed.
                 // Code that reads eFODURXPowerA and eFODURXPowerB gets the attribute named in each
                 // of these entries.
-                m_OIDMappingTable.Add(BLConsts.eObjFields.eFODURXPowerA, new AttributeWrapper(GlobalConsts.eQueryStages.Stage18_Q, ATTR_ODU_RXPOWER_ANT_B, m_BasicMIBAttrIndices, null, 8L));
-                m_OIDMappingTable.Add(BLConsts.eObjFields.eFODURXPowerB, new AttributeWrapper(GlobalConsts.eQueryStages.Stage18_Q, ATTR_ODU_RXPOWER_ANT_A, m_BasicMIBAttrIndices, null, 8L));
+                m_OIDMappingTable.Add(BLConsts.eObjFields.eFODURXPowerA, new AttributeWrapper(GlobalConsts.eQueryStages.Stage18_Q, ATTR_ODU_RXPOWER_ANT_A, m_BasicMIBAttrIndices, null, 8L));
+                m_OIDMappingTable.Add(BLConsts.eObjFields.eFODURXPowerB, new AttributeWrapper(GlobalConsts.eQueryStages.Stage18_Q, ATTR_ODU_RXPOWER_ANT_B, m_BasicMIBAttrIndices, null, 8L));
                 // This timestamp uses m_BasicMibIndex1 rather than m_BasicMIBAttrIndices, unlike
                 // the other Stage18_Q entries next to it.
                 m_OIDMappingTable.Add(BLConsts.eObjFields.eFODUSpecTimestamp, new AttributeWrapper(GlobalConsts.eQueryStages.Stage18_Q, ATTR_ODU_SPEC_TIMESTAMP, m_BasicMibIndex1, null, 8L));
