@@ -671,9 +671,9 @@ namespace WmuxBusinessLogic
                 }
 
                 int l_numOfServices = CARAServiceWrapper.GetServicesNumByIndex((GlobalConsts.eTDMBitmask)m_availableTrunks, GlobalConsts.eTrunksType.E1);
-                // The T1 count is computed with the E1 trunk type even though it is taken from the
+                // The T1 count is computed with the T1 trunk type from the
                 // T1 trunk mask.
-                int l_numOfT1Services = CARAServiceWrapper.GetServicesNumByIndex((GlobalConsts.eTDMBitmask)m_availableTrunksT1, GlobalConsts.eTrunksType.E1);
+                int l_numOfT1Services = CARAServiceWrapper.GetServicesNumByIndex((GlobalConsts.eTDMBitmask)m_availableTrunksT1, GlobalConsts.eTrunksType.T1);
                if (MaximalService > l_numOfServices)
 			   {
 				    // These two Add calls have no Contains check, so an index already in the list
