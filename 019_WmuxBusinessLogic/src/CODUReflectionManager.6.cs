@@ -556,10 +556,12 @@ namespace WmuxBusinessLogic
                 if (hssState != null)
                     hssState.UpdateData(currentOperState, desiredOperState, status, statusOfPulse,
                         typeOfPulse, desiredPulse, ref p_bNeedToUpdate);
+                else if (p_communityType == GlobalConsts.eCommunityType.LocalSite && !bIsLocal)
+                    return; // local product has no HSS support
                 else
                 {
-                    // bIsLocal is true only on a local pass with HSS support. Every other case
-                    // creates or uses the remote state.
+                    // bIsLocal is true only on a local pass with HSS support. A local pass without
+                    // it returns above, and every other case creates or uses the remote state.
                     if (bIsLocal)
                     {
                         m_localHSSState = new CHSSState(currentOperState, desiredOperState, status, statusOfPulse,
