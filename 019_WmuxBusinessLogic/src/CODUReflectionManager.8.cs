@@ -529,10 +529,8 @@ namespace WmuxBusinessLogic
         {
             try
             {
-                // This flag is set once and never reset inside the loop. After the first channel
-                // whose operating state is not numeric, that channel and every later one are left
-                // out. So a gap in the data cuts off the rest of the list, not just the bad
-                // channel.
+                // This flag is reset for each channel inside the loop. A channel whose operating
+                // state is not numeric is left out, while later channels are still listed.
                 bool available = true;
                 Hashtable l_ht = null;
                 int channelsNumber = 0;
@@ -557,6 +555,7 @@ namespace WmuxBusinessLogic
                 for (int i = 1; i <= channelsNumber; i++)
                 {
                     CChannelData channelData = new CChannelData();
+                    available = true;
 
                     channelData.ChannelIndex = i;
                     // Index i starts at 1, so (i - 1) puts the first channel exactly at the
@@ -803,9 +802,9 @@ namespace WmuxBusinessLogic
                 Hashtable l_ht = null;
                 SortedList<string, BLConsts.SComboInfo> l_comboInfoList = null;
                 int numOfSubBands = 0;
-                // Like 'available' in UpdateChannelsData, this is never reset per entry. Once one
-                // sub-band has a missing id, description, install frequency, admin state or
-                // install-allowed value, that entry and all later ones are skipped.
+                // Like 'available' in UpdateChannelsData, this is reset per entry. A sub-band with
+                // a missing id, description, install frequency, admin state or install-allowed
+                // value is skipped, while later ones are still read.
                 bool validate = false;
 
                 if (p_communityType == GlobalConsts.eCommunityType.LOCAL)
@@ -850,6 +849,7 @@ namespace WmuxBusinessLogic
                 {
                     BLConsts.SComboInfo comboInfo;
                     comboInfo = new BLConsts.SComboInfo();
+                    validate = false;
                     comboInfo.AdminState = false;
                     // These are the defaults: not admin-enabled and INSTALL. They stay in place
                     // when the value read is numeric but is not 1 (for admin state) or not 2 or 3

@@ -115,6 +115,13 @@ namespace UnitTests
             Assert.False(CEthernetTraficCalculatorModel.CompareArrays(new List<double> { 10, 20 }, new List<double> { 10, 20, 30 }, 0.5));
         }
 
+        [Fact]
+        public void SubBandWithoutDescriptionIsLeftOutButTheNextIsListed()
+        {
+            Assert.True(Eventually(() => Link.LocalSiteReflector.ComboInfoList.ContainsKey("12")), "second sub-band listed");
+            Assert.Equal(new[] { "12" }, Link.LocalSiteReflector.ComboInfoList.Keys);
+        }
+
         private static bool Eventually(Func<bool> condition)
         {
             for (int i = 0; i < 100; i++)
@@ -163,6 +170,17 @@ namespace UnitTests
                 Unit.Set("winlink1000OduAirRxPower", "-55");
                 Unit.Set("sysLocation", "Site A");
                 Unit.Set("winlink1000OduAdmLinkName", "Link 7");
+                // Two sub-bands; the first lacks its description.
+                Unit.Set("winlink1000OduAirComboNumberOfSubBands", "2");
+                for (int band = 0; band < 2; band++)
+                {
+                    Unit.Set("winlink1000OduAirComboSubBandId." + band, (11 + band).ToString());
+                    Unit.Set("winlink1000OduAirComboSubBandDescription." + band, band == 0 ? "" : "5.8 GHz");
+                    Unit.Set("winlink1000OduAirComboSubBandInstallFreq." + band, "5800");
+                    Unit.Set("winlink1000OduAirComboSubBandAdminState." + band, "1");
+                    Unit.Set("winlink1000OduAirComboSubBandInstallationAllowed." + band, "1");
+                    Unit.Set("winlink1000OduAirComboFrequencyBandId." + band, "5");
+                }
                 if (seed != null) seed(Unit);
                 Unit.Start();
 
