@@ -498,10 +498,9 @@ namespace WmuxBusinessLogic
 
                     case GlobalConsts.eQueryStages.MIB_SEMI_COMPLEX_1:
                         {
-                            // This stage is re-queued using the stored master community type
-                            // rather than p_communityType, so the choice of side does not follow
-                            // the side that answered.
-                            SetRepairItem(GlobalConsts.eQueryStages.MIB_SEMI_COMPLEX_1, (m_masterCommunityType == GlobalConsts.eCommunityType.COMM_MASTER));
+                            // This stage is re-queued using p_communityType, so the choice of
+                            // side follows the side that answered.
+                            SetRepairItem(GlobalConsts.eQueryStages.MIB_SEMI_COMPLEX_1, (p_communityType == GlobalConsts.eCommunityType.COMM_MASTER));
                         } break;
                 } 
             }
