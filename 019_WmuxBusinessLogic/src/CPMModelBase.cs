@@ -776,7 +776,7 @@ namespace WmuxBusinessLogic
             }
 
             m_isErrorOccured = true;
-            if (m_fromGetDiagnostics == false) 
+            if (m_fromGetDiagnostics == false && m_pbQuery != null) 
             {
                 m_pbQuery.PerformStep(); 
             }
@@ -801,7 +801,7 @@ namespace WmuxBusinessLogic
                 return;
             }
 
-            if (m_fromGetDiagnostics == false)
+            if (m_fromGetDiagnostics == false && m_pbQuery != null)
             {
                 m_pbQuery.PerformStep();
             }
@@ -857,7 +857,7 @@ namespace WmuxBusinessLogic
                 AnalyzePacket(snmpVars);
             }
 
-            if (m_fromGetDiagnostics == false)
+            if (m_fromGetDiagnostics == false && m_pbQuery != null)
             {
                 UpdateListView();
                 m_pbQuery.Visible   = false;
@@ -1174,8 +1174,8 @@ namespace WmuxBusinessLogic
                 list.Add(BBERCommonThresh1 + "|0");
 
                 // The ODU capacity and traffic thresholds are read only for products that support
-                // them. The check uses the community of the last criteria, not p_community.
-                if (IsOduPortSupported(m_lastCriteria.Community))
+                // them. The check uses p_community, the unit being asked.
+                if (IsOduPortSupported(p_community))
                 {
                     list.Add(ThroughputThresh + "|0");
                     list.Add(HighTrafficThresh + "|0");
