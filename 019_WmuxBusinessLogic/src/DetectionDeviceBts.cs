@@ -25,7 +25,7 @@ namespace WmuxBusinessLogic
         }
 
         /// <summary>
-        /// Unlike the base, exceptions here are only logged and DetectionComplited is not raised.
+        /// Exceptions here are logged and DetectionComplited is raised.
         /// </summary>
         public override void UpdateInternalData(GlobalConsts.eQueryStages eQueryStages, Dictionary<string, SNMPVariable> results)
         {
@@ -50,6 +50,7 @@ namespace WmuxBusinessLogic
             catch (Exception ex)
             {
                 ErrorLogger.addToLog(ex.StackTrace, ex.Message);
+                DetectionComplited();
             }
         }
 
