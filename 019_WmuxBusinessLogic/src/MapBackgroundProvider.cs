@@ -95,14 +95,14 @@ namespace WmuxBusinessLogic
 
         /// <summary>
         /// A null argument goes to the base reference equality, which is false. Any other type
-        /// throws instead of returning false.
+        /// also returns false.
         /// </summary>
         public override bool Equals(object obj)
         {
             if(obj == null)
                 return base.Equals(obj);
             if (!(obj is MapBackgroundProvider))
-                throw new InvalidCastException("The 'obj' argument is not a MapBackgroundProvider object.");
+                return false;
             return Equals(obj as MapBackgroundProvider);
         }
 
