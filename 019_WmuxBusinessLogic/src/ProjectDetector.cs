@@ -563,6 +563,7 @@ namespace WmuxBusinessLogic
             catch (Exception exception)
             {
                 ErrorLogger.addToLog(exception.StackTrace, exception.Message);
+                return;
             }
 
             // Only stages not handled in the switch above reach here. Those stages return before
