@@ -1232,9 +1232,11 @@ namespace WmuxBusinessLogic
             WithLoginMode = other.WithLoginMode;
             ConnectionType = other.ConnectionType;
             // The list is cloned so the snapshot and this object never share TrapSeverityColor
-            // instances. The new instances are not subscribed to RuntimeSettingsPropertyChanged,
-            // so later recolouring them does not update IsDirty.
+            // instances. The old instances are unsubscribed and the new ones subscribed to
+            // RuntimeSettingsPropertyChanged, so later recolouring them updates IsDirty.
+            TrapSeverityColors.ForEach(a => a.PropertyChanged -= RuntimeSettingsPropertyChanged);
             TrapSeverityColors = other.TrapSeverityColors.Select(trapSeverityColor => trapSeverityColor.Clone()).ToList();
+            TrapSeverityColors.ForEach(a => a.PropertyChanged += RuntimeSettingsPropertyChanged);
             CheckUpdates = other.CheckUpdates;
             MonitorInterval = other.MonitorInterval;
             Timeout = other.Timeout;
