@@ -147,7 +147,7 @@ namespace VelmeVan.Map.ViewModels
 			// list keeps its current order.
 			if (currentLocation.Latitude != 0 && currentLocation.Longitude != 0)
 			{
-				list.ForEach(order => order.CalculateDistance(currentLocation.Latitude, currentLocation.Longitude, currentLocation.Altitude));
+				list.ForEach(order => order.CalculateDistance(currentLocation.Longitude, currentLocation.Latitude, currentLocation.Altitude));
 				list.Sort(_sortByDistance);
 			}
 			ViewItems.Clear();
@@ -283,8 +283,8 @@ namespace VelmeVan.Map.ViewModels
 			internal void CalculateDistance(double x1, double y1, double z1)
 			{
 				const double ERad = 6335.437; // Earth`s raduis
-				double x2 = Coordinate.Latitude; // Second point x coordinate
-				double y2 = Coordinate.Longitude; // Second point y coordinate
+				double x2 = Coordinate.Longitude; // Second point x coordinate
+				double y2 = Coordinate.Latitude; // Second point y coordinate
 				double z2 = 0; // Second point z coordinate
 
 				// The altitude is converted from metres to km to match ERad.
