@@ -158,6 +158,24 @@ namespace UnitTests
             Assert.Contains(Fake.Get(_controller).Calls, c => c.Item1 == "StartTest");
         }
 
+        [Fact]
+        public void ContinueOnAGroupStartsTheSelectedMembersOrder()
+        {
+            Fake.Get(_sharedData).Values["FtaWorkingMode"] = FtaModes.SiteSurvey;
+            var group = new WorkingOrderElementViewModel(new List<IWorkingOrder> { Order(1, "CELL-A", 32.1, 34.8), Order(2, "CELL-A", 32.1, 34.8) });
+            group.SelectedOrder = group.ListOfOrders[1];
+            group.ContinueToWorkCommand.Execute(null);
+            Assert.Equal(2, _sharedData.CurrentOrder.ID);
+        }
+
+        [Fact]
+        public void DistanceFromTheOrdersOwnPlaceIsZero()
+        {
+            var order = new WorkingOrderElementViewModel(Order(1, "CELL-A", 32.1, 34.8));
+            order.CalculateDistance(34.8, 32.1, 0);   // the user's longitude, latitude and altitude
+            Assert.Equal(0, order.Distance);
+        }
+
         // ---- job 7: map tiles ----
 
         [Fact]

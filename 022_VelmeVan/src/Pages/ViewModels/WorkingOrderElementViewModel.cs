@@ -229,7 +229,7 @@ namespace VelmeVan.Pages.ViewModels
         /// </summary>
         private void ContinueWithWorkingOrder()
         {
-            _sharedData.CurrentOrder = Order;
+            _sharedData.CurrentOrder = IsMultipleView && SelectedOrder != null ? SelectedOrder.Order : Order;
 
             IoC.Get<IDataAccess>().FtaController.StartTest();
         }
@@ -276,9 +276,9 @@ namespace VelmeVan.Pages.ViewModels
             double BB_Y = (rad_earth + z1 / 1000) * System.Math.Cos(2 * System.Math.PI * y1 / 360) * System.Math.Sin(2 * System.Math.PI * x1 / 360);
             double BB_Z = (rad_earth + z1 / 1000) * System.Math.Sin(2 * System.Math.PI * y1 / 360);
 
-            double HSU_X = (rad_earth + alt1 / 1000) * System.Math.Cos(2 * System.Math.PI * lon1 / 360) * System.Math.Cos(2 * System.Math.PI * lat1 / 360);
-            double HSU_Y = (rad_earth + alt1 / 1000) * System.Math.Cos(2 * System.Math.PI * lon1 / 360) * System.Math.Sin(2 * System.Math.PI * lat1 / 360);
-            double HSU_Z = (rad_earth + alt1 / 1000) * System.Math.Sin(2 * System.Math.PI * lon1 / 360);
+            double HSU_X = (rad_earth + alt1 / 1000) * System.Math.Cos(2 * System.Math.PI * lat1 / 360) * System.Math.Cos(2 * System.Math.PI * lon1 / 360);
+            double HSU_Y = (rad_earth + alt1 / 1000) * System.Math.Cos(2 * System.Math.PI * lat1 / 360) * System.Math.Sin(2 * System.Math.PI * lon1 / 360);
+            double HSU_Z = (rad_earth + alt1 / 1000) * System.Math.Sin(2 * System.Math.PI * lat1 / 360);
 
             double Distance_Direct3D = System.Math.Sqrt((BB_X - HSU_X) * (BB_X - HSU_X) + (BB_Y - HSU_Y) * (BB_Y - HSU_Y) + (BB_Z - HSU_Z) * (BB_Z - HSU_Z));
 

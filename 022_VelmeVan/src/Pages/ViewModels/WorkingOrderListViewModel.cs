@@ -127,7 +127,7 @@ namespace VelmeVan.Pages.ViewModels
                 return;
             }
             var altitude = double.IsNaN(location.Altitude) ? 0 : location.Altitude;
-            _allOrders.ForEach(o => o.CalculateDistance(location.Latitude, location.Longitude, altitude));
+            _allOrders.ForEach(o => o.CalculateDistance(location.Longitude, location.Latitude, altitude));
         }
 
         private void ShowOrders()
