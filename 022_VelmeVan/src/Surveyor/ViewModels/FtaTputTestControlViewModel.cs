@@ -180,6 +180,7 @@ namespace VelmeVan.Surveyor.ViewModels
         internal void StartFinalTputMeasuring(List<ITputChannelData> bestChannels)
         {
             _channelIndex = 0;
+            _maxTputCahnnel = null;
 
             // Each call adds a subscription, which is removed only by FinishChannelTputTest or
             // ClearData.
