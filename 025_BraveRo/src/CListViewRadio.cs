@@ -188,10 +188,9 @@ namespace BraveRo
         {
             try
             {
-                // Handlers are attached only when m_HighlightChecked is true, so they are detached
-                // under the same condition. If the flag changes between adding and clearing, a
-                // button can stay hooked.
-                if (m_HighlightChecked)
+                // Handlers are attached only when m_HighlightChecked is true. Detaching one that
+                // was never attached does nothing, so every button is unhooked and removed.
+                if (this.Items != null)
                 {
                     WmuxCommonCS.CRadioButton radioButton;
                     foreach (ListViewItem item in this.Items)

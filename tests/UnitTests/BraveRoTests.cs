@@ -128,6 +128,24 @@ namespace UnitTests
             }
         }
 
+        [Fact]
+        public void RadioListWithoutHighlightingLosesItsButtonsWhenCleared()
+        {
+            using (var form = new Form())
+            {
+                var list = new CListViewRadio { HighlightChecked = false };
+                form.Controls.Add(list);
+                list.Columns.Add("Band");
+                list.Items.Add("5.8 GHz");
+                list.Items.Add("4.9 GHz");
+                Assert.True(list.AddRadioButtons());
+                Assert.Equal(2, list.Controls.OfType<CRadioButton>().Count());
+
+                list.clearListview(true);
+                Assert.Empty(list.Controls.OfType<CRadioButton>());
+            }
+        }
+
         /// <summary>The 012 adapter pointed at the unit, after the detection read a login starts with.</summary>
         private CBLCommunicationAdapter Connect()
         {
