@@ -23,6 +23,7 @@ namespace BraveRo
                 {
                     m_FileStream.Close();
                     m_FileStream.Dispose();
+                    m_FileStream = null;
                 }
 
                 m_bLogToFile = false;

@@ -146,6 +146,25 @@ namespace UnitTests
             }
         }
 
+        [Fact]
+        public void OutputFileWrittenAfterItIsClosedReportsFalse()
+        {
+            string path = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") + ".txt");
+            var output = new COutput();
+            try
+            {
+                output.OpenFile(path, "Traps");
+                Assert.True(output.WriteToFile("Trunk 1 is down"));
+                output.CloseFile();
+                Assert.False(output.WriteToFile("Trunk 2 is down"));
+            }
+            finally
+            {
+                output.Dispose();
+                File.Delete(path);
+            }
+        }
+
         /// <summary>The 012 adapter pointed at the unit, after the detection read a login starts with.</summary>
         private CBLCommunicationAdapter Connect()
         {
