@@ -90,7 +90,6 @@ namespace BraveRo.Components.TrapViewer
             m_worker = new BackgroundWorker();
             m_worker.DoWork += OpenSNMPServiceCatcher;
             m_worker.RunWorkerCompleted += OpenDartSNMPCatcher;
-            m_worker.RunWorkerAsync();
             
             m_LoggerOutput = new COutput();
             m_gridColumnMapper = new GridColumnMapper<TrapDataObj>();
@@ -116,6 +115,7 @@ namespace BraveRo.Components.TrapViewer
                                                                                                                                                                    }
                                                                                                                                                                    var res = new TrapDataObj[s];
                                                                                                                                                                    int j = n*s;
+                                                                                                                                                                   lock (m_trapsBuffer)
                                                                                                                                                                    for (int i = 0;
                                                                                                                                                                         j < (n + 1)*s &&
                                                                                                                                                                         j < m_trapsBuffer.Count;
@@ -174,6 +174,8 @@ namespace BraveRo.Components.TrapViewer
             m_imgList.TransparentColor = Color.Magenta;
             m_imgList.Images.Add(GetArrowBitmap(ArrowType.Ascending));
             m_imgList.Images.Add (GetArrowBitmap(ArrowType.Descending));
+
+            m_worker.RunWorkerAsync();
 
         }
         protected override void Dispose(bool disposing)
@@ -293,8 +295,11 @@ namespace BraveRo.Components.TrapViewer
                 result = MessageBox.Show(WmuxCommonCS.GlobalConsts.WmuxAskClearLog, WmuxCommonCS.GlobalConsts.SeltaVelName, MessageBoxButtons.YesNo, MessageBoxIcon.Question);
                 if (result == System.Windows.Forms.DialogResult.Yes)
                 {
-                    m_trapsBuffer.Clear();
-                    m_pointersToDataRows.Clear();
+                    lock (m_trapsBuffer)
+                    {
+                        m_trapsBuffer.Clear();
+                        m_pointersToDataRows.Clear();
+                    }
                     // The catcher counter is set from the grid row count before the timer shrinks
                     // the grid, so it receives the count shown before the clear, not zero.
                     m_oTrapCatcher.Counter = dataGridView1.Rows.Count;
@@ -329,6 +334,7 @@ namespace BraveRo.Components.TrapViewer
               
                 sb.Append("\r\n");
              
+                lock (m_trapsBuffer)
                 foreach (TrapDataObj dataObj in m_trapsBuffer)
                 {
                     if (IsCancelled(false))
@@ -385,6 +391,7 @@ namespace BraveRo.Components.TrapViewer
                         writer.WriteLine(sb.ToString());
                         sb.Remove(0, sb.Length);
                         //Write lines by order
+                        lock (m_trapsBuffer)
                         foreach (TrapDataObj dataObj in m_trapsBuffer)
                         {
                             sb.Remove(0, sb.Length);
@@ -520,8 +527,8 @@ namespace BraveRo.Components.TrapViewer
                 CommonDialog.OverwritePrompt = true;
                 m_lNumOfLogFiles = 0;
                 //Dependency change from 1024x768x32bit only to all resolutions
-                double height = (double)(Screen.PrimaryScreen.Bounds.Height / 768);
-                double width = (double)(Screen.PrimaryScreen.Bounds.Width / 1024);
+                double height = (double)Screen.PrimaryScreen.Bounds.Height / 768;
+                double width = (double)Screen.PrimaryScreen.Bounds.Width / 1024;
 
                 Width = (int)(Width * width);
                 Height = (int)(Height * height);
@@ -542,6 +549,7 @@ namespace BraveRo.Components.TrapViewer
             // The column index is cast straight to ColumnIndex. This relies on the designer column
             // order matching the enum and the mapper indices 0..4.
             m_sortedColumnIndex = (ColumnIndex)e.ColumnIndex;
+            lock (m_trapsBuffer)
             switch (m_sortedColumnIndex)
             {
 
@@ -798,6 +806,7 @@ namespace BraveRo.Components.TrapViewer
             // has been re-sorted by a header click, so the oldest trap is the one removed, not
             // whatever sits first in the sorted list. With LINES_TO_REMOVE = 1 and MAX_LINES =
             // 5000, the 5001st trap evicts exactly trap 1.
+            lock (m_trapsBuffer)
             while (m_trapsBuffer.Count >= MAX_LINES)
             {
                 TrapDataObj[] pointers = m_pointersToDataRows.GetFirstN(LINES_TO_REMOVE);
@@ -825,6 +834,7 @@ namespace BraveRo.Components.TrapViewer
                 // digits, for example 42 becomes "000042", and wider numbers print in full.
                 Counter++;
 
+                lock (m_trapsBuffer)
                 {
                     var dataObj = new TrapDataObj
                                       {
