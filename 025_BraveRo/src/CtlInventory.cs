@@ -706,9 +706,12 @@ namespace BraveRo
                 if (Link.LocalSiteReflector.IDUObj != null)
         {
                     localNetworkConfigProductVersion = Link.LocalSiteReflector.IDUObj.IDUHWRevision;
-                    remoteNetworkConfigProductVersion = Link.RemoteSiteReflector.IDUObj.IDUHWRevision;
                     localNetworkConfigSoftwareVersion = Link.LocalSiteReflector.IDUObj.IDUSWRevision;
-                    remoteNetworkConfigSoftwareVersion = Link.RemoteSiteReflector.IDUObj.IDUSWRevision;
+                    if (Link.RemoteSiteReflector.IDUObj != null)
+                    {
+                        remoteNetworkConfigProductVersion = Link.RemoteSiteReflector.IDUObj.IDUHWRevision;
+                        remoteNetworkConfigSoftwareVersion = Link.RemoteSiteReflector.IDUObj.IDUSWRevision;
+                    }
                 }
 
                 if (localNetworkConfigProductVersion.Equals(String.Empty) || localNetworkConfigProductVersion.Equals(GlobalConsts.WmuxUnknown))
@@ -1093,6 +1096,8 @@ namespace BraveRo
                     }
                 }
 
+                }
+
                     // refresh SFP
                     if (RefreshSfpData())
                     {
@@ -1117,7 +1122,6 @@ namespace BraveRo
                             FontAndSizeTreatment();
                         }
                     }
-                }
                     // The result reports success, not change. It is true whether or not any value
                     // differed, and false only when the objects are missing or an exception was
                     // logged.
