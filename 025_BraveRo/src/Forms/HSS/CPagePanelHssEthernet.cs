@@ -132,7 +132,7 @@ namespace BraveRo.Forms.HSS
                         ok &= objReflector.setObjData();
                     }
                 }
-                else if (!hssEthConfigData.IsVlanEnabled && Link.MasterSiteReflector.HSSState.HssVlanId > 2 && Link.MasterSiteReflector.HSSState.HssVlanPriority > 0)
+                else if (!hssEthConfigData.IsVlanEnabled && Link.MasterSiteReflector.HSSState.HssVlanId > 2)
                 {
                     objReflector.SetHssEthernetVlan(hssEthConfigData.VlanDisabledValue);
                     ok &= objReflector.setObjData();
