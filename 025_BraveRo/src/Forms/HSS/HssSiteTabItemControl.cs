@@ -110,7 +110,7 @@ namespace BraveRo.Forms.HSS
                 // While the link manager reports the link as available, operating-state edits
                 // never count as changes. In that case SetHSSConfigurability disables the states
                 // panel and points the operator to the wizard instead.
-                if (Link.LinkManager.LinkAvailable)
+                if (Link.LinkManager != null && Link.LinkManager.LinkAvailable)
                     result = false;
                 else
                 {
@@ -318,7 +318,7 @@ namespace BraveRo.Forms.HSS
             }
             if (setRfpIsDirty)
             {
-                resetResult =  SetHssRfp(pulsePatern);
+                resetResult &=  SetHssRfp(pulsePatern);
             }
             return resetResult;
         }
@@ -729,7 +729,7 @@ namespace BraveRo.Forms.HSS
                         configDataResult &= localSiteReflector.setObjData();
                     }
                 }
-                else if (!hssEthConfigData.IsVlanEnabled && localSiteReflector.HSSState.HssVlanId > 0 && localSiteReflector.HSSState.HssVlanPriority > 0)
+                else if (!hssEthConfigData.IsVlanEnabled && (localSiteReflector.HSSState.HssVlanId > 0 || localSiteReflector.HSSState.HssVlanPriority > 0))
                 {
                     localSiteReflector.SetHssEthernetVlan(hssEthConfigData.VlanDisabledValue);
                     configDataResult &= localSiteReflector.setObjData();
@@ -1067,7 +1067,7 @@ namespace BraveRo.Forms.HSS
                 {
                     // The RFP table is editable only while the link is not available, matching
                     // HSSDirty.
-                    HSSRFPStatus.EnableRFPTable = !Link.LinkManager.LinkAvailable;
+                    HSSRFPStatus.EnableRFPTable = Link.LinkManager == null || !Link.LinkManager.LinkAvailable;
                 }
                 else
                 {
