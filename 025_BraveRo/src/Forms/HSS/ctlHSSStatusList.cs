@@ -1244,8 +1244,8 @@ namespace BraveRo.Forms.HSS
                     case GlobalConsts.eSites.LOCAL_AND_REMOTE_SITE:
                     case GlobalConsts.eSites.LOCAL_SITE:
                         ListViewMakeRow(_operation, LocalHssOpMode);
-                        ListViewMakeRow(SynchStatTextAny, LocalSerialSyncStat);
-                        ListViewMakeRow(SynchPulsesTextAny, LocalSerialPulseStat);
+                        ListViewMakeRow(SynchStatTextLocal, LocalSerialSyncStat);
+                        ListViewMakeRow(SynchPulsesTextLocal, LocalSerialPulseStat);
                         if (HssPtpSupportedLocal)
                         {
                             ListViewMakeRow(_ethernetStatus, LocalEthernetSyncStat);
@@ -1256,8 +1256,8 @@ namespace BraveRo.Forms.HSS
                     case GlobalConsts.eSites.NEITHER_SITE:
                     case GlobalConsts.eSites.REMOTE_SITE:
                         ListViewMakeRow(_operation, HssIndependent);
-                        ListViewMakeRow(SynchStatTextRemote, HssNotSupported);
-                        ListViewMakeRow(SynchPulsesTextRemote, HssNotSupported);
+                        ListViewMakeRow(SynchStatTextLocal, HssNotSupported);
+                        ListViewMakeRow(SynchPulsesTextLocal, HssNotSupported);
                         if (HssPtpSupportedLocal)
                         {
                             ListViewMakeRow(_ethernetStatus, HssNotSupported);
