@@ -333,7 +333,7 @@ namespace BraveRo.Forms.HSS {
 					this.LoadHss2();
 			    }
 
-                if (isHss2Init)
+                if (isHss2Init && GlobalConsts.eHSSOperatingStates.MASTER.Equals(cbxHSSOperStates.SelectedValue))
 				{
 					this.HandleRfpCurrentEnabled();
 				}
@@ -602,7 +602,8 @@ namespace BraveRo.Forms.HSS {
 			        return;
 			    }
 
-                // This is set before the alert prompt. ReturnHssParams may close the form without
+                // This is set before the alert prompt, and ReturnHssParams sets it back to None when
+                // the user rejects the alerts. With nothing changed it closes the form without
                 // setting the dirty flags, so callers should also check IsOperStateDirty and
                 // IsRFPStateDirty.
                 this.DialogResult = DialogResult.OK;
@@ -888,6 +889,10 @@ namespace BraveRo.Forms.HSS {
 
                                 m_desiredRFPState = m_CtlHSSRFPStatus.RFPStatus;
 							}
+						}
+						else
+						{
+							this.DialogResult = DialogResult.None;
 						}
 					}
 				}
