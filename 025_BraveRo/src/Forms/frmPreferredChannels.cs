@@ -50,7 +50,16 @@ namespace BraveRo.Forms
 
         private void FrmPreferedChannelsDeactivateHandler(object sender, EventArgs e)
         {
+            if (!Visible)
+            {
+                RemoveEvents();
+            }
+        }
+
+        protected override void OnFormClosed(FormClosedEventArgs e)
+        {
             RemoveEvents();
+            base.OnFormClosed(e);
         }
 
         private void SiteFailedGetDataHandler(GlobalConsts.eCommunityType communityType, GlobalConsts.eQueryStages queryStage)
@@ -172,6 +181,11 @@ namespace BraveRo.Forms
 
         private void SetPreferedChannels()
         {
+            if (_adminChannels == null)
+            {
+                return;
+            }
+
             List<int> preferedChannels = new List<int>();
 
             // One entry per key, disabled keys included (they are never in the view, so they get
