@@ -507,7 +507,11 @@ namespace BraveRo
         public Color LimitColor
         {
             get { return m_LimitColor; }
-            set { m_LimitColor = value; }
+            set
+            {
+                m_LimitColor = value;
+                m_LimitColorPen = new Pen(m_LimitColor, 1);
+            }
         }
 
         /// <summary>
@@ -624,6 +628,7 @@ namespace BraveRo
             set
             {
                 m_BarBackColor = value;
+                m_BarBackColorBrush = new SolidBrush(m_BarBackColor);
                 Blend();
             }
         }
@@ -831,6 +836,7 @@ namespace BraveRo
                     m_Value = 0;
                     m_BadResults = true;
                 }
+                return !m_BadResults;
             }
             catch (Exception ex)
             {
@@ -868,6 +874,7 @@ namespace BraveRo
             {
                 Graphics graphics = CreateGraphics();
                 float m_ColorWidth = graphics.MeasureString(CaptionColor, Label1.Font).Width;
+                graphics.Dispose();
                 // m_SpaceWidth 0 makes this infinite, so the conversion throws and null is
                 // returned. A caption wider than its share gives a negative count, and the padding
                 // calls then add nothing.
