@@ -50,6 +50,7 @@ namespace BraveRo
             }
 
             AddEvents();
+            this.FormClosed += (sender, e) => RemoveEvents();
 
             // Asks for the spectrum analysis data; the reply comes back through DataUpdated or
             // FailedGetData, so AddEvents must run first.
@@ -142,6 +143,12 @@ namespace BraveRo
         //----------------------------------------------------------------
         private void SiteFailedGetData(GlobalConsts.eCommunityType communityType, GlobalConsts.eQueryStages queryStage)
         {
+            if (this.InvokeRequired)
+            {
+                this.BeginInvoke((MethodInvoker)delegate { SiteFailedGetData(communityType, queryStage); });
+                return;
+            }
+
             if (queryStage == GlobalConsts.eQueryStages.SPECTRUM_ANALYSIS)
             {
                 RemoveEvents();
