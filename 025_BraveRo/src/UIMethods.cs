@@ -912,9 +912,9 @@ namespace BraveRo
         {
             char[] charSet = m_keysCombination.ToCharArray();
             // Only the length and membership are compared, so key order does not matter; every key
-            // is kept once (see the key-down handler), so eight distinct keys held down together
-            // in any order match the eight-letter combination.
-            if (m_keysCombination.Length != m_pressedKeys.Length)
+            // is kept once (see the key-down handler), so all distinct keys of the combination
+            // held down together in any order match it.
+            if (m_keysCombination.Distinct().Count() != m_pressedKeys.Length)
             {
                 return false;
             }
