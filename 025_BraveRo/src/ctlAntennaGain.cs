@@ -246,12 +246,12 @@ namespace BraveRo
 
 		public int MaxEIRPValue
 		{
-			get { return System.Convert.ToInt32(nmMaxEIRP.Text); }
+			get { return nmMaxEIRP.Text == GlobalConsts.LanmeraNA ? 0 : System.Convert.ToInt32(nmMaxEIRP.Text); }
 		}
 
 		public int EIRPValue
 		{
-			get { return System.Convert.ToInt32(nmEIRP.Text); }
+			get { return System.Convert.ToInt32(System.Convert.ToDouble(nmEIRP.Text)); }
 		}
 
 		public bool IsAntennaGainAccepted
