@@ -58,6 +58,7 @@ namespace BraveRo
         private CRadioButton rbtnIntegrated;
         private CRadioButton rbtnExternal;
         private System.Windows.Forms.Panel pnlEmbeddedAntenna;
+        private bool m_rssBalanceCollapsed;
         #endregion Private Members
 
         #region Constructor
@@ -123,14 +124,19 @@ namespace BraveRo
             try
             {
                 // An empty note hides the icon and text, halves grAntennaType and moves every
-                // control below it up by that amount. Each call made with empty text halves the
-                // group and shifts the controls again.
+                // control below it up by that amount. The group is halved and the controls are
+                // shifted only once.
                 if (lblRSSBalance.Text == String.Empty)
                 {
 
                     int height = this.grAntennaType.Height / 2;
                     lblRSSBalanceIcon.Visible = false;
                     lblRSSBalance.Visible = false;
+                    if (m_rssBalanceCollapsed)
+                    {
+                        return;
+                    }
+                    m_rssBalanceCollapsed = true;
                     this.grAntennaType.Height = height;
                     this.grTxPower.Top = this.grTxPower.Top - height;
                     this.grAntennaParams.Top = this.grAntennaParams.Top - height;
