@@ -521,6 +521,7 @@ namespace BraveRo
                                 ((CODUReflectionObj)m_ODUReflectionObj).intersectCBWArrays(Link.LocalSiteReflector.AvailableChannelBandwidths,
                                                                                           Link.RemoteSiteReflector.AvailableChannelBandwidths);
 
+                m_isCbw40displayed = false;
                 if (CCBWItemWrapper.IfContainsCbw(40, m_CBWArray))
                 {
                     m_isCbw40displayed = true;
@@ -776,6 +777,7 @@ namespace BraveRo
                 rfpWidth = (int)(gra.MeasureString(HSS_RFP_HEADER, m_lwHSSRFPTable.Font).Width * 2); //* 2 is for leaving a margin
 
                 ClearListView(m_lwHSSRFPTable);
+                ClearListView(m_lwHSSRFPChannels);
 
                 // This must run before BuildHssRfpList, which reads m_CBWArray and
                 // m_isCbw40displayed, both set here.
