@@ -305,6 +305,7 @@ namespace BraveRo
                     _actionComboList[portIndex].Tag = portIndex;
                     UpdateComboState(_actionComboList[portIndex], portIndex);
                 }
+                dataView.Rows.Clear();
                 //Loads VLAN Rows One by One 
                 string strFalse = false.ToString();
                 foreach (IPortMembership port in _membershipConfig.MembershipPorts)

@@ -165,6 +165,23 @@ namespace UnitTests
             }
         }
 
+        [Fact]
+        public void VlanMembershipShowsEachVlanOnceWhenLoadedAgain()
+        {
+            var config = new WmuxBusinessLogic.CVlanMembershipConfig();
+            config.FillVlanIds("00A064"); // VLANs 10 and 100
+            using (var membership = new ctlVlanMembershipConfig())
+            {
+                // A new device message loads the same configuration again.
+                membership.UpdateInternalData(config);
+                membership.UpdateInternalData(config);
+
+                var grid = (DataGridView)membership.Controls.Find("dataView", true).Single();
+                Assert.Equal(new[] { "10", "100" }, grid.Rows.Cast<DataGridViewRow>().Select(row => (string)row.Cells[0].Value));
+                Assert.False(membership.IsVlanDirty());
+            }
+        }
+
         /// <summary>The 012 adapter pointed at the unit, after the detection read a login starts with.</summary>
         private CBLCommunicationAdapter Connect()
         {
