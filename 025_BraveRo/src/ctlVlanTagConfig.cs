@@ -552,6 +552,8 @@ namespace BraveRo
                                 m_IngressVLANIdSFP, m_IngressVLANPrioritySFP, m_dataContext.SFP);
 
                 // upadte Provided VlanId
+                m_providerId.DataBindings.Clear();
+                m_providerPriority.DataBindings.Clear();
                 m_providerId.DataBindings.Add("Text", m_dataContext.WAN, "VlanID");
                 m_providerPriority.DataBindings.Add("Text", m_dataContext.WAN, "VLANPriority");
 
@@ -1173,6 +1175,10 @@ namespace BraveRo
 
                 // Ingress ID and priority are bound to the port data. The ingress handlers then
                 // overwrite Text when tagged and blank it otherwise.
+                p_inVLANId.DataBindings.Clear();
+                p_inVLANPriority.DataBindings.Clear();
+                p_ingressMode.DataBindings.Clear();
+                p_egressMode.DataBindings.Clear();
                 p_inVLANId.DataBindings.Add("Text", p_portData, "VlanID");
                 p_inVLANPriority.DataBindings.Add("Text", p_portData, "VLANPriority");
 
