@@ -826,6 +826,7 @@ namespace BraveRo
                 }
                 else
                 {
+                    string localBandId = null;
                     // When both ends support frequency band IDs, the same frequency may have a
                     // different product ID on each side, so each side's own ID is looked up by
                     // frequency.
@@ -846,7 +847,7 @@ namespace BraveRo
                         {
                             if (localProdFreqId.Equals(bandObj.FreqId))
                             {
-                                Link.LocalSiteReflector.SwitchSubBand = bandObj.Id;
+                                localBandId = bandObj.Id;
                                 // idFound stays true only if the remote lookup already succeeded;
                                 // a failed local lookup alone does not clear it.
                                 idFound = idFound && true;
@@ -862,14 +863,19 @@ namespace BraveRo
                     else
                     {
                         Link.RemoteSiteReflector.SwitchSubBand = ((BLConsts.SComboInfo)lstComboInfo.Items[l_selectedBand].Tag).Id;
-                        Link.LocalSiteReflector.SwitchSubBand = ((BLConsts.SComboInfo)lstComboInfo.Items[l_selectedBand].Tag).Id;
+                        localBandId = ((BLConsts.SComboInfo)lstComboInfo.Items[l_selectedBand].Tag).Id;
                     }
 
-                    // The remote end is written first; the local write is skipped if the remote
-                    // write fails, because the single & on a false left side still evaluates but
-                    // the result is false either way.
+                    // The remote end is written first; the local band is queued and written only
+                    // if the remote write succeeds, because && does not evaluate its right side
+                    // when the left is false. Queued earlier, it would stay in the local site's
+                    // queue and go out with the next local write.
                     remoteResult = Link.RemoteSiteReflector.setObjData();
-                    localResult = (remoteResult & Link.LocalSiteReflector.setObjData());
+                    if (remoteResult && localBandId != null)
+                    {
+                        Link.LocalSiteReflector.SwitchSubBand = localBandId;
+                    }
+                    localResult = (remoteResult && Link.LocalSiteReflector.setObjData());
 
                     if ((localResult) && (remoteResult))
                     {
