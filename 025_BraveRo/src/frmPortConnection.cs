@@ -105,6 +105,8 @@ namespace BraveRo
                 // marshalling, so SetConnectionValues sees it.
                 if (InvokeRequired)
                     BeginInvoke(new MethodInvoker(SetConnectionValues));
+                else
+                    SetConnectionValues();
             }
         }
 
@@ -153,7 +155,10 @@ namespace BraveRo
             if (queryStage == GlobalConsts.eQueryStages.QUERY_COMPLETE)
             {
                 RemoveEvents();
-                Close();
+                if (InvokeRequired)
+                    BeginInvoke(new MethodInvoker(Close));
+                else
+                    Close();
             }
         }
 
