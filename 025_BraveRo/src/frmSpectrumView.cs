@@ -863,11 +863,14 @@ namespace BraveRo
 
             foreach (GraphPane myPanech in zedGraphControl1.MasterPane.PaneList)
             {
+                // The DFS items exist only in standard-resolution panes, so high-resolution panes
+                // are skipped.
+                if (m_isHighResolution)
+                {
+                    break;
+                }
                 if (menuItem.Checked)
                 {                    
-                    // The DFS items exist only in standard-resolution panes. On high-resolution
-                    // panes, IndexOfTag returns -1 and this indexer throws; the DFS menu is not
-                    // disabled for high resolution.
                     myPanech.CurveList[myPanech.CurveList.IndexOfTag(eBars.eDfsAvailable.ToString())].IsVisible = true;
                     myPanech.CurveList[myPanech.CurveList.IndexOfTag(eBars.eRadarBar.ToString())].IsVisible = true;
                 }
@@ -877,8 +880,11 @@ namespace BraveRo
                     myPanech.CurveList[myPanech.CurveList.IndexOfTag(eBars.eRadarBar.ToString())].IsVisible = false;
                 }
             }
-            m_masterPane.PaneList[0].CurveList[m_masterPane.PaneList[0].CurveList.IndexOfTag(eBars.eDfsAvailable.ToString())].Label.IsVisible = menuItem.Checked;
-            m_masterPane.PaneList[0].CurveList[m_masterPane.PaneList[0].CurveList.IndexOfTag(eBars.eRadarBar.ToString())].Label.IsVisible = menuItem.Checked;
+            if (m_isHighResolution == false)
+            {
+                m_masterPane.PaneList[0].CurveList[m_masterPane.PaneList[0].CurveList.IndexOfTag(eBars.eDfsAvailable.ToString())].Label.IsVisible = menuItem.Checked;
+                m_masterPane.PaneList[0].CurveList[m_masterPane.PaneList[0].CurveList.IndexOfTag(eBars.eRadarBar.ToString())].Label.IsVisible = menuItem.Checked;
+            }
 
             SetSize();
             zedGraphControl1.Refresh();
