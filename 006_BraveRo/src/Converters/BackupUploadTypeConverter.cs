@@ -7,8 +7,8 @@ namespace BraveRo.Converters
 {
     /// <summary>
     /// For option buttons: the parameter "bulk" or "checkpoint" names the option. Convert is true
-    /// only when value equals that option. ConvertBack maps true to that option, and everything
-    /// else to Undefind.
+    /// only when value equals that option. ConvertBack maps true to that option, false (the button
+    /// unchecked because another option was chosen) to nothing, and bad values to Undefind.
     /// </summary>
     public class BackupUploadTypeConverter : IValueConverter
     {
@@ -53,7 +53,7 @@ namespace BraveRo.Converters
                         return GlobalConsts.BulkUploadTypes.Undefind;
                 }
             }
-            return GlobalConsts.BulkUploadTypes.Undefind;
+            return Binding.DoNothing;
         }
     }
 }
