@@ -61,7 +61,7 @@ namespace WmuxDALImpl.Helpers
                         DateTime time;
                         // The return value is ignored: on a parse failure time stays default and
                         // GpsTime becomes "00:00:00".
-                        DateTime.TryParseExact(strArr[0], @"HHmmss", null, DateTimeStyles.AssumeUniversal, out time);
+                        DateTime.TryParseExact(strArr[0], @"HHmmss", null, DateTimeStyles.AssumeUniversal | DateTimeStyles.AdjustToUniversal, out time);
 
                         geoInformation.GpsTime = time.TimeOfDay.ToString();
                     }
