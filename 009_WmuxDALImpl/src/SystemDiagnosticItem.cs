@@ -127,10 +127,7 @@ namespace WmuxDALImpl
                    foreach (SystemInfo.DiskCollection.LogicalDriveInfo LogicalDriveInfo in SysInfoStructure.DiskColl)
                    {
                        OutText.Append(DT).Append(LogicalDriveInfo.Name.ToString()).Append(": ").Append(NL);
-                       // Free space uses the "x" format, so it appears in hexadecimal, while size
-                       // uses "d" and appears in decimal. For example, 255 free bytes shows as
-                       // "ff".
-                       OutText.Append(DT).Append(T).Append(WmuxResources.frmInventoryMsg_FreeSpace + ": ").Append(LogicalDriveInfo.FreeSpace.ToString("x")).Append(NL);
+                       OutText.Append(DT).Append(T).Append(WmuxResources.frmInventoryMsg_FreeSpace + ": ").Append(LogicalDriveInfo.FreeSpace.ToString("d")).Append(NL);
                        OutText.Append(DT).Append(T).Append(WmuxResources.frmInventoryMsg_Size + ": ").Append(LogicalDriveInfo.Size.ToString("d")).Append(NL);
                    }
                }
