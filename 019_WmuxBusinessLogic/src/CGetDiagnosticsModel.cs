@@ -1608,6 +1608,11 @@ namespace WmuxBusinessLogic
                 // table.
                 if (e.MessageData == null)
                 {
+                    if (m_synchObject.InvokeRequired)
+                    {
+                        m_synchObject.BeginInvoke(new EventHandler<ResponseTableEventArgs<Dictionary<int, SNMPVariables>>>(TableAsynchResponse), new object[] { sender, e });
+                        return;
+                    }
                     m_controller.ResponseData(null, (int)CDataStep.eAA, false);
                     this.RemoveAAEvents();
                     return;
@@ -1902,6 +1907,11 @@ namespace WmuxBusinessLogic
         {
             try
             {
+                if (this.m_synchObject != null && m_synchObject.InvokeRequired)
+                {
+                    this.m_synchObject.BeginInvoke(new Action<GlobalConsts.eCommunityType, GlobalConsts.eQueryStages>(this.SiteReflector_FailedGetData), new object[] { p_communityType, p_queryStage });
+                    return;
+                }
                 switch (p_queryStage)
                 {
                     case WmuxCommonCS.GlobalConsts.eQueryStages.eGetHistoryEvents:
