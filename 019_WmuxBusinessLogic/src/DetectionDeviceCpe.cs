@@ -49,6 +49,7 @@ namespace WmuxBusinessLogic
             catch (Exception ex)
             {
                 ErrorLogger.addToLog(ex.StackTrace, ex.Message);
+                DetectionComplited();
             }
         }
 
