@@ -88,14 +88,14 @@ namespace BraveRo
         }
 
         /// <summary>
-        /// Raises the Deactivate event.
+        /// Raises the FormClosed event.
         /// </summary>
-        /// <param name="e">An EventArgs that contains the event data.</param>
-        protected override void OnDeactivate(EventArgs e)
+        /// <param name="e">A FormClosedEventArgs that contains the event data.</param>
+        protected override void OnFormClosed(FormClosedEventArgs e)
         {
-            // Unsubscribes on every deactivation, and only the constructor subscribes.
+            // Unsubscribes once the dialog is closed, and only the constructor subscribes.
             RemoveEvents();
-            base.OnDeactivate(e);
+            base.OnFormClosed(e);
         }
 
         #region handlers
@@ -106,6 +106,12 @@ namespace BraveRo
         /// </summary>
         private void SiteFailedGetDataHandler(GlobalConsts.eCommunityType community, GlobalConsts.eQueryStages queryStage)
         {
+            if (InvokeRequired)
+            {
+                BeginInvoke(new Action<GlobalConsts.eCommunityType, GlobalConsts.eQueryStages>(SiteFailedGetDataHandler), community, queryStage);
+                return;
+            }
+
             switch (queryStage)
             {
                 case GlobalConsts.eQueryStages.GettPortStateConfig:
