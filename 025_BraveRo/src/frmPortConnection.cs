@@ -41,6 +41,7 @@ namespace BraveRo
 
             InitializeComponent();
             AddEvents();
+            FormClosed += (sender, e) => RemoveEvents();
             // The query is raised only after AddEvents so that the completion event is not missed.
             Link.LinkManager.RaiseBLInterrupt(GlobalConsts.eBLInterruptTypes.PORT_CONNECTION_QUERY, null, communityType);
         }
