@@ -62,6 +62,7 @@ namespace BraveRo
             // Handlers are attached before the request is raised, so a reply cannot arrive
             // unobserved.
             AddEvents();
+            FormClosed += (sender, e) => RemoveEvents();
             SendDataRequest();
 
             _filterTextList = new List<NumericalTextBox>
@@ -85,6 +86,12 @@ namespace BraveRo
             // Only a failure of the configuration-and-status query closes the dialog; failures at
             // other stages are ignored.
             if (queryStage != GlobalConsts.eQueryStages.OduConfigurationAndStatus) { return; }
+
+            if (InvokeRequired)
+            {
+                BeginInvoke(new Action<GlobalConsts.eCommunityType, GlobalConsts.eQueryStages>(SiteFailedGetDataHandler), community, queryStage);
+                return;
+            }
 
             MessageBox.Show(GlobalResource.frmCnfgMilRTMsg_LoadFailed, Text, MessageBoxButtons.OK);
 
