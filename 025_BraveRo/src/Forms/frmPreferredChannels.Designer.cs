@@ -121,7 +121,6 @@ namespace BraveRo.Forms
             this.StartPosition = System.Windows.Forms.FormStartPosition.CenterParent;
             this.Tag = "frmPreferredChannelsTitle";
             this.Text = "Preferred Channels";
-            this.Deactivate += new System.EventHandler(this.FrmPreferedChannelsDeactivateHandler);
             this.Load += new System.EventHandler(this.frmPreferedChannelsLoadHandler);
             this.ResumeLayout(false);
 

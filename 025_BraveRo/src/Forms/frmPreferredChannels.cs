@@ -48,14 +48,6 @@ namespace BraveRo.Forms
             RiseBlInterrupt();
         }
 
-        private void FrmPreferedChannelsDeactivateHandler(object sender, EventArgs e)
-        {
-            if (!Visible)
-            {
-                RemoveEvents();
-            }
-        }
-
         protected override void OnFormClosed(FormClosedEventArgs e)
         {
             RemoveEvents();
