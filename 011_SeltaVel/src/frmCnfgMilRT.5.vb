@@ -639,8 +639,8 @@ Partial Public Class frmCnfgMilRT
                 If p_value IsNot Nothing Then
                     If GlobalMethods.IsNumeric(p_value) Then
                         ' Decimal.Parse is reached only after the IsNumeric check. The box is set
-                        ' only when the value is between its current value and its Maximum.
-                        If Decimal.Parse(p_value) >= udSpecific.Value AndAlso Decimal.Parse(p_value) <= udSpecific.Maximum Then
+                        ' only when the value is between its Minimum and its Maximum.
+                        If Decimal.Parse(p_value) >= udSpecific.Minimum AndAlso Decimal.Parse(p_value) <= udSpecific.Maximum Then
                             udSpecific.Value = Decimal.Parse(p_value)
                         End If
                     End If

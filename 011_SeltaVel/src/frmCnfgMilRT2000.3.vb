@@ -816,8 +816,8 @@ Partial Public Class frmCnfgMilRT2000
             If isSpecificInstallationChannelVisible() Then
                 cbxChannel_NotFounded(p_value)
                 ' The new value is applied only if the text is numeric and lies between the
-                ' current value and the maximum. Otherwise udSpecific keeps its value.
-                If ((Not p_value Is Nothing) AndAlso (GlobalMethods.IsNumeric(p_value)) AndAlso (Decimal.Parse(p_value) >= udSpecific.Value) AndAlso (Decimal.Parse(p_value) <= udSpecific.Maximum)) Then
+                ' minimum and the maximum. Otherwise udSpecific keeps its value.
+                If ((Not p_value Is Nothing) AndAlso (GlobalMethods.IsNumeric(p_value)) AndAlso (Decimal.Parse(p_value) >= udSpecific.Minimum) AndAlso (Decimal.Parse(p_value) <= udSpecific.Maximum)) Then
                     udSpecific.Value = Decimal.Parse(p_value)
                 End If
             End If
