@@ -352,7 +352,7 @@ Partial Public Class frmCnfgMilRT
                             freq = p_frequencies.GetValue(i)
                             ' Remove the frequency if it is disabled in the frequency list
                             If Not freq Is Nothing AndAlso Not freq.Equals("") AndAlso GlobalMethods.IsNumeric(freq) Then
-                                If Link.FrequencyManager.isChannelEnabled(freq, eCommunityType.LOCAL_COMMUNITY) Then
+                                If Link.FrequencyManager.isChannelEnabled(freq, m_community) Then
                                     resultFrequencies.SetValue(freq, newIndex)
                                     newIndex = newIndex + 1
                                 End If
