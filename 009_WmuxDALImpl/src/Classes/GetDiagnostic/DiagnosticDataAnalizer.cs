@@ -207,33 +207,31 @@ namespace WmuxDALImpl.Classes.GetDiagnostic
                 AddLine("Mobility settings:", "", dataStr);
                 AddLine("\tType:", new MobilityTypeConverter().Convert(device.MobilityTypeInCpe, null, null, null), dataStr);
                 AddLine("\tLevel:", device.MobilityLevelInCpe.ToString(), dataStr);
-                // This test uses MobilityType, while the lines above print MobilityTypeInCpe.
-                // Returning here ends the whole method, so the realignment and IGMP sections below
-                // are also left out of the report.
-                if (!GlobalMethods.IsFixedHsu(device.MobilityType))
+                // The RSS threshold and channel list are written only for units that are not
+                // fixed, as in the remote method; the sections below follow in every case.
+                if (!GlobalMethods.IsFixedHsu(device.MobilityTypeInCpe))
                 {
-                    return dataStr.ToString();
-                }
-                // The Mobility page entry has to implement IRss, or this cast throws.
-                IRss mobilityRssCpe = (IRss)siteData[BLConsts.eConfigPages.Mobility];
-                AddLine("\tRss Threshold [dBm]:", mobilityRssCpe.RssMobilityThresholdCpe.ToString(), dataStr);
-                // The per-channel list is written only for Normal mobility on products without
-                // high resolution. It relies on a Channels page being present, because this lookup
-                // does not check for the key first.
-                if (device.MobilityTypeInCpe == BLConsts.MobilityTypes.Normal && !device.Product.IsHighResolution)
-                {
-                    IChannelManagerCommon chanelManager = (IChannelManagerCommon)siteData[BLConsts.eConfigPages.Channels];
-                    if (chanelManager.ChannelsList != null)
+                    // The Mobility page entry has to implement IRss, or this cast throws.
+                    IRss mobilityRssCpe = (IRss)siteData[BLConsts.eConfigPages.Mobility];
+                    AddLine("\tRss Threshold [dBm]:", mobilityRssCpe.RssMobilityThresholdCpe.ToString(), dataStr);
+                    // The per-channel list is written only for Normal mobility on products without
+                    // high resolution. It relies on a Channels page being present, because this lookup
+                    // does not check for the key first.
+                    if (device.MobilityTypeInCpe == BLConsts.MobilityTypes.Normal && !device.Product.IsHighResolution)
                     {
-                        // Each channel is cloned before it is listed, so formatting the report
-                        // reads copies instead of the manager's live list.
-                        List<IChannel> scannedChannels = chanelManager.ChannelsList.Select(a => ((IClonable<IChannel>)a).Clone()).ToList();
-                        AddLine("\tSelected channels:", "", dataStr);
-                        scannedChannels.ForEach(a =>
+                        IChannelManagerCommon chanelManager = (IChannelManagerCommon)siteData[BLConsts.eConfigPages.Channels];
+                        if (chanelManager.ChannelsList != null)
                         {
+                            // Each channel is cloned before it is listed, so formatting the report
+                            // reads copies instead of the manager's live list.
+                            List<IChannel> scannedChannels = chanelManager.ChannelsList.Select(a => ((IClonable<IChannel>)a).Clone()).ToList();
+                            AddLine("\tSelected channels:", "", dataStr);
+                            scannedChannels.ForEach(a =>
+                            {
 
-                            AddLine("\t\t" + a.Value, a.IsAllowable ? ENABLED : DISABLED, dataStr);
-                        });
+                                AddLine("\t\t" + a.Value, a.IsAllowable ? ENABLED : DISABLED, dataStr);
+                            });
+                        }
                     }
                 }
             }
