@@ -242,10 +242,10 @@ namespace WmuxDALImpl.Classes.GetDiagnostic
                 AddLine("\tAutomatic Realignment on startup is ", antenna.IsReAlignmentOnStartupEnabled ? ENABLED : DISABLED, dataStr);
             }
 
-            // IGMP support is read from the base station of the current sector through the IoC
-            // container, not from this device. The multicast group number is printed only when the
-            // base station supports it.
-            if (((ISupportMp)CaliBurn.IoC.Get<IDataAccess>().Sector.Bts.Support).IgmpSupported)
+            // IGMP support is read from the base station at the other end of the direct link, not
+            // from this device (a direct login has no sector). The multicast group number is
+            // printed only when the base station supports it.
+            if (device.SupportBts.IgmpSupported)
             {
                 AddLine("IGMP:", "", dataStr);
                 AddLine("\tMulticast group:", string.Format("\t{0}", device.MgNumber), dataStr);
