@@ -185,8 +185,12 @@ namespace WmuxDALImpl.Classes.Helpers
                 {
                     firstStorageKeyValue = _bts.IpParams.IPAddress;
                 }
-                // Throws KeyNotFoundException when no storage entry exists for either BTS serial
-                // or IP.
+                // No entry for either BTS serial or IP yet (the BTS's own location makes it):
+                // the storage is left unchanged.
+                if (!m_settings.GeoInformationDataStorage.ContainsKey(firstStorageKeyValue))
+                {
+                    return;
+                }
                 if (m_settings.GeoInformationDataStorage[firstStorageKeyValue].Any(item => cpeStorageKey.IsKeyTheSame(item.Key)))
                 {
                     KeyValuePair<GeoInformationStorageKey, IGeoInformation> memberDataStorageItem = m_settings.GeoInformationDataStorage[firstStorageKeyValue].First(item => cpeStorageKey.IsKeyTheSame(item.Key));
