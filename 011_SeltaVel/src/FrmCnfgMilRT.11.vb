@@ -226,6 +226,9 @@ Partial Public Class frmCnfgMilRT
 
                         If MessageBox.Show(String.Format(GlobalResource.frmCnfgMilRTMsg_IfRestore, fileDetails("release")), GlobalConsts.SeltaVelName, MessageBoxButtons.YesNo, MessageBoxIcon.Question) = Windows.Forms.DialogResult.Yes Then
                             'Restore Command
+                            ' Cleared so that a result left from an earlier backup or restore cannot be shown for
+                            ' this run.
+                            m_BackupRestoreStatus = String.Empty
                             RunBackUpWorker(New String() {"restore", m_ODUReflectionObjRef.IPParamsObj.IPAddress, p_full.ToString()})
 
                             Me.Enabled = False
@@ -313,6 +316,7 @@ Partial Public Class frmCnfgMilRT
                     backupTimeOut = 30
 
 
+                    m_BackupRestoreStatus = String.Empty
                     RunBackUpWorker(New Object() {"backup", backupParams})
 
                     Me.Enabled = False
