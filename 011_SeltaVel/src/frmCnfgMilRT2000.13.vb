@@ -296,6 +296,7 @@ Partial Public Class frmCnfgMilRT2000
                            parameters = params
 
 
+                           m_BackupRestoreStatus = String.Empty
                            RunBackUpWorker(New Object() {"backup", parameters})
 
                            Me.Enabled = False

@@ -16,6 +16,7 @@ Partial Public Class frmCnfgMilRT2000
     Private Sub RestoreData(ByVal p_full As Boolean, ByVal p_restoreMode As BackupRestoreModes, ByVal p_fileName As String)
         Try
             Dim isFull As Boolean = (p_restoreMode = BackupRestoreModes.RestoreFull)
+            m_BackupRestoreStatus = String.Empty
             RunBackUpWorker(New Object() {"restore", m_ODUReflectionObjRef.IPParamsObj.IPAddress, isFull})
 
             Me.Enabled = False
