@@ -353,13 +353,13 @@ Partial Public Class frmCnfgMilRT
                             ethPortsConfig(4).FailureAction)
                     tmpSelectedIndex =
                         Me.cbxFMPortSFP.
-                            FindStringExact(cbxFMPort2.Text)
+                            FindStringExact(cbxFMPortSFP.Text)
                     Me.cbxFMPortSFP.SelectedIndex = tmpSelectedIndex
                     Me.cbxFMPortSFP.Visible = True
                     ' The SFP failure action is always display-only.
                     Me.cbxFMPortSFP.Enabled = False
                     cbxDesiredPortSFP.updateInitialValue(cbxDesiredPortSFP.Text)
-                    cbxFMPortSFP.updateInitialValue(cbxFMPort2.Text)
+                    cbxFMPortSFP.updateInitialValue(cbxFMPortSFP.Text)
                 Else
                     lblOperatingPortSFP.Visible = False
                     Me.cbxDesiredPortSFP.Visible = False
