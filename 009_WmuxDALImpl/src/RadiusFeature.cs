@@ -142,32 +142,30 @@ namespace WmuxDALImpl
                     }
 
                 }
+            }
 
-                // This check sits inside the loop, so the callback fires once per data holder.
-                // With several holders, the commit request and the callback can run more than
-                // once.
-                if (isRestoreNeeded)
+            // After all data holders: the commit request and the callback run once.
+            if (isRestoreNeeded)
+            {
+                // The attribute writes above are sent as one update here, and the result is
+                // reported through the callback.
+                device.SetDataRequest(BLConsts.eMPBLInterrupts.eMPToOI_BLRadiusConfigurationUpdate, result =>
                 {
-                    // The attribute writes above are sent as one update here, and the result is
-                    // reported through the callback.
-                    device.SetDataRequest(BLConsts.eMPBLInterrupts.eMPToOI_BLRadiusConfigurationUpdate, result =>
+                    AsyncResponceEventArgs responceArgs;
+                    if (result.Error != null)
                     {
-                        AsyncResponceEventArgs responceArgs;
-                        if (result.Error != null)
-                        {
-                            responceArgs = new AsyncResponceEventArgs(result.Error.Description, result.Error.Exception);
-                        }
-                        else
-                        {
-                            responceArgs = new AsyncResponceEventArgs();
-                        }
-                        callback.Invoke(responceArgs);
-                    });
-                }
-                else
-                {
-                    callback.Invoke(new AsyncResponceEventArgs());
-                }
+                        responceArgs = new AsyncResponceEventArgs(result.Error.Description, result.Error.Exception);
+                    }
+                    else
+                    {
+                        responceArgs = new AsyncResponceEventArgs();
+                    }
+                    callback.Invoke(responceArgs);
+                });
+            }
+            else
+            {
+                callback.Invoke(new AsyncResponceEventArgs());
             }
         }
         #endregion

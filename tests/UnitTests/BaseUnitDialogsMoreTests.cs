@@ -204,6 +204,27 @@ namespace UnitTests
         }
 
         /// <summary>
+        /// The configuration restore of the RADIUS feature (009 RadiusFeature.Restore) from the second backup of the unit in a
+        /// session, whose feature holds the unit's RADIUS data of both backups: the restore answers once.
+        /// </summary>
+        [Fact]
+        public void RadiusRestoreOfASecondBackupAnswersOnce()
+        {
+            IConfigurationUploadProvider provider = _controller.DataLayer.ConfigurationUploadProvider;
+            provider.Features.RemoveAll(feature => !(feature is WmuxDALImpl.RadiusFeature));
+            LoginFlowTests.Answer<IBackupConfiguration>(done => provider.Backup(Bts, new ResultCallback<IBackupConfiguration>(done)));
+            IBackupConfiguration backup = LoginFlowTests.Answer<IBackupConfiguration>(done => provider.Backup(Bts, new ResultCallback<IBackupConfiguration>(done))).Responce;
+
+            int answers = 0;
+            var answered = new System.Threading.ManualResetEvent(false);
+            LoginFlowTests.WithoutRunnerContext(() => backup.Features.Single().Restore(Bts, e => { System.Threading.Interlocked.Increment(ref answers); answered.Set(); }));
+
+            Assert.True(answered.WaitOne(30000), "restored");
+            System.Threading.Thread.Sleep(3000); // room for a second answer
+            Assert.Equal(1, answers);
+        }
+
+        /// <summary>
         /// 016 ServiceCategoriesViewModel on the Gen4 base unit: a packet-switch category set to delay sensitive is written
         /// to the unit with the chosen sensitivity.
         /// </summary>
