@@ -1158,7 +1158,7 @@ Public Class frmActiveAlarms
 		End Try
 	End Sub
 
-	Private Sub removeHandlers()
+	Private Sub removeHandlers(Optional ByVal p_releaseMenus As Boolean = True)
 		Try
 			'Remove state change handlers
 			If LinkType = eProjectType.eProjType_MCU _
@@ -1176,22 +1176,22 @@ Public Class frmActiveAlarms
 			End If
 
 
-			If Not mnuSave Is Nothing Then
+			If p_releaseMenus AndAlso Not mnuSave Is Nothing Then
 				RemoveHandler mnuSave.Click, AddressOf mnuSave_Click
 			End If
-			If Not mnuClose Is Nothing Then
+			If p_releaseMenus AndAlso Not mnuClose Is Nothing Then
 				RemoveHandler mnuClose.Click, AddressOf mnuClose_Click
 			End If
-			If Not mnuRefresh Is Nothing Then
+			If p_releaseMenus AndAlso Not mnuRefresh Is Nothing Then
 				RemoveHandler mnuRefresh.Click, AddressOf mnuRefresh_Click
 			End If
-			If Not mnuRestoreFormDefaults Is Nothing Then
+			If p_releaseMenus AndAlso Not mnuRestoreFormDefaults Is Nothing Then
 				RemoveHandler mnuRestoreFormDefaults.Click, AddressOf mnuRestoreFormDefaults_Click
 			End If
-			If Not mnuLocalSite Is Nothing Then
+			If p_releaseMenus AndAlso Not mnuLocalSite Is Nothing Then
 				RemoveHandler mnuLocalSite.Click, AddressOf mnuLocalSite_Click
 			End If
-			If Not mnuRemoteSite Is Nothing Then
+			If p_releaseMenus AndAlso Not mnuRemoteSite Is Nothing Then
 				RemoveHandler mnuRemoteSite.Click, AddressOf mnuRemoteSite_Click
 			End If
 
@@ -1237,11 +1237,11 @@ Public Class frmActiveAlarms
 			Dim eventID As WmuxBusinessLogic.CBLStateMachine.EventID
 			eventID = CType(e.EventID, WmuxBusinessLogic.CBLStateMachine.EventID)
 
-			' On disconnect the handlers are removed on the raising thread, before marshalling, so
-			' no further table or state events reach this form. The UI-thread pass repeats the
-			' removal.
+			' On disconnect the state and table handlers are removed on the raising thread, before
+			' marshalling, so no further table or state events reach this form; its menu items keep
+			' theirs. The UI-thread pass repeats the removal.
 			If eventID = WmuxBusinessLogic.CBLStateMachine.EventID.EIDConnectionOff Then
-				removeHandlers()
+				removeHandlers(False)
 			End If
 
 			If Me.InvokeRequired = True Then
@@ -1310,7 +1310,7 @@ Public Class frmActiveAlarms
 			eventID = CType(e.EventID, WmuxBusinessLogic.CGSSStateMachine.EventID)
 
 			If eventID = WmuxBusinessLogic.CGSSStateMachine.EventID.ConnectionOff Then
-				removeHandlers()
+				removeHandlers(False)
 			End If
 
 			'Test if the call is requested from the GUI context
