@@ -288,7 +288,7 @@ Partial Public Class frmCnfgMilRT2000
                             ' Empty or non-numeric entries are always kept in their place. Only
                             ' numeric entries are tested against the enabled-channel table.
                             If Not actualFreq Is Nothing AndAlso Not actualFreq.Equals("") AndAlso IsNumeric(actualFreq) Then
-                                If Link.FrequencyManager.isChannelEnabled(actualFreq, eCommunityType.LOCAL) Then
+                                If Link.FrequencyManager.isChannelEnabled(actualFreq, m_community) Then
                                     ' Kept entries are packed to the front in their original
                                     ' order, and the unused tail is trimmed below.
                                     retFrequencyList.SetValue(actualFreq, actualFreqIndex)
