@@ -144,6 +144,22 @@ namespace UnitTests
             Assert.Equal(2, (int)Load(BLConsts.eMPBLInterrupts.RECENT_EVENTS_COUNTER));
         }
 
+        /// <summary>
+        /// A read whose query stage the unit's catalogue leaves without variables (the RADIUS access poll of
+        /// CMpDeviceBase.ServiceScheduleTimerFired: this unit's catalogue has no such stage) sends nothing: it is
+        /// answered at once with no instances, and the dialog's read queued after it goes out and is answered.
+        /// </summary>
+        [Fact]
+        public void AReadOfAnEmptyStageIsAnsweredAndTheNextReadGoesOut()
+        {
+            _unit.Set(MibAttributes.RecentEventsCounter, "2");
+
+            AsyncResponceEventArgs<IUIResponse> empty = Request(Bts, BLConsts.eMPBLInterrupts.iGetRadiusAthenticationAccessResponse);
+
+            Assert.Equal(GlobalConsts.ErrorStatusSNMP.ERR_ITEM_NO_INSTANCES, empty.Responce.ErrorStatus);
+            Assert.Equal(2, (int)Load(BLConsts.eMPBLInterrupts.RECENT_EVENTS_COUNTER));
+        }
+
         /// <summary>Change band (009 ChangeBandOperationServiceBase.GetDeviceBands on the base unit): the unit's bands.</summary>
         [Fact]
         public void ChangeBandListsTheUnitsBands()

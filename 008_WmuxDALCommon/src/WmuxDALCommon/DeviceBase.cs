@@ -28,6 +28,8 @@ namespace WmuxDALCommon
         protected ProductData m_productObj;
         protected Support m_support;
         protected bool _isSnmpBusy;
+        private bool _isStageEmpty;
+        private bool _isStageSent;
         protected GlobalConsts.eProjectType m_projectType;
         protected MibDeviceTypes _mibDeviceType;
         private const int QUEUE_ERROR_SIZE = 5;
@@ -288,7 +290,10 @@ namespace WmuxDALCommon
             // arrives quickly is not missed.
             m_service.UIResponseArrived += eh;
 
+            _isStageEmpty = false;
+            _isStageSent = false;
             GetDataRequestSwitch(type, out queriesCounter);
+            if (_isStageEmpty && !_isStageSent) queriesCounter = 0;
 
             // A count of zero means no query was sent: the interrupt is not handled, or the stage
             // had no variables. The caller then gets ERR_ITEM_NO_INSTANCES with community type -1,
@@ -856,9 +861,11 @@ namespace WmuxDALCommon
                 // accordingly.
                 var dataArrived = new BLQueryMP(queryStage, m_communityType, list, sessionId, type) { IsLowTput = IsLowThroughput };
                 m_service.EnqueueQuery(dataArrived, m_communityType);
+                _isStageSent = true;
             }
             else
             {
+                _isStageEmpty = true;
                 ErrorLogger.AddToLog("ERROR::InsertQueryToQueue - variables count is 0 in {0} query stage", queryStage);
             }
         }
