@@ -16,6 +16,9 @@ using Thrift.Protocol;
 using Thrift.Server;
 using Thrift.Transport;
 using WmuxCommonCS;
+using WmuxDALCommon;
+using WmuxDALCommon.Helpers;
+using WmuxDALCommon.SoftwareUpgrade;
 using WmuxDALIntefaces;
 using WmuxDALIntefaces.RW_Tools;
 using Xunit;
@@ -145,6 +148,51 @@ namespace UnitTests
             manager.Cleanup();
             Assert.Equal(25, File.ReadAllLines(day).Length);
             Assert.Contains("Availability", File.ReadAllLines(aggregate)[0]);
+        }
+
+        /// <summary>
+        /// J: the KPI month and year files (WmuxDALCommon's SwuSnmpBasedDeviceBaseHelper.UpdateKpiFiles, the unit's
+        /// hourly write, here at 01:05 and 23:05 of each day of January and February 1st, then 01:05 of February 2nd):
+        /// each day's average goes into its own row, dated that day, the last day of January into January's file
+        /// (moved to History on February 1st), and January's average into the year's January row.
+        /// </summary>
+        [Fact]
+        public void KpiMonthAndYearFilesTakeEachDayInItsOwnRow()
+        {
+            _settings.KpiSettings.IsMontly = true;
+            _settings.KpiSettings.IsYearly = true;
+            var provider = IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<ISoftwareUpgradeProvider>();
+            try
+            {
+                // The unit as KpiManager makes it and starts its KPI read; no unit answers, so the read fails (today's
+                // files, the hour at zero) and its results stay empty: availability 0, quality 100, integrity 100 an hour.
+                var device = provider.CreateDeviceForSwu(Loopback, "private", null, null, GlobalConsts.SnmpMode.V1, "0", GlobalConsts.eCommunityType.eRead, false,
+                    BLMethods.GetProjectType("su")) as SwuSnmpBasedDeviceBase;
+                Assert.NotNull(device);
+                var failed = new ManualResetEvent(false);
+                device.FinishDueToConnectivityProblem += unreachable => failed.Set();
+                device.InitForKpi();
+                Assert.True(failed.WaitOne(TimeSpan.FromSeconds(60)), "KPI read failed");
+                for (DateTime time = new DateTime(2026, 1, 1, 1, 5, 0); time <= new DateTime(2026, 2, 2, 1, 5, 0); time = time.AddHours(time.Hour == 1 ? 22 : 2))
+                    SwuSnmpBasedDeviceBaseHelper.UpdateKpiFiles(device.Results, device, time);
+            }
+            finally
+            {
+                provider.CleanUp();
+            }
+
+            // Two hours of 100 quality in a day: 200 / 24 = 8; the other hours' integrity 0.
+            Func<DateTime, string> row = date => "\"" + date.ToString("MM/dd/yyyy") + " 01:00:00.000\",\"0\",\"8\",\"0\"";
+            string folder = _settings.KpiSettings.PathOutputFolder + "\\" + Loopback + "\\";
+            string[] january = File.ReadAllLines(folder + "History\\" + Loopback + "_month_01-31-2026.csv");
+            string[] february = File.ReadAllLines(folder + Loopback + "_month.csv");
+            string[] year = File.ReadAllLines(folder + Loopback + "_year.csv");
+            for (int day = 1; day <= 31; day++)
+                Assert.Equal(row(new DateTime(2026, 1, day)), january[day]);
+            Assert.Equal(row(new DateTime(2026, 2, 1)), february[1]);
+            Assert.Equal(row(new DateTime(2026, 2, 2)).Replace("\"8\"", "\"0\""), february[2]);
+            Assert.Equal(row(new DateTime(2026, 1, 31)), year[1]);
+            Assert.Equal(row(new DateTime(2026, 2, 28)).Replace("\"8\"", "\"0\""), year[2]);
         }
 
         /// <summary>

@@ -390,8 +390,8 @@ namespace WmuxDALCommon.Helpers
         }
 
         /// <summary>
-        /// At 01:xx the archived day file for yesterday is averaged into row currentDate.Day. The
-        /// row is dated today, not yesterday. If there is no archive, for example on the first run,
+        /// At 01:xx the archived day file for yesterday is averaged into yesterday's row of its
+        /// month's file, dated yesterday. If there is no archive, for example on the first run,
         /// the row stays unchanged.
         /// </summary>
         private static void UpdateMonthFile(string deviceName, DateTime currentDate)
@@ -402,7 +402,9 @@ namespace WmuxDALCommon.Helpers
             {
                 string yesterday = currentDate.AddDays(-1).ToString("MM-dd-yyyy");
                 string prevDayFile = _runTimeSettings.KpiSettings.PathOutputFolder + @"\" + deviceName + @"\History\" + deviceName + "_day_" + yesterday + ".csv";
-                if (File.Exists(prevDayFile))
+                // On the 1st, yesterday's month was already moved to History by BuildFullMonthFile.
+                string monthFile = currentDate.Day == 1 ? _runTimeSettings.KpiSettings.PathOutputFolder + @"\" + deviceName + @"\History\" + deviceName + "_month_" + yesterday + ".csv" : _currentMonthDataFile;
+                if (File.Exists(prevDayFile) && File.Exists(monthFile))
                 {
                     using (StreamReader sr = new StreamReader(prevDayFile))
                     {
@@ -423,16 +425,16 @@ namespace WmuxDALCommon.Helpers
                                 isAllHourIntegritySuccess = false;
                         }
 
-                        string day = currentDate.ToString("MM/dd/yyyy");
-                        string[] arrLine = File.ReadAllLines(_currentMonthDataFile);
+                        string day = currentDate.AddDays(-1).ToString("MM/dd/yyyy");
+                        string[] arrLine = File.ReadAllLines(monthFile);
                         // The average uses integer division over the 24 hourly values. For
                         // example, values totalling 2390 give 99.
-                        arrLine[currentDate.Day] = "\"" + day + " 01:00:00.000\",\"" +
+                        arrLine[currentDate.AddDays(-1).Day] = "\"" + day + " 01:00:00.000\",\"" +
                                                    Convert.ToString(availability.Sum<string>(x => Convert.ToInt32(x)) / availability.Count) + "\",\"" +
                                                    Convert.ToString(quality.Sum<string>(x => Convert.ToInt32(x)) / quality.Count) + "\",\"" +
                                                    (isAllHourIntegritySuccess ? "100" : "0") + "\"";
 
-                        File.WriteAllLines(_currentMonthDataFile, arrLine);
+                        File.WriteAllLines(monthFile, arrLine);
                     }
                 }
             }
@@ -449,7 +451,9 @@ namespace WmuxDALCommon.Helpers
             {
                 string yesterday = currentDate.AddDays(-1).ToString("MM-dd-yyyy");
                 string prevMonthFile = _runTimeSettings.KpiSettings.PathOutputFolder + @"\" + deviceName + @"\History\" + deviceName + "_month_" + yesterday + ".csv";
-                if (File.Exists(prevMonthFile))
+                // On January 1st, the finished month's year was already moved to History by BuildFullYearFile.
+                string yearFile = currentDate.Month == 1 ? _runTimeSettings.KpiSettings.PathOutputFolder + @"\" + deviceName + @"\History\" + deviceName + "_year_" + yesterday + ".csv" : _currentYearDataFile;
+                if (File.Exists(prevMonthFile) && File.Exists(yearFile))
                 {
                     using (StreamReader sr = new StreamReader(prevMonthFile))
                     {
@@ -468,17 +472,15 @@ namespace WmuxDALCommon.Helpers
                                 isAllHourIntegritySuccess = false;
                         }
 
-                        string[] arrLine = File.ReadAllLines(_currentYearDataFile);
-                        // The row index is the current month, although the averaged data belongs
-                        // to the month just ended.
-                        int daysInMonth = DateTime.DaysInMonth(currentDate.Year, currentDate.Month);
-                        string day = new DateTime(currentDate.Year, currentDate.Month, daysInMonth).ToString("MM/dd/yyyy");
-                        arrLine[currentDate.Month] = "\"" + day + " 01:00:00.000\",\"" +
+                        string[] arrLine = File.ReadAllLines(yearFile);
+                        // The row is the month just ended, dated on its last day (yesterday).
+                        string day = currentDate.AddDays(-1).ToString("MM/dd/yyyy");
+                        arrLine[currentDate.AddDays(-1).Month] = "\"" + day + " 01:00:00.000\",\"" +
                                                      Convert.ToString(availability.Sum(x => Convert.ToInt32(x)) / availability.Count) + "\",\"" +
                                                      Convert.ToString(quality.Sum(x => Convert.ToInt32(x)) / quality.Count) + "\",\"" +
                                                      (isAllHourIntegritySuccess ? "100" : "0") + "\"";
 
-                        File.WriteAllLines(_currentYearDataFile, arrLine);
+                        File.WriteAllLines(yearFile, arrLine);
                     }
                 }
             }
