@@ -29,7 +29,7 @@ namespace WmuxDALCommon.SoftwareUpgrade
 
         public SwuDeviceGss(IBLService snmpService, string ipAddress, string sessionId, string community,
             string snmpUserName, string snmpPassword, eCommunityType communityType)
-            : base (snmpService, ipAddress, sessionId, community, snmpUserName, snmpPassword, communityType)
+            : base (snmpService, ipAddress, community, snmpUserName, snmpPassword, sessionId, communityType)
         {
             m_projectType = eProjectType.Gss;
         }
