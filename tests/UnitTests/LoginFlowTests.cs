@@ -144,6 +144,25 @@ namespace UnitTests
         }
 
         /// <summary>
+        /// The login form (004 LoginScreenViewModel.OnActivate) opens with the user type and SNMP
+        /// version that the settings keep: an observer (what a read-only login leaves) over SNMPv1
+        /// stays an observer, with its read-write community closed.
+        /// </summary>
+        [Fact]
+        public void LoginFormOpensWithTheSavedUserType()
+        {
+            _settings.LoginSnmpVersion = GlobalConsts.SnmpMode.V1;
+            _settings.UserType = GlobalConsts.eUserType.READ_ONLY;
+            var form = new WmuxLogin.Shell.ViewModels.LoginScreenViewModel();
+
+            ((IActivate)form).Activate();
+
+            Assert.Equal(GlobalConsts.eUserType.READ_ONLY, form.UserType);
+            Assert.False(form.IsRwEnabled);
+            Assert.True(form.IsUserTypeEnabled);
+        }
+
+        /// <summary>
         /// The login form's parameters (LoginScreenViewModel → ProcessLogon), SNMPv2c or (with a user)
         /// SNMPv3, stored in the settings as ProcessLogon's UpdateSettings does before it calls Login.
         /// </summary>

@@ -166,8 +166,8 @@ namespace WmuxLogin.Shell.ViewModels
             // empty.
             Ips = Settings.RecentIpAddresses.Reverse().ToList();
             IpAddress = Settings.RecentIpAddresses.Last();
-            UserType = Settings.UserType;
             LoginSnmpVersion = Settings.LoginSnmpVersion;
+            UserType = Settings.UserType;
             ReadOnlyCommunity = Settings.ReadOnlyCommunity;
             ReadWriteCommunity = Settings.ReadWriteCommunity;
             SnmpUserName = Settings.SnmpUserName;
