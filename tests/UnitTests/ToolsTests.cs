@@ -196,6 +196,41 @@ namespace UnitTests
         }
 
         /// <summary>
+        /// J: the KPI day files, the unit's and the aggregate's, written at 00:05 (as KpiManager writes them): the hour
+        /// that ended at midnight is the day's last row, dated the day that ended.
+        /// </summary>
+        [Fact]
+        public void KpiDayFilesDateTheHourEndingAtMidnightOnItsDay()
+        {
+            var provider = IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<ISoftwareUpgradeProvider>();
+            try
+            {
+                // The unit whose KPI read fails (no unit answers): empty results, its KPI data made by the read.
+                var device = provider.CreateDeviceForSwu(Loopback, "private", null, null, GlobalConsts.SnmpMode.V1, "0", GlobalConsts.eCommunityType.eRead, false,
+                    BLMethods.GetProjectType("su")) as SwuSnmpBasedDeviceBase;
+                Assert.NotNull(device);
+                var failed = new ManualResetEvent(false);
+                device.FinishDueToConnectivityProblem += unreachable => failed.Set();
+                device.InitForKpi();
+                Assert.True(failed.WaitOne(TimeSpan.FromSeconds(60)), "KPI read failed");
+                foreach (DateTime time in new[] { new DateTime(2026, 1, 1, 1, 5, 0), new DateTime(2026, 1, 2, 0, 5, 0) })
+                {
+                    SwuSnmpBasedDeviceBaseHelper.UpdateKpiFiles(device.Results, device, time);
+                    SwuSnmpBasedDeviceBaseHelper.UpdateAggregateKpiFiles(new List<IKpiData> { device.KpiData }, time);
+                }
+            }
+            finally
+            {
+                provider.CleanUp();
+            }
+
+            string kpi = _settings.KpiSettings.PathOutputFolder;
+            string lastHour = "\"" + new DateTime(2026, 1, 1).ToString("MM/dd/yyyy") + " 24:00:00.000\",\"0\",\"100\",\"100\"";
+            Assert.Equal(lastHour, File.ReadAllLines(kpi + "\\" + Loopback + "\\" + Loopback + "_day.csv")[24]);
+            Assert.Equal(lastHour, File.ReadAllLines(kpi + "\\aggregate\\aggregate_day.csv")[24]);
+        }
+
+        /// <summary>
         /// J: the periodic run finds the unit over SNMP, reads its inventory and backs it up over FTP. Its
         /// XML inventory goes through WPF value converters (PeriodicLoggingHelper.AddInventoryData), which
         /// do not load here: the XML step is the next test.

@@ -114,8 +114,8 @@ namespace WmuxDALCommon.Helpers
                     integrity = false;
             }
 
-            string date = currentDate.ToString("MM/dd/yyyy");
-            // Hour 0 is written as row 24 (the previous day's last hour), because row 0 is the
+            string date = currentDate.AddHours(-1).ToString("MM/dd/yyyy");
+            // Hour 0 is written as row 24 (the previous day's last hour, dated that day), because row 0 is the
             // title and rows 1..24 hold hours 01..24. For example, 09:xx replaces row 9, stamped
             // "09:00:00.000".
             int hourcount = currentDate.Hour == 0 ? 24 : currentDate.Hour;
@@ -254,7 +254,7 @@ namespace WmuxDALCommon.Helpers
             int deviceQuality = 100 - (erroredBlockSecondsSum * 100 / (60 * 60));
             int deviceIntegrity = isIntegritySuccess ? 100 : 0;
 
-            string date = currentDate.ToString("MM/dd/yyyy");
+            string date = currentDate.AddHours(-1).ToString("MM/dd/yyyy");
             int hourcount = currentDate.Hour == 0 ? 24 : currentDate.Hour;
             string hour = hourcount < 10 ? "0" + hourcount : "" + hourcount;
 
