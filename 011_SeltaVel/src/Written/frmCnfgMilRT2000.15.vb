@@ -26,7 +26,10 @@ Partial Public Class frmCnfgMilRT2000
             m_swuProgressBar = Nothing
             Me.Enabled = True
 
-            If Not String.IsNullOrEmpty(m_BackupRestoreStatus) Then
+            ' An empty status means no result was recorded by the time the progress dialog returned.
+            If String.IsNullOrEmpty(m_BackupRestoreStatus) Then
+                MessageBox.Show(GlobalResource.frmCnfgMilRTMsg_RestoreTimeout, GlobalConsts.SeltaVelName, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Else
                 MessageBox.Show(m_BackupRestoreStatus, GlobalConsts.SeltaVelName, MessageBoxButtons.OK, m_BackupRestoreIcon)
             End If
         Catch ex As Exception
