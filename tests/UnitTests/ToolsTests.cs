@@ -151,6 +151,22 @@ namespace UnitTests
         }
 
         /// <summary>
+        /// The unit as KpiManager makes it, its KPI read started; no unit answers, so the read fails (today's files, the
+        /// hour at zero) and its results stay empty: availability 0, quality 100, integrity 100 an hour.
+        /// </summary>
+        private static SwuSnmpBasedDeviceBase KpiUnitWhoseReadFails(ISoftwareUpgradeProvider provider)
+        {
+            var device = provider.CreateDeviceForSwu(Loopback, "private", null, null, GlobalConsts.SnmpMode.V1, "0", GlobalConsts.eCommunityType.eRead, false,
+                BLMethods.GetProjectType("su")) as SwuSnmpBasedDeviceBase;
+            Assert.NotNull(device);
+            var failed = new ManualResetEvent(false);
+            device.FinishDueToConnectivityProblem += unreachable => failed.Set();
+            device.InitForKpi();
+            Assert.True(failed.WaitOne(TimeSpan.FromSeconds(60)), "KPI read failed");
+            return device;
+        }
+
+        /// <summary>
         /// J: the KPI month and year files (WmuxDALCommon's SwuSnmpBasedDeviceBaseHelper.UpdateKpiFiles, the unit's
         /// hourly write, here at 01:05 and 23:05 of each day of January and February 1st, then 01:05 of February 2nd):
         /// each day's average goes into its own row, dated that day, the last day of January into January's file
@@ -164,15 +180,7 @@ namespace UnitTests
             var provider = IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<ISoftwareUpgradeProvider>();
             try
             {
-                // The unit as KpiManager makes it and starts its KPI read; no unit answers, so the read fails (today's
-                // files, the hour at zero) and its results stay empty: availability 0, quality 100, integrity 100 an hour.
-                var device = provider.CreateDeviceForSwu(Loopback, "private", null, null, GlobalConsts.SnmpMode.V1, "0", GlobalConsts.eCommunityType.eRead, false,
-                    BLMethods.GetProjectType("su")) as SwuSnmpBasedDeviceBase;
-                Assert.NotNull(device);
-                var failed = new ManualResetEvent(false);
-                device.FinishDueToConnectivityProblem += unreachable => failed.Set();
-                device.InitForKpi();
-                Assert.True(failed.WaitOne(TimeSpan.FromSeconds(60)), "KPI read failed");
+                var device = KpiUnitWhoseReadFails(provider);
                 for (DateTime time = new DateTime(2026, 1, 1, 1, 5, 0); time <= new DateTime(2026, 2, 2, 1, 5, 0); time = time.AddHours(time.Hour == 1 ? 22 : 2))
                     SwuSnmpBasedDeviceBaseHelper.UpdateKpiFiles(device.Results, device, time);
             }
@@ -205,14 +213,7 @@ namespace UnitTests
             var provider = IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<ISoftwareUpgradeProvider>();
             try
             {
-                // The unit whose KPI read fails (no unit answers): empty results, its KPI data made by the read.
-                var device = provider.CreateDeviceForSwu(Loopback, "private", null, null, GlobalConsts.SnmpMode.V1, "0", GlobalConsts.eCommunityType.eRead, false,
-                    BLMethods.GetProjectType("su")) as SwuSnmpBasedDeviceBase;
-                Assert.NotNull(device);
-                var failed = new ManualResetEvent(false);
-                device.FinishDueToConnectivityProblem += unreachable => failed.Set();
-                device.InitForKpi();
-                Assert.True(failed.WaitOne(TimeSpan.FromSeconds(60)), "KPI read failed");
+                var device = KpiUnitWhoseReadFails(provider);
                 foreach (DateTime time in new[] { new DateTime(2026, 1, 1, 1, 5, 0), new DateTime(2026, 1, 2, 0, 5, 0) })
                 {
                     SwuSnmpBasedDeviceBaseHelper.UpdateKpiFiles(device.Results, device, time);
