@@ -228,6 +228,18 @@ namespace UnitTests
             Directory.Delete(CSWUHandler.SwuSourcePath, true);
         }
 
+        /// <summary>013's file crypto: a file that EncryptFile wrote decrypts to the same bytes.</summary>
+        [Fact]
+        public void EncryptedFileDecryptsToItsOwnBytes()
+        {
+            Type crypto = typeof(PackageServiceProvider).Assembly.GetType("BrireNor.Helpers.CryptographyHelper");
+            string plain = Path.Combine(_dir, "plain.txt"), encrypted = Path.Combine(_dir, "plain.enc"), decrypted = Path.Combine(_dir, "plain.out");
+            File.WriteAllText(plain, "unit configuration");
+            crypto.GetMethod("EncryptFile").Invoke(null, new object[] { plain, encrypted, "secret" });
+            crypto.GetMethod("DecryptFile").Invoke(null, new object[] { encrypted, decrypted, "secret" });
+            Assert.Equal(File.ReadAllBytes(plain), File.ReadAllBytes(decrypted));
+        }
+
         /// <summary>A package as the tools read it: entries under ".\SWU_2k\", zipped and AES-encrypted.</summary>
         private static void MakePackage(string path, string projectType, string release, string swuVersion = "10.0")
         {

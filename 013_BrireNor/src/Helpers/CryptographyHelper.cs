@@ -140,7 +140,7 @@ namespace BrireNor.Helpers
 			var ltCipher = new RijndaelManaged
 			{
 				Mode = CipherMode.CBC,
-				Padding = PaddingMode.Zeros,
+				Padding = PaddingMode.PKCS7,
 				KeySize = 256,
 				BlockSize = 128,
 				Key = ltKey,
