@@ -235,16 +235,16 @@ namespace BrireNor.Shell.ViewModels
 			}
 
             // The loading flag is raised before the file is read. This method clears it only when
-            // AnalizeDeviceList returns false or throws.
+            // the file cannot be read, or AnalizeDeviceList returns false or throws.
             Dispatch.OnUiThread(() => { _swuProvider.IsLoadingDevices = true; });
 
             string filePathName = ofd.FileName;
             // The chosen folder is stored so the next open dialog starts there.
             _settings.SwuConfigFolder = Path.GetDirectoryName(filePathName);
-            string deviceConfig = File.ReadAllText(filePathName);
 
             try
             {
+                string deviceConfig = File.ReadAllText(filePathName);
                 var result2 = AnalizeDeviceList(deviceConfig);
                 if (!result2)
                 {
