@@ -46,7 +46,7 @@ namespace WmuxSpectrum.ViewModels
         private readonly ObservableCollection<ChartValue> _beaconRssLayer = new ObservableCollection<ChartValue>();
 
         /// <summary>
-        /// Created only when the constructor receives a chart.
+        /// Created by the constructor also when it gets no chart, since Update may give it one later.
         /// </summary>
         private readonly ChannelToColorConverter _channelToColorConverter;
         
@@ -400,14 +400,14 @@ namespace WmuxSpectrum.ViewModels
         /// <param name="spectrumChart">spectrum chart to map to chart control</param>
         public ChartControlViewModel(WmuxDALIntefaces.ISpectrumChart spectrumChart)
         {
-            // A null chart leaves both the chart and the colour converter unset.
+            _channelToColorConverter = new ChannelToColorConverter();
+            // A null chart leaves the chart unset.
             if (spectrumChart == null)
             {
                 return;
             }
 
             _spectrumChart = spectrumChart;
-            _channelToColorConverter = new ChannelToColorConverter();
         }
         
         /// <summary>
