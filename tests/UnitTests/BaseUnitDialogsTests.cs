@@ -249,6 +249,32 @@ namespace UnitTests
             File.Delete(file);
         }
 
+        /// <summary>
+        /// 016 BulkConfigurationViewModel with a file whose process ends at once (the QoS mode alone, which no set stage
+        /// sends): the dialog hears the process finish, and is free to browse and close again.
+        /// </summary>
+        [Fact]
+        public void BulkConfigurationThatEndsAtOnceFreesTheDialog()
+        {
+            string file = Path.GetTempFileName();
+            File.WriteAllText(file, "<ConfigHolder><QoSMode>3</QoSMode></ConfigHolder>");
+            var dialog = new PelveTro.Dialogs.ViewModels.BulkConfig.BulkConfigurationViewModel(Bts);
+            // What the dialog's Browse does once its file dialog (WPF) has picked the file.
+            var type = typeof(PelveTro.Dialogs.ViewModels.BulkConfig.BulkConfigurationViewModel);
+            var controller = (IBulkConfigurationProcessController)type.GetField("_bulkConfigController", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance).GetValue(dialog);
+            dialog.IsInProcess = true;
+            dialog.ConfigurationFile = file;
+            controller.ConfigFileParsingFinished += (Action<bool, string>)Delegate.CreateDelegate(typeof(Action<bool, string>), dialog, "OnConfigFileParsingFinished");
+            controller.ReadConfigurationFile(file);
+            Assert.True(dialog.IsDataValid, dialog.OperationStatus);
+
+            LoginFlowTests.WithoutRunnerContext(() => dialog.PerformBulkConfigCommand.Execute(null));
+
+            Assert.True(LoginFlowTests.Eventually(() => !dialog.IsInProcess), "finished: " + dialog.OperationStatus);
+            Assert.True(dialog.BrawseFileDialogCommand.CanExecute(null));
+            File.Delete(file);
+        }
+
         /// <summary>Mobility settings (009 SectorDataLayer): collected from the sector, saved to a file and read back.</summary>
         [Fact]
         public void MobilitySettingsSaveAndReadBack()

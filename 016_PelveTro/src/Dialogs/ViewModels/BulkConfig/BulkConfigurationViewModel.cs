@@ -184,9 +184,11 @@ namespace PelveTro.Dialogs.ViewModels.BulkConfig
             }
             IsInProcess = true;
             OperationStatus = OPERATION_IN_PROCESS;
-            _bulkConfigController.StartConfigurating();
             // The handler removes itself when the process finishes, so each run attaches it once.
+            // It is attached before the process starts, so it also catches a process that
+            // finishes immediately.
             _bulkConfigController.BulkConfigurationFinished += OnBulkConfigurationFinished;
+            _bulkConfigController.StartConfigurating();
         }
 
         private void OnBulkConfigurationFinished(bool success)
