@@ -188,13 +188,11 @@ namespace PelveTro.Dialogs.ViewModels
         {
             get
             {
-                // When the sector ID is unchanged from its initial value or is empty, the page
-                // reports no error at all, and the remaining checks below are skipped.
+                // A sector ID left empty as it was is not validated; the remaining checks below
+                // still run.
                 if (VisibilitySectorIdView)
                 {
-                    if (SectorIdControl.FullSectorId.EqualsToAll(m_initialSectorId, String.Empty))
-                        return false;
-                    if (SectorIdControl.HaveError)
+                    if (!SectorIdControl.FullSectorId.EqualsToAll(m_initialSectorId, String.Empty) && SectorIdControl.HaveError)
                         return true;
                 }
 

@@ -199,13 +199,9 @@ namespace PelveTro.Dialogs.ViewModels
             {
                 if (VisibilitySectorIdView)
                 {
-                    // If the sector ID is unchanged or empty, the page reports no error and every
-                    // later check, including the channel alerts, is skipped.
-                    if (SectorIdControl.FullSectorId.EqualsToAll(new string[] { m_initialSectorId, String.Empty }))
-                    {
-                        return false;
-                    }
-                    if (SectorIdControl.HaveError)
+                    // A sector ID left empty as it was is not validated; every later check,
+                    // including the channel alerts, still runs.
+                    if (!SectorIdControl.FullSectorId.EqualsToAll(new string[] { m_initialSectorId, String.Empty }) && SectorIdControl.HaveError)
                     {
                         return true;
                     }
