@@ -295,14 +295,14 @@ namespace PelveTro.Dialogs.ViewModels
         {
             IBts bts = null;
             var type = IoC.Get<IDataAccess>().DataLayer.GetType();
-            switch (type.Name)
+            switch (IoC.Get<IDataAccess>().DataLayer)
             {
-                case "ISector":
+                case ISector _:
                     {
                         bts = IoC.Get<IDataAccess>().Sector.Bts;
                         break;
                     }
-                case "IPtpDataLayer":
+                case IPtpDataLayer _:
                     {
                         bts = IoC.Get<IDataAccess>().PtpDataLayer.Bts;
                         break;
