@@ -143,8 +143,8 @@ namespace PelveTro.Dialogs.ViewModels
 
 
         /// <summary>
-        /// Copies the edited values onto the unit's cached state, then resets the enabled field to
-        /// its initial value, so IsDirty no longer reflects an enable change afterwards.
+        /// Copies the edited values onto the unit's cached state, then makes the enabled flag sent
+        /// the initial value, so IsDirty no longer reflects an enable change afterwards.
         /// </summary>
         public void UpdateData()
         {
@@ -154,7 +154,7 @@ namespace PelveTro.Dialogs.ViewModels
             cpe_eth.LinkQualityDetection.CurrentDownlink = CurrentDl;
             cpe_eth.LinkQualityDetection.CurrentUplink = CurrentUl;
             cpe_eth.LinkQualityDetection.IsEnabled = _isEnabled;
-            _isEnabled = _isEnabledInitial;
+            _isEnabledInitial = _isEnabled;
         }
 
         /// <summary>
