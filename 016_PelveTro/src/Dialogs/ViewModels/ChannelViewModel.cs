@@ -737,7 +737,7 @@ namespace PelveTro.Dialogs.ViewModels
                 }
                 else
                 {
-                    ConfigurationViewModel.MultipleAlertsManager.AddAlert(GlobalConsts.eAlertIds.hssCheckConditions, GlobalConsts.eNodeNames.ConnectionLevel, GlobalConsts.eSeverities.Minor, "");
+                    ConfigurationViewModel.MultipleAlertsManager.AddAlert(GlobalConsts.eAlertIds.Change_Channel_BW_required_for_CPE_may_take_over_1_minute, GlobalConsts.eNodeNames.ConnectionLevel, GlobalConsts.eSeverities.Minor, "");
                 }
 
                 if (m_device is IBts)
