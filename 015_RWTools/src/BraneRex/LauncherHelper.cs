@@ -125,9 +125,9 @@ namespace BraneRex
         private static string QuoteArg(object value)
         {
             string text = Convert.ToString(value);
-            // Values with no space, tab or double quote go through unchanged; null becomes an
-            // empty string and adds nothing after its switch.
-            if (String.IsNullOrEmpty(text) || text.IndexOfAny(new[] { ' ', '\t', '"' }) < 0)
+            // Values with no space, tab or double quote go through unchanged; null or an empty
+            // value becomes "", so its switch still gets a value of its own.
+            if (!String.IsNullOrEmpty(text) && text.IndexOfAny(new[] { ' ', '\t', '"' }) < 0)
             {
                 return text;
             }
