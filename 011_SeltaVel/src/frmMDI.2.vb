@@ -549,7 +549,9 @@ Partial Public Class frmMDI
             Return
         End If
 
-        If Link.LinkType = GlobalConsts.eProjectType.prjMilRT2000 Then
+        If Link.LinkManager Is Nothing Then
+            ' No link manager yet: nothing below can be read, so this ends at the message.
+        ElseIf Link.LinkType = GlobalConsts.eProjectType.prjMilRT2000 Then
 
             Dim SpectrumFeature As CProductID.Features
             ' For MilRT2000, the configured-link path needs both agents to report common features.
