@@ -172,8 +172,8 @@ Public Class frmPerformanceMonitor1000
         Finally
             ' PreviousStatus is recorded in Finally, so a status that threw while being applied is
             ' not applied again. It is only reapplied when the status changes or p_forceUpdate is
-            ' set.
-            PreviousStatus = LinkStatus
+            ' set. A call that re-posted itself to the UI thread leaves it to that call.
+            If Not Me.InvokeRequired Then PreviousStatus = LinkStatus
         End Try
     End Sub
 

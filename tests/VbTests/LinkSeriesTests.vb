@@ -73,6 +73,28 @@ Public Class LinkSeries1000Tests
             End Sub)
     End Sub
 
+    ''' <summary>
+    ''' The performance monitor follows the link's state reported after it opened (the unit's session state, which 019
+    ''' reads on its own thread): when the link's state turns unknown, the monitor leaves the remote site chosen for the local one.
+    ''' </summary>
+    <Fact>
+    Public Sub PerformanceMonitorTurnsToTheLocalSiteWhenTheLinkStateIsUnknown()
+        AsMasterWithSlaveFarEnd(
+            Sub()
+                Dim monitor As frmPerformanceMonitor1000 = m_link.OpenFromMenu(Of frmPerformanceMonitor1000)(Function() LinkSeries2000Tests.Member(Of ToolStripMenuItem)(m_link.Screen, "mnuToolsPM"))
+                Assert.True(m_link.WaitFor(Function() monitor.rbtSiteRemote.Enabled AndAlso monitor.tvwInterface.Nodes.Count > 0, 60), "the remote site can be chosen")
+                m_link.Ui(Sub() monitor.rbtSiteRemote.PerformClick())
+                Assert.True(m_link.Ui(Function() monitor.rbtSiteRemote.Checked))
+                m_link.Unit.Set("winlink1000OduAirSesState", CInt(GlobalConsts.eLinkStatus.eUnknown).ToString())
+                Try
+                    Assert.True(m_link.WaitFor(Function() monitor.rbtSiteLocal.Checked, 60), String.Join(" | ", m_link.Messages))
+                Finally
+                    m_link.Unit.Set("winlink1000OduAirSesState", CInt(GlobalConsts.eLinkStatus.eRadioActive).ToString())
+                    Assert.True(LinkFixture.Eventually(Function() Link.LinkManager.LinkAvailable), "the link is up again")
+                End Try
+            End Sub)
+    End Sub
+
     ''' <summary>Runs a test with the unit the link's master and its far end the slave (1 = master), so that both
     ''' sites are read as one link's; then closes its dialogs and gives both ends the collection's one role again.</summary>
     Private Sub AsMasterWithSlaveFarEnd(ByVal test As Action)
