@@ -591,7 +591,8 @@ Public Class frmPerformanceMonitor2000
         Catch ex As Exception
             WmuxCommonCS.ErrorLogger.addToLog(ex.StackTrace, ex.Message)
         Finally
-            PreviousStatus = LinkStatus
+            ' A call that re-posted itself to the UI thread leaves PreviousStatus to that call.
+            If Not InvokeRequired Then PreviousStatus = LinkStatus
         End Try
     End Sub
 
