@@ -204,10 +204,10 @@ Public Class frmThresholds1000
                 ' it.
                 ThresholdCtrl.MaxLength = Math.Max(ValidationSpecifics(0).Length, ValidationSpecifics(1).Length) + 2
             ElseIf Floating.Equals(".9") Then
-                ' Only the upper bound is rewritten: the raw maximum divided by 100, less one,
-                ' with ".9" appended, e.g. 100000 becomes "999.9". The lower bound stays as read
+                ' Only the upper bound is rewritten: the raw maximum divided by 1000, less one,
+                ' with ".9" appended, e.g. 100000 becomes "99.9". The lower bound stays as read
                 ' from the MIB.
-                ValidationSpecifics(1) = (CDbl(ValidationSpecifics(1)) / 100 - 1) & Floating
+                ValidationSpecifics(1) = (CDbl(ValidationSpecifics(1)) / 1000 - 1) & Floating
 
                 sntx.Remove(0, sntx.Length)
                 sntx.Append(ValidationSpecifics(0)).Append(SNTX_SEPARATOR2).Append(ValidationSpecifics(1))

@@ -218,9 +218,9 @@ Public Class frmThresholds2000
                     .MaxLength = Math.Max(Validations(0).Length, Validations(1).Length) + 2
                 ElseIf Floating.Equals(".9") Then
                     ' Capacity and traffic use the ".9" form. Only the upper bound changes, to
-                    ' max/100 - 1 with ".9" appended: a MIB range of 0..100000 gives "0 to 999.9".
+                    ' max/1000 - 1 with ".9" appended: a MIB range of 0..100000 gives "0 to 99.9".
                     ' The lower bound stays as read.
-                    Validations(1) = CStr(CDbl(Validations(1)) / 100 - 1) & Floating
+                    Validations(1) = CStr(CDbl(Validations(1)) / 1000 - 1) & Floating
                     '#### empty the string builder before reuse
                     sb.Remove(0, sb.Length)
                     sb.Append(Validations(0)).Append(SNTX_SEPARATOR2).Append(Validations(1))

@@ -169,6 +169,33 @@ Public Class LinkSeries2000Tests
     End Sub
 
     ''' <summary>
+    ''' The thresholds dialog (opened from the performance monitor) takes the Ethernet capacity in Mbps up to the unit's
+    ''' maximum of 100000 Kbps: Apply with 150 Mbps flags the field and keeps the dialog open.
+    ''' </summary>
+    <Fact>
+    Public Sub ThresholdsRejectACapacityAboveTheUnitsMaximum()
+        m_link.Unit.Set("winlink1000OduPerfMonEthCapacityThreshKbps", "50000")
+        Dim monitor As frmPerformanceMonitor2000 = m_link.OpenFromMenu(Of frmPerformanceMonitor2000)(Function() Member(Of ToolStripMenuItem)(m_link.Screen, "mnuToolsPM"))
+        Try
+            Assert.True(m_link.WaitFor(Function() monitor.tbbThreshold.Enabled, 60), "thresholds enabled")
+            m_link.Post(Sub() monitor.mnuConfigurationThreshold.PerformClick())
+            Dim thresholds As frmThresholds2000 = Nothing
+            Assert.True(m_link.WaitFor(Function()
+                                           thresholds = Application.OpenForms.OfType(Of frmThresholds2000)().FirstOrDefault(Function(f) f.Visible)
+                                           Return thresholds IsNot Nothing AndAlso thresholds.txtUnderThroughput.Text = "50"
+                                       End Function, 60), "the unit's thresholds shown")
+            Assert.True(m_link.Ui(Function() thresholds.pnlOduPortTresholds.Enabled), "the Ethernet thresholds editable")
+            m_link.Ui(Sub() thresholds.txtUnderThroughput.Text = "150")
+            m_link.Post(Sub() thresholds.cmdApply.PerformClick())
+            Assert.True(m_link.WaitFor(Function() thresholds.epThreshold.GetError(thresholds.txtUnderThroughput) <> ""), "the capacity flagged")
+            Assert.True(m_link.Ui(Function() thresholds.Visible))
+            Assert.Equal("50000", m_link.Unit.Get("winlink1000OduPerfMonEthCapacityThreshKbps"))
+        Finally
+            m_link.CloseDialogs()
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' Get Diagnostics (opened as frmMDI opens it) writes its file with the unit's data, its
     ''' spectrum step waiting for both sites' spectrum.
     ''' </summary>
