@@ -100,7 +100,7 @@ Public Class frmThresholds2000
 #Region " Private Methods "
     Private Function IsDirty() As Boolean
         Try
-            IsDirty = udBBERThreshold1.IsDirty Or udRxThreshold1.IsDirty Or udRxThreshold2.IsDirty Or udTxThreshold1.IsDirty
+            IsDirty = udBBERThreshold1.IsDirty Or udRxThreshold1.IsDirty Or udRxThreshold2.IsDirty Or udTxThreshold1.IsDirty Or txtUnderThroughput.IsDirty Or txtAboveTraffic.IsDirty
         Catch ex As Exception
             ErrorLogger.addToLog(ex.StackTrace, ex.Message)
         End Try

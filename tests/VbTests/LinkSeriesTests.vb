@@ -195,6 +195,30 @@ Public Class LinkSeries2000Tests
         End Try
     End Sub
 
+    ''' <summary>The thresholds dialog asks before it closes with an edited Ethernet capacity that was not applied.</summary>
+    <Fact>
+    Public Sub ThresholdsAskBeforeDroppingAnEditedCapacity()
+        m_link.Unit.Set("winlink1000OduPerfMonEthCapacityThreshKbps", "50000")
+        Dim monitor As frmPerformanceMonitor2000 = m_link.OpenFromMenu(Of frmPerformanceMonitor2000)(Function() Member(Of ToolStripMenuItem)(m_link.Screen, "mnuToolsPM"))
+        Try
+            Assert.True(m_link.WaitFor(Function() monitor.tbbThreshold.Enabled, 60), "thresholds enabled")
+            m_link.Post(Sub() monitor.mnuConfigurationThreshold.PerformClick())
+            Dim thresholds As frmThresholds2000 = Nothing
+            Assert.True(m_link.WaitFor(Function()
+                                           thresholds = Application.OpenForms.OfType(Of frmThresholds2000)().FirstOrDefault(Function(f) f.Visible)
+                                           Return thresholds IsNot Nothing AndAlso thresholds.txtUnderThroughput.Text = "50"
+                                       End Function, 60), "the unit's thresholds shown")
+            Assert.True(m_link.Ui(Function() thresholds.pnlOduPortTresholds.Enabled), "the Ethernet thresholds editable")
+            m_link.Ui(Sub() thresholds.txtUnderThroughput.Text = "60")
+            m_link.Messages.Clear()
+            m_link.Post(Sub() thresholds.Close())
+            Assert.True(m_link.WaitFor(Function() Not thresholds.Visible))
+            Assert.Contains(m_link.Messages, Function(m) m.Contains(GlobalResource.frmPMDialogMsg_NotApplied))
+        Finally
+            m_link.CloseDialogs()
+        End Try
+    End Sub
+
     ''' <summary>
     ''' Get Diagnostics (opened as frmMDI opens it) writes its file with the unit's data, its
     ''' spectrum step waiting for both sites' spectrum.
