@@ -186,6 +186,33 @@ namespace UnitTests
         }
 
         /// <summary>
+        /// 016 RadiusUserAuthenticationViewModel on the base unit with RADIUS off: turning on only the ACL switch and
+        /// pressing Apply writes the access-list mode as enabled.
+        /// </summary>
+        [Fact]
+        public void TheRadiusDialogsAclSwitchIsWrittenOnApply()
+        {
+            _unit.Set(MibAttributes.TelnetProtocol, "1");
+            _unit.Set(MibAttributes.UserAuthenticationRadiusMode, "1");
+            _unit.Set(MibAttributes.AccessControlListMode, "1");
+            _services[typeof(IWindowManager)] = new VelmeVanTests.DialogRecorder(new List<object>());
+            var dialog = new RadiusUserAuthenticationViewModel(Bts, new PelveTro.PageDataHelper(Bts));
+            new Conductor<object>().ActivateItem(dialog); // the dialog's window
+            bool loaded = false; // the load's last step shows the NAS identifier
+            dialog.PropertyChanged += (sender, e) => loaded |= e.PropertyName == "NasIdentifier";
+            // The view's load (Caliburn's ViewAware calls OnViewLoaded) reads the unit's settings.
+            LoginFlowTests.WithoutRunnerContext(() => typeof(RadiusUserAuthenticationViewModel).GetMethod("OnViewLoaded", System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic).Invoke(dialog, new object[] { null }));
+            Assert.True(LoginFlowTests.Eventually(() => loaded), "the unit's settings");
+            Assert.False(dialog.AclEnabled);
+
+            dialog.AclEnabled = true;
+            LoginFlowTests.WithoutRunnerContext(() => dialog.ApplyCommand.Execute(null));
+
+            Assert.True(LoginFlowTests.Eventually(() => _unit.Get(MibAttributes.AccessControlListMode) == "2"), "written: " + _unit.Get(MibAttributes.AccessControlListMode));
+            Assert.Equal("1", _unit.Get(MibAttributes.UserAuthenticationRadiusMode));
+        }
+
+        /// <summary>
         /// Without RADIUS authorization (with it, Authorization Now stands for Register), RegisterAnHsu's HSU and an
         /// unregistered, aligned one (its link row given back), with room for a best-effort HSU; the registered HSU.
         /// </summary>

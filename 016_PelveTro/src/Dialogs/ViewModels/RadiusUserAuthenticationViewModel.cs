@@ -304,8 +304,7 @@ namespace PelveTro.Dialogs.ViewModels
                     _device.SetAttributeData(MibAttributes.HbsServiceRadiusHsuNasIdentifierConvention, NasIdentifier == BLConsts.NasIdentifierConvention.DeviceLocation ? 1 : 2, 0);
                 }
 
-                // The access-list mode follows the RADIUS switch, not AclEnabled.
-                _device.SetAttributeData(MibAttributes.AccessControlListMode, RadiusAuthenticationEnabled ? ENABLED : DISABLED, 0);
+                _device.SetAttributeData(MibAttributes.AccessControlListMode, AclEnabled ? ENABLED : DISABLED, 0);
                 _device.SetAttributeData(MibAttributes.UserAuthenticationRadiusMode, RadiusAuthenticationEnabled ? ENABLED : DISABLED, 0);
                 _device.SetDataRequest(BLConsts.eMPBLInterrupts.MPBL_CALL_FLOW_NOTHING, (e =>
                 {
