@@ -213,6 +213,38 @@ namespace UnitTests
         }
 
         /// <summary>
+        /// The sector's Register (016 RegisterGen4CpeViewModel, as the presenter opens it) on an unregistered HSU that
+        /// still has the default name: the registered HSU's name is refused as a duplicate, a free name is taken.
+        /// </summary>
+        [Fact]
+        public void RegisteringAnHsuWithTheDefaultNameRefusesAnotherHsusName()
+        {
+            _unit.Set(MibAttributes.LinksConfigComp + ".1", "b,0A000101,HSU-7,Roof 7,S1234567,00A0B0C0D0E1,1,10,20");
+            _unit.Set(MibAttributes.LinksConfigComp + ".2", "c,0A000102,Name,Roof 8,S7654321,00A0B0C0D0E2,1,10,20");
+            ICpeRemote registered = RegisteredAndUnregisteredAlignedHsus(out _);
+            ICpeRemote unregistered = _controller.Sector.Cpes.Single(cpe => cpe != registered);
+            Assert.True(LoginFlowTests.Eventually(() => registered.Name == "HSU-7" && unregistered.Name == "Name"), "the HSUs' names");
+            var dialogs = new List<object>();
+            _services[typeof(IWindowManager)] = new VelmeVanTests.DialogRecorder(dialogs);
+            using (var presenter = new PelveTro.MainScreen.ViewModels.SelectorPresenterViewModel(_controller.Sector.Cpes))
+            {
+                presenter.SelectedItem = presenter.Children.Cast<IObjectViewModel<IDevice>>().Single(hsu => hsu.Model == unregistered);
+                presenter.RegisterCommand.Execute(null);
+                var register = (RegisterGen4CpeViewModel)dialogs.Last();
+                register.Location = "Roof 9";
+                register.ValidationEnabled = true;
+
+                register.CpeName = "HSU-7";
+                Assert.Equal("HSU Name should be unique.", register["CpeName"]);
+                Assert.True(register.IsErrorOnPage);
+
+                register.CpeName = "HSU-9";
+                Assert.Equal(string.Empty, register["CpeName"]);
+                Assert.False(register.IsErrorOnPage);
+            }
+        }
+
+        /// <summary>
         /// Without RADIUS authorization (with it, Authorization Now stands for Register), RegisterAnHsu's HSU and an
         /// unregistered, aligned one (its link row given back), with room for a best-effort HSU; the registered HSU.
         /// </summary>

@@ -717,10 +717,10 @@ namespace PelveTro.Dialogs.ViewModels
             }
             for (int i = 0; i < cpes.Count; i++)
             {
-                // Names are collected only when the current name is not "Name". The HSU's own name
+                // Other units' default name "Name" is not collected. The HSU's own name
                 // is skipped, so keeping it unchanged does not count as a duplicate; an identical
                 // name on another unit is skipped too.
-                if (!string.IsNullOrEmpty(cpes[i].Name) && !m_cpe.Name.Equals("Name") && !m_cpe.Name.Equals(cpes[i].Name))
+                if (!string.IsNullOrEmpty(cpes[i].Name) && !cpes[i].Name.Equals("Name") && !m_cpe.Name.Equals(cpes[i].Name))
                 {
                     m_cpeNamesList.Add(cpes[i].Name);
                 }
