@@ -245,6 +245,55 @@ namespace UnitTests
         }
 
         /// <summary>
+        /// The sector's Update Service (016 RegisterGen4CpeViewModel, as the presenter opens it) on a registered
+        /// delay-sensitive Throughput HSU, on a base unit without link quality detection: moving it to Volume, not
+        /// delay sensitive, sends the change and the HSU's parameters and closes the dialog.
+        /// </summary>
+        [Fact]
+        public void UpdatingAnHsusServiceWithoutLinkQualityDetectionClosesTheDialog()
+        {
+            _unit.Set(MibAttributes.LinksConfigComp + ".1", "b,0A000101,HSU-7,Roof 7,S1234567,00A0B0C0D0E1,1,10,20");
+            _unit.Set(MibAttributes.CpeNumberOfTs + ".1", "1");
+            _unit.Set(MibAttributes.HsuNumOfResourcesDl + ".1", "20");
+            _unit.Set(MibAttributes.HsuNumOfResourcesUl + ".1", "20");
+            _unit.Set(MibAttributes.HsuResourceType + ".1", ((int)BLConsts.HsuResourceTypes.Throughput).ToString());
+            _unit.Set(MibAttributes.HsuDelaySensitivity + ".1", ((int)BLConsts.HsuDelaySensitivities.Sensitive).ToString());
+            // It links (unregistered), then registers: the sector reads its registration configuration.
+            RegisterAnHsu(BLConsts.eCpeStates.unregistered);
+            Assert.True(LoginFlowTests.Eventually(() => _controller.Sector.Cpes.Count == 1), "the HSU linked");
+            RegisterAnHsu();
+            var record = new byte[84];
+            record[16] = 7;
+            record[22] = 1; // one link
+            record[83] = 4; // best-effort HSUs available
+            _unit.Set("BtsMonitorComp", "0x" + System.BitConverter.ToString(record).Replace("-", string.Empty));
+            Assert.True(LoginFlowTests.Eventually(() => _controller.Sector.Cpes.Count == 1 && _controller.Sector.Cpes[0].Name == "HSU-7"
+                && _controller.Sector.Cpes[0].HsuResourceType == BLConsts.HsuResourceTypes.Throughput && ((IBtsSector)Bts).MaxAvailableBeHsus == 4), "the HSU's service");
+            ICpeRemote hsu = _controller.Sector.Cpes[0];
+            Assert.False(((IBtsSector)Bts).Support.LinkQualityDetectionSupported);
+            var dialogs = new List<object>();
+            _services[typeof(IWindowManager)] = new VelmeVanTests.DialogRecorder(dialogs);
+            using (var presenter = new PelveTro.MainScreen.ViewModels.SelectorPresenterViewModel(_controller.Sector.Cpes))
+            {
+                presenter.SelectedItem = presenter.Children.Cast<IObjectViewModel<IDevice>>().Single(item => item.Model == hsu);
+                presenter.UpdateServiceCommand.Execute(null);
+                var update = (RegisterGen4CpeViewModel)dialogs.Last();
+                var window = new Conductor<object>(); // the dialog's window, shown
+                ((IActivate)window).Activate();
+                window.ActivateItem(update);
+                // The view's load (Caliburn's ViewAware calls OnViewLoaded) takes the HSU's current values.
+                LoginFlowTests.WithoutRunnerContext(() => typeof(RegisterGen4CpeViewModel).GetMethod("OnViewLoaded", System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic).Invoke(update, new object[] { null }));
+
+                update.DesiredResourceType = BLConsts.HsuResourceTypes.Volume;
+                update.DesiredSensitivityMode = BLConsts.HsuDelaySensitivities.NotSensitive;
+                LoginFlowTests.WithoutRunnerContext(() => update.RegisterCommand.Execute(null));
+
+                Assert.True(LoginFlowTests.Eventually(() => _unit.Get(MibAttributes.HsuDelaySensitivity + ".1") == ((int)BLConsts.HsuDelaySensitivities.NotSensitive).ToString()), "the HSU's parameters");
+                Assert.True(LoginFlowTests.Eventually(() => window.ActiveItem == null), "the dialog closed");
+            }
+        }
+
+        /// <summary>
         /// Without RADIUS authorization (with it, Authorization Now stands for Register), RegisterAnHsu's HSU and an
         /// unregistered, aligned one (its link row given back), with room for a best-effort HSU; the registered HSU.
         /// </summary>

@@ -489,9 +489,9 @@ namespace PelveTro.Dialogs.ViewModels
                 MessageBoxViewModel.Show(GlobalResource.genMsg_SET_FAILED, DisplayName, MessageBoxButton.OK, MessageBoxImage.Asterisk, false, null);
                 return;
             }
-            // On success the link quality settings are refreshed before the dialog closes. On
-            // failure the dialog stays open so the user can retry.
-            _linkQualityDetection.UpdateData();
+            // On success the link quality settings, where the dialog has them, are refreshed
+            // before the dialog closes. On failure the dialog stays open so the user can retry.
+            _linkQualityDetection?.UpdateData();
             TryClose();
         }
 
