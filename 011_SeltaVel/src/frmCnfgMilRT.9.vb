@@ -479,7 +479,7 @@ Partial Public Class frmCnfgMilRT
 
             ' When the enable flag changes, ID and priority are written together in one call.
             ' Otherwise ID and priority are each written by their own setObjData call, and rValue
-            ' holds the result of the last write made.
+            ' is False if either write failed.
             If m_VLANEnabled.IsDirty Then
                 If Me.m_VLANEnabled.Checked Then
                     Me.m_ODUReflectionObjRef.VLANIdValue = Convert.ToInt32(Me.m_VLANId.Text)
@@ -513,10 +513,11 @@ Partial Public Class frmCnfgMilRT
                 End If
                 If m_VLANPriority.IsDirty AndAlso Me.m_VLANEnabled.Checked Then
                     Me.m_ODUReflectionObjRef.VLANPriorityValue = Convert.ToInt32(Me.m_VLANPriority.Text)
-                    rValue = Me.m_ODUReflectionObjRef.setObjData()
                     'In case of success update the initial value for later comparisons
-                    If rValue Then
+                    If Me.m_ODUReflectionObjRef.setObjData() Then
                         Me.m_VLANPriority.UpdateInitialValue(Me.m_VLANPriority.Text)
+                    Else
+                        rValue = False
                     End If
                 End If
             End If

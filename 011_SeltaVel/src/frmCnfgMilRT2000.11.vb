@@ -1109,10 +1109,11 @@ Partial Public Class frmCnfgMilRT2000
 
                 If m_VLANPriority.IsDirty AndAlso m_VLANEnabled.Checked Then
                     m_ODUReflectionObjRef.VLANPriorityValue = Convert.ToInt32(m_VLANPriority.Text)
-                    retVal = m_ODUReflectionObjRef.setObjData()
 
-                    If retVal Then
+                    If m_ODUReflectionObjRef.setObjData() Then
                         m_VLANPriority.UpdateInitialValue(m_VLANPriority.Text)
+                    Else
+                        retVal = False
                     End If
                 End If
             End If

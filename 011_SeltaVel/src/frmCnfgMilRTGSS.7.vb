@@ -185,14 +185,14 @@ Partial Public Class frmCnfgMilRTGSS
                 End If
 
                 ' With both ID and priority edited, setObjData runs twice and the returned result
-                ' is that of the priority write.
+                ' fails if either write failed.
                 If m_VLANPriority.IsDirty AndAlso (m_VLANEnabled.Checked = True) Then
                     m_GSSReflectionObjRef.VLANPriorityValue = Convert.ToInt32(m_VLANPriority.Text)
 
-                    _setSuccess = m_GSSReflectionObjRef.setObjData()
-
-                    If _setSuccess Then
+                    If m_GSSReflectionObjRef.setObjData() Then
                         m_VLANPriority.UpdateInitialValue(m_VLANPriority.Text)
+                    Else
+                        _setSuccess = False
                     End If
                 End If
             End If

@@ -22,6 +22,8 @@ namespace SnmpUnit
         private readonly Stopwatch _upTime = Stopwatch.StartNew();
         // Where the far end of the link (community NAME-remote) reads otherwise than the unit itself (and keeps its own sets).
         private readonly Dictionary<Cell, SnmpValue> _remote = new Dictionary<Cell, SnmpValue>();
+        // Objects whose sets the unit refuses (a unit that does not take the value), by OID.
+        private readonly HashSet<string> _refused = new HashSet<string>();
 
         public UnitAgent(UnitOptions options)
         {
@@ -113,6 +115,18 @@ namespace SnmpUnit
             UnitNode node;
             var cell = Instance(nameIndex, out node);
             _remote[cell] = UnitTable.Parse(node.SameAs ?? node, value);
+        }
+
+        /// <summary>Makes the unit refuse sets of NAME (notWritable; noSuchName under v1), or take them again.</summary>
+        public void Refuse(string name, bool refuse)
+        {
+            var node = _table.FindNode(name);
+            if (node == null || !node.IsLeaf) throw new ArgumentException("No object " + name + " in the MIB file.");
+            lock (_refused)
+            {
+                if (refuse) _refused.Add((node.SameAs ?? node).Oid);
+                else _refused.Remove((node.SameAs ?? node).Oid);
+            }
         }
 
         /// <summary>The value of NAME[.INDEX] as the far end reads it.</summary>
@@ -293,7 +307,9 @@ namespace SnmpUnit
                 string suffix;
                 var node = _table.FindObject(variable.Id, out suffix);
                 int min, max;
-                if (node == null || variable.Id == SysUpTime)
+                bool refused;
+                lock (_refused) refused = node != null && _refused.Contains((node.SameAs ?? node).Oid);
+                if (node == null || variable.Id == SysUpTime || refused)
                 {
                     Fail(response, request, v1 ? ErrorStatus.NoSuchName : ErrorStatus.NotWritable, i + 1);
                     return;

@@ -140,15 +140,60 @@ Public Class LinkDown2000Tests
             m_link.CloseDialogs()
         End Try
     End Sub
+
+    ''' <summary>
+    ''' The site configuration's Apply reports a failure when the unit refuses a new VLAN ID, also when the new
+    ''' priority applied with it (VLAN staying enabled) is taken.
+    ''' </summary>
+    <Fact>
+    Public Sub SiteConfigurationApplyReportsARefusedVlanId()
+        Dim messages As List(Of String) = ApplyWithARefusal("winlink1000OduAdmVlanID", "winlink1000OduAdmVlanPriority", "5",
+                                                            Sub(dialog)
+                                                                Assert.True(LinkSeries2000Tests.Member(Of CheckBox)(dialog, "m_VLANEnabled").Checked, "VLAN enabled as the unit has it")
+                                                                LinkSeries2000Tests.Member(Of Control)(dialog, "m_VLANId").Text = "20"
+                                                                LinkSeries2000Tests.Member(Of Control)(dialog, "m_VLANPriority").Text = "5"
+                                                            End Sub)
+        Assert.Contains(GlobalConsts.WmuxFail2Save, messages)
+    End Sub
+
+    ''' <summary>
+    ''' Opens the local site configuration, makes the user's edits, has the unit refuse the object named and clicks
+    ''' Apply; waits until the unit holds the value given of the other object changed (when one is named) and the
+    ''' Apply has ended, and returns the messages shown meanwhile. The unit takes the object again before the
+    ''' dialog closes.
+    ''' </summary>
+    Private Function ApplyWithARefusal(ByVal refused As String, ByVal taken As String, ByVal value As String, ByVal edit As Action(Of Form)) As List(Of String)
+        Assert.True(m_link.WaitFor(Function() Not Link.FrequencyManager.GetDefaultFrequencies(GlobalConsts.eCommunityType.eLocal).Contains("0"), 60), "the unit's channels read")
+        Dim dialog As frmCnfgMilRT2000 = m_link.OpenFromMenu(Of frmCnfgMilRT2000)(Function() m_link.Screen.mnuCfgRtLocal)
+        m_link.Unit.Refuse(refused, True)
+        Try
+            Assert.True(m_link.WaitFor(Function() dialog.Loaded, 90), "the dialog loaded the unit's data")
+            m_link.Ui(Sub() edit(dialog))
+            m_link.Messages.Clear()
+            m_link.Post(Sub() LinkSeries2000Tests.Member(Of Button)(dialog, "cmdApply").PerformClick())
+            If taken IsNot Nothing Then
+                Assert.True(m_link.WaitFor(Function() m_link.Unit.Get(taken) = value, 60), taken & " " & m_link.Unit.Get(taken) & "; " & String.Join(" | ", m_link.Messages))
+            End If
+            ' The Apply has ended once the dialog is enabled again and no message of it is open.
+            Thread.Sleep(2000)
+            Assert.True(m_link.WaitFor(Function() dialog.Enabled AndAlso Not Application.OpenForms.Cast(Of Form)().Any(Function(f) f.GetType().Name = "MessageBoxForm" AndAlso f.Visible), 60), "the Apply ended")
+            Thread.Sleep(2000)
+            Return m_link.Ui(Function() New List(Of String)(m_link.Messages))
+        Finally
+            m_link.Unit.Refuse(refused, False)
+            m_link.CloseDialogs()
+        End Try
+    End Function
 End Class
 
-''' <summary>The main screen of a 2000-series link that has not come up since the login: the unit, master, reports no link.</summary>
+''' <summary>The main screen of a 2000-series link that has not come up since the login: the unit, master, reports no link.
+''' It tags with VLAN 10 (priority 1).</summary>
 Public NotInheritable Class SeltaVelLink2000Down
     Inherits SeltaVelLink
 
     Public Sub New()
         MyBase.New(False, "odu2KIntegratedAntenna", "20", "97", "192.0.2.30", "winlink1000OduAirMstrSlv=1",
-                   "winlink1000OduAirSesState=" & CInt(GlobalConsts.eLinkStatus.eNoLink))
+                   "winlink1000OduAirSesState=" & CInt(GlobalConsts.eLinkStatus.eNoLink), "winlink1000OduAdmVlanID=10", "winlink1000OduAdmVlanPriority=1")
     End Sub
 End Class
 
