@@ -61,6 +61,7 @@ Partial Public Class frmCnfgMilRT2000
                 End If
                 isDirty = False
             End If
+            prevNotCheckRes = prevNotCheckRes And valid
             If (txtSSId.IsDirty) Then
                 ' The fixed prefix goes only to the unit. The control's initial value keeps just
                 ' the typed text, so later dirty checks compare bare text with bare text.
@@ -76,6 +77,7 @@ Partial Public Class frmCnfgMilRT2000
                 End If
                 isDirty = False
             End If
+            prevNotCheckRes = prevNotCheckRes And valid
             '------------------------------------------------------------ODU system page end-------------------------------------------------
 
             '------------------------------------------------------------ODU Date \ TIme-------------------------------------------------
@@ -100,6 +102,7 @@ Partial Public Class frmCnfgMilRT2000
                 End If
                 isDirty = False
             End If
+            prevNotCheckRes = prevNotCheckRes And valid
             '------------------------------------------------------------ODU Date \ TIme End-------------------------------------------------
 
             '--------------------------------------------------------------------MIR-------------------------------------------------------

@@ -82,6 +82,7 @@ Partial Public Class frmCnfgMilRTGSS
                 ' Reset so the date/time batch below sends only when its own fields changed.
                 needUpdate = False
             End If
+            success = success And retVal
 
             ' Update DT NTP
             If udDTOffset.IsDirty Then

@@ -142,6 +142,20 @@ Public Class LinkDown2000Tests
     End Sub
 
     ''' <summary>
+    ''' The site configuration's Apply reports a failure when the unit refuses the system contact, also when the
+    ''' time server changed with it is taken.
+    ''' </summary>
+    <Fact>
+    Public Sub SiteConfigurationApplyReportsARefusedSystemContact()
+        Dim messages As List(Of String) = ApplyWithARefusal("sysContact", "winlink1000OduAgnNTPCfgTimeServerIP", "192.0.2.2",
+                                                            Sub(dialog)
+                                                                LinkSeries2000Tests.Member(Of Control)(dialog, "txtSysContact").Text = "Night desk"
+                                                                LinkSeries2000Tests.Member(Of Control)(dialog, "txtDTNTP").Text = "192.0.2.2"
+                                                            End Sub)
+        Assert.Contains(GlobalConsts.WmuxFail2Save, messages)
+    End Sub
+
+    ''' <summary>
     ''' The site configuration's Apply reports a failure when the unit refuses a new VLAN ID, also when the new
     ''' priority applied with it (VLAN staying enabled) is taken.
     ''' </summary>

@@ -1598,6 +1598,7 @@ Partial Public Class frmCnfgMilRT
                 End If
                 isDirty = False
             End If
+            prevNotCheckRes = prevNotCheckRes And valid
             If (txtSSId.IsDirty) Then
                 ' The fixed prefix goes only to the unit. The control's initial value keeps just
                 ' the typed text, so later dirty checks compare bare text with bare text.
@@ -1613,6 +1614,7 @@ Partial Public Class frmCnfgMilRT
                 End If
                 isDirty = False
             End If
+            prevNotCheckRes = prevNotCheckRes And valid
             '------------------------------------------------------------ODU system page end-------------------------------------------------
 
             '------------------------------------------------------------ODU Date \ TIme-------------------------------------------------
@@ -1637,6 +1639,7 @@ Partial Public Class frmCnfgMilRT
                 End If
                 isDirty = False
             End If
+            prevNotCheckRes = prevNotCheckRes And valid
             '------------------------------------------------------------ODU Date \ TIme End-------------------------------------------------
 
             '--------------------------------------------------------------------MIR-------------------------------------------------------
