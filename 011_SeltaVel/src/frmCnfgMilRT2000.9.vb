@@ -425,6 +425,7 @@ Partial Public Class frmCnfgMilRT2000
                 Sleep(SERVICES_1000MSEC_DELAY)
                 interuptApp = True
             End If
+            prevNotCheckRes = prevNotCheckRes And valid
 
             If m_productID.IDUDetectionModeSupported Then
                 valid = SetIDUDetectionMode()

@@ -1955,6 +1955,7 @@ Partial Public Class frmCnfgMilRT
                 If valid Then udTxPower.UpdateInitialValue(udTxPower.Value)
                 interuptApp = True
             End If
+            prevNotCheckRes = prevNotCheckRes And valid
 
             If m_productID.IDUDetectionModeSupported Then
                 valid = SetIDUDetectionMode()
