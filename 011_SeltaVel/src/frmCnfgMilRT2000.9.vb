@@ -214,6 +214,7 @@ Partial Public Class frmCnfgMilRT2000
                 End If
                 isDirty = False
             End If
+            prevNotCheckRes = prevNotCheckRes And valid
             '----------------------------------------------------------ODU management page end-----------------------------------------
 
             '---------------------------------------------------------Summary page-------------------------------------------------
@@ -284,6 +285,7 @@ Partial Public Class frmCnfgMilRT2000
                 End If
                 isDirty = False
             End If
+            prevNotCheckRes = prevNotCheckRes And valid
 
             '----------------------------------------------------ODU Air page-------------------------------------------------
             If (m_productID.CBWSupported AndAlso m_productID.IsHighResolution = False) Then
@@ -338,6 +340,7 @@ Partial Public Class frmCnfgMilRT2000
                             setCBWErrorIcon(frmCnfgMilRTMsg_InvalidCBW)
                         End If
                     End If
+                    prevNotCheckRes = prevNotCheckRes And valid
 
                     ' When the specific channel is visible, the specific-frequency box wins over
                     ' the channel list, even if only the list was edited.
@@ -363,6 +366,7 @@ Partial Public Class frmCnfgMilRT2000
             '--------------------Operational mode-----------------------------------------------------
             If m_productID.IsFCCDFSProduct Then
                 valid = SetOperationMode()
+                prevNotCheckRes = prevNotCheckRes And valid
                 'In case Instllation channel or CBW changes we re do registration 
                 If (txtSSId.IsDirty OrElse packAlarmStatusSet OrElse ctlTxPowerAntenna.IsDirtyAntennaType _
                         OrElse ctlTxPowerAntenna.IsDirtyAntennaConnectionType) Then

@@ -1751,6 +1751,7 @@ Partial Public Class frmCnfgMilRT
                 End If
                 isDirty = False
             End If
+            prevNotCheckRes = prevNotCheckRes And valid
             '----------------------------------------------------------ODU management page end-----------------------------------------
 
             '---------------------------------------------------------Summary page-------------------------------------------------
@@ -1821,6 +1822,7 @@ Partial Public Class frmCnfgMilRT
                 End If
                 isDirty = False
             End If
+            prevNotCheckRes = prevNotCheckRes And valid
 
             '----------------------------------------------------ODU Air page-------------------------------------------------
             If (m_productID.CBWSupported AndAlso m_productID.IsHighResolution = False) Then
@@ -1875,6 +1877,7 @@ Partial Public Class frmCnfgMilRT
                             setCBWErrorIcon(frmCnfgMilRTMsg_InvalidCBW)
                         End If
                     End If
+                    prevNotCheckRes = prevNotCheckRes And valid
 
                     ' When the specific channel is visible, the specific-frequency box wins over
                     ' the channel list, even if only the list was edited.
@@ -1900,6 +1903,7 @@ Partial Public Class frmCnfgMilRT
             '--------------------Operational mode-----------------------------------------------------
             If m_productID.IsFCCDFSProduct Then
                 valid = SetOperationMode()
+                prevNotCheckRes = prevNotCheckRes And valid
                 'In case Instllation channel or CBW changes we re do registration 
                 If (txtSSId.IsDirty OrElse packAlarmStatusSet) Then
                     ' Trunks and rate index are reset only while the unit is not in Operating2.
