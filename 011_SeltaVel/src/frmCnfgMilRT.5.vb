@@ -574,6 +574,7 @@ Partial Public Class frmCnfgMilRT
 
         Catch ex As Exception
             ErrorLogger.addToLog(ex.StackTrace, ex.Message)
+            Me.Enabled = True
         End Try
     End Function
 

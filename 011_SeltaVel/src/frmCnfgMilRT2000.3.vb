@@ -750,6 +750,7 @@ Partial Public Class frmCnfgMilRT2000
             Me.Enabled = True
         Catch ex As Exception
             ErrorLogger.addToLog(ex.StackTrace, ex.Message)
+            Me.Enabled = True
         End Try
     End Function
 
