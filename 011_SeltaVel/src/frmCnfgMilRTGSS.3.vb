@@ -408,7 +408,7 @@ Partial Public Class frmCnfgMilRTGSS
         Try
             ' If anything throws, such as CLng overflowing for a very large Val, the input is
             ' returned unchanged.
-            GetValidValue = CDbl((Low + CLng(Val * 1000 - Low) / Increment * Increment) / 1000)
+            GetValidValue = CDbl((Low + (CLng(Val * 1000 - Low) \ Increment) * Increment) / 1000)
             Return GetValidValue
         Catch
             Return Val
