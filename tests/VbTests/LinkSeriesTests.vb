@@ -174,17 +174,8 @@ Public Class LinkSeries2000Tests
     ''' </summary>
     <Fact>
     Public Sub ThresholdsRejectACapacityAboveTheUnitsMaximum()
-        m_link.Unit.Set("winlink1000OduPerfMonEthCapacityThreshKbps", "50000")
-        Dim monitor As frmPerformanceMonitor2000 = m_link.OpenFromMenu(Of frmPerformanceMonitor2000)(Function() Member(Of ToolStripMenuItem)(m_link.Screen, "mnuToolsPM"))
         Try
-            Assert.True(m_link.WaitFor(Function() monitor.tbbThreshold.Enabled, 60), "thresholds enabled")
-            m_link.Post(Sub() monitor.mnuConfigurationThreshold.PerformClick())
-            Dim thresholds As frmThresholds2000 = Nothing
-            Assert.True(m_link.WaitFor(Function()
-                                           thresholds = Application.OpenForms.OfType(Of frmThresholds2000)().FirstOrDefault(Function(f) f.Visible)
-                                           Return thresholds IsNot Nothing AndAlso thresholds.txtUnderThroughput.Text = "50"
-                                       End Function, 60), "the unit's thresholds shown")
-            Assert.True(m_link.Ui(Function() thresholds.pnlOduPortTresholds.Enabled), "the Ethernet thresholds editable")
+            Dim thresholds As frmThresholds2000 = OpenThresholdsWithCapacity50Mbps()
             m_link.Ui(Sub() thresholds.txtUnderThroughput.Text = "150")
             m_link.Post(Sub() thresholds.cmdApply.PerformClick())
             Assert.True(m_link.WaitFor(Function() thresholds.epThreshold.GetError(thresholds.txtUnderThroughput) <> ""), "the capacity flagged")
@@ -198,17 +189,8 @@ Public Class LinkSeries2000Tests
     ''' <summary>The thresholds dialog asks before it closes with an edited Ethernet capacity that was not applied.</summary>
     <Fact>
     Public Sub ThresholdsAskBeforeDroppingAnEditedCapacity()
-        m_link.Unit.Set("winlink1000OduPerfMonEthCapacityThreshKbps", "50000")
-        Dim monitor As frmPerformanceMonitor2000 = m_link.OpenFromMenu(Of frmPerformanceMonitor2000)(Function() Member(Of ToolStripMenuItem)(m_link.Screen, "mnuToolsPM"))
         Try
-            Assert.True(m_link.WaitFor(Function() monitor.tbbThreshold.Enabled, 60), "thresholds enabled")
-            m_link.Post(Sub() monitor.mnuConfigurationThreshold.PerformClick())
-            Dim thresholds As frmThresholds2000 = Nothing
-            Assert.True(m_link.WaitFor(Function()
-                                           thresholds = Application.OpenForms.OfType(Of frmThresholds2000)().FirstOrDefault(Function(f) f.Visible)
-                                           Return thresholds IsNot Nothing AndAlso thresholds.txtUnderThroughput.Text = "50"
-                                       End Function, 60), "the unit's thresholds shown")
-            Assert.True(m_link.Ui(Function() thresholds.pnlOduPortTresholds.Enabled), "the Ethernet thresholds editable")
+            Dim thresholds As frmThresholds2000 = OpenThresholdsWithCapacity50Mbps()
             m_link.Ui(Sub() thresholds.txtUnderThroughput.Text = "60")
             m_link.Messages.Clear()
             m_link.Post(Sub() thresholds.Close())
@@ -218,6 +200,22 @@ Public Class LinkSeries2000Tests
             m_link.CloseDialogs()
         End Try
     End Sub
+
+    ''' <summary>Opens the thresholds dialog from the performance monitor, the unit's Ethernet capacity threshold at 50 Mbps, and
+    ''' checks that its Ethernet thresholds can be edited.</summary>
+    Private Function OpenThresholdsWithCapacity50Mbps() As frmThresholds2000
+        m_link.Unit.Set("winlink1000OduPerfMonEthCapacityThreshKbps", "50000")
+        Dim monitor As frmPerformanceMonitor2000 = m_link.OpenFromMenu(Of frmPerformanceMonitor2000)(Function() Member(Of ToolStripMenuItem)(m_link.Screen, "mnuToolsPM"))
+        Assert.True(m_link.WaitFor(Function() monitor.tbbThreshold.Enabled, 60), "thresholds enabled")
+        m_link.Post(Sub() monitor.mnuConfigurationThreshold.PerformClick())
+        Dim thresholds As frmThresholds2000 = Nothing
+        Assert.True(m_link.WaitFor(Function()
+                                       thresholds = Application.OpenForms.OfType(Of frmThresholds2000)().FirstOrDefault(Function(f) f.Visible)
+                                       Return thresholds IsNot Nothing AndAlso thresholds.txtUnderThroughput.Text = "50"
+                                   End Function, 60), "the unit's thresholds shown")
+        Assert.True(m_link.Ui(Function() thresholds.pnlOduPortTresholds.Enabled), "the Ethernet thresholds editable")
+        Return thresholds
+    End Function
 
     ''' <summary>
     ''' Get Diagnostics (opened as frmMDI opens it) writes its file with the unit's data, its
