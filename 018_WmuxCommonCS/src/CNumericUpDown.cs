@@ -146,8 +146,9 @@ namespace WmuxCommonCS
 
             set
             {
-                // Only true disables the control. False leaves Enabled as it is.
-                if (value == true)
+                // True disables the control. False enables it again only when it was read-only,
+                // otherwise it leaves Enabled as it is.
+                if (value == true || m_isReadOnly)
                 {
                     this.Enabled = !(value);
                 }

@@ -152,6 +152,17 @@ namespace UnitTests
         }
 
         [Fact]
+        public void NumericUpDownIsEditableAgainWhenReadOnlyIsCleared()
+        {
+            using (CNumericUpDown number = new CNumericUpDown())
+            {
+                number.IsReadOnly = true;
+                number.IsReadOnly = false;
+                Assert.True(number.Enabled);
+            }
+        }
+
+        [Fact]
         public void ComboBoxShowsTheItemThatCodeLoadsIntoText()
         {
             using (CComboBox combo = new CComboBox())
