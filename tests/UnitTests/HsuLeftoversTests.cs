@@ -58,6 +58,28 @@ namespace UnitTests
             Assert.Equal(12.3, ((IAlignmentFinalData)HsuSyncDataTests.Request(hsu, BLConsts.eMPBLInterrupts.iAlignmentFinalData).Responce.DataObject).UplinkTput);
         }
 
+        /// <summary>
+        /// The HSU-direct main screen's Add Event (016 MainCpeDirectScreenViewModel) while the unit reports its GPS
+        /// synchronized (one of the four synchronized states) and monitoring to file is on: the user event is refused.
+        /// </summary>
+        [Fact]
+        public void HsuDirectUserEventIsRefusedWhileGpsIsSynchronized()
+        {
+            _login.LogIn("oduHSUIntegratedAntenna", MibAttributes.GpsState + "=" + (int)GpsStates.EXTERNAL_GPS_SYNCHRONIZED_GPS_U1);
+            Assert.True(LoginFlowTests.Eventually(() => _login._controller.CpeDataLayer.CpeDirect.GeoInformation.GpsState == GpsStates.EXTERNAL_GPS_SYNCHRONIZED_GPS_U1), "GPS state read");
+            BusinessLogicTests.Fake.Get(_login._settings).Values["MonitorToFile"] = true;
+            var dialogs = new System.Collections.Generic.List<object>();
+            var recorder = new VelmeVanTests.DialogRecorder(dialogs);
+            Func<Type, string, object> services = Caliburn.Micro.IoC.GetInstance;
+            Caliburn.Micro.IoC.GetInstance = (type, key) => type == typeof(Caliburn.Micro.IWindowManager) ? recorder : services(type, key);
+            var screen = new PelveTro.Shell.ViewModels.MainCpeDirectScreenViewModel();
+            LoginFlowTests.WithoutRunnerContext(() => ((Caliburn.Micro.IActivate)screen).Activate());
+
+            screen.AddEventCommand.Execute(null);
+
+            Assert.IsType<BraveRo.Dialogs.ViewModels.MessageBoxViewModel>(Assert.Single(dialogs));
+        }
+
         /// <summary>The sync unit's active alarms, as its diagnostics (009 ActiveAlarmsDiagnosticItem) ask them: the alarms' count, the interfaces, the alarms.</summary>
         [Fact]
         public void SyncUnitsActiveAlarmsComeBackWithTheirInterfaces()

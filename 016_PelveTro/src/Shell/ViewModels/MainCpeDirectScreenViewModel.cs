@@ -404,12 +404,11 @@ namespace PelveTro.Shell.ViewModels
         {
             get
             {
-                // All four comparisons test the same GpsState against different values. This
-                // property is true only if one state equals all four.
+                // True when the GpsState is any of the four synchronized states.
                 return ((CpeDirect.GeoInformation.GpsState == GpsStates.EXTERNAL_GPS_SYNCHRONIZED)
-                       && (CpeDirect.GeoInformation.GpsState == GpsStates.EXTERNAL_GPS_SYNCHRONIZED_GPS_U1)
-                       && (CpeDirect.GeoInformation.GpsState == GpsStates.EXTERNAL_GPS_SYNCHRONIZED_GPS_V1)
-                       && (CpeDirect.GeoInformation.GpsState == GpsStates.EXTERNAL_GPS_SYNCHRONIZED_GPS_V2));
+                       || (CpeDirect.GeoInformation.GpsState == GpsStates.EXTERNAL_GPS_SYNCHRONIZED_GPS_U1)
+                       || (CpeDirect.GeoInformation.GpsState == GpsStates.EXTERNAL_GPS_SYNCHRONIZED_GPS_V1)
+                       || (CpeDirect.GeoInformation.GpsState == GpsStates.EXTERNAL_GPS_SYNCHRONIZED_GPS_V2));
             }
         }
     }
