@@ -333,6 +333,12 @@ namespace UnitTests
         }
 
         [Fact]
+        public void FractionOfAValueWithManyDecimalsIsItsDigits()
+        {
+            Assert.Equal(333333333333333, BraveRo.Extentions.Extensions.GetFraction(1.0 / 3));
+        }
+
+        [Fact]
         public void RoundedRatiosStayInsideTheirLimits()
         {
             Assert.Equal(15, GlobalMethods.GetRounded(12, GlobalMethods.eRoundTypes.eRoundUpToFloor));

@@ -36,7 +36,7 @@ namespace BraveRo.Extentions
         /// Parses the digits after the separator as an integer, so 3.125 gives 125 and 2.05 gives
         /// 5, because the leading zero is lost. The sign is dropped: -3.5 gives 5.
         /// </summary>
-        public static int GetFraction(this double value)
+        public static long GetFraction(this double value)
         {
             string[] splitted = value.ToString().Split(new string[]
                                                        {
@@ -47,7 +47,7 @@ namespace BraveRo.Extentions
             if (splitted.Length == 2 && !splitted[1].Contains("E"))
             {
                 string fraction = splitted[1];
-                return Int32.Parse(fraction);
+                return Int64.Parse(fraction);
             }
 
             return 0;
