@@ -44,10 +44,16 @@ namespace WmuxCommonCS
             {
 
                 // Enabled is cleared before the flag is set, so this disable still raises
-                // EnabledChanged. Clearing read-only leaves the button disabled.
+                // EnabledChanged. Clearing read-only clears the flag first, so enabling the
+                // button again raises it too.
                 if (value)
                 {
                     Enabled = !value;
+                }
+                else if (m_isReadOnly)
+                {
+                    m_isReadOnly = false;
+                    Enabled = true;
                 }
                 m_isReadOnly = value;
 

@@ -143,10 +143,15 @@ namespace WmuxCommonCS
             set
             {
                 // Disabling before setting the flag lets this EnabledChanged through. Clearing
-                // read-only does not re-enable the box.
+                // read-only clears the flag first, so enabling the box again goes through too.
                 if (value)
                 {
                     Enabled = !value;
+                }
+                else if (m_isReadOnly)
+                {
+                    m_isReadOnly = false;
+                    Enabled = true;
                 }
                 m_isReadOnly = value;            
 

@@ -238,9 +238,9 @@ namespace WmuxCommonCS
             }
             set
             {
-                // Only true touches Enabled. Setting false clears the flag but leaves the control
-                // disabled until Enabled is set elsewhere.
-                if (value == true)
+                // True disables the control. False enables it again only when it was read-only,
+                // otherwise it leaves Enabled as it is.
+                if (value == true || m_isReadOnly)
                 {
                     this.Enabled = !(value);
                 }

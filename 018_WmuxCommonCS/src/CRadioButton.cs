@@ -178,8 +178,9 @@ namespace WmuxCommonCS
             }
             set
             {
-                // Only true disables the button. False keeps Enabled as it is.
-                if (value == true)
+                // True disables the button. False enables it again only when it was read-only,
+                // otherwise it keeps Enabled as it is.
+                if (value == true || m_isReadOnly)
                 {
                     this.Enabled = !(value);
                 }

@@ -199,8 +199,9 @@ namespace WmuxCommonCS
             }
             set
             {
-                // Only true disables the box. False leaves Enabled as it is.
-                if (value == true)
+                // True disables the box. False enables it again only when it was read-only,
+                // otherwise it leaves Enabled as it is.
+                if (value == true || m_isReadOnly)
                 {
                     this.Enabled = !(value);
                 }

@@ -152,13 +152,18 @@ namespace UnitTests
         }
 
         [Fact]
-        public void NumericUpDownIsEditableAgainWhenReadOnlyIsCleared()
+        public void ControlsAreEditableAgainWhenReadOnlyIsCleared()
         {
-            using (CNumericUpDown number = new CNumericUpDown())
+            Control[] controls = { new CNumericUpDown(), new CTextBox(), new CComboBox(), new CRadioButton(), new CCheckBox(), new CButton() };
+            foreach (Control control in controls)
             {
-                number.IsReadOnly = true;
-                number.IsReadOnly = false;
-                Assert.True(number.Enabled);
+                bool enabledChanged = false;
+                ((IBLControl)control).IsReadOnly = true;
+                control.EnabledChanged += (sender, e) => enabledChanged = true;
+                ((IBLControl)control).IsReadOnly = false;
+                Assert.True(control.Enabled, control.GetType().Name);
+                Assert.True(enabledChanged, control.GetType().Name);
+                control.Dispose();
             }
         }
 
