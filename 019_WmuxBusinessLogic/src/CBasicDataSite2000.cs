@@ -88,12 +88,12 @@ namespace WmuxBusinessLogic
                 // RFD. Other communities refresh just the common fields above.
                 if (p_communityType == LinkManager.MasterCommunityType)
                 {
-                    // CurrentTrunksNbr is computed from m_EthernetActive as it stood before the
-                    // update at the EthernetActive step further down. When the incoming details
-                    // report Ethernet off, -1 is passed instead, so the display shows no trunk
-                    // count.
+                    // The trunk count is taken from the incoming active-trunks mask, as
+                    // CurrentTrunksNbr counts it once the wrappers below are updated. When the
+                    // incoming details report Ethernet off, -1 is passed instead, so the display
+                    // shows no trunk count.
                     if (p_details.EthernetActive)
-                        m_LinkDetails.Trunks = GlobalMethods.getServicesDisplayValue(CurrentTrunksNbr, p_details.TrunksType);
+                        m_LinkDetails.Trunks = GlobalMethods.getServicesDisplayValue(GlobalMethods.bitmaskToTrueCount(p_details.ActiveTrunks), p_details.TrunksType);
                     else
                         m_LinkDetails.Trunks = GlobalMethods.getServicesDisplayValue(-1, p_details.TrunksType);
 

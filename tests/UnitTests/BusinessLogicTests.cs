@@ -110,6 +110,31 @@ namespace UnitTests
         }
 
         [Fact]
+        public void ServicesShowTheTrunksOfTheReadThatTurnedEthernetOn()
+        {
+            string[] names = { "winlink1000IduSrvEthActive", "winlink1000IduSrvActiveTrunks", "winlink1000OduAirMstrSlv" };
+            string[] values = names.Select(_session.Unit.Get).ToArray();
+            // The unit is the link's master (1) and its far end the slave (2): trunks are read from the master.
+            _session.Unit.Set(names[2], "1");
+            _session.Unit.SetRemote(names[2], "2");
+            _session.Unit.Set(names[0], "1");
+            try
+            {
+                Assert.True(Eventually(() => Link.MasterSiteReflector == Link.LocalSiteReflector && Link.BasicDataObj.CurrentTrunksNbr == -1), "Ethernet off read from the master");
+                // Ethernet on with two active trunks (mask 0b11), in one read.
+                _session.Unit.Set(names[1], "3");
+                _session.Unit.Set(names[0], "2");
+                Assert.True(Eventually(() => Link.BasicDataObj.CurrentTrunksNbr == 2), "trunks read");
+                Assert.StartsWith("2 x ", Link.BasicDataObj.Details.Trunks);
+            }
+            finally
+            {
+                for (int i = 0; i < names.Length; i++) _session.Unit.Set(names[i], values[i]);
+                _session.Unit.SetRemote(names[2], values[2]);
+            }
+        }
+
+        [Fact]
         public void RateListsOfDifferentLengthsAreNotEqual()
         {
             Assert.False(CEthernetTraficCalculatorModel.CompareArrays(new List<double> { 10, 20 }, new List<double> { 10, 20, 30 }, 0.5));
