@@ -135,6 +135,12 @@ namespace UnitTests
         }
 
         [Fact]
+        public void ReceivedBytesCounterThatWrapsGivesARate()
+        {
+            Assert.NotEqual("--", RateAfterWrap("winlink1000OduBridgeTpPortInBytes", CEthernetTraficCalculatorModel.TpPortInBytes));
+        }
+
+        [Fact]
         public void RateListsOfDifferentLengthsAreNotEqual()
         {
             Assert.False(CEthernetTraficCalculatorModel.CompareArrays(new List<double> { 10, 20 }, new List<double> { 10, 20, 30 }, 0.5));
@@ -145,6 +151,36 @@ namespace UnitTests
         {
             Assert.True(Eventually(() => Link.LocalSiteReflector.ComboInfoList.ContainsKey("12")), "second sub-band listed");
             Assert.Equal(new[] { "12" }, Link.LocalSiteReflector.ComboInfoList.Keys);
+        }
+
+        private delegate string CounterRate(CMonitorDataObj monitor, double delta, ref uint previous);
+
+        /// <summary>
+        /// The local rate of COUNTER as 011 ctlEthService2000 works it out, over three reads: the first
+        /// sets the total-frames base, the second the counter's, and the third is read after the counter wrapped.
+        /// </summary>
+        private string RateAfterWrap(string counter, CounterRate rate)
+        {
+            string[] names = { counter, "winlink1000OduAirTotalFrames" };
+            string[] values = names.Select(_session.Unit.Get).ToArray();
+            uint totalFrames = 0, previous = 0;
+            string shown = null;
+            try
+            {
+                foreach (string[] reading in new[] { new[] { "4294966000", "1000" }, new[] { "4294967000", "2000" }, new[] { "1000", "3000" } })
+                {
+                    for (int i = 0; i < names.Length; i++) _session.Unit.Set(names[i], reading[i]);
+                    Assert.True(Eventually(() => Link.LocalMonitor.MonitorDataObj.TotalFrames == reading[1]), "counters read");
+                    CMonitorDataObj monitor = Link.LocalMonitor.MonitorDataObj;
+                    double delta = CEthernetTraficCalculatorModel.CalculateTotalFramesAndDelta(monitor.TotalFrames, Link.LinkManager.CLAdapter.BackgroundInterval, ref totalFrames);
+                    shown = rate(monitor, delta, ref previous);
+                }
+            }
+            finally
+            {
+                for (int i = 0; i < names.Length; i++) _session.Unit.Set(names[i], values[i]);
+            }
+            return shown;
         }
 
         private static bool Eventually(Func<bool> condition)
