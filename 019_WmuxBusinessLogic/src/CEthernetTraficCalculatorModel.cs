@@ -75,7 +75,7 @@ namespace WmuxBusinessLogic
                     // A wrapped delta larger than the interval could carry is rejected. With
                     // BackgroundInterval 1000 the limit is 146000 frames. The baseline resets, so
                     // the next reading starts over.
-                    if (delta > (MAX_NUMBER_FRAMES_IN_SECOND * LinkManager.CLAdapter.BackgroundInterval / 1000))
+                    if (delta > ((long)MAX_NUMBER_FRAMES_IN_SECOND * LinkManager.CLAdapter.BackgroundInterval / 1000))
                     {
                         p_ODUMonitorObj.TxRateFrames = "-1";
                         p_previusPortInFrames = 0;
@@ -266,7 +266,7 @@ namespace WmuxBusinessLogic
 
                 // Same single size check as the receive-byte path, using the frame limit of 146000
                 // per second.
-                if (fromFWframes < p_previusPortOutFrames && delta > (MAX_NUMBER_FRAMES_IN_SECOND * LinkManager.CLAdapter.BackgroundInterval / 1000))
+                if (fromFWframes < p_previusPortOutFrames && delta > ((long)MAX_NUMBER_FRAMES_IN_SECOND * LinkManager.CLAdapter.BackgroundInterval / 1000))
                 {
                     p_ODUMonitorObj.RxRateFrames = "-1";
                     p_previusPortOutFrames = 0;

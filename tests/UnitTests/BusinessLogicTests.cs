@@ -141,6 +141,22 @@ namespace UnitTests
         }
 
         [Fact]
+        public void ReceivedFramesCounterThatWrapsGivesARateAtAFifteenSecondInterval()
+        {
+            int interval = Link.LinkManager.CLAdapter.BackgroundInterval;
+            // As a login with a monitor interval of 15 s sets it.
+            Link.LinkManager.CLAdapter.BackgroundInterval = 15000;
+            try
+            {
+                Assert.NotEqual("--", RateAfterWrap("winlink1000OduBridgeTpPortInFrames", CEthernetTraficCalculatorModel.TpPortInFrames));
+            }
+            finally
+            {
+                Link.LinkManager.CLAdapter.BackgroundInterval = interval;
+            }
+        }
+
+        [Fact]
         public void RateListsOfDifferentLengthsAreNotEqual()
         {
             Assert.False(CEthernetTraficCalculatorModel.CompareArrays(new List<double> { 10, 20 }, new List<double> { 10, 20, 30 }, 0.5));
