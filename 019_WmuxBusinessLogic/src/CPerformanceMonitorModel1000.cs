@@ -218,10 +218,6 @@ namespace WmuxBusinessLogic
                         break;
                     case GlobalConsts.eCommunityType.communityPublic:
                         {
-                            // The remote branch copies before comparing, so the comparison only
-                            // finds a difference when the stored Community is not public. The
-                            // caller's criteria are overwritten either way.
-                            m_RemoteInterfaces.CopyTo(pSupportedCriteria);
                             pSupportedCriteria.Community = GlobalConsts.eCommunityType.communityPublic;
                             if (!m_RemoteInterfaces.CompareTo(pSupportedCriteria)) //found something new							
                             {

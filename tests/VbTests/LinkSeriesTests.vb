@@ -57,6 +57,20 @@ Public Class LinkSeries1000Tests
             End Sub)
     End Sub
 
+    ''' <summary>The performance monitor's model reports the remote site's interfaces as new to criteria that hold none yet.</summary>
+    <Fact>
+    Public Sub PerformanceMonitorReportsTheRemoteSitesInterfacesAsNew()
+        AsMasterWithSlaveFarEnd(
+            Sub()
+                Dim monitor As frmPerformanceMonitor1000 = m_link.OpenFromMenu(Of frmPerformanceMonitor1000)(Function() LinkSeries2000Tests.Member(Of ToolStripMenuItem)(m_link.Screen, "mnuToolsPM"))
+                Dim model As CPMModelBase = LinkSeries2000Tests.Member(Of CPMModelBase)(monitor, "m_PMManager")
+                Assert.True(m_link.WaitFor(Function()
+                                               Dim criteria As PMCriteriaBase = New PMCriteria1000()
+                                               Return model.SupportedCriteria(criteria, Nothing, GlobalConsts.eCommunityType.Remote) AndAlso criteria.Services <> CPMModelBase.eService.SrvNone
+                                           End Function, 60), "the remote site's interfaces reported")
+            End Sub)
+    End Sub
+
     ''' <summary>Get Diagnostics (opened as frmMDI opens it) writes its file with both sites' configuration.</summary>
     <Fact>
     Public Sub DiagnosticsWritesTheSitesData()
