@@ -31,7 +31,7 @@ namespace WmuxBusinessLogic.Modules.Classes.BLObejcts.Converters
                         returnedString = GlobalResource.FalseRadarStaggeredTitle;
                         break;
                     case 3:
-                        returnedString =GlobalResource.FalseRadarVariableTitleAlone;
+                        returnedString =GlobalResource.FalseRadarLongTitleAlone;
                         break;
                 }
             }
