@@ -173,6 +173,7 @@ Public Class CPagePanelServices
             Else
                 InitQoSData(IsQoSSupported())
             End If
+            Return True
 
         Catch ex As System.Exception
             ErrorLogger.addToLog(ex.StackTrace, ex.Message)

@@ -309,6 +309,15 @@ Public Class WizardTests
         Assert.Contains(GlobalConsts.eWizardPages.eWPHSS.ToString(), pages)
     End Sub
 
+    ''' <summary>Job 4: on a link with an IDU and its services, the services page's initialisation reports success.</summary>
+    <Fact>
+    Public Sub ServicesPageInitialisationReportsSuccess()
+        Assert.True(m_link.LinkUp, LinkFixture.LinkDownMessage)
+        Dim initialised As Boolean
+        OnShownWizard2000WithIdu(Sub(manager) initialised = DirectCast(manager.WizardPages(GlobalConsts.eWizardPages.eWPServices), CPagePanelServices).InitPageData())
+        Assert.True(initialised)
+    End Sub
+
     ''' <summary>Job 5: the link password is changed on the unit, encrypted as 018 does it.</summary>
     <Fact>
     Public Sub LinkPasswordDialogWritesTheEncryptedPasswordsToTheUnit()
@@ -503,6 +512,50 @@ Public Class WizardTests
             UiScript.RunOnUiThread(work, timeoutMs)
         Finally
             m_link.Unit.Set("winlink1000OduAirSesState", CInt(GlobalConsts.eLinkStatus.eRadioActive).ToString())
+        End Try
+    End Sub
+
+    ''' <summary>Opens the 2000 line's installation wizard with the unit in the installation state, runs the check on
+    ''' its manager once the wizard shows, and cancels it.</summary>
+    Private Sub OnShownWizard2000(ByVal check As Action(Of CWizardMgr2000))
+        RunInInstallationState(
+            Sub()
+                Using script As New UiScript()
+                    Dim manager As CWizardMgr2000 = Nothing
+                    Dim wizard As LinkWizd2000 = Nothing
+                    script.Add(Function()
+                                   wizard = Application.OpenForms.OfType(Of LinkWizd2000)().FirstOrDefault()
+                                   Return wizard IsNot Nothing AndAlso wizard.Visible
+                               End Function)
+                    script.Do(Sub()
+                                  Try
+                                      check(manager)
+                                  Finally
+                                      script.MessageAnswer = DialogResult.Yes
+                                      wizard.WizardControl.CancelButton.PerformClick()
+                                  End Try
+                              End Sub)
+                    script.Start()
+                    manager = New CWizardMgr2000(m_link.Adapter, Nothing, Nothing, Nothing, GlobalConsts.eOperation.Install, "Manager", "Company", False, String.Empty)
+                    manager.Init(Nothing)
+                    wizard.Dispose()
+                    Report(script)
+                End Using
+            End Sub, 90000)
+    End Sub
+
+    ''' <summary>OnShownWizard2000 with the unit the link's master with an IDU (and the unit as it was after).</summary>
+    Private Sub OnShownWizard2000WithIdu(ByVal check As Action(Of CWizardMgr2000))
+        LinkFixture.SetMasterWithIdu(m_link.Unit)
+        Try
+            Assert.True(LinkFixture.Eventually(Function() Link.MasterSiteReflector.ActiveService IsNot Nothing AndAlso Link.LocalSiteReflector.TXClockTable IsNot Nothing), "the link manager read the master's services")
+            OnShownWizard2000(check)
+        Finally
+            ' The collection's other tests run on the unit as it was (a slave ODU without IDU, its far end the master).
+            For Each name As String In {"winlink1000OduAirMstrSlv", "winlink1000IduSrvEthAvailable", "winlink1000IduAdmProductType"}
+                m_link.Unit.Set(name, "0")
+            Next
+            m_link.Unit.SetRemote("winlink1000OduAirMstrSlv", "1")
         End Try
     End Sub
 
