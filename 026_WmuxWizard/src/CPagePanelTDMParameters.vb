@@ -219,6 +219,7 @@ Public Class CPagePanelTDMParameters
             oContexMnuStrip.RenderMode = ToolStripRenderMode.System
             ctlTDMPorts.SetContextMenu(oContexMnuStrip)
             ctlTDMPorts.CreateTooltipMessage(oTxClockAvailableState)
+            Return True
 
          Else
             Return False

@@ -318,6 +318,23 @@ Public Class WizardTests
         Assert.True(initialised)
     End Sub
 
+    ''' <summary>
+    ''' Job 4: on a link with an IDU and its services, the TDM parameters page's initialisation (from the
+    ''' services page's choices, as the wizard makes it) reports success.
+    ''' </summary>
+    <Fact>
+    Public Sub TdmParametersPageInitialisationReportsSuccess()
+        Assert.True(m_link.LinkUp, LinkFixture.LinkDownMessage)
+        Dim initialised As Boolean
+        OnShownWizard2000WithIdu(
+            Sub(manager)
+                Dim services As CPagePanelServices = DirectCast(manager.WizardPages(GlobalConsts.eWizardPages.eWPServices), CPagePanelServices)
+                Dim tdm As CPagePanelTDMParameters = DirectCast(manager.WizardPages(GlobalConsts.eWizardPages.eWPTDMParams), CPagePanelTDMParameters)
+                initialised = tdm.InitPageData(services.IsServicesDirty, services.DesiredServices, services.DesiredTDMType)
+            End Sub)
+        Assert.True(initialised)
+    End Sub
+
     ''' <summary>Job 5: the link password is changed on the unit, encrypted as 018 does it.</summary>
     <Fact>
     Public Sub LinkPasswordDialogWritesTheEncryptedPasswordsToTheUnit()
