@@ -109,6 +109,7 @@ Partial Public Class CPagePanelHSSOld
             ' MasterSiteReflector is used without a null check. If it is Nothing, the exception is
             ' logged and the method returns False.
             Me.CurrentRFPValue = WmuxBusinessLogic.Link.MasterSiteReflector.HSSState.ExternalPulseType
+            Return True
         Catch ex As Exception
             ErrorLogger.addToLog(ex.StackTrace, ex.Message)
             Return False

@@ -520,6 +520,19 @@ Public Class WizardTests
         Assert.Equal(GlobalConsts.eHSSOperatingStates.SLAVE, args.DesiredOperStateRemote)
     End Sub
 
+    ''' <summary>Job 11: the old HSS page, on the 2000 wizard's manager, initialises from this link and reports success.</summary>
+    <Fact>
+    Public Sub OldHssPageInitialisationReportsSuccess()
+        Assert.True(m_link.LinkUp, LinkFixture.LinkDownMessage)
+        Dim initialised As Boolean
+        OnShownWizard2000(Sub(manager)
+                              Using oldPage As New CPagePanelHSSOld(manager)
+                                  initialised = oldPage.InitPageData()
+                              End Using
+                          End Sub)
+        Assert.True(initialised)
+    End Sub
+
     ''' <summary>Runs the UI work with the unit reporting the installation state (admin link hold), as while a
     ''' wizard runs; the unit reports radio active again after it.</summary>
     Private Sub RunInInstallationState(ByVal work As Action, ByVal timeoutMs As Integer)
