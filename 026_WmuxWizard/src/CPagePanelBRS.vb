@@ -57,6 +57,7 @@ Public Class CPagePanelBRS
                 m_ctlBRSConfigWizard.HideBrsControls()
                 gotData = m_ctlBRSConfigWizard.InitData(Link.LocalSiteReflector, Link.RemoteSiteReflector, eSites.eBothSites)
 		End If
+            Return gotData
 		
         Catch ex As Exception
             WmuxCommonCS.ErrorLogger.addToLog(ex.StackTrace, ex.Message)
