@@ -148,7 +148,7 @@ Partial Public Class CPagePanelAntennaGain2000
             Me.ToolTip1.SetToolTip(Me.btnConfigLocal, GlobalResource.antennaMsgBtnConfig)
             Me.ToolTip1.SetToolTip(Me.btnConfigRemote, GlobalResource.antennaMsgBtnConfig)
             m_isLoaded = True
-            Return ifInitPPV
+            Return True
         Catch ex As Exception
 
             ErrorLogger.addToLog(ex.StackTrace, ex.Message)

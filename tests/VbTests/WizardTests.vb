@@ -335,6 +335,15 @@ Public Class WizardTests
         Assert.True(initialised)
     End Sub
 
+    ''' <summary>Job 4: the 2000 wizard's antenna page initialises from both sites and reports success.</summary>
+    <Fact>
+    Public Sub AntennaPageInitialisationReportsSuccess()
+        Assert.True(m_link.LinkUp, LinkFixture.LinkDownMessage)
+        Dim initialised As Boolean
+        OnShownWizard2000(Sub(manager) initialised = DirectCast(manager.WizardPages(GlobalConsts.eWizardPages.eWPAntennaGain), CPagePanelAntennaGain2000).InitPageData())
+        Assert.True(initialised)
+    End Sub
+
     ''' <summary>Job 5: the link password is changed on the unit, encrypted as 018 does it.</summary>
     <Fact>
     Public Sub LinkPasswordDialogWritesTheEncryptedPasswordsToTheUnit()
