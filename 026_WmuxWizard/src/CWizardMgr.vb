@@ -2880,8 +2880,8 @@ Partial Public Class CWizardMgr
     End Function
     ''' <summary>
     ''' Rate and capacity direction are written when dirty, and capacity direction is always
-    ''' written in installation. The summary always follows, and in installation services are
-    ''' set to 0 before leaving.
+    ''' written in installation. A failed write is reported and keeps the wizard on this page;
+    ''' otherwise the summary follows, and in installation services are set to 0 before leaving.
     ''' </summary>
     Protected Function ValidateVsAccessServicesPage(ByRef p_nextPage As Integer) As Boolean
         Try
@@ -2902,8 +2902,12 @@ Partial Public Class CWizardMgr
             End If
 
             If Operation = eOperation.eInstallation OrElse AccServicesPanel.IsCapacityDirectionDirty Then
-                success = SetCapacityDirection()
+                success = SetCapacityDirection() And success
                 CheckMirNotificationNeeded()
+            End If
+            If Not success Then
+                OperationFailedNotification()
+                Return False
             End If
             hideSummary = True
             nextPage = GetWizardPageIndex(Nothing, hideSummary)
