@@ -463,7 +463,7 @@ Partial Public Class CWizardMgr2000
 	Private Sub CheckReadOnlyMode()
 		Try
 			If ReadOnlyMode Then
-				AntennaGainPanel.ReadOnlyMode = ReadOnlyMode
+				If Not AntennaGainPanel Is Nothing Then AntennaGainPanel.ReadOnlyMode = ReadOnlyMode
 				ServicesPanel.ReadOnlyMode = ReadOnlyMode
 			End If
 		Catch ex As Exception
