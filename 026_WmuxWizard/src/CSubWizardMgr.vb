@@ -332,11 +332,11 @@ Partial Public MustInherit Class CSubWizardMgr
 
     ''' <summary>
     ''' False if either site lacks an IDU object, Ethernet is unavailable, or an IDU reports that it
-    ''' exists but is not loaded. An IDU whose IsExist is False does not by itself make this False.
+    ''' does not exist or is not loaded.
     ''' </summary>
     Protected ReadOnly Property IduExist() As Boolean
         Get
-            If (Link.LocalSiteReflector.IDUObj Is Nothing OrElse Link.RemoteSiteReflector.IDUObj Is Nothing OrElse Not (Link.LinkManager.EthernetAvailable) OrElse (Link.LocalSiteReflector.IDUObj.IsExist AndAlso (Not (Link.LocalSiteReflector.IDUObj.IsExist) OrElse Not (Link.LocalSiteReflector.IDUObj.IsLoaded))) OrElse (Link.RemoteSiteReflector.IDUObj.IsExist AndAlso (Not (Link.RemoteSiteReflector.IDUObj.IsExist) OrElse Not (Link.RemoteSiteReflector.IDUObj.IsLoaded)))) Then
+            If (Link.LocalSiteReflector.IDUObj Is Nothing OrElse Link.RemoteSiteReflector.IDUObj Is Nothing OrElse Not (Link.LinkManager.EthernetAvailable) OrElse (Not (Link.LocalSiteReflector.IDUObj.IsExist) OrElse Not (Link.LocalSiteReflector.IDUObj.IsLoaded)) OrElse (Not (Link.RemoteSiteReflector.IDUObj.IsExist) OrElse Not (Link.RemoteSiteReflector.IDUObj.IsLoaded))) Then
                 Return False
             End If
             Return True

@@ -527,10 +527,9 @@ Partial Public Class LinkWiz
 
     Private ReadOnly Property IduExist() As Boolean
         Get
-            ' Both IDU objects must be present and Ethernet must be available. An IDU that
-            ' exists must also be loaded, while a site whose IDU does not exist does not
-            ' block. The inner test reduces to IsExist AndAlso Not IsLoaded.
-            Return Not (Link.LocalSiteReflector.IDUObj Is Nothing OrElse Link.RemoteSiteReflector.IDUObj Is Nothing) AndAlso Link.LinkManager.EthernetAvailable AndAlso Not ((Link.LocalSiteReflector.IDUObj.IsExist AndAlso (Not Link.LocalSiteReflector.IDUObj.IsExist OrElse Not Link.LocalSiteReflector.IDUObj.IsLoaded)) OrElse (Link.RemoteSiteReflector.IDUObj.IsExist AndAlso (Not Link.RemoteSiteReflector.IDUObj.IsExist OrElse Not Link.RemoteSiteReflector.IDUObj.IsLoaded)))
+            ' Both IDU objects must be present and Ethernet must be available. Each IDU must
+            ' exist and be loaded.
+            Return Not (Link.LocalSiteReflector.IDUObj Is Nothing OrElse Link.RemoteSiteReflector.IDUObj Is Nothing) AndAlso Link.LinkManager.EthernetAvailable AndAlso Not ((Not Link.LocalSiteReflector.IDUObj.IsExist OrElse Not Link.LocalSiteReflector.IDUObj.IsLoaded) OrElse (Not Link.RemoteSiteReflector.IDUObj.IsExist OrElse Not Link.RemoteSiteReflector.IDUObj.IsLoaded))
         End Get
     End Property
     Private Sub FormKeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown

@@ -247,6 +247,62 @@ Public Class WizardTests
     End Sub
 
     ''' <summary>
+    ''' Job 2: with Ethernet available but the IDU reported absent (product type unknown), the 2000
+    ''' wizard's walk skips the services page and goes on to the summary.
+    ''' </summary>
+    <Fact>
+    Public Sub InstallationWizardWithoutIduSkipsTheServicesPage()
+        Assert.True(m_link.LinkUp, LinkFixture.LinkDownMessage)
+        Dim walk As New WizardWalk()
+        Dim reachedSummary As Boolean
+        LinkFixture.SetMasterWithIdu(m_link.Unit)
+        m_link.Unit.Set("winlink1000IduAdmProductType", GlobalConsts.Unknown)
+        Try
+            Assert.True(LinkFixture.Eventually(Function() Link.LinkManager.EthernetAvailable AndAlso Link.LocalSiteReflector.IDUObj.Name = GlobalConsts.Unknown AndAlso Link.RemoteSiteReflector.IDUObj.Name = GlobalConsts.Unknown), "the link read the absent IDUs")
+            RunInInstallationState(
+                Sub()
+                    Using script As New UiScript()
+                        Dim wizard As LinkWizd2000 = Nothing
+                        script.Add(Function()
+                                       wizard = Application.OpenForms.OfType(Of LinkWizd2000)().FirstOrDefault()
+                                       Return wizard IsNot Nothing AndAlso wizard.Visible
+                                   End Function)
+                        script.Add(Function() wizard.WizardControl.NextButton.Enabled)
+                        script.Do(Sub() wizard.WizardControl.NextButton.PerformClick())
+                        script.Add(Function() wizard.WizardControl.CurrentPage Is wizard.wpSystem)
+                        ' Next until the services page or the summary shows.
+                        script.Add(Function()
+                                       reachedSummary = wizard.WizardControl.CurrentPage Is Nothing
+                                       If reachedSummary OrElse wizard.WizardControl.CurrentPage Is wizard.wpARAServices Then Return True
+                                       walk.NextOnce(wizard.WizardControl, AddressOf script.Post)
+                                       Return False
+                                   End Function)
+                        ' Done on the summary, else Cancel.
+                        script.Do(Sub()
+                                      walk.Pages.Add(If(reachedSummary, "-", wizard.WizardControl.CurrentPage.Name))
+                                      script.MessageAnswer = DialogResult.Yes
+                                      If reachedSummary Then wizard.WizardControl.NextButton.PerformClick() Else wizard.WizardControl.CancelButton.PerformClick()
+                                  End Sub)
+                        script.TimeoutMs = 150000
+                        script.Start()
+                        Dim manager As New CWizardMgr2000(m_link.Adapter, Nothing, Nothing, Nothing, GlobalConsts.eOperation.Install, "Manager", "Company", False, String.Empty)
+                        manager.Init(Nothing)
+                        wizard.Dispose()
+                        Report(script)
+                    End Using
+                End Sub, 180000)
+        Finally
+            For Each name As String In {"winlink1000OduAirMstrSlv", "winlink1000IduSrvEthAvailable", "winlink1000IduAdmProductType"}
+                m_link.Unit.Set(name, "0")
+            Next
+            m_link.Unit.SetRemote("winlink1000OduAirMstrSlv", "1")
+        End Try
+        m_out.WriteLine("pages: " & String.Join(", ", walk.Pages))
+        Assert.DoesNotContain("wpARAServices", walk.Pages)
+        Assert.True(reachedSummary, "the walk reached the summary")
+    End Sub
+
+    ''' <summary>
     ''' Job 3: the sub-wizard base (CSubWizardMgr, as ISubWizardMgr) reports the operation and the
     ''' master site, and writes the jitter buffers chosen on the services page to both sites, ten
     ''' times the value shown.

@@ -459,13 +459,11 @@ Partial Public Class LinkWizd2000
 
     Private ReadOnly Property IduExist() As Boolean
         Get
-            ' This reduces to "IsExist AndAlso Not IsLoaded" per site, because "Not IsExist" can
-            ' never be true once IsExist is. The result is False when either IDU object is
-            ' Nothing, Ethernet is unavailable, or an IDU that exists is not loaded. An IDU that
-            ' reports it does not exist does not make this False.
+            ' The result is False when either IDU object is Nothing, Ethernet is unavailable, or
+            ' an IDU reports that it does not exist or is not loaded.
             Return Not (Link.LocalSiteReflector.IDUObj Is Nothing OrElse Link.RemoteSiteReflector.IDUObj Is Nothing OrElse Not Link.LinkManager.EthernetAvailable OrElse _
-                        (Link.LocalSiteReflector.IDUObj.IsExist AndAlso (Not Link.LocalSiteReflector.IDUObj.IsExist OrElse Not Link.LocalSiteReflector.IDUObj.IsLoaded)) OrElse _
-                        (Link.RemoteSiteReflector.IDUObj.IsExist AndAlso (Not Link.RemoteSiteReflector.IDUObj.IsExist OrElse Not Link.RemoteSiteReflector.IDUObj.IsLoaded)))
+                        (Not Link.LocalSiteReflector.IDUObj.IsExist OrElse Not Link.LocalSiteReflector.IDUObj.IsLoaded) OrElse _
+                        (Not Link.RemoteSiteReflector.IDUObj.IsExist OrElse Not Link.RemoteSiteReflector.IDUObj.IsLoaded))
 
         End Get
     End Property
