@@ -532,7 +532,6 @@ Partial Public Class LinkWiz
                         channelChangedFlag = True
                     Else
                         item.Checked = False
-                        CType(item.Tag, CChannelData).IsChannelChecked = False
                     End If
                 Next
             End If

@@ -722,7 +722,6 @@ Partial Public Class LinkWizd2000
                         p_ischannelSelected = True
                     Else
                         item.Checked = False
-                        CType(item.Tag, CChannelData).IsChannelChecked = False
                     End If
                 Next
             End If

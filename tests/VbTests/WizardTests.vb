@@ -174,6 +174,51 @@ Public Class WizardTests
     End Sub
 
     ''' <summary>
+    ''' Job 2: on the 2000 wizard's DFS page with automatic selection off, a channel picked and Next
+    ''' ask to resynchronise; No keeps the channel list checked as it was.
+    ''' </summary>
+    <Fact>
+    Public Sub DeclinedResynchKeepsTheChannelListAsItWas()
+        Assert.True(m_link.LinkUp, LinkFixture.LinkDownMessage)
+        Dim checkedAfter As String = Nothing
+        Dim messages As New List(Of String)
+        RunInInstallationState(
+            Sub()
+                Using script As New UiScript()
+                    Dim wizard As LinkWizd2000 = Nothing
+                    script.Add(Function()
+                                   wizard = Application.OpenForms.OfType(Of LinkWizd2000)().FirstOrDefault()
+                                   Return wizard IsNot Nothing AndAlso wizard.Visible AndAlso wizard.WizardControl.NextButton.Enabled
+                               End Function)
+                    script.Do(Sub() wizard.WizardControl.NextButton.PerformClick())
+                    script.Add(Function() wizard.WizardControl.CurrentPage Is wizard.wpSystem AndAlso wizard.WizardControl.NextButton.Enabled)
+                    script.Do(Sub() wizard.WizardControl.NextButton.PerformClick())
+                    script.Add(Function() wizard.WizardControl.CurrentPage Is wizard.wpDFSChannels AndAlso wizard.lstAvailableChannels.Items.Count = 3)
+                    script.Do(Sub()
+                                  wizard.chkAutoChannelSelection.Checked = False
+                                  wizard.cbxDFSChannels.SelectedIndex = 1
+                                  script.MessageAnswer = DialogResult.No
+                                  wizard.WizardControl.NextButton.PerformClick()
+                              End Sub)
+                    script.Do(Sub()
+                                  checkedAfter = String.Join(" ", wizard.lstAvailableChannels.CheckedItems.Cast(Of ListViewItem)().Select(Function(i) i.Text))
+                                  script.MessageAnswer = DialogResult.Yes
+                                  wizard.WizardControl.CancelButton.PerformClick()
+                              End Sub)
+                    script.TimeoutMs = 90000
+                    script.Start()
+                    Dim manager As New CWizardMgr2000(m_link.Adapter, Nothing, Nothing, Nothing, GlobalConsts.eOperation.Install, "Manager", "Company", False, String.Empty)
+                    manager.Init(Nothing)
+                    wizard.Dispose()
+                    messages.AddRange(script.Messages)
+                    Report(script)
+                End Using
+            End Sub, 120000)
+        Assert.Contains(GlobalConsts.WmuxInstallResynchWarning, messages)
+        Assert.Equal("5.740 5.745 5.750", checkedAfter)
+    End Sub
+
+    ''' <summary>
     ''' Job 102: with an IDU on the unit (Ethernet available), the 2000 wizard's walk reaches the services
     ''' page, whose buttons open the QoS and ring dialogs.
     ''' </summary>
