@@ -185,14 +185,16 @@ Partial Public Class LinkWiz
 
             Dim l_operationList As New List(Of String)
             Dim l_testOperationList As New List(Of String)
+            Dim l_takenControls As New List(Of ISNMPControl)
             For Each Ctr As Control In Me.pnlChannels.Controls
                 If TypeOf Ctr Is ISNMPControl Then
                     Dim snmp As ISNMPControl = CType(Ctr, ISNMPControl)
                     With snmp
                         If .IsDirty Then
                             ' The dirty flag is cleared as soon as the value is taken, so each
-                            ' change is collected only once.
+                            ' change is collected only once; a rejected set marks it dirty again.
                             .IsDirty = False
+                            l_takenControls.Add(snmp)
                             If Not .get_VarName() = "" Then
                                 Select Case CType(snmp, Control).Name
                                     Case "cbxDFSChannels"
@@ -233,14 +235,15 @@ Partial Public Class LinkWiz
             Next
 
             Try
-                ' The TEST list is sent before the NETMAN list. The result is True once both sends
-                ' have run without an exception, whatever SetData returned.
+                ' The TEST list is sent before the NETMAN list. The result is True only when
+                ' every set that was sent returned NoError.
+                Dim l_setOK As Boolean = True
                 If l_testOperationList.Count > 0 Then
                     Dim cm2 As New SSNMPCommunication
                     cm2.BLType = GlobalConsts.eBusinessLogicTypes.None
                     cm2.Variables = l_testOperationList
                     cm2.CommunityType = GlobalConsts.eCommunityType.TEST
-                    m_BLCLAdapter.SetData(cm2)
+                    l_setOK = m_BLCLAdapter.SetData(cm2) = GlobalConsts.ErrorStatusSNMP.NoError
 
                 End If
                 If l_operationList.Count > 0 Then
@@ -248,11 +251,16 @@ Partial Public Class LinkWiz
                     cm1.BLType = GlobalConsts.eBusinessLogicTypes.None
                     cm1.Variables = l_operationList
                     cm1.CommunityType = GlobalConsts.eCommunityType.NETMAN
-                    m_BLCLAdapter.SetData(cm1)
+                    l_setOK = (m_BLCLAdapter.SetData(cm1) = GlobalConsts.ErrorStatusSNMP.NoError) AndAlso l_setOK
 
                 End If
+                If Not l_setOK Then
+                    For Each l_control As ISNMPControl In l_takenControls
+                        l_control.IsDirty = True
+                    Next
+                End If
 
-                Return True
+                Return l_setOK
             Catch ex As Exception
                 ErrorLogger.addToLog(ex.StackTrace, ex.Message)
             End Try

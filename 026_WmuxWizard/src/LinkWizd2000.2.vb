@@ -649,6 +649,7 @@ Partial Public Class LinkWizd2000
             Dim l_value As String
             Dim l_SlaveDataList As List(Of String)
             Dim l_MasterDataList As List(Of String)
+            Dim l_takenControls As New List(Of ISNMPControl)
             ' In read-only mode nothing is sent and False is returned.
             If m_readOnlyMode Then
                 Return False
@@ -665,10 +666,10 @@ Partial Public Class LinkWizd2000
                     Dim lSNMPController As ISNMPControl = CType(lControl, ISNMPControl)
                     With lSNMPController
                         If .IsDirty Then
-                            ' The dirty flag is cleared before the value is queued. If the send
-                            ' below fails, this value is not resent on a later call unless the
-                            ' user changes it again.
-                            .IsDirty = False 'Data is already sent, no point in trying again.
+                            ' The dirty flag is cleared before the value is queued. If the unit
+                            ' rejects the send below, the flag is set again so the value is resent.
+                            .IsDirty = False
+                            l_takenControls.Add(lSNMPController)
 
                             ' A control with an empty VarName is skipped, but its dirty flag has
                             ' already been cleared above.
@@ -729,13 +730,14 @@ Partial Public Class LinkWizd2000
             Try
                 ' The slave is sent before the master, as the remarks require. An empty list sends
                 ' nothing to that side.
+                Dim l_setOK As Boolean = True
                 If l_SlaveDataList.Count > 0 Then
                     Dim SNMPComSlave As New SSNMPCommunication
 
                     SNMPComSlave.BLType = eBusinessLogicTypes.SystemSelection
                     SNMPComSlave.Variables = l_SlaveDataList
                     SNMPComSlave.CommunityType = eCommunityType.Slave
-                    m_BLCLAdapter.SetData(SNMPComSlave)
+                    l_setOK = m_BLCLAdapter.SetData(SNMPComSlave) = GlobalConsts.ErrorStatusSNMP.NoError
                 End If
 
                 If l_MasterDataList.Count > 0 Then
@@ -744,11 +746,15 @@ Partial Public Class LinkWizd2000
                     SNMPComMaster.BLType = eBusinessLogicTypes.SystemSelection
                     SNMPComMaster.Variables = l_MasterDataList
                     SNMPComMaster.CommunityType = eCommunityType.Master
-                    m_BLCLAdapter.SetData(SNMPComMaster)
+                    l_setOK = (m_BLCLAdapter.SetData(SNMPComMaster) = GlobalConsts.ErrorStatusSNMP.NoError) AndAlso l_setOK
                 End If
-                ' True means both sends were issued without an exception. It does not depend on
-                ' what SetData reports.
-                Return True
+                ' True means every send that was issued returned NoError.
+                If Not l_setOK Then
+                    For Each l_control As ISNMPControl In l_takenControls
+                        l_control.IsDirty = True
+                    Next
+                End If
+                Return l_setOK
             Catch ex As Exception
                 ' After an exception the function ends without a Return, so it yields False.
                 ErrorLogger.addToLog(ex.StackTrace, ex.Message)
