@@ -367,6 +367,7 @@ Partial Public Class LinkWiz
             methodResult = resultSetDesiredRateIntoTarget
 
         Catch __exException As Exception
+            Me.Enabled = True
             ErrorLogger.addToLog(__exException.StackTrace, __exException.Message)
         End Try
         Return methodResult
