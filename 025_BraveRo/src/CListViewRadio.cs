@@ -521,7 +521,8 @@ namespace BraveRo
         }
         #endregion Properties
         /// <summary>
-        /// Hides the base Enabled so that the embedded buttons follow the list's enabled state.
+        /// Hides the base Enabled so that the embedded buttons follow the list's enabled state; the
+        /// buttons of rows marked disabled stay disabled.
         /// </summary>
         public new bool Enabled
         {
@@ -537,8 +538,8 @@ namespace BraveRo
                     radioButton = (WmuxCommonCS.CRadioButton)this.GetEmbeddedControl(0, i);
                     if (radioButton != null)
                     {
-                        radioButton.Enabled = value;
-                        if (value)
+                        radioButton.Enabled = value && !m_DisabledRows.Contains(i);
+                        if (value && !m_DisabledRows.Contains(i))
                         {
                             // Re-enabling keeps the Info colour of the checked button and resets
                             // the others to Window.

@@ -147,6 +147,26 @@ namespace UnitTests
         }
 
         [Fact]
+        public void RadioListEnabledAgainKeepsItsDisabledRowsButtonDisabled()
+        {
+            using (var form = new Form())
+            {
+                var list = new CListViewRadio();
+                form.Controls.Add(list);
+                list.Columns.Add("Band");
+                list.Items.Add("5.8 GHz");
+                list.Items.Add("4.9 GHz");
+                Assert.True(list.AddRadioButtons());
+                list.AddRowsForDisabling(1);
+
+                list.Enabled = false;
+                list.Enabled = true;
+                Assert.True(list.GetEmbeddedControl(0, 0).Enabled);
+                Assert.False(list.GetEmbeddedControl(0, 1).Enabled);
+            }
+        }
+
+        [Fact]
         public void OutputFileWrittenAfterItIsClosedReportsFalse()
         {
             string path = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") + ".txt");
