@@ -32,8 +32,8 @@ namespace BraveRo
         {
             try
             {
-                ListViewItem item = CreateListViewItem(GlobalResource.frmInventoryMsg_SysData);
-                ListViewItem item2 = CreateListViewItem(GlobalResource.frmInventoryMsg_EventsLog);
+                ListViewItem item = CreateListViewItem(GlobalResource.frmInventoryMsg_SysData, eSteps.SYSTEM_INFO);
+                ListViewItem item2 = CreateListViewItem(GlobalResource.frmInventoryMsg_EventsLog, eSteps.EVENT_LOGS);
 
                 item.Checked = true;
                 item.StateImageIndex = 1;
@@ -46,15 +46,15 @@ namespace BraveRo
                 if (null != Link.LinkManager)
                 {
                     ListViewItem item0 =
-                        CreateListViewItem(GlobalResource.frmInventoryMsg_LinkInfo);
+                        CreateListViewItem(GlobalResource.frmInventoryMsg_LinkInfo, eSteps.LINK_INFO);
 
                     item0.Checked = true;
                     item0.StateImageIndex = 1;
                     lvwCollect.Items.Add(item0);
 
-                    // Monitor Measurments
+                    // Sites Information
                     ListViewItem item00 =
-                        CreateListViewItem(GlobalResource.frmCnfgMilRTTitle);
+                        CreateListViewItem(GlobalResource.frmCnfgMilRTTitle, eSteps.SITES_INFO);
                     item00.Checked = true;
                     item00.StateImageIndex = 1;
                     lvwCollect.Items.Add(item00);
@@ -64,7 +64,7 @@ namespace BraveRo
                 if (Link.LocalProductId != null && Link.LocalProductId.ActiveAlarmsSupported)
                 {
                     var item01 =
-                        CreateListViewItem(GlobalResource.frmActiveAlarmsTitle);
+                        CreateListViewItem(GlobalResource.frmActiveAlarmsTitle, eSteps.ALARMS_INFO);
                     item01.Checked = true;
                     item01.StateImageIndex = 1;
                     lvwCollect.Items.Add(item01);
@@ -74,17 +74,17 @@ namespace BraveRo
                 if (Link.LocalProductId != null && Link.LocalProductId.PMSupported)
                 {
                     ListViewItem item1 =
-                        CreateListViewItem(GlobalResource.frmInventoryMsg_PM);
+                        CreateListViewItem(GlobalResource.frmInventoryMsg_PM, eSteps.PM_INFO);
                     item1.Checked = true;
                     item1.StateImageIndex = 1;
                     lvwCollect.Items.Add(item1);                    
                 }
 
-                // Sites Information
+                // Monitor Measurments
                 if (null != Link.LinkManager)
                 {
                     ListViewItem item3 =
-                        CreateListViewItem(GlobalResource.frmOptionsTxt_TP0);
+                        CreateListViewItem(GlobalResource.frmOptionsTxt_TP0, eSteps.MONITOR_DATA);
                     item3.Checked = true;
                     item3.StateImageIndex = 1;
                     lvwCollect.Items.Add(item3);
@@ -94,7 +94,7 @@ namespace BraveRo
                 if (IsSpecrumStringRequired)
                 {
                     ListViewItem item4 =
-                        CreateListViewItem(GlobalResource.frmSpectrumViewTitle);
+                        CreateListViewItem(GlobalResource.frmSpectrumViewTitle, eSteps.SPECTRUM_INFO);
                     item4.Checked = true;
                     item4.StateImageIndex = 1;
                     lvwCollect.Items.Add(item4);
@@ -104,7 +104,7 @@ namespace BraveRo
                 if (IsHssEthStringRequired)
                 {
                     ListViewItem item5 =
-                        CreateListViewItem(GlobalResource.HssOverEthernet);
+                        CreateListViewItem(GlobalResource.HssOverEthernet, eSteps.HSS_ETHERNET_INFO);
                     item5.Checked = true;
                     item5.StateImageIndex = 1;
                     lvwCollect.Items.Add(item5);
@@ -119,11 +119,12 @@ namespace BraveRo
             }
         }
 
-        private static ListViewItem CreateListViewItem(string title)
+        private static ListViewItem CreateListViewItem(string title, object step = null)
         {
             // Three cells: section title, an empty cell under the progress icon, and the state
-            // text. -1 means no image.
-            return new ListViewItem(new[] { title, String.Empty, String.Empty }, -1);
+            // text. -1 means no image. The Tag keeps the step the row asks for (GSS rows keep
+            // none: each stands at its step's position).
+            return new ListViewItem(new[] { title, String.Empty, String.Empty }, -1) { Tag = step };
         }
 
         private bool IsSpecrumStringRequired
@@ -487,9 +488,9 @@ namespace BraveRo
                 }
 
                 StartAnimation(stepIndex);
-                // The row position is cast directly to the step enum, so the order in which rows
-                // are added must follow the declaration order of eSteps.
-                eSteps step = (eSteps)stepIndex;
+                // The row asks for the step kept in its Tag, as rows left out of the list move
+                // the later ones up.
+                eSteps step = (eSteps)lvwCollect.Items[stepIndex].Tag;
                 switch (step)
                 {
                     case eSteps.SYSTEM_INFO:
@@ -669,9 +670,23 @@ namespace BraveRo
 
         private delegate void ResponseDataDelegate(StringBuilder p_strBuilder, int p_step, bool p_isSucceed);
 
+        /// <summary>
+        /// The row that asked for the step the model answers; a step no row asks for gives the
+        /// position past the last row, which no run waits for.
+        /// </summary>
+        private int RowOfStep(int p_step)
+        {
+            foreach (ListViewItem row in lvwCollect.Items)
+            {
+                if (row.Tag == null ? row.Index == p_step : (int)(eSteps)row.Tag == p_step)
+                    return row.Index;
+            }
+            return lvwCollect.Items.Count;
+        }
+
         public void ResponseDataArrived(StringBuilder p_strBuilder, int p_step, bool p_isSucceed)
         {
-            int arrivedStep = p_step;
+            int arrivedStep = InvokeRequired ? p_step : RowOfStep(p_step);
 
             // The model also answers queries that other screens start (a site's discovery or
             // spectrum); only the answer of the running row moves the run on, once, or such an
