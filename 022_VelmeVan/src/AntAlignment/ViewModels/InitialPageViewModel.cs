@@ -225,16 +225,16 @@ namespace VelmeVan.AntAlignment.ViewModels
                     {
                         SectorId = Device.SectorId;
                         IsDeviceSynchronized = Device.LinkState == BLConsts.eCpeStates.Idle ? false : true;
-                    });
 
-                    CbwList.Clear();
-                    CbwList.Add(wo.CBW.ToString());
-                    // Setting CurrentCbw calls InitFreqList, which returns at once here because
-                    // the work order has a frequency.
-                    CurrentCbw = wo.CBW.ToString();
-                    FrequencysList.Clear();
-                    FrequencysList.Add(string.Format("{0:0.000}", wo.Frequency));
-                    CurrentFrequency = string.Format("{0:0.000}", wo.Frequency);
+                        CbwList.Clear();
+                        CbwList.Add(wo.CBW.ToString());
+                        // Setting CurrentCbw calls InitFreqList, which returns at once here because
+                        // the work order has a frequency.
+                        CurrentCbw = wo.CBW.ToString();
+                        FrequencysList.Clear();
+                        FrequencysList.Add(string.Format("{0:0.000}", wo.Frequency));
+                        CurrentFrequency = string.Format("{0:0.000}", wo.Frequency);
+                    });
                     // The band description then comes from matching the order's band ID in
                     // FreqIdSubBandDataCallBack.
                     Device.GetDataRequest(BLConsts.eMPBLInterrupts.InTouchRequestGetFreqIdSubBand, FreqIdSubBandDataCallBack);
