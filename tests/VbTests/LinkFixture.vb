@@ -45,6 +45,14 @@ Public NotInheritable Class LinkFixture
         unit.Set("winlink1000IduAdmSwRev", "2.1")
     End Sub
 
+    ''' <summary>The unit as the collection's other tests expect it again: a slave ODU without IDU, its far end the master.</summary>
+    Public Shared Sub UnsetMasterWithIdu(ByVal unit As UnitAgent)
+        For Each name As String In {"winlink1000OduAirMstrSlv", "winlink1000IduSrvEthAvailable", "winlink1000IduAdmProductType"}
+            unit.Set(name, "0")
+        Next
+        unit.SetRemote("winlink1000OduAirMstrSlv", "1")
+    End Sub
+
     Public Sub New()
         WpfTypesForMono.Offer()
         Trace.Listeners.Add(New LogListener(Log))

@@ -280,11 +280,7 @@ Public Class WizardTests
                     End Using
                 End Sub, 180000)
         Finally
-            ' The collection's other tests run on the unit as it was (a slave ODU without IDU, its far end the master).
-            For Each name As String In {"winlink1000OduAirMstrSlv", "winlink1000IduSrvEthAvailable", "winlink1000IduAdmProductType"}
-                m_link.Unit.Set(name, "0")
-            Next
-            m_link.Unit.SetRemote("winlink1000OduAirMstrSlv", "1")
+            LinkFixture.UnsetMasterWithIdu(m_link.Unit)
         End Try
         m_out.WriteLine("pages: " & String.Join(", ", walk.Pages))
         Assert.Equal({"QoS", "ring"}, opened)
@@ -337,10 +333,7 @@ Public Class WizardTests
                     End Using
                 End Sub, 180000)
         Finally
-            For Each name As String In {"winlink1000OduAirMstrSlv", "winlink1000IduSrvEthAvailable", "winlink1000IduAdmProductType"}
-                m_link.Unit.Set(name, "0")
-            Next
-            m_link.Unit.SetRemote("winlink1000OduAirMstrSlv", "1")
+            LinkFixture.UnsetMasterWithIdu(m_link.Unit)
         End Try
         m_out.WriteLine("pages: " & String.Join(", ", walk.Pages))
         Assert.DoesNotContain("wpARAServices", walk.Pages)
@@ -691,11 +684,7 @@ Public Class WizardTests
             Assert.True(LinkFixture.Eventually(Function() Link.MasterSiteReflector.ActiveService IsNot Nothing AndAlso Link.LocalSiteReflector.TXClockTable IsNot Nothing), "the link manager read the master's services")
             OnShownWizard2000(check)
         Finally
-            ' The collection's other tests run on the unit as it was (a slave ODU without IDU, its far end the master).
-            For Each name As String In {"winlink1000OduAirMstrSlv", "winlink1000IduSrvEthAvailable", "winlink1000IduAdmProductType"}
-                m_link.Unit.Set(name, "0")
-            Next
-            m_link.Unit.SetRemote("winlink1000OduAirMstrSlv", "1")
+            LinkFixture.UnsetMasterWithIdu(m_link.Unit)
         End Try
     End Sub
 
