@@ -97,7 +97,8 @@ namespace WmuxCommonCS
             eRetrieveHistoryEvents = ADMIN_DATA, eRetrieveSpectrumData = PRE_SPECTRUM,
             eRetrieveIduVlanMembership = IDU_PORT_VLAN_MEMBERSHIP, eRetrievePortConnection = GetAdjustedParams + 9, eRetrieveOduVlan = ODU_PORT_VLAN_CONFIGURATIONS,
             eRetrieveOduVlanSfpPorts = CONFIG_IN_WORK, eRetrieveOduHubBridgeMode = GetAdjustedParams + 12,
-            eRetrieveHssEthDiscovery, eRetrieveSnmpDiscoveryOperMode, PRE_SPECTRUM, HQOS, BRIDGE_COLLECTION, ODU_PORT_VLAN_CONFIGURATIONS,
+            // Its HSS Ethernet step asks, as 025's HSM monitor does, for the site's associated units and for the HSS discovery.
+            eRetrieveHssEthDiscovery = QUERY_ETH_SYNC, eRetrieveSnmpDiscoveryOperMode = HssDiscovery, PRE_SPECTRUM = GetAdjustedParams + 15, HQOS, BRIDGE_COLLECTION, ODU_PORT_VLAN_CONFIGURATIONS,
             IDU_PORT_VLAN_MEMBERSHIP, RADIO_TX_STATE, RADIO_TX_STATE2, CRC_ERRORS, TRANSMIT_DROPS, ETHERNET_PORTS_STATUS, SITE_DISCOVERY_PROCESS,
             linkStateRestart, CMI_MESSAGES, LoadEventsLog, UpdateLinkStatus, eSendChat = GET_CHAT_DATA }
         public enum eBusinessLogicTypes { eNone, none = eNone, eNORMAL_TYPE, BLUI, eSingle, eMulti, SwuPrimaryNmsMode,
@@ -519,12 +520,14 @@ namespace WmuxCommonCS
             // Its Events Log, spectrum and site steps wait for the stages in which 019's link managers read the events' rows, the spectrum table and the sync loss threshold;
             // the site step's IDU VLAN chain for the IDU VLAN tagging, the IDU configuration (its SFP ports), the initial query (the ODU's hub/bridge mode) and the port connections.
             eGetHistoryEvents = HistoryEventsQuery, eSpectrumBinListRetrieved = GET_SPECTRUM_DATA, eGetIduVlanData = VLANTaggingData, eGetOduSfpPortsData = IDUConfigQuery, eOduHubBridgeModeRetrieved = InitialQuery, ePortConnectionRetrieved = PortConfig,
-            eAfterSyncLossThreshold = GET_SYNC_LOSS_THRESHOLD, eSnmpDiscovery = GetHistoryEvents + 7, eHssDiscoveryData, eRetrieveCrcData, eAfterCrcConfiguration, eRingConfigurationRetrieved,
+            // Its HSS Ethernet step waits for the stages in which 019 reads the number of units the HSS discovery found and their table.
+            eAfterSyncLossThreshold = GET_SYNC_LOSS_THRESHOLD, eSnmpDiscovery = GET_PRE_HSS_DISCOVERY, eHssDiscoveryData = GET_HSS_DISCOVERY, eRetrieveCrcData = GetHistoryEvents + 9, eAfterCrcConfiguration, eRingConfigurationRetrieved,
             eQoSConfigurationRetrieved, RetrieveQoSConfig = GET_QOS_DATA, OduVlanConfig = EhssConfig, IduVlanMembershipConfig = eQoSConfigurationRetrieved + 3,
             // 019 asks for the associated units' table (UpdatePreHssAssociatedData) under this name.
             GetHssLocalAssociatedNum = GET_ASSOCIATED_HSS_DATA,
-            GetHssRemoteDiscoveryTable = IduVlanMembershipConfig + 2, EthernetPortsConfig, RetrieveBridgeCollection, RetrieveRadioTxState, RetrieveRadioTxState2, CrcErrors,
-            TransmitDrops, RetrieveEthernetPortsStatus, linkStateRestarts, CMI_MESSAGES, RetrieveScanEnv, ARA_SERVICES_LIST_LABEL_STATE, UPDATE_OS,
+            // 019's HSS discovery reads, after the start (RetrieveScanEnv), the number of units found, then (GetHssRemoteDiscoveryTable) their table.
+            GetHssRemoteDiscoveryTable = GET_HSS_DISCOVERY, EthernetPortsConfig = IduVlanMembershipConfig + 3, RetrieveBridgeCollection, RetrieveRadioTxState, RetrieveRadioTxState2, CrcErrors,
+            TransmitDrops, RetrieveEthernetPortsStatus, linkStateRestarts, CMI_MESSAGES, RetrieveScanEnv = GET_PRE_HSS_DISCOVERY, ARA_SERVICES_LIST_LABEL_STATE = IduVlanMembershipConfig + 13, UPDATE_OS,
             UPGRADE_DATA, PERF_ALARMS, ADVANCED_ALARMS, ODU_SPECIFIC_ATTRIBUTES_INITIAL, eQEssentialData, eQEth, eQTDM, eDiagnostics, MIB_GENERAL,
             MAX_TX_POWER, TDM_BACKUP, LAN_INFO, SFP_INFO, MIB_SEMI_COMPLEX_1, TDM_LINES, MILLIWATT_MIB, CPM_MANAGER, GET_TABLE_CPM,
             GET_PM, SET_THRESHOLDS_APM, APM_MANAGER, GetActiveAlarmsTable = eActiveAlarmsDataUpdated, SetSignalQuality = APM_MANAGER + 2, ePreSpectrumData = GET_PRE_SPECTRUM_DATA, eSpectrumData = GET_SPECTRUM_DATA, Stage0_Q = SetSignalQuality + 3,

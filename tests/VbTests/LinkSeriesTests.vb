@@ -253,6 +253,57 @@ Public Class LinkSeries2000Tests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Get Diagnostics writes its file on a link whose master supports HSS over the 1G Ethernet, with the unit that the
+    ''' master's HSS discovery found.
+    ''' </summary>
+    <Fact>
+    Public Sub DiagnosticsWritesTheHssDiscoveryOfAnHssOverEthernetMaster()
+        m_link.Unit.Set("winlink1000OduAirHssSupportedSynchronizationProtocol", CInt(GlobalConsts.HssSyncProtocols.HSS_OVER_1G).ToString())
+        m_link.Unit.Set("winlink1000OduAirHssNumberOfDiscoveredODUs", "1")
+        m_link.Unit.Set("winlink1000OduAirHssDiscoverODUDescription.1", "D1,192.0.2.30,1,2,2,3,Site B,2,0,0,Far Unit")
+        Try
+            Relink(Function() Link.MasterSiteReflector.HSSState.IsHssEthSupportedHardware AndAlso
+                       Link.LocalSiteReflector.HSSState.NumberOfDiscoveryDevices = 1 AndAlso Link.RemoteSiteReflector.HSSState.NumberOfDiscoveryDevices = 1)
+            WaitForTheDiscoveryReads()
+            Assert.Contains("Far Unit", Diagnose())
+        Finally
+            m_link.Unit.Set("winlink1000OduAirHssSupportedSynchronizationProtocol", "0")
+            m_link.Unit.Set("winlink1000OduAirHssNumberOfDiscoveredODUs", "0")
+            Relink(Function() Not Link.MasterSiteReflector.HSSState.IsHssEthSupportedHardware AndAlso
+                       Link.LocalSiteReflector.HSSState.NumberOfDiscoveryDevices = 0 AndAlso Link.RemoteSiteReflector.HSSState.NumberOfDiscoveryDevices = 0)
+            WaitForTheDiscoveryReads()
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Lets the sites' HSS discovery reads that follow the link's coming up end (their stages are the run's too): waits
+    ''' until neither site has reported them for five seconds.
+    ''' </summary>
+    Private Shared Sub WaitForTheDiscoveryReads()
+        Dim last As DateTime = DateTime.Now
+        Dim seen As New CDeviceReflection.DataUpdatedEventHandler(
+            Sub(stage As GlobalConsts.eQueryStages)
+                If stage = GlobalConsts.eQueryStages.GET_PRE_HSS_DISCOVERY OrElse stage = GlobalConsts.eQueryStages.GET_HSS_DISCOVERY Then last = DateTime.Now
+            End Sub)
+        AddHandler Link.LocalSiteReflector.DataUpdated, seen
+        AddHandler Link.RemoteSiteReflector.DataUpdated, seen
+        Try
+            LinkFixture.Eventually(Function() (DateTime.Now - last).TotalSeconds > 5)
+        Finally
+            RemoveHandler Link.LocalSiteReflector.DataUpdated, seen
+            RemoveHandler Link.RemoteSiteReflector.DataUpdated, seen
+        End Try
+    End Sub
+
+    ''' <summary>Takes the link down and up again (the unit's session state), so that both sites are read anew, until read holds.</summary>
+    Private Sub Relink(ByVal read As Func(Of Boolean))
+        m_link.Unit.Set("winlink1000OduAirSesState", CInt(GlobalConsts.eLinkStatus.eUnknown).ToString())
+        Assert.True(LinkFixture.Eventually(Function() Not Link.LinkManager.LinkAvailable), "the link is down")
+        m_link.Unit.Set("winlink1000OduAirSesState", CInt(GlobalConsts.eLinkStatus.eRadioActive).ToString())
+        Assert.True(LinkFixture.Eventually(Function() Link.LinkManager.LinkAvailable AndAlso read()), "the link is up again, its sites read")
+    End Sub
+
     ''' <summary>Runs Get Diagnostics (opened as frmMDI opens it) and returns the file it wrote.</summary>
     Private Function Diagnose() As String
         Dim diagnostics As frmGetDiagnostics = m_link.OpenFromMenu(Of frmGetDiagnostics)(Function() Member(Of ToolStripMenuItem)(m_link.Screen, "mnuHelpInfo"))
