@@ -125,49 +125,31 @@ Public Class WizardTests
     <Fact>
     Public Sub PreferredChannelsDialogWritesTheListToTheUnit()
         Assert.True(m_link.LinkUp, LinkFixture.LinkDownMessage)
-        Dim messages As New List(Of String)
         Dim listed As Integer
         m_link.Unit.Set("winlink1000OduAirPreferredChannelsStr", "111")
-        RunInInstallationState(
-            Sub()
-                Using script As New UiScript()
-                    Dim wizard As LinkWizd2000 = Nothing
-                    Dim dialog As BraveRo.Forms.frmPreferredChannels = Nothing
-                    script.Add(Function()
-                                   wizard = Application.OpenForms.OfType(Of LinkWizd2000)().FirstOrDefault()
-                                   Return wizard IsNot Nothing AndAlso wizard.Visible AndAlso wizard.WizardControl.NextButton.Enabled
-                               End Function)
-                    script.Do(Sub() wizard.WizardControl.NextButton.PerformClick())
-                    script.Add(Function() wizard.WizardControl.CurrentPage Is wizard.wpSystem AndAlso wizard.WizardControl.NextButton.Enabled)
-                    script.Do(Sub() wizard.WizardControl.NextButton.PerformClick())
-                    script.Add(Function() wizard.WizardControl.CurrentPage Is wizard.wpDFSChannels AndAlso wizard.lstAvailableChannels.Items.Count = 3)
-                    script.Do(Sub() wizard.btnPreferedChannels.PerformClick())
-                    script.Add(Function()
-                                   dialog = Application.OpenForms.OfType(Of BraveRo.Forms.frmPreferredChannels)().FirstOrDefault()
-                                   If dialog Is Nothing OrElse Not dialog.Visible Then Return False
-                                   Dim list As ListView = DirectCast(dialog.Controls.Find("lstAvailableChannels", True)(0), ListView)
-                                   listed = list.Items.Count
-                                   Return listed = 3
-                               End Function)
-                    script.Do(Sub()
-                                  DirectCast(dialog.Controls.Find("lstAvailableChannels", True)(0), ListView).Items(0).Checked = False
-                                  DirectCast(dialog.Controls.Find("btnOK", True)(0), Button).PerformClick()
-                              End Sub)
-                    script.Add(Function() m_link.Unit.Get("winlink1000OduAirPreferredChannelsStr") = "011")
-                    script.Do(Sub()
-                                  dialog.Close()
-                                  script.MessageAnswer = DialogResult.Yes
-                                  wizard.WizardControl.CancelButton.PerformClick()
-                              End Sub)
-                    script.TimeoutMs = 90000
-                    script.Start()
-                    Dim manager As New CWizardMgr2000(m_link.Adapter, Nothing, Nothing, Nothing, GlobalConsts.eOperation.Install, "Manager", "Company", False, String.Empty)
-                    manager.Init(Nothing)
-                    wizard.Dispose()
-                    messages.AddRange(script.Messages)
-                    Report(script)
-                End Using
-            End Sub, 120000)
+        Dim messages As List(Of String) = RunWizard2000(
+            Sub(script, wizard, manager)
+                Dim dialog As BraveRo.Forms.frmPreferredChannels = Nothing
+                AddStepsToTheDfsPage(script, wizard)
+                script.Do(Sub() wizard().btnPreferedChannels.PerformClick())
+                script.Add(Function()
+                               dialog = Application.OpenForms.OfType(Of BraveRo.Forms.frmPreferredChannels)().FirstOrDefault()
+                               If dialog Is Nothing OrElse Not dialog.Visible Then Return False
+                               Dim list As ListView = DirectCast(dialog.Controls.Find("lstAvailableChannels", True)(0), ListView)
+                               listed = list.Items.Count
+                               Return listed = 3
+                           End Function)
+                script.Do(Sub()
+                              DirectCast(dialog.Controls.Find("lstAvailableChannels", True)(0), ListView).Items(0).Checked = False
+                              DirectCast(dialog.Controls.Find("btnOK", True)(0), Button).PerformClick()
+                          End Sub)
+                script.Add(Function() m_link.Unit.Get("winlink1000OduAirPreferredChannelsStr") = "011")
+                script.Do(Sub()
+                              dialog.Close()
+                              script.MessageAnswer = DialogResult.Yes
+                              wizard().WizardControl.CancelButton.PerformClick()
+                          End Sub)
+            End Sub, 90000, 120000)
         Assert.Equal(3, listed)
         Assert.Equal("011", m_link.Unit.Get("winlink1000OduAirPreferredChannelsStr"))
         Assert.DoesNotContain(GlobalResource.genMsg_SET_FAILED, messages)
@@ -181,39 +163,21 @@ Public Class WizardTests
     Public Sub DeclinedResynchKeepsTheChannelListAsItWas()
         Assert.True(m_link.LinkUp, LinkFixture.LinkDownMessage)
         Dim checkedAfter As String = Nothing
-        Dim messages As New List(Of String)
-        RunInInstallationState(
-            Sub()
-                Using script As New UiScript()
-                    Dim wizard As LinkWizd2000 = Nothing
-                    script.Add(Function()
-                                   wizard = Application.OpenForms.OfType(Of LinkWizd2000)().FirstOrDefault()
-                                   Return wizard IsNot Nothing AndAlso wizard.Visible AndAlso wizard.WizardControl.NextButton.Enabled
-                               End Function)
-                    script.Do(Sub() wizard.WizardControl.NextButton.PerformClick())
-                    script.Add(Function() wizard.WizardControl.CurrentPage Is wizard.wpSystem AndAlso wizard.WizardControl.NextButton.Enabled)
-                    script.Do(Sub() wizard.WizardControl.NextButton.PerformClick())
-                    script.Add(Function() wizard.WizardControl.CurrentPage Is wizard.wpDFSChannels AndAlso wizard.lstAvailableChannels.Items.Count = 3)
-                    script.Do(Sub()
-                                  wizard.chkAutoChannelSelection.Checked = False
-                                  wizard.cbxDFSChannels.SelectedIndex = 1
-                                  script.MessageAnswer = DialogResult.No
-                                  wizard.WizardControl.NextButton.PerformClick()
-                              End Sub)
-                    script.Do(Sub()
-                                  checkedAfter = String.Join(" ", wizard.lstAvailableChannels.CheckedItems.Cast(Of ListViewItem)().Select(Function(i) i.Text))
-                                  script.MessageAnswer = DialogResult.Yes
-                                  wizard.WizardControl.CancelButton.PerformClick()
-                              End Sub)
-                    script.TimeoutMs = 90000
-                    script.Start()
-                    Dim manager As New CWizardMgr2000(m_link.Adapter, Nothing, Nothing, Nothing, GlobalConsts.eOperation.Install, "Manager", "Company", False, String.Empty)
-                    manager.Init(Nothing)
-                    wizard.Dispose()
-                    messages.AddRange(script.Messages)
-                    Report(script)
-                End Using
-            End Sub, 120000)
+        Dim messages As List(Of String) = RunWizard2000(
+            Sub(script, wizard, manager)
+                AddStepsToTheDfsPage(script, wizard)
+                script.Do(Sub()
+                              wizard().chkAutoChannelSelection.Checked = False
+                              wizard().cbxDFSChannels.SelectedIndex = 1
+                              script.MessageAnswer = DialogResult.No
+                              wizard().WizardControl.NextButton.PerformClick()
+                          End Sub)
+                script.Do(Sub()
+                              checkedAfter = String.Join(" ", wizard().lstAvailableChannels.CheckedItems.Cast(Of ListViewItem)().Select(Function(i) i.Text))
+                              script.MessageAnswer = DialogResult.Yes
+                              wizard().WizardControl.CancelButton.PerformClick()
+                          End Sub)
+            End Sub, 90000, 120000)
         Assert.Contains(GlobalConsts.WmuxInstallResynchWarning, messages)
         Assert.Equal("5.740 5.745 5.750", checkedAfter)
     End Sub
@@ -231,54 +195,39 @@ Public Class WizardTests
         ' The unit is the master (its far end the slave), offers Ethernet and has an IDU with its revisions.
         LinkFixture.SetMasterWithIdu(m_link.Unit)
         Try
-            RunInInstallationState(
-                Sub()
-                    Using script As New UiScript()
-                        Dim manager As CWizardMgr2000 = Nothing
-                        Dim wizard As LinkWizd2000 = Nothing
-                        Dim services As CPagePanelServices = Nothing
-                        script.Add(Function()
-                                       wizard = Application.OpenForms.OfType(Of LinkWizd2000)().FirstOrDefault()
-                                       Return wizard IsNot Nothing AndAlso wizard.Visible
-                                   End Function)
-                        ' Next until the services page shows.
-                        script.Add(Function()
-                                       If wizard.WizardControl.CurrentPage Is wizard.wpARAServices Then Return True
-                                       walk.NextOnce(wizard.WizardControl, AddressOf script.Post)
-                                       Return False
-                                   End Function)
-                        script.Do(Sub()
-                                      services = DirectCast(manager.WizardPages(GlobalConsts.eWizardPages.eWPServices), CPagePanelServices)
-                                      services.tabCtrlService.SelectedTab = services.tpQoS
-                                      services.btnLocalQosConfig.PerformClick()
-                                  End Sub)
-                        script.Add(Function() Application.OpenForms.OfType(Of BraveRo.frmQosConfig)().Any(Function(f) f.Visible))
-                        script.Do(Sub()
-                                      opened.Add("QoS")
-                                      Application.OpenForms.OfType(Of BraveRo.frmQosConfig)().First().Close()
-                                  End Sub)
-                        script.Do(Sub()
-                                      services.tabCtrlService.SelectedTab = services.tbRingProtection
-                                      services.btnRingConfig.PerformClick()
-                                  End Sub)
-                        script.Add(Function() Application.OpenForms.OfType(Of BraveRo.frmRingConfiguration)().Any(Function(f) f.Visible))
-                        script.Do(Sub()
-                                      opened.Add("ring")
-                                      Application.OpenForms.OfType(Of BraveRo.frmRingConfiguration)().First().Close()
-                                  End Sub)
-                        script.Do(Sub()
-                                      script.MessageAnswer = DialogResult.Yes
-                                      wizard.WizardControl.CancelButton.PerformClick()
-                                  End Sub)
-                        script.TimeoutMs = 150000
-                        script.Start()
-                        manager = New CWizardMgr2000(m_link.Adapter, Nothing, Nothing, Nothing, GlobalConsts.eOperation.Install, "Manager", "Company", False, String.Empty)
-                        manager.Init(Nothing)
-                        wizard.Dispose()
-                        messages = String.Join(" | ", script.Messages)
-                        Report(script)
-                    End Using
-                End Sub, 180000)
+            messages = String.Join(" | ", RunWizard2000(
+                Sub(script, wizard, manager)
+                    Dim services As CPagePanelServices = Nothing
+                    ' Next until the services page shows.
+                    script.Add(Function()
+                                   If wizard().WizardControl.CurrentPage Is wizard().wpARAServices Then Return True
+                                   walk.NextOnce(wizard().WizardControl, AddressOf script.Post)
+                                   Return False
+                               End Function)
+                    script.Do(Sub()
+                                  services = DirectCast(manager().WizardPages(GlobalConsts.eWizardPages.eWPServices), CPagePanelServices)
+                                  services.tabCtrlService.SelectedTab = services.tpQoS
+                                  services.btnLocalQosConfig.PerformClick()
+                              End Sub)
+                    script.Add(Function() Application.OpenForms.OfType(Of BraveRo.frmQosConfig)().Any(Function(f) f.Visible))
+                    script.Do(Sub()
+                                  opened.Add("QoS")
+                                  Application.OpenForms.OfType(Of BraveRo.frmQosConfig)().First().Close()
+                              End Sub)
+                    script.Do(Sub()
+                                  services.tabCtrlService.SelectedTab = services.tbRingProtection
+                                  services.btnRingConfig.PerformClick()
+                              End Sub)
+                    script.Add(Function() Application.OpenForms.OfType(Of BraveRo.frmRingConfiguration)().Any(Function(f) f.Visible))
+                    script.Do(Sub()
+                                  opened.Add("ring")
+                                  Application.OpenForms.OfType(Of BraveRo.frmRingConfiguration)().First().Close()
+                              End Sub)
+                    script.Do(Sub()
+                                  script.MessageAnswer = DialogResult.Yes
+                                  wizard().WizardControl.CancelButton.PerformClick()
+                              End Sub)
+                End Sub, 150000, 180000))
         Finally
             LinkFixture.UnsetMasterWithIdu(m_link.Unit)
         End Try
@@ -300,38 +249,25 @@ Public Class WizardTests
         m_link.Unit.Set("winlink1000IduAdmProductType", GlobalConsts.Unknown)
         Try
             Assert.True(LinkFixture.Eventually(Function() Link.LinkManager.EthernetAvailable AndAlso Link.LocalSiteReflector.IDUObj.Name = GlobalConsts.Unknown AndAlso Link.RemoteSiteReflector.IDUObj.Name = GlobalConsts.Unknown), "the link read the absent IDUs")
-            RunInInstallationState(
-                Sub()
-                    Using script As New UiScript()
-                        Dim wizard As LinkWizd2000 = Nothing
-                        script.Add(Function()
-                                       wizard = Application.OpenForms.OfType(Of LinkWizd2000)().FirstOrDefault()
-                                       Return wizard IsNot Nothing AndAlso wizard.Visible
-                                   End Function)
-                        script.Add(Function() wizard.WizardControl.NextButton.Enabled)
-                        script.Do(Sub() wizard.WizardControl.NextButton.PerformClick())
-                        script.Add(Function() wizard.WizardControl.CurrentPage Is wizard.wpSystem)
-                        ' Next until the services page or the summary shows.
-                        script.Add(Function()
-                                       reachedSummary = wizard.WizardControl.CurrentPage Is Nothing
-                                       If reachedSummary OrElse wizard.WizardControl.CurrentPage Is wizard.wpARAServices Then Return True
-                                       walk.NextOnce(wizard.WizardControl, AddressOf script.Post)
-                                       Return False
-                                   End Function)
-                        ' Done on the summary, else Cancel.
-                        script.Do(Sub()
-                                      walk.Pages.Add(If(reachedSummary, "-", wizard.WizardControl.CurrentPage.Name))
-                                      script.MessageAnswer = DialogResult.Yes
-                                      If reachedSummary Then wizard.WizardControl.NextButton.PerformClick() Else wizard.WizardControl.CancelButton.PerformClick()
-                                  End Sub)
-                        script.TimeoutMs = 150000
-                        script.Start()
-                        Dim manager As New CWizardMgr2000(m_link.Adapter, Nothing, Nothing, Nothing, GlobalConsts.eOperation.Install, "Manager", "Company", False, String.Empty)
-                        manager.Init(Nothing)
-                        wizard.Dispose()
-                        Report(script)
-                    End Using
-                End Sub, 180000)
+            RunWizard2000(
+                Sub(script, wizard, manager)
+                    script.Add(Function() wizard().WizardControl.NextButton.Enabled)
+                    script.Do(Sub() wizard().WizardControl.NextButton.PerformClick())
+                    script.Add(Function() wizard().WizardControl.CurrentPage Is wizard().wpSystem)
+                    ' Next until the services page or the summary shows.
+                    script.Add(Function()
+                                   reachedSummary = wizard().WizardControl.CurrentPage Is Nothing
+                                   If reachedSummary OrElse wizard().WizardControl.CurrentPage Is wizard().wpARAServices Then Return True
+                                   walk.NextOnce(wizard().WizardControl, AddressOf script.Post)
+                                   Return False
+                               End Function)
+                    ' Done on the summary, else Cancel.
+                    script.Do(Sub()
+                                  walk.Pages.Add(If(reachedSummary, "-", wizard().WizardControl.CurrentPage.Name))
+                                  script.MessageAnswer = DialogResult.Yes
+                                  If reachedSummary Then wizard().WizardControl.NextButton.PerformClick() Else wizard().WizardControl.CancelButton.PerformClick()
+                              End Sub)
+                End Sub, 150000, 180000)
         Finally
             LinkFixture.UnsetMasterWithIdu(m_link.Unit)
         End Try
@@ -651,6 +587,24 @@ Public Class WizardTests
     ''' <summary>Opens the 2000 line's installation wizard with the unit in the installation state, runs the check on
     ''' its manager once the wizard shows, and cancels it.</summary>
     Private Sub OnShownWizard2000(ByVal check As Action(Of CWizardMgr2000))
+        RunWizard2000(
+            Sub(script, wizard, manager)
+                script.Do(Sub()
+                              Try
+                                  check(manager())
+                              Finally
+                                  script.MessageAnswer = DialogResult.Yes
+                                  wizard().WizardControl.CancelButton.PerformClick()
+                              End Try
+                          End Sub)
+            End Sub, 40000, 90000)
+    End Sub
+
+    ''' <summary>Opens the 2000 line's installation wizard with the unit in the installation state: the script waits until the
+    ''' wizard shows, then runs the steps that addSteps adds (given the shown wizard and its manager), within scriptTimeoutMs;
+    ''' the wizard is disposed once it closes. Returns the script's messages.</summary>
+    Private Function RunWizard2000(ByVal addSteps As Action(Of UiScript, Func(Of LinkWizd2000), Func(Of CWizardMgr2000)), ByVal scriptTimeoutMs As Integer, ByVal timeoutMs As Integer) As List(Of String)
+        Dim messages As New List(Of String)
         RunInInstallationState(
             Sub()
                 Using script As New UiScript()
@@ -660,21 +614,27 @@ Public Class WizardTests
                                    wizard = Application.OpenForms.OfType(Of LinkWizd2000)().FirstOrDefault()
                                    Return wizard IsNot Nothing AndAlso wizard.Visible
                                End Function)
-                    script.Do(Sub()
-                                  Try
-                                      check(manager)
-                                  Finally
-                                      script.MessageAnswer = DialogResult.Yes
-                                      wizard.WizardControl.CancelButton.PerformClick()
-                                  End Try
-                              End Sub)
+                    addSteps(script, Function() wizard, Function() manager)
+                    script.TimeoutMs = scriptTimeoutMs
                     script.Start()
                     manager = New CWizardMgr2000(m_link.Adapter, Nothing, Nothing, Nothing, GlobalConsts.eOperation.Install, "Manager", "Company", False, String.Empty)
                     manager.Init(Nothing)
                     wizard.Dispose()
+                    messages.AddRange(script.Messages)
                     Report(script)
                 End Using
-            End Sub, 90000)
+            End Sub, timeoutMs)
+        Return messages
+    End Function
+
+    ''' <summary>Adds the steps that take the shown 2000 wizard from its first page through the system page to the DFS page,
+    ''' which lists the unit's three channels.</summary>
+    Private Shared Sub AddStepsToTheDfsPage(ByVal script As UiScript, ByVal wizard As Func(Of LinkWizd2000))
+        script.Add(Function() wizard().WizardControl.NextButton.Enabled)
+        script.Do(Sub() wizard().WizardControl.NextButton.PerformClick())
+        script.Add(Function() wizard().WizardControl.CurrentPage Is wizard().wpSystem AndAlso wizard().WizardControl.NextButton.Enabled)
+        script.Do(Sub() wizard().WizardControl.NextButton.PerformClick())
+        script.Add(Function() wizard().WizardControl.CurrentPage Is wizard().wpDFSChannels AndAlso wizard().lstAvailableChannels.Items.Count = 3)
     End Sub
 
     ''' <summary>OnShownWizard2000 with the unit the link's master with an IDU (and the unit as it was after).</summary>
