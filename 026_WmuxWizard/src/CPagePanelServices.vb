@@ -970,10 +970,10 @@ Public Class CPagePanelServices
         Try
 
             lblJBWarning.Visible = False
-            ' A positive bitmap below the active trunk value locks the jitter buffer settings and
-            ' shows the prevent-configuration text. Any other positive bitmap unlocks them and
-            ' shows the general warning.
-            If p_servicesBitmap > 0 AndAlso p_servicesBitmap < Link.MasterSiteReflector.ActiveTrunks Then
+            ' A positive bitmap with fewer ports than the active trunks locks the jitter buffer
+            ' settings and shows the prevent-configuration text. Any other positive bitmap unlocks
+            ' them and shows the general warning.
+            If p_servicesBitmap > 0 AndAlso bitmaskToTrueCount(p_servicesBitmap) < bitmaskToTrueCount(Link.MasterSiteReflector.ActiveTrunks) Then
                 enableConfiguration(False, tpTDMJitterBuffer.Controls)
                 lblJBWarning.Text = TdmJBPreventConfig
 

@@ -625,7 +625,7 @@ Partial Public Class frmServicesConfiguration
             Dim selectedPorts As Integer = DesiredTDMPorts
             ' After a jitter buffer change, reducing the ports below the active trunk count is
             ' refused unless they are all cleared.
-            If m_jbChanged AndAlso selectedPorts > 0 AndAlso selectedPorts < Link.MasterSiteReflector.ActiveTrunks Then
+            If m_jbChanged AndAlso selectedPorts > 0 AndAlso bitmaskToTrueCount(selectedPorts) < bitmaskToTrueCount(Link.MasterSiteReflector.ActiveTrunks) Then
                 MessageBox.Show(ServicesPreventConfig, Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                 Return
             End If

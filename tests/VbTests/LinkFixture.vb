@@ -105,6 +105,9 @@ Public NotInheritable Class LinkFixture
         Unit.Set("winlink1000OduAirDistStr", New String("1"c, 30))
         ' The HSS RFP table (40 states) of the configuration dialog's HSS page.
         Unit.Set("winlink1000OduAirHssRfpStr", String.Join(",", Enumerable.Repeat("1", 40)))
+        ' Its IDU's jitter buffers range from 2 to 16 ms (in tenths, read once when the IDU shows).
+        Unit.Set("winlink1000IduTdmJitterBufferMinSize", "20")
+        Unit.Set("winlink1000IduTdmJitterBufferMaxSize", "160")
         ' Ring protection supported (read once at the login): the wizard's services page offers its ring dialog.
         Unit.Set("winlink1000OduSrvRingTopologySupported", "2")
         For band As Integer = 0 To 1

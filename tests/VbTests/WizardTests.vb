@@ -431,6 +431,69 @@ Public Class WizardTests
         Assert.Equal(2, licensed)
     End Sub
 
+    ''' <summary>
+    ''' Job 102: with two of four trunks active and the jitter buffer changed on the 2000 wizard's services page,
+    ''' the services dialog refuses a single port kept, also when it is the last one.
+    ''' </summary>
+    <Fact>
+    Public Sub ServicesDialogRefusesFewerPortsThanActiveAfterAJitterBufferChange()
+        Assert.True(m_link.LinkUp, LinkFixture.LinkDownMessage)
+        Dim walk As New WizardWalk()
+        Dim kept As String = Nothing
+        Dim names As String() = {"winlink1000IduAdmMountedTrunks", "winlink1000IduAdmLicensedTrunks", "winlink1000IduSrvAvailableTrunks", "winlink1000IduSrvActiveTrunks",
+            "winlink1000IduTdmType", "winlink1000IduSrvDesiredTrunks"}
+        Dim before As String() = names.Select(Function(name) m_link.Unit.Get(name)).ToArray()
+        ' The unit the master with an IDU: four E1 trunks mounted, licensed and available, the first two active.
+        LinkFixture.SetMasterWithIdu(m_link.Unit)
+        For index As Integer = 0 To 4
+            m_link.Unit.Set(names(index), {"4", "4", "15", "3", "1"}(index))
+        Next
+        Try
+            Assert.True(LinkFixture.Eventually(Function() Link.MasterSiteReflector.ActiveTrunks = 3 AndAlso Link.MasterSiteReflector.ActiveService IsNot Nothing AndAlso
+                CType(Link.LocalSiteReflector.TDMJBObj, CTDMJBObj).TdmJitterBufferMaxSize = 160), "the link manager read the active trunks and jitter buffers")
+            Dim messages As List(Of String) = RunWizard2000(
+                Sub(script, wizard, manager)
+                    Dim dialog As frmServicesConfiguration = Nothing
+                    script.Add(Function()
+                                   If wizard().WizardControl.CurrentPage Is wizard().wpARAServices Then Return True
+                                   walk.NextOnce(wizard().WizardControl, AddressOf script.Post)
+                                   Return False
+                               End Function)
+                    script.Do(Sub()
+                                  Dim services As CPagePanelServices = DirectCast(manager().WizardPages(GlobalConsts.eWizardPages.eWPServices), CPagePanelServices)
+                                  Dim jitterBuffer As CNumericUpDown = services.nudJBSizeLocal
+                                  jitterBuffer.Value = If(jitterBuffer.Value < jitterBuffer.Maximum, jitterBuffer.Value + 1, jitterBuffer.Value - 1)
+                                  services.btnServiceConfig.PerformClick()
+                              End Sub)
+                    script.Add(Function()
+                                   dialog = Application.OpenForms.OfType(Of frmServicesConfiguration)().FirstOrDefault()
+                                   Return dialog IsNot Nothing AndAlso dialog.Visible
+                               End Function)
+                    ' Port 4 only: one port, fewer than the two active.
+                    script.Do(Sub()
+                                  Dim ports As List(Of cmpTDMPort) = Descendants(Of cmpTDMPort)(dialog).OrderBy(Function(port) CInt(port.Tag)).ToList()
+                                  For Each port As cmpTDMPort In ports
+                                      port.Checked = port Is ports.Last()
+                                  Next
+                                  kept = dialog.DesiredTDMPorts.ToString()
+                                  dialog.btnOK.PerformClick()
+                              End Sub)
+                    script.Do(Sub()
+                                  If dialog.Visible Then dialog.Close()
+                                  script.MessageAnswer = DialogResult.Yes
+                                  wizard().WizardControl.CancelButton.PerformClick()
+                              End Sub)
+                End Sub, 150000, 180000)
+            Assert.Equal("8", kept)
+            Assert.Contains(GlobalConsts.ServicesPreventConfig, messages)
+        Finally
+            LinkFixture.UnsetMasterWithIdu(m_link.Unit)
+            For index As Integer = 0 To names.Length - 1
+                m_link.Unit.Set(names(index), before(index))
+            Next
+        End Try
+    End Sub
+
     ''' <summary>Job 7: the antenna dialog loads both sites' antenna data.</summary>
     <Fact>
     Public Sub AntennaDialogLoadsBothSites()
@@ -647,6 +710,16 @@ Public Class WizardTests
             LinkFixture.UnsetMasterWithIdu(m_link.Unit)
         End Try
     End Sub
+
+    ''' <summary>The controls of type T inside the control, at any depth.</summary>
+    Private Shared Function Descendants(Of T As Control)(ByVal parent As Control) As List(Of T)
+        Dim found As New List(Of T)
+        For Each child As Control In parent.Controls
+            If TypeOf child Is T Then found.Add(DirectCast(child, T))
+            found.AddRange(Descendants(Of T)(child))
+        Next
+        Return found
+    End Function
 
     Private Sub Report(ByVal script As UiScript)
         If script.Messages.Count > 0 Then m_out.WriteLine("messages: " & String.Join(" | ", script.Messages))
