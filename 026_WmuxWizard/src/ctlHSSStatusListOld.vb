@@ -701,13 +701,17 @@ Public Class ctlHSSStatusListOld
             Me.m_supportedSites = p_supportedSites
 
             ' In single-site mode the shown site takes column 1. The index of the hidden site is
-            ' left as it is and is not used for display.
+            ' left as it is and is not used for display. With both sites shown, local and remote
+            ' take columns 1 and 2 again, also after a single-site initialisation.
             If Me.m_displayedSites <> GlobalConsts.eSites.LOCAL_REMOTE Then
                 If Me.m_displayedSites = GlobalConsts.eSites.LOCAL_ONLY Then
                     Me.m_localSubItemIndex = 1
                 ElseIf Me.m_displayedSites = GlobalConsts.eSites.REMOTE_ONLY Then
                     Me.m_remoteSubItemIndex = 1
                 End If
+            Else
+                Me.m_localSubItemIndex = 1
+                Me.m_remoteSubItemIndex = 2
             End If
 
             Me.HSSStatusList.View = View.Details

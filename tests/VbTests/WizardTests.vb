@@ -635,6 +635,36 @@ Public Class WizardTests
         Assert.True(initialised)
     End Sub
 
+    ''' <summary>
+    ''' Job 11: the old HSS status list, shown for the remote site only and then again for both sites, shows
+    ''' each site's synchronisation status in that site's column.
+    ''' </summary>
+    <Fact>
+    Public Sub OldHssStatusListShownAgainForBothSitesKeepsEachSiteInItsColumn()
+        Assert.True(m_link.LinkUp, LinkFixture.LinkDownMessage)
+        Const syncStatus As String = "winlink1000OduAirHssSyncStatus"
+        Dim localValue As String = m_link.Unit.Get(syncStatus)
+        Dim shown As String = Nothing
+        Dim expected As String = Nothing
+        ' The far end reports another synchronisation status than the unit.
+        m_link.Unit.SetRemote(syncStatus, If(localValue = "1", "0", "1"))
+        Try
+            Assert.True(LinkFixture.Eventually(Function() Link.LocalDeviceReflector.HSSState.SynchronizationStatusDisplayValue <> Link.RemoteDeviceReflector.HSSState.SynchronizationStatusDisplayValue), "the link read both sites' HSS status")
+            UiScript.RunOnUiThread(
+                Sub()
+                    Using list As New ctlHSSStatusListOld()
+                        list.InitHSSStatusList(GlobalConsts.eSites.REMOTE_ONLY, GlobalConsts.eSites.LOCAL_REMOTE)
+                        list.InitHSSStatusList(GlobalConsts.eSites.LOCAL_REMOTE, GlobalConsts.eSites.LOCAL_REMOTE)
+                        expected = Link.LocalDeviceReflector.HSSState.SynchronizationStatusDisplayValue & "|" & Link.RemoteDeviceReflector.HSSState.SynchronizationStatusDisplayValue
+                        shown = list.HSSStatusList.Items(1).SubItems(1).Text & "|" & list.HSSStatusList.Items(1).SubItems(2).Text
+                    End Using
+                End Sub, 60000)
+        Finally
+            m_link.Unit.SetRemote(syncStatus, localValue)
+        End Try
+        Assert.Equal(expected, shown)
+    End Sub
+
     ''' <summary>Runs the UI work with the unit reporting the installation state (admin link hold), as while a
     ''' wizard runs; the unit reports radio active again after it.</summary>
     Private Sub RunInInstallationState(ByVal work As Action, ByVal timeoutMs As Integer)
