@@ -136,7 +136,7 @@ Partial Public Class LinkWiz
 
             m_possibleServicesTable = New Hashtable()
 
-            m_Regional = New CRegional(ManagerName, CompanyName)
+            m_Regional = New CRegional(ManagerName, CompanyNameName)
 
             AddEvents()
             addARAHandlers()

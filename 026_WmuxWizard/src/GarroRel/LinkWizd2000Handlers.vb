@@ -109,7 +109,7 @@ Partial Public Class LinkWizd2000
             ' Read-only mode is applied before the handlers are attached, so disabling controls
             ' here does not run the wizard's own handlers.
             checkWorkingMode()
-            m_Regional = New CRegional(ManagerName, CompanyName)
+            m_Regional = New CRegional(ManagerName, CompanyNameName)
             AddEvents()
             addARAHandlers()
 
