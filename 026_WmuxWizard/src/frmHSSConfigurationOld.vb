@@ -830,32 +830,32 @@ Public Class frmHSSConfigurationOld
         Try
 
             ' A site's radio is disabled while its HSSState is missing or the site is only
-            ' Installed.
+            ' Installed, and stays disabled when the form supports only the other site.
             Select Case p_updatedSite
                 Case eSites.bothSites
                     If ((LocalSiteReflector.HSSState Is Nothing) OrElse LocalSiteReflector.HSSState.CurrentOperatingState = eHSSOperatingStates.CURRENT_OPER_STATE_INSTALLED) Then
                         rbtnLocal.Enabled = False
                     Else
-                        rbtnLocal.Enabled = True
+                        rbtnLocal.Enabled = (m_supportedSites <> eSites.remoteSite)
 
                     End If
 
                     If RemoteSiteReflector.HSSState Is Nothing OrElse RemoteSiteReflector.HSSState.CurrentOperatingState = eHSSOperatingStates.CURRENT_OPER_STATE_INSTALLED Then
                         rbtnRemote.Enabled = False
                     Else
-                        rbtnRemote.Enabled = True
+                        rbtnRemote.Enabled = (m_supportedSites <> eSites.localSite)
                     End If
                 Case eSites.localSite
                     If ((LocalSiteReflector.HSSState Is Nothing) OrElse LocalSiteReflector.HSSState.CurrentOperatingState = eHSSOperatingStates.CURRENT_OPER_STATE_INSTALLED) Then
                         rbtnLocal.Enabled = False
                     Else
-                        rbtnLocal.Enabled = True
+                        rbtnLocal.Enabled = (m_supportedSites <> eSites.remoteSite)
                     End If
                 Case eSites.remoteSite
                     If RemoteSiteReflector.HSSState Is Nothing OrElse RemoteSiteReflector.HSSState.CurrentOperatingState = eHSSOperatingStates.CURRENT_OPER_STATE_INSTALLED Then
                         rbtnRemote.Enabled = False
                     Else
-                        rbtnRemote.Enabled = True
+                        rbtnRemote.Enabled = (m_supportedSites <> eSites.localSite)
                     End If
 
             End Select
