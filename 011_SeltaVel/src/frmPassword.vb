@@ -139,6 +139,7 @@ Friend Class frmPassword
 
         Catch ex As System.Exception
             ErrorLogger.addToLog(ex.StackTrace, ex.Message)
+            DialogResult = System.Windows.Forms.DialogResult.None
         End Try
 
     End Sub

@@ -5,6 +5,7 @@ Imports System.Reflection.Emit
 Imports System.Runtime.CompilerServices
 Imports System.Threading
 Imports Caliburn.Micro
+Imports Microsoft.Win32
 Imports SeltaVel
 Imports SnmpUnit
 Imports WmuxBusinessLogic
@@ -251,6 +252,30 @@ Public Class SeltaVelTests
         Finally
             server.Stop()
             m_link.CloseDialogs()
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Job 6: Change Password before the manager's registry key exists (a first run's login creates only
+    ''' SOFTWARE) cannot store the new password, and the dialog does not end with OK as if it had. (Under
+    ''' Mono a modal dialog closes as soon as its button's result is set, so its result is what tells.)
+    ''' </summary>
+    <Fact>
+    Public Sub ChangePasswordDoesNotEndWithOkWhenThePasswordCannotBeStored()
+        Registry.CurrentUser.DeleteSubKeyTree(GlobalMethods.GetRegistryPath(""), False)
+        Try
+            Dim dialog As frmPassword = m_link.OpenFromMenu(Of frmPassword)(Function() m_link.Screen.mnuPassword)
+            m_link.Ui(Sub()
+                          dialog.txtOldPassword.Text = "admin"
+                          dialog.txtNewPassword.Text = "secret1"
+                          dialog.txtConfirmNewPassword.Text = "secret1"
+                          dialog.btnOk.PerformClick()
+                      End Sub)
+            Assert.True(m_link.WaitFor(Function() dialog.IsDisposed))
+            Assert.NotEqual(DialogResult.OK, dialog.DialogResult)
+        Finally
+            m_link.CloseDialogs()
+            Registry.CurrentUser.CreateSubKey(GlobalMethods.GetRegistryPath("")).Close()
         End Try
     End Sub
 
