@@ -1359,11 +1359,11 @@ Partial Friend Class frmOptions
     End Function
 
     Private Sub rdDecimalDegrees_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles rdDecimalDegrees.CheckedChanged
-        If Not m_bIsLoading Then btnApply.Enabled = rdDecimalDegrees.IsDirty
+        If Not m_bIsLoading AndAlso rdDecimalDegrees.IsDirty Then btnApply.Enabled = True
     End Sub
 
     Private Sub rdDegreesMinutesSeconds_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles rdDegreesMinutesSeconds.CheckedChanged
-        If Not m_bIsLoading Then btnApply.Enabled = rdDegreesMinutesSeconds.IsDirty
+        If Not m_bIsLoading AndAlso rdDegreesMinutesSeconds.IsDirty Then btnApply.Enabled = True
     End Sub
 
     Private Sub Control_MouseClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles lblSNMPMonitor.MouseClick, lblSNMPTimeout.MouseClick, lblLogger.MouseClick

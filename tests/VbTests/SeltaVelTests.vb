@@ -256,6 +256,31 @@ Public Class SeltaVelTests
     End Sub
 
     ''' <summary>
+    ''' Job 6: a change to the SNMP timeout stays pending when the GSU location format is switched
+    ''' and switched back, so OK applies it.
+    ''' </summary>
+    <Fact>
+    Public Sub PreferencesOkAppliesAChangeAfterTheLocationFormatIsSwitchedBack()
+        ' The manager's registry key, from which Preferences load (a login after the first creates it).
+        Registry.CurrentUser.CreateSubKey(GlobalMethods.GetRegistryPath("")).Close()
+        Dim adapterTimeout As Integer = Link.BLCLAdapter.ShortInterval
+        Try
+            Dim options As frmOptions = m_link.OpenFromMenu(Of frmOptions)(Function() m_link.Screen.mnuPreferences)
+            m_link.Ui(Sub()
+                          options.numSNMPTimeout.Value = 3
+                          options.rdDecimalDegrees.Checked = True
+                          options.rdDegreesMinutesSeconds.Checked = True
+                      End Sub)
+            m_link.Post(Sub() options.btnSubmit.PerformClick())
+            Assert.True(m_link.WaitFor(Function() m_link.Settings.Timeout = 3000), "timeout " & m_link.Settings.Timeout)
+        Finally
+            m_link.CloseDialogs()
+            m_link.Settings.Timeout = 2000
+            Link.BLCLAdapter.ShortInterval = adapterTimeout
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' Job 6: Change Password before the manager's registry key exists (a first run's login creates only
     ''' SOFTWARE) cannot store the new password, and the dialog does not end with OK as if it had. (Under
     ''' Mono a modal dialog closes as soon as its button's result is set, so its result is what tells.)
