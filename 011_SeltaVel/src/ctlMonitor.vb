@@ -1552,10 +1552,9 @@ Public Class ctlMonitor
                     Not m_ctlTDMService Is Nothing Then
                     ' This is true when the existing TDM control class no longer matches MC
                     ' support: a 1000 control while MC is now supported, or an 1800 control while
-                    ' it is not. The match relies on Control.ToString returning exactly the full
-                    ' type name.
-                    If ((m_ctlTDMService.Control.ToString.Equals(GetType(ctlTDMService1000).FullName) AndAlso TdmTypeSupportedWithMC) _
-                     OrElse (m_ctlTDMService.Control.ToString.Equals(GetType(ctlTDMService1800).FullName) AndAlso Not TdmTypeSupportedWithMC)) Then
+                    ' it is not. The match compares the control's full type name.
+                    If ((m_ctlTDMService.Control.GetType().FullName.Equals(GetType(ctlTDMService1000).FullName) AndAlso TdmTypeSupportedWithMC) _
+                     OrElse (m_ctlTDMService.Control.GetType().FullName.Equals(GetType(ctlTDMService1800).FullName) AndAlso Not TdmTypeSupportedWithMC)) Then
                         returnValue = True
                     End If
                 End If
