@@ -362,8 +362,8 @@ Partial Public Class frmCnfgMilRTGSS
   Private Sub BackupWorker_RunWorkerCompleted(ByVal sender As Object, ByVal e As RunWorkerCompletedEventArgs)
     Try
       ' This closes the modal progress form that RestoreData or BackupData is waiting on. The
-      ' field is cleared only after ShowDialog returns, so it is still set here.
-      m_swuProgressBar.FinishProgress()
+      ' field is cleared once ShowDialog returns, also when the restore's form timed out first.
+      If m_swuProgressBar IsNot Nothing Then m_swuProgressBar.FinishProgress()
       KillBackupWorker() 'kill background worker
       ClearSWUFiles()
     Catch ex As Exception
