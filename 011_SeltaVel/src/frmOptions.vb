@@ -124,8 +124,8 @@ Partial Friend Class frmOptions
     End Sub
 
     ''' <summary>
-    ''' OpenSubKey returns Nothing for a missing key, so a missing key in the chain below throws on
-    ''' the next call. That skips the rest of Load and leaves m_bIsLoading True.
+    ''' OpenSubKey returns Nothing for a missing key; a missing key in the chain below gives no path,
+    ''' and the default paths are used.
     ''' </summary>
     Private Sub frmOptions_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
         'Attention!!! An VB6toVB.NET converter transforms code placed on class
@@ -133,15 +133,15 @@ Partial Friend Class frmOptions
         '----------------------------------------------------------------------
         Try
             Dim EventPath As String = CType(Registry. _
-                       CurrentUser.OpenSubKey("SOFTWARE", False). _
-                       OpenSubKey(GlobalConsts.WmuxCompany, False). _
-                       OpenSubKey(GlobalConsts.SeltaVelName.Replace(" ", ""), False). _
+                       CurrentUser.OpenSubKey("SOFTWARE", False)?. _
+                       OpenSubKey(GlobalConsts.WmuxCompany, False)?. _
+                       OpenSubKey(GlobalConsts.SeltaVelName.Replace(" ", ""), False)?. _
                        GetValue("EventLogPath", ""), String)
 
             Dim MonitorPath As String = CType(Registry. _
-                  CurrentUser.OpenSubKey("SOFTWARE", False). _
-                  OpenSubKey(GlobalConsts.WmuxCompany, False). _
-                  OpenSubKey(GlobalConsts.SeltaVelName.Replace(" ", ""), False). _
+                  CurrentUser.OpenSubKey("SOFTWARE", False)?. _
+                  OpenSubKey(GlobalConsts.WmuxCompany, False)?. _
+                  OpenSubKey(GlobalConsts.SeltaVelName.Replace(" ", ""), False)?. _
                   GetValue("MonitorPath", ""), String)
 
             ' While this is set, the change handlers do not enable Apply and VerifyPath accepts

@@ -281,6 +281,23 @@ Public Class SeltaVelTests
     End Sub
 
     ''' <summary>
+    ''' Job 6: Preferences opened before the manager's registry key exists (a first run's login creates only
+    ''' SOFTWARE) still load: they show the link's monitor interval and SNMP timeout.
+    ''' </summary>
+    <Fact>
+    Public Sub PreferencesLoadBeforeTheRegistryKeyExists()
+        Registry.CurrentUser.DeleteSubKeyTree(GlobalMethods.GetRegistryPath(""), False)
+        Try
+            Dim options As frmOptions = m_link.OpenFromMenu(Of frmOptions)(Function() m_link.Screen.mnuPreferences)
+            Assert.Equal(2D, m_link.Ui(Function() options.numMonitorInterval.Value))
+            Assert.Equal(2D, m_link.Ui(Function() options.numSNMPTimeout.Value))
+        Finally
+            m_link.CloseDialogs()
+            Registry.CurrentUser.CreateSubKey(GlobalMethods.GetRegistryPath("")).Close()
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' Job 6: Change Password before the manager's registry key exists (a first run's login creates only
     ''' SOFTWARE) cannot store the new password, and the dialog does not end with OK as if it had. (Under
     ''' Mono a modal dialog closes as soon as its button's result is set, so its result is what tells.)
