@@ -495,12 +495,10 @@ namespace BrireNor.WinForm
 							ftpClientExt.Download(str, str1);
 							IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<IFtpLoggerService>().AddToLog("{0} downloading file. {1}", ftpClientExt.Host, str);
 						}
-						else
-						{
-							str = "/flashDisk/HighLink/Config/Defaults/defaults.ini";
-							ftpClientExt.Download(str, str2);
-							IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<IFtpLoggerService>().AddToLog("{0} downloading file. {1}", ftpClientExt.Host, str);
-						}
+						// defaults.ini is required (as in a backup): a unit without it fails here.
+						str = "/flashDisk/HighLink/Config/Defaults/defaults.ini";
+						ftpClientExt.Download(str, str2);
+						IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<IFtpLoggerService>().AddToLog("{0} downloading file. {1}", ftpClientExt.Host, str);
 						str = "/flashDisk/HighLink/Config/Defaults/ComboBands.ini";
 						if (ftpClientExt.FileExists(str))
 						{

@@ -207,6 +207,25 @@ namespace UnitTests
             }
         }
 
+        /// <summary>J53: an upgrade without backup takes both the unit's device.ini and its defaults.ini into its copy of the
+        /// package, where the package's generator reads them (as a backup puts them there).</summary>
+        [Fact]
+        public void UpgradeWithoutBackupTakesTheUnitsIniFiles()
+        {
+            string work = CSWUHandler.SwuDestinationPath + Loopback + "\\SWUpgrade\\";
+            Directory.CreateDirectory(work);   // the package's copy (ExecuteUpgradeProcess)
+            try
+            {
+                Assert.True(CSWUHandler.DownloadConfigurationFiles(Loopback));
+                Assert.Equal("unit Config/Odu/device.ini", File.ReadAllText(work + "device.ini"));
+                Assert.Equal("unit Config/Defaults/defaults.ini", File.ReadAllText(work + "defaults.ini"));
+            }
+            finally
+            {
+                Directory.Delete(CSWUHandler.SwuDestinationPath + Loopback, true);
+            }
+        }
+
         /// <summary>A package's copy list naming the vxComp ODU image puts it with the ODU images to copy.</summary>
         [Fact]
         public void CopyListPutsVxCompWithTheOduImages()
