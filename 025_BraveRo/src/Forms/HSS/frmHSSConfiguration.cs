@@ -1200,8 +1200,9 @@ namespace BraveRo.Forms.HSS {
                         else
                         {
                             // A site in CU state cannot be configured from this dialog, so its
-                            // radio button is disabled.
-                            rbtnLocal.Enabled = (Link.LocalSiteReflector.HSSState.CurrentOperatingState != GlobalConsts.eHSSOperatingStates.CU);
+                            // radio button is disabled, as is a site the form does not support
+                            // (Load disabled it).
+                            rbtnLocal.Enabled = (Link.LocalSiteReflector.HSSState.CurrentOperatingState != GlobalConsts.eHSSOperatingStates.CU) && m_supportedSites != GlobalConsts.eSites.REMOTE;
                         }
 
                         if (Link.RemoteSiteReflector.HSSState == null)
@@ -1210,7 +1211,7 @@ namespace BraveRo.Forms.HSS {
                         }
                         else
                         {
-                            rbtnRemote.Enabled = (Link.RemoteSiteReflector.HSSState.CurrentOperatingState != GlobalConsts.eHSSOperatingStates.CU);
+                            rbtnRemote.Enabled = (Link.RemoteSiteReflector.HSSState.CurrentOperatingState != GlobalConsts.eHSSOperatingStates.CU) && m_supportedSites != GlobalConsts.eSites.LOCAL;
 
                         }
 
@@ -1223,7 +1224,7 @@ namespace BraveRo.Forms.HSS {
                         }
                         else
                         {
-                            rbtnLocal.Enabled = (Link.LocalSiteReflector.HSSState.CurrentOperatingState != GlobalConsts.eHSSOperatingStates.CU);
+                            rbtnLocal.Enabled = (Link.LocalSiteReflector.HSSState.CurrentOperatingState != GlobalConsts.eHSSOperatingStates.CU) && m_supportedSites != GlobalConsts.eSites.REMOTE;
                         }
 
                         break;
@@ -1235,7 +1236,7 @@ namespace BraveRo.Forms.HSS {
                         }
                         else
                         {
-                            rbtnRemote.Enabled = (Link.RemoteSiteReflector.HSSState.CurrentOperatingState != GlobalConsts.eHSSOperatingStates.CU);
+                            rbtnRemote.Enabled = (Link.RemoteSiteReflector.HSSState.CurrentOperatingState != GlobalConsts.eHSSOperatingStates.CU) && m_supportedSites != GlobalConsts.eSites.LOCAL;
 
                         }
 
