@@ -80,6 +80,34 @@ namespace UnitTests
             Assert.IsType<BraveRo.Dialogs.ViewModels.MessageBoxViewModel>(Assert.Single(dialogs));
         }
 
+        /// <summary>
+        /// The coordinates dialog (016 CoordinatesViewModel, as the system page opens it) on an HSU-direct unit and on a
+        /// sync unit of a release before geo information (30.25): it loads, and OK with a new position closes it.
+        /// </summary>
+        [Theory]
+        [InlineData("oduHSUIntegratedAntenna")]
+        [InlineData("hssISU")]
+        public void CoordinatesOfAUnitWithoutGeoInformationAreSaved(string product)
+        {
+            _login.LogIn(product, "MajorAgentVersion=30", "MinorAgentversion=25");
+            Func<IDevice> device = () => _login._controller.DataLayer.LocalDevice ?? (IDevice)_login._controller.SyncDataLayer?.SyncDevice;
+            Assert.True(LoginFlowTests.Eventually(() => device() != null && device().Support.AgentVersion == 3025), "the unit's release");
+            IDevice unit = device();
+            Assert.False(unit.Support.GeoInformationSupported);
+            Type type = typeof(PelveTro.Dialogs.ViewModels.RadiusUserAuthenticationViewModel).Assembly.GetType("PelveTro.Dialogs.ViewModels.CoordinatesViewModel");
+            var dialog = (Caliburn.Micro.Screen)Activator.CreateInstance(type, unit, false, null);
+            var window = new Caliburn.Micro.Conductor<object>();
+            window.ActivateItem(dialog);
+            LoginFlowTests.WithoutRunnerContext(() => type.GetMethod("OnViewLoaded", System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic).Invoke(dialog, new object[] { null }));
+
+            type.GetProperty("Latitude").SetValue(dialog, "32.1");
+            type.GetProperty("Longitude").SetValue(dialog, "34.8");
+            ((System.Windows.Input.ICommand)type.GetProperty("OkCommand").GetValue(dialog)).Execute(null);
+
+            Assert.Null(window.ActiveItem); // closed
+            Assert.Equal(32.1, unit.GeoInformation.DeviceLatitude);
+        }
+
         /// <summary>The sync unit's active alarms, as its diagnostics (009 ActiveAlarmsDiagnosticItem) ask them: the alarms' count, the interfaces, the alarms.</summary>
         [Fact]
         public void SyncUnitsActiveAlarmsComeBackWithTheirInterfaces()

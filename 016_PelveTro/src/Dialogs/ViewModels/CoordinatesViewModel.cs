@@ -76,7 +76,7 @@ namespace PelveTro.Dialogs.ViewModels
 
                 var deviceStorageKey = new GeoInformationStorageKey { Name = _device.Name, Serial = _device.Product.SerialNumber };
 
-                if (isGeoDataSavedInStorage && _settings.GeoInformationDataStorage.ContainsKey(_bts.Product.SerialNumber) &&
+                if (isGeoDataSavedInStorage && _bts != null && _settings.GeoInformationDataStorage.ContainsKey(_bts.Product.SerialNumber) &&
                     _settings.GeoInformationDataStorage[_bts.Product.SerialNumber].Any(item => deviceStorageKey.IsKeyTheSame(item.Key)))
                 {
                     var dataStorage = _settings.GeoInformationDataStorage[_bts.Product.SerialNumber].First(item => deviceStorageKey.IsKeyTheSame(item.Key)).Value;
@@ -164,7 +164,7 @@ namespace PelveTro.Dialogs.ViewModels
             {
                 _bts.GetDataRequest(BLConsts.eMPBLInterrupts.CpeGeographicalCoordinatesMessageInBts, GeoInformationCallback, ((ICpeRemote)_device).CpeId);
             }
-            else if (!(_device is ICpeDirect))
+            else if (_bts != null)
             {
                 CoordinatesFromStorage();
             }
