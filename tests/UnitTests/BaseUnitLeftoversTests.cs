@@ -335,7 +335,7 @@ namespace UnitTests
         }
     }
 
-    /// <summary>The point-to-point base unit's dialogs (issue 24), logged in as HsuSyncDataTests logs in.</summary>
+    /// <summary>The point-to-point base unit's dialogs (issue 24), and a sector base unit's of an older release, logged in as HsuSyncDataTests logs in.</summary>
     [Collection("Caliburn IoC")]
     public class BaseUnitPtpLeftoversTests : System.IDisposable
     {
@@ -362,6 +362,40 @@ namespace UnitTests
             Assert.Equal(GlobalConsts.eQoSMode.VLAN, ((IQosBtsData)qos[1]).Mode);
             Assert.IsAssignableFrom<IQosCpeData>(qos[0]);
             Assert.True(pages.Contains(BLConsts.eConfigPages.General));
+        }
+
+        /// <summary>
+        /// 016 RadiusUserAuthenticationViewModel on a base unit of 4.2.80 (RADIUS user authentication without RADIUS over
+        /// SNMP) with RADIUS on and Telnet off: turning RADIUS off and pressing Apply (its log-off question answered Yes)
+        /// writes RADIUS off and leaves Telnet off, with no warning that enabling the feature enables Telnet.
+        /// </summary>
+        [Fact]
+        public void TurningRadiusOffOnAnOlderBaseUnitLeavesTelnetOff()
+        {
+            _login.LogIn("oduHBSIntegratedAntenna", "MajorAgentVersion=31", "MinorAgentversion=55", "SysName=HBS-1");
+            IDevice bts = _login._controller.DataLayer.LocalDevice;
+            Assert.True(LoginFlowTests.Eventually(() => bts.Name == "HBS-1"), "base unit's counters");
+            Assert.True(bts.Support.RadiusAuthenticationSupported && !bts.Support.RadiusSnmpAuthenticationSupported);
+            _login._unit.Set(MibAttributes.TelnetProtocol, "2");
+            _login._unit.Set(MibAttributes.UserAuthenticationRadiusMode, "2");
+            HsuSyncDataTests.Request(bts, BLConsts.eMPBLInterrupts.START_CONFIGURATION_MONITOR); // the configuration dialog, whose management page opens this one
+            var windows = new List<object>();
+            System.Func<System.Type, string, object> services = IoC.GetInstance;
+            IoC.GetInstance = (type, key) => type == typeof(IWindowManager) ? new ToolsUpgradeJobsTests.Answers(windows) : services(type, key);
+            var dialog = new RadiusUserAuthenticationViewModel(bts, new PelveTro.PageDataHelper(bts));
+            new Conductor<object>().ActivateItem(dialog); // the dialog's window
+            bool loaded = false; // the load's last step shows the NAS identifier
+            dialog.PropertyChanged += (sender, e) => loaded |= e.PropertyName == "NasIdentifier";
+            LoginFlowTests.WithoutRunnerContext(() => typeof(RadiusUserAuthenticationViewModel).GetMethod("OnViewLoaded", System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic).Invoke(dialog, new object[] { null }));
+            Assert.True(LoginFlowTests.Eventually(() => loaded), "the unit's settings");
+            Assert.True(dialog.RadiusAuthenticationEnabled);
+
+            dialog.RadiusAuthenticationEnabled = false;
+            LoginFlowTests.WithoutRunnerContext(() => dialog.ApplyCommand.Execute(null));
+
+            Assert.True(LoginFlowTests.Eventually(() => _login._unit.Get(MibAttributes.UserAuthenticationRadiusMode) == "1"), "written");
+            Assert.Equal("2", _login._unit.Get(MibAttributes.TelnetProtocol));
+            Assert.Equal(new[] { GlobalResource.ChangeRadiusWithLoginQuestion }, windows.OfType<BraveRo.Dialogs.ViewModels.MessageBoxViewModel>().Select(box => box.Message));
         }
 
         /// <summary>

@@ -373,7 +373,7 @@ namespace UnitTests
         }
 
         /// <summary>The window manager: records each window, in a host that closes it; a message box is answered Yes (OK where it has no Yes), its box ticked.</summary>
-        private sealed class Answers : IWindowManager
+        internal sealed class Answers : IWindowManager
         {
             private readonly List<object> _windows;
 

@@ -341,9 +341,9 @@ namespace PelveTro.Dialogs.ViewModels
         {
             get
             {
-                // Telnet has to be enabled only on devices that lack RADIUS SNMP authentication,
-                // and only when Telnet is currently off.
-                return null != _initialData && false == _initialData.IsTelnetProtocolEnabled && !_device.Support.RadiusSnmpAuthenticationSupported;
+                // Telnet has to be enabled only when the user turns RADIUS on, on devices that lack
+                // RADIUS SNMP authentication, and only when Telnet is currently off.
+                return RadiusWasEnabledByUser && false == _initialData.IsTelnetProtocolEnabled && !_device.Support.RadiusSnmpAuthenticationSupported;
             }
         }
 
