@@ -213,6 +213,27 @@ namespace UnitTests
         }
 
         /// <summary>
+        /// The preferences' Change Password (016 ChangeUserPasswordViewModel) for the installer, with no registry key of
+        /// the manager to read the stored password from: OK shows the current password as wrong, as the view reads it.
+        /// </summary>
+        [Fact]
+        public void AnInstallersStoredPasswordThatCannotBeReadIsShownAsWrong()
+        {
+            _settings.CompanyName = "UnitTestCo" + System.Guid.NewGuid().ToString("N");
+            _settings.ManagerName = "Test Manager";
+            System.Type type = typeof(UploadMobilitySettingsViewModel).Assembly.GetType("PelveTro.Dialogs.ViewModels.ChangeUserPasswordViewModel");
+            var dialog = (Screen)System.Activator.CreateInstance(type, GlobalConsts.eUserType.Installer);
+            var shown = new List<string>();
+            dialog.PropertyChanged += (sender, e) => { if (e.PropertyName == "CurrentPassword") shown.Add(((System.ComponentModel.IDataErrorInfo)dialog)["CurrentPassword"]); };
+            foreach (string field in new[] { "CurrentPassword", "NewPassword", "ConfirmPassword" })
+                type.GetProperty(field).SetValue(dialog, field == "CurrentPassword" ? "abcde" : "fghij");
+
+            ((System.Windows.Input.ICommand)type.GetProperty("OkCommand").GetValue(dialog)).Execute(null);
+
+            Assert.Equal(GlobalResource.genMsg_WmuxPaswordOld, shown.Last());
+        }
+
+        /// <summary>
         /// The sector's Register (016 RegisterGen4CpeViewModel, as the presenter opens it) on an unregistered HSU that
         /// still has the default name: the registered HSU's name is refused as a duplicate, a free name is taken.
         /// </summary>
