@@ -24,8 +24,9 @@ namespace BrireNor.Helpers
     /// features: 005 IConfigurationUploadProvider); a restore opens such a file and, once OnStartFtpRestore's
     /// answer lets it, puts the files back (configuration only, or all); a configuration restore of a
     /// backup with features opens the per-feature restore window instead (OnOpenRestoreWindow).
-    /// The result comes through OnFinishBackupRestore, on a worker thread. The unit is read from its
-    /// restore data (IVxWorksRestorable).
+    /// The result comes through OnFinishBackupRestore: BackupData and RestoreData give it on a worker thread;
+    /// BackUpSoftware and RollBack (006 ConfigurationRestoreViewModel's safety backup and rollback) give it on
+    /// the caller's thread and return after it. The unit is read from its restore data (IVxWorksRestorable).
     /// </summary>
     public class BackupRestoreHelper : IBackupRestoreHelper
     {
@@ -70,11 +71,11 @@ namespace BrireNor.Helpers
             Run(() => Backup(target) ? BackupRestoreStatus.BackupCompleted : BackupRestoreStatus.BackupFailed);
         }
 
-        /// <summary>Backs up into the default file of the default folder.</summary>
+        /// <summary>Backs up into the default file of the default folder; returns after the result.</summary>
         public void BackUpSoftware()
         {
             string target = Path.Combine(DefaultBackupFilePath, DefaultBackupFileName);
-            Run(() => Backup(target) ? BackupRestoreStatus.BackupCompleted : BackupRestoreStatus.BackupFailed);
+            Work(() => Backup(target) ? BackupRestoreStatus.BackupCompleted : BackupRestoreStatus.BackupFailed);
         }
 
         /// <summary>Puts back the files of FileToRestore: all of them (fullRestore) or the configuration only.</summary>
@@ -83,10 +84,11 @@ namespace BrireNor.Helpers
             Run(() => Restore(fullRestore));
         }
 
-        /// <summary>Puts the unit's own files back: the "Rc" copy of its image that a restore keeps until it is done.</summary>
+        /// <summary>Puts the unit's own files back: FileToRestore, or else the backup that BackUpSoftware took before the restore; returns after the result.</summary>
         public void RollBack()
         {
-            Run(() =>
+            FileToRestore = FileToRestore ?? Path.Combine(DefaultBackupFilePath, DefaultBackupFileName);
+            Work(() =>
             {
                 BackupRestoreStatus restored = Restore(true);
                 return restored == BackupRestoreStatus.RestoreCompleted || restored == BackupRestoreStatus.RestoreSuccessfulResetNeeded
@@ -237,30 +239,33 @@ namespace BrireNor.Helpers
 
         private void Run(Func<BackupRestoreStatus> work)
         {
-            new Thread(() =>
+            new Thread(() => Work(work)) { IsBackground = true, Name = "BackupRestore" }.Start();
+        }
+
+        /// <summary>Does the work and gives its status through OnFinishBackupRestore, on the calling thread.</summary>
+        private void Work(Func<BackupRestoreStatus> work)
+        {
+            BackupRestoreStatus status;
+            try
             {
-                BackupRestoreStatus status;
-                try
-                {
-                    // The transfers keep the unit's security open (017 CSWUHandler.AddIPForSecurityRelease), as the upgrade controllers do.
-                    SwuProcessHelper.StartSecurityTimer();
-                    status = work();
-                }
-                catch (Exception ex)
-                {
-                    ErrorLogger.addToLog(ex.StackTrace, ex.Message);
-                    status = BackupRestoreStatus.RestoreFailed;
-                }
-                finally
-                {
-                    SwuProcessHelper.StopSecurityTimer();
-                }
-                var handler = OnFinishBackupRestore;
-                if (handler != null)
-                {
-                    handler(status);
-                }
-            }) { IsBackground = true, Name = "BackupRestore" }.Start();
+                // The transfers keep the unit's security open (017 CSWUHandler.AddIPForSecurityRelease), as the upgrade controllers do.
+                SwuProcessHelper.StartSecurityTimer();
+                status = work();
+            }
+            catch (Exception ex)
+            {
+                ErrorLogger.addToLog(ex.StackTrace, ex.Message);
+                status = BackupRestoreStatus.RestoreFailed;
+            }
+            finally
+            {
+                SwuProcessHelper.StopSecurityTimer();
+            }
+            var handler = OnFinishBackupRestore;
+            if (handler != null)
+            {
+                handler(status);
+            }
         }
     }
 
