@@ -276,10 +276,13 @@ namespace UnitTests
         /// J58: the configuration dialog's Backup of a base unit (after a 019 login) keeps its configuration features
         /// (005 IConfigurationUploadProvider); its Restore configuration (006 VxWorksRestoreViewModel, as 016 RestoreData
         /// opens it) opens the per-feature window (004 WindowFactory) on them, and restoring the system feature writes
-        /// the backup's contact to the unit.
+        /// the backup's contact to the unit. When the unit refuses the feature, the rollback that the dialog then offers
+        /// (answered Yes, the unit's cfg.ini changed since the dialog's safety backup) puts that backup back.
         /// </summary>
-        [Fact]
-        public void ConfigurationRestoreOpensTheFeatureWindowAndRestoresAFeature()
+        [Theory]
+        [InlineData(false)]
+        [InlineData(true)]
+        public void ConfigurationRestoreOpensTheFeatureWindowAndRestoresAFeature(bool refused)
         {
             StartFlashDisk();
             using (var login = new BaseUnitDialogsTests())
@@ -288,7 +291,14 @@ namespace UnitTests
                 login._services[typeof(ISwuStandAloneProvider)] = new SwuStandAloneProvider();
                 login._services[typeof(IPelveTroProvider)] = new PelveTro.PelveTroProvider();
                 login._services[typeof(IWindowFactory)] = new WmuxLogin.WindowFactory();
-                login._services[typeof(IWindowManager)] = new Answers(windows);
+                // The rollback question is answered after the dialog's safety backup, the unit's cfg.ini changed since.
+                File.Delete(Path.Combine(GlobalMethods.GetMyDocumentsFolderPath(), string.Format("{0}_{1:dd.MM.yyyy}.backup", Loopback, DateTime.Today)));
+                string cfg = Path.Combine(DefaultSettings.Settings.SwuFolderPath, "flashDisk", "HighLink", "CFG", "cfg.ini");
+                login._services[typeof(IWindowManager)] = new Answers(windows, box =>
+                {
+                    if (box.Title == "Rollback")
+                        File.WriteAllText(cfg, "changed");
+                });
                 login._unit.Set(MibAttributes.IpAddress, Loopback);
                 login._unit.Set(MibAttributes.GpsState, ((int)GpsStates.Undefined).ToString());
                 login._unit.Set("SwRevision", "4.9.35_b100_Jan 01 2024");
@@ -313,9 +323,16 @@ namespace UnitTests
                 Call(window, "OnViewLoaded", new object());
                 foreach (IObjectViewModel feature in window.FeatureData.Children)
                     ((IFeature)feature.Model).IsSelected = ((IFeature)feature.Model).Name == GlobalResource.SystemFeatureTitle;
+                login._unit.Refuse("SysContact", refused);
                 LoginFlowTests.WithoutRunnerContext(() => window.RunCommand.Execute(null));
 
-                WaitFor(() => login._unit.Get("SysContact") == "Mast 3", 60);
+                if (refused)
+                {
+                    WaitFor(() => window.BusyText == GlobalResource.RollbackFinished, 90);
+                    Assert.Equal("unit CFG/cfg.ini", File.ReadAllText(cfg));
+                }
+                else
+                    WaitFor(() => login._unit.Get("SysContact") == "Mast 3", 60);
             }
         }
 
@@ -376,10 +393,12 @@ namespace UnitTests
         internal sealed class Answers : IWindowManager
         {
             private readonly List<object> _windows;
+            private readonly Action<MessageBoxViewModel> _beforeAnswer;
 
-            public Answers(List<object> windows)
+            public Answers(List<object> windows, Action<MessageBoxViewModel> beforeAnswer = null)
             {
                 _windows = windows;
+                _beforeAnswer = beforeAnswer;
             }
 
             public bool? ShowDialog(object rootModel, object context = null, IDictionary<string, object> settings = null)
@@ -388,6 +407,7 @@ namespace UnitTests
                 var box = rootModel as MessageBoxViewModel;
                 if (box != null)
                 {
+                    _beforeAnswer?.Invoke(box);
                     box.SaveResult = box.IsRememberVisible;   // its box ticked
                     (box.YesCommand.CanExecute(null) ? box.YesCommand : box.OkCommand).Execute(null);
                 }

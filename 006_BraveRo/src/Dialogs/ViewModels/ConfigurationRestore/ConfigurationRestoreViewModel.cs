@@ -307,8 +307,8 @@ namespace BraveRo.Dialogs.ViewModels.ConfigurationRestore
 
         private void BackuprestoreFinishedAction(BackupRestoreStatus status)
         {
-            // Only the rollback statuses change the text. Any status clears busy, detaches the
-            // helper and closes the dialog.
+            // Only the end of a rollback changes the text, clears busy, detaches the helper and
+            // closes the dialog. The safety backup's own end keeps the helper for the rollback.
             switch (status)
             {
                 case BackupRestoreStatus.RollBackFinished:
@@ -317,6 +317,8 @@ namespace BraveRo.Dialogs.ViewModels.ConfigurationRestore
                 case BackupRestoreStatus.RollBackFailed:
                     BusyText = GlobalResource.RollbackFailed;
                     break;
+                default:
+                    return;
             }
             NotifyOfPropertyChange(() => BusyText);
             IsBusy = false;
