@@ -196,13 +196,7 @@ namespace UnitTests
             _unit.Set(MibAttributes.UserAuthenticationRadiusMode, "1");
             _unit.Set(MibAttributes.AccessControlListMode, "1");
             _services[typeof(IWindowManager)] = new VelmeVanTests.DialogRecorder(new List<object>());
-            var dialog = new RadiusUserAuthenticationViewModel(Bts, new PelveTro.PageDataHelper(Bts));
-            new Conductor<object>().ActivateItem(dialog); // the dialog's window
-            bool loaded = false; // the load's last step shows the NAS identifier
-            dialog.PropertyChanged += (sender, e) => loaded |= e.PropertyName == "NasIdentifier";
-            // The view's load (Caliburn's ViewAware calls OnViewLoaded) reads the unit's settings.
-            LoginFlowTests.WithoutRunnerContext(() => typeof(RadiusUserAuthenticationViewModel).GetMethod("OnViewLoaded", System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic).Invoke(dialog, new object[] { null }));
-            Assert.True(LoginFlowTests.Eventually(() => loaded), "the unit's settings");
+            var dialog = OpenRadiusDialog(Bts);
             Assert.False(dialog.AclEnabled);
 
             dialog.AclEnabled = true;
@@ -210,6 +204,19 @@ namespace UnitTests
 
             Assert.True(LoginFlowTests.Eventually(() => _unit.Get(MibAttributes.AccessControlListMode) == "2"), "written: " + _unit.Get(MibAttributes.AccessControlListMode));
             Assert.Equal("1", _unit.Get(MibAttributes.UserAuthenticationRadiusMode));
+        }
+
+        /// <summary>Opens 016 RadiusUserAuthenticationViewModel on the unit in its window and waits until it shows the unit's settings.</summary>
+        internal static RadiusUserAuthenticationViewModel OpenRadiusDialog(IDevice unit)
+        {
+            var dialog = new RadiusUserAuthenticationViewModel(unit, new PelveTro.PageDataHelper(unit));
+            new Conductor<object>().ActivateItem(dialog); // the dialog's window
+            bool loaded = false; // the load's last step shows the NAS identifier
+            dialog.PropertyChanged += (sender, e) => loaded |= e.PropertyName == "NasIdentifier";
+            // The view's load (Caliburn's ViewAware calls OnViewLoaded) reads the unit's settings.
+            LoginFlowTests.WithoutRunnerContext(() => typeof(RadiusUserAuthenticationViewModel).GetMethod("OnViewLoaded", System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic).Invoke(dialog, new object[] { null }));
+            Assert.True(LoginFlowTests.Eventually(() => loaded), "the unit's settings");
+            return dialog;
         }
 
         /// <summary>
@@ -403,12 +410,7 @@ namespace UnitTests
             var windows = new List<object>();
             System.Func<System.Type, string, object> services = IoC.GetInstance;
             IoC.GetInstance = (type, key) => type == typeof(IWindowManager) ? new ToolsUpgradeJobsTests.Answers(windows) : services(type, key);
-            var dialog = new RadiusUserAuthenticationViewModel(bts, new PelveTro.PageDataHelper(bts));
-            new Conductor<object>().ActivateItem(dialog); // the dialog's window
-            bool loaded = false; // the load's last step shows the NAS identifier
-            dialog.PropertyChanged += (sender, e) => loaded |= e.PropertyName == "NasIdentifier";
-            LoginFlowTests.WithoutRunnerContext(() => typeof(RadiusUserAuthenticationViewModel).GetMethod("OnViewLoaded", System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic).Invoke(dialog, new object[] { null }));
-            Assert.True(LoginFlowTests.Eventually(() => loaded), "the unit's settings");
+            var dialog = BaseUnitDialogsTests.OpenRadiusDialog(bts);
             Assert.True(dialog.RadiusAuthenticationEnabled);
 
             dialog.RadiusAuthenticationEnabled = false;
