@@ -35,22 +35,33 @@ Public NotInheritable Class LinkFixture
     Private ReadOnly m_services As New Dictionary(Of Type, Object)
     Private m_linkUp As Boolean?
 
-    ''' <summary>The unit is the link's master (its far end the slave), offers Ethernet and has an IDU (IDU_MC_2) with its revisions.</summary>
+    ''' <summary>
+    ''' The unit is the link's master (its far end the slave), offers Ethernet and has an IDU (IDU_MC_2) with its revisions.
+    ''' The link reads the new roles first: it takes Ethernet and the IDU from the master's readings alone, compared with
+    ''' that site's last ones, and the link status from the master's basic data.
+    ''' </summary>
     Public Shared Sub SetMasterWithIdu(ByVal unit As UnitAgent)
         unit.Set("winlink1000OduAirMstrSlv", "1")
         unit.SetRemote("winlink1000OduAirMstrSlv", "2")
+        Eventually(Function() Link.MasterSiteReflector Is Link.LocalSiteReflector)
         unit.Set("winlink1000IduSrvEthAvailable", "2")
         unit.Set("winlink1000IduAdmProductType", "IDU_MC_2")
         unit.Set("winlink1000IduAdmHwRev", "1")
         unit.Set("winlink1000IduAdmSwRev", "2.1")
     End Sub
 
-    ''' <summary>The unit as the collection's other tests expect it again: a slave ODU without IDU, its far end the master.</summary>
+    ''' <summary>
+    ''' The unit as the collection's other tests expect it again: a slave ODU without IDU, its far end the master. Ethernet
+    ''' and the IDU go while the unit is still the master, so that the link reads them gone on this side too.
+    ''' </summary>
     Public Shared Sub UnsetMasterWithIdu(ByVal unit As UnitAgent)
-        For Each name As String In {"winlink1000OduAirMstrSlv", "winlink1000IduSrvEthAvailable", "winlink1000IduAdmProductType"}
+        For Each name As String In {"winlink1000IduSrvEthAvailable", "winlink1000IduAdmProductType"}
             unit.Set(name, "0")
         Next
+        Eventually(Function() Not Link.LinkManager.EthernetAvailable)
+        unit.Set("winlink1000OduAirMstrSlv", "0")
         unit.SetRemote("winlink1000OduAirMstrSlv", "1")
+        Eventually(Function() Link.MasterSiteReflector Is Link.RemoteSiteReflector)
     End Sub
 
     Public Sub New()
