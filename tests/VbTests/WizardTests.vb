@@ -198,12 +198,7 @@ Public Class WizardTests
             messages = String.Join(" | ", RunWizard2000(
                 Sub(script, wizard, manager)
                     Dim services As CPagePanelServices = Nothing
-                    ' Next until the services page shows.
-                    script.Add(Function()
-                                   If wizard().WizardControl.CurrentPage Is wizard().wpARAServices Then Return True
-                                   walk.NextOnce(wizard().WizardControl, AddressOf script.Post)
-                                   Return False
-                               End Function)
+                    AddStepsToTheServicesPage(script, wizard, walk)
                     script.Do(Sub()
                                   services = DirectCast(manager().WizardPages(GlobalConsts.eWizardPages.eWPServices), CPagePanelServices)
                                   services.tabCtrlService.SelectedTab = services.tpQoS
@@ -454,11 +449,7 @@ Public Class WizardTests
             Dim messages As List(Of String) = RunWizard2000(
                 Sub(script, wizard, manager)
                     Dim dialog As frmServicesConfiguration = Nothing
-                    script.Add(Function()
-                                   If wizard().WizardControl.CurrentPage Is wizard().wpARAServices Then Return True
-                                   walk.NextOnce(wizard().WizardControl, AddressOf script.Post)
-                                   Return False
-                               End Function)
+                    AddStepsToTheServicesPage(script, wizard, walk)
                     script.Do(Sub()
                                   Dim services As CPagePanelServices = DirectCast(manager().WizardPages(GlobalConsts.eWizardPages.eWPServices), CPagePanelServices)
                                   Dim jitterBuffer As CNumericUpDown = services.nudJBSizeLocal
@@ -728,6 +719,15 @@ Public Class WizardTests
         script.Add(Function() wizard().WizardControl.CurrentPage Is wizard().wpSystem AndAlso wizard().WizardControl.NextButton.Enabled)
         script.Do(Sub() wizard().WizardControl.NextButton.PerformClick())
         script.Add(Function() wizard().WizardControl.CurrentPage Is wizard().wpDFSChannels AndAlso wizard().lstAvailableChannels.Items.Count = 3)
+    End Sub
+
+    ''' <summary>Adds the step that takes the shown 2000 wizard, Next by Next (each page recorded in walk), to the services page.</summary>
+    Private Shared Sub AddStepsToTheServicesPage(ByVal script As UiScript, ByVal wizard As Func(Of LinkWizd2000), ByVal walk As WizardWalk)
+        script.Add(Function()
+                       If wizard().WizardControl.CurrentPage Is wizard().wpARAServices Then Return True
+                       walk.NextOnce(wizard().WizardControl, AddressOf script.Post)
+                       Return False
+                   End Function)
     End Sub
 
     ''' <summary>OnShownWizard2000 with the unit the link's master with an IDU (and the unit as it was after).</summary>
