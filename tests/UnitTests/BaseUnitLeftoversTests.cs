@@ -214,7 +214,7 @@ namespace UnitTests
             bool loaded = false; // the load's last step shows the NAS identifier
             dialog.PropertyChanged += (sender, e) => loaded |= e.PropertyName == "NasIdentifier";
             // The view's load (Caliburn's ViewAware calls OnViewLoaded) reads the unit's settings.
-            LoginFlowTests.WithoutRunnerContext(() => typeof(RadiusUserAuthenticationViewModel).GetMethod("OnViewLoaded", System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic).Invoke(dialog, new object[] { null }));
+            LoginFlowTests.WithoutRunnerContext(() => ToolsUpgradeJobsTests.Call(dialog, "OnViewLoaded", (object)null));
             Assert.True(LoginFlowTests.Eventually(() => loaded), "the unit's settings");
             return dialog;
         }
@@ -310,7 +310,7 @@ namespace UnitTests
                 ((IActivate)window).Activate();
                 window.ActivateItem(update);
                 // The view's load (Caliburn's ViewAware calls OnViewLoaded) takes the HSU's current values.
-                LoginFlowTests.WithoutRunnerContext(() => typeof(RegisterGen4CpeViewModel).GetMethod("OnViewLoaded", System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic).Invoke(update, new object[] { null }));
+                LoginFlowTests.WithoutRunnerContext(() => ToolsUpgradeJobsTests.Call(update, "OnViewLoaded", (object)null));
 
                 update.DesiredResourceType = BLConsts.HsuResourceTypes.Volume;
                 update.DesiredSensitivityMode = BLConsts.HsuDelaySensitivities.NotSensitive;

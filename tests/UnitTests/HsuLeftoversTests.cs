@@ -98,7 +98,7 @@ namespace UnitTests
             var dialog = (Caliburn.Micro.Screen)Activator.CreateInstance(type, unit, false, null);
             var window = new Caliburn.Micro.Conductor<object>();
             window.ActivateItem(dialog);
-            LoginFlowTests.WithoutRunnerContext(() => type.GetMethod("OnViewLoaded", System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic).Invoke(dialog, new object[] { null }));
+            LoginFlowTests.WithoutRunnerContext(() => ToolsUpgradeJobsTests.Call(dialog, "OnViewLoaded", (object)null));
 
             type.GetProperty("Latitude").SetValue(dialog, "32.1");
             type.GetProperty("Longitude").SetValue(dialog, "34.8");

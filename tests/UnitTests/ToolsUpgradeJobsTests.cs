@@ -465,7 +465,7 @@ namespace UnitTests
                 DesCrypto.Encrypt("{\"version\":\"v1\",\"feature\":\"backup\",\"devicesAccess\":[" + devices + "]}", GlobalMethods.GetAppSettingsKey("mdapi")));
         }
 
-        private static void Call(object target, string method, params object[] arguments)
+        internal static void Call(object target, string method, params object[] arguments)
         {
             target.GetType().GetMethod(method, BindingFlags.Instance | BindingFlags.NonPublic).Invoke(target, arguments);
         }
