@@ -1,4 +1,4 @@
-// Stand-in for a radio unit's telnet service, for 002_OutdoorTest (AlignmentDebugInfo.exe).
+// Stand-in for a radio unit's telnet service, for OutdoorTest (AlignmentDebugInfo.exe).
 // It listens on 127.0.0.1 only, asks for login and password (user "service"), and answers
 // `getattr` and the BSA_* table commands from the values it keeps in UnitTables. Users of its
 // RadiusUsers table log in as RADIUS users (008 TelnetAuthentificationService, 019/009's RADIUS login).

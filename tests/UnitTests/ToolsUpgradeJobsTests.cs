@@ -357,8 +357,8 @@ namespace UnitTests
         {
             string configuration = new DirectoryInfo(AppDomain.CurrentDomain.BaseDirectory).Name;
             string root = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", ".."));
-            string tools = Path.Combine(root, "015_RWTools", "bin", configuration);
-            string manager = Path.Combine(root, "004_WmuxLogin", "bin", configuration);
+            string tools = Path.Combine(root, "RWTools", "bin", configuration);
+            string manager = Path.Combine(root, "WmuxLogin", "bin", configuration);
 
             Assert.True(File.Exists(Path.Combine(tools, "RW_Tools.exe")));
             Assert.True(File.Exists(Path.Combine(tools, "RENRELORManager.exe")));

@@ -80,7 +80,7 @@ namespace UnitTests
         [Fact]
         public void TrapOfTheUnitIsForwardedAndAnUndecodableOneIsRebuilt()
         {
-            string mib = Path.Combine(FindRoot(), "012_WmuxSnmpMng", "Files", "Mib.txt");
+            string mib = Path.Combine(FindRoot(), "WmuxSnmpMng", "Files", "Mib.txt");
             using (var unit = new UnitAgent(new UnitOptions { MibFile = mib }))
             {
                 unit.Start();
