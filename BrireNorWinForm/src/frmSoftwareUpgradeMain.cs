@@ -1257,7 +1257,7 @@ namespace BrireNor.WinForm
                     worker.CancelAsync();
                     return;
                 }
-                #region BUG 4381
+                #region Unit type against package type
                 // A unit whose type differs from the package type is rejected as an invalid OEM.
                 // The check is skipped when the unit is WMUX5000_GPS or the package is WMUX5000.
                 if (((SiteForSWU)treeGVJobs.Nodes[LinkIndex].Nodes[SiteIndex].Tag).SiteData.LinkType != m_projectType)
