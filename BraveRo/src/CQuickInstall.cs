@@ -343,7 +343,7 @@ namespace BraveRo
                 //local device
                 if (connectedIp.Equals("255.255.255.255"))
                 {
-                    frmSN = new frmSerialVerification(((CDeviceReflection)Link.LocalSiteReflector).ODUObj.ODUSerialNumber);
+                    frmSN = new frmSerialVerification(Link.LocalSiteReflector.ODUObj.ODUSerialNumber);
                     frmSN.ShowDialog();
                     
                     if (frmSN.IsSerialValid)

@@ -647,7 +647,7 @@ namespace BraveRo
                             // catch below then logs it, and the table keeps only the rows added so
                             // far.
                             tmpKey = ((GlobalConsts.eHSSExtPulseTypes)i).ToString() + tmpCbwValue.ToString();
-                            tmpRfpValue = (RFPTableValue)tableList[tmpKey];
+                            tmpRfpValue = tableList[tmpKey];
                             tmpItem = new ListViewItem.ListViewSubItem(tmpRow, tmpRfpValue.TDMStateDisplayValue);
                             tmpItem.Font = new Font(FONT_NAME, fontSize);
                             tmpRow.SubItems.Add(tmpItem);
@@ -945,12 +945,9 @@ namespace BraveRo
         {
             get
             {
-                GlobalConsts.eHSSExtPulseTypes ret = 0;
-
                 // The table state is a row index, and pulse types start 2 rows higher. The initial
                 // CurrentState of -1 reads as pulse value 1.
-                ret = (GlobalConsts.eHSSExtPulseTypes)(m_lwHSSRFPTable.CurrentState + 2);
-                return ret;
+                return (GlobalConsts.eHSSExtPulseTypes)(m_lwHSSRFPTable.CurrentState + 2);
             }
 
             set

@@ -125,7 +125,7 @@ namespace BraveRo
                 int j = Convert.ToInt32(m_Graphics.MeasureString(MAX_SCALE, new Font("Tahoma", 6.75f)).Width);
                 e.Graphics.DrawString(MAX_SCALE, new Font("Tahoma", 6.75f), Brushes.Black, rect.Left + rect.Width - j, i);
 
-                ((ListViewFF)lstTxRatio).UpdateItem(e.Index);
+                lstTxRatio.UpdateItem(e.Index);
             }
             catch (Exception ex)
             {

@@ -117,9 +117,7 @@ namespace BraveRo
 
         private void btnAddClickHandler(object sender, EventArgs e)
         {
-            string strFalse;
-            bool boolFalse = false;
-            strFalse = boolFalse.ToString();
+            string strFalse = false.ToString();
             // A new row has an empty ID, which IsDataValid rejects until it is filled, and all
             // ports are unchecked.
             dataView.Rows.Add(new string[] { string.Empty, strFalse, strFalse, strFalse});

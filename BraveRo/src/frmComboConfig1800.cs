@@ -86,8 +86,8 @@ namespace BraveRo
             try
             {
                 //site rbtn
-                rbtLocal.Text = GlobalResource.genTxt_btnSite + " " + ((CDeviceReflection)Link.LocalSiteReflector).Name;
-                rbtRemote.Text = GlobalResource.genTxt_btnSite + " " + ((CDeviceReflection)Link.RemoteSiteReflector).Name;
+                rbtLocal.Text = GlobalResource.genTxt_btnSite + " " + Link.LocalSiteReflector.Name;
+                rbtRemote.Text = GlobalResource.genTxt_btnSite + " " + Link.RemoteSiteReflector.Name;
                 // rbtLocal is checked by default, so with no link Run always targets the local
                 // site.
                 if (!Link.LinkManager.LinkAvailable)
@@ -194,14 +194,14 @@ namespace BraveRo
 
             if (rbtLocal.Checked)
             {
-                if (!RunComboTool(((CDeviceReflection)Link.LocalSiteReflector).IPParamsObj.IPAddress, txComboPath.Text))
+                if (!RunComboTool(Link.LocalSiteReflector.IPParamsObj.IPAddress, txComboPath.Text))
                 {
                     MessageBox.Show(GlobalResource.frmComboConfig1800Msg_FailedRunning, this.Text);
                 }
             }
             else
             {
-                if (!RunComboTool(((CDeviceReflection)Link.RemoteSiteReflector).IPParamsObj.IPAddress, txComboPath.Text))
+                if (!RunComboTool(Link.RemoteSiteReflector.IPParamsObj.IPAddress, txComboPath.Text))
                 {
                     MessageBox.Show(GlobalResource.frmComboConfig1800Msg_FailedRunning, this.Text);
                 }

@@ -152,7 +152,7 @@ namespace BraveRo
                 // The && short-circuits, so the product id and the cast reflector are read only
                 // when MasterSiteReflector is not null.
                 return ((null != Link.MasterSiteReflector) && Link.MasterProductId.HssOverTheEthernetSupported)
-                    && ((CDeviceReflection)Link.MasterSiteReflector).HSSState.IsHssEthSupportedHardware;
+                    && Link.MasterSiteReflector.HSSState.IsHssEthSupportedHardware;
             }
         }
 
@@ -512,7 +512,7 @@ namespace BraveRo
                         m_controller.RequestedPMData();
                         break;
                     case eSteps.MONITOR_DATA:
-                        m_controller.RequestedMonitorData(((IDeviceReflectionManager)Link.LinkManager).MonitorInterval);
+                        m_controller.RequestedMonitorData(Link.LinkManager.MonitorInterval);
                         break;
                     case eSteps.SPECTRUM_INFO:
                         m_controller.RequestedSpectrumData();

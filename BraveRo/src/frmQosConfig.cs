@@ -344,8 +344,7 @@ namespace BraveRo
                 mirValuesForCbxDataSource.Add(GlobalConsts.MIR_CENTRAL_VALUE_NOT_LIMITED_DISPLAY);
                 if (m_mirCielingValue >= bestEffortStartValue)
                 {
-                    var decVal = m_mirCielingValue;
-                    mirValuesForCbxDataSource.Add(decVal);
+                    mirValuesForCbxDataSource.Add(m_mirCielingValue);
 
                     for (int val = bestEffortStartValue; val < m_mirCielingValue; val *= 2)
                     {

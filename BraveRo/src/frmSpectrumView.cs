@@ -1935,7 +1935,7 @@ namespace BraveRo
         {
             HiLowBarItem channels = myPanech.AddHiLowBar(GlobalResource.frmSpectrumViewMsg_Scanned, new double[0], new double[0], new double[0], Color.Gray);
             channels.Bar.Fill = new Fill(Color.Blue, Color.White, Color.Blue);
-            ((BarItem)channels).Tag = eBars.eChannelBar.ToString();
+            channels.Tag = eBars.eChannelBar.ToString();
             channels.Label.IsVisible = false;    
         }
 
@@ -1946,8 +1946,8 @@ namespace BraveRo
         {
             HiLowBarItem maxVal = myPanech.AddHiLowBar(GlobalResource.frmSpectrumViewMsg_Max, new double[0], new double[0], new double[0], Color.Gray);
             maxVal.Bar.Fill = new Fill(Color.PowderBlue, Color.White, Color.PowderBlue);
-            ((BarItem)maxVal).IsVisible = IsShowMax;
-            ((BarItem)maxVal).Tag = eBars.eMaxBar.ToString();
+            maxVal.IsVisible = IsShowMax;
+            maxVal.Tag = eBars.eMaxBar.ToString();
             maxVal.Label.IsVisible = false;    
         }
 
@@ -1958,8 +1958,8 @@ namespace BraveRo
         {
             HiLowBarItem averageVal = myPanech.AddHiLowBar(GlobalResource.frmSpectrumViewMsg_Average, new double[0], new double[0], new double[0], Color.Gray);
             averageVal.Bar.Fill = new Fill(Color.Yellow, Color.White, Color.Yellow);
-            ((BarItem)averageVal).IsVisible = IsShowAvg;
-            ((BarItem)averageVal).Tag = eBars.eAverageBar.ToString();
+            averageVal.IsVisible = IsShowAvg;
+            averageVal.Tag = eBars.eAverageBar.ToString();
             averageVal.Label.IsVisible = false;
         }
 
@@ -1970,8 +1970,8 @@ namespace BraveRo
         {
             HiLowBarItem radar = myPanech.AddHiLowBar(GlobalResource.frmSpectrumViewMsg_Radars, new double[0], new double[0], new double[0], Color.Gray);
             radar.Bar.Fill = new Fill(Color.Red, Color.White, Color.Red);
-            ((BarItem)radar).IsVisible = IsShowDFSInfo;
-            ((BarItem)radar).Tag = eBars.eRadarBar.ToString();
+            radar.IsVisible = IsShowDFSInfo;
+            radar.Tag = eBars.eRadarBar.ToString();
             radar.Label.IsVisible = false;
         }
 
@@ -1982,8 +1982,8 @@ namespace BraveRo
         {
             HiLowBarItem dfs = myPanech.AddHiLowBar(GlobalResource.frmSpectrumViewMsg_RadarsFree, new double[0], new double[0], new double[0], Color.Gray);
             dfs.Bar.Fill = new Fill(Color.Green, Color.White, Color.Green);
-            ((BarItem)dfs).IsVisible = IsShowDFSInfo;
-            ((BarItem)dfs).Tag = eBars.eDfsAvailable.ToString();
+            dfs.IsVisible = IsShowDFSInfo;
+            dfs.Tag = eBars.eDfsAvailable.ToString();
             dfs.Label.IsVisible = false;
         }
 
@@ -2068,7 +2068,7 @@ namespace BraveRo
         {
             HiLowBarItem barredGraph = myPanech.AddHiLowBar(GlobalResource.frmSpectrumViewMsg_Barred, new double[0], new double[0], new double[0], Color.Gray);
             barredGraph.Bar.Fill = new Fill(Color.Gray, Color.White, Color.Gray);            
-            ((BarItem)barredGraph).Tag = eBars.eBarredBar.ToString();
+            barredGraph.Tag = eBars.eBarredBar.ToString();
             barredGraph.Label.IsVisible = false;    
         }
 
@@ -2080,7 +2080,7 @@ namespace BraveRo
             HiLowBarItem notScannedGraph = myPanech.AddHiLowBar(GlobalResource.frmSpectrumViewMsg_NotScanned, new double[0], new double[0], new double[0], Color.Gray);
             notScannedGraph.Bar.Fill = new Fill(Color.White, Color.White, Color.White);
             notScannedGraph.Bar.Border = new Border();
-            ((BarItem)notScannedGraph).Tag = eBars.eNotScannedBar.ToString();
+            notScannedGraph.Tag = eBars.eNotScannedBar.ToString();
             notScannedGraph.Label.IsVisible = false;
         }
 
@@ -2091,7 +2091,7 @@ namespace BraveRo
         {
             HiLowBarItem acsGraph = myPanech.AddHiLowBar(GlobalResource.frmSpectrumViewMsg_SelectedACS, new double[0], new double[0], new double[0], Color.Black);
             acsGraph.Bar.Fill = new Fill(Color.Black, Color.Black, Color.Black);
-            ((BarItem)acsGraph).Tag = eBars.eAcsBar.ToString();
+            acsGraph.Tag = eBars.eAcsBar.ToString();
             acsGraph.Label.IsVisible = false;
         }
 

@@ -187,10 +187,7 @@ namespace BraveRo.Controls
 
         protected  T GetChildControl<T>(string ctrlName) where T :DependencyObject
         {
-            T retval = null;
-
-            retval = GetTemplateChild(ctrlName) as T;
-            return retval;
+            return GetTemplateChild(ctrlName) as T;
         }
 
         private void _textBox_PreviewTextInput(object sender, TextCompositionEventArgs e)
@@ -492,8 +489,7 @@ namespace BraveRo.Controls
                 System.Text.StringBuilder formatter = new System.Text.StringBuilder("{0:F");
                 formatter.Append(values[1]);
                 formatter.Append("}");
-                string s = string.Format(formatter.ToString(), value);
-                return s;
+                return string.Format(formatter.ToString(), value);
             }
             return values;
         }

@@ -19,8 +19,7 @@ namespace BraveRo.Converters
             {
                 var partnerZonePartialKeyText = keyInfoString.Split(',');
                 int keyInfoIndex = System.Convert.ToInt32(value);
-                string licenseStr = partnerZonePartialKeyText[keyInfoIndex].ToString(CultureInfo.InvariantCulture);
-                return licenseStr;
+                return partnerZonePartialKeyText[keyInfoIndex].ToString(CultureInfo.InvariantCulture);
             }
             return value.ToString();
         }

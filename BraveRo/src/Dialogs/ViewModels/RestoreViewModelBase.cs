@@ -141,8 +141,7 @@ namespace BraveRo.Dialogs.ViewModels
             {
                 return (restorableDevice as IDeviceForSwu).Release;
             }
-            var temp = ((IProduct)(restorableDevice as IDevice).Product).SwVersion;
-            return temp;
+            return (restorableDevice as IDevice).Product.SwVersion;
         }
 
         protected abstract string FileFilter { get; }

@@ -115,7 +115,7 @@ namespace BraveRo.Forms.HSS
         public void UpdateProtocols(CODUReflectionObj odu, GlobalConsts.eHSSOperatingStates selectedValue)
         {
             // The device's supported protocols determine which entries the ComboBox offers.
-            _currentSupportedProto = ((CDeviceReflection)odu).HSSState.SupportedSyncProto;
+            _currentSupportedProto = odu.HSSState.SupportedSyncProto;
 
             // reset before loading
             cbxHssProtocols.DataSource = null;
@@ -165,13 +165,13 @@ namespace BraveRo.Forms.HSS
             // is preselected instead.
             if ((selectedValue == GlobalConsts.eHSSOperatingStates.Degraded
                 || selectedValue == GlobalConsts.eHSSOperatingStates.Error)
-                && ((CDeviceReflection)odu).HSSState.DesiredSyncProto == GlobalConsts.HssSyncProtocols.RFTrafficAndHSSOverUDP)
+                && odu.HSSState.DesiredSyncProto == GlobalConsts.HssSyncProtocols.RFTrafficAndHSSOverUDP)
             {
                 cbxHssProtocols.SelectedValue = GlobalConsts.HssSyncProtocols.HSSOverUDP;
             }
             else
             {
-                cbxHssProtocols.SelectedValue = ((CDeviceReflection)odu).HSSState.DesiredSyncProto;
+                cbxHssProtocols.SelectedValue = odu.HSSState.DesiredSyncProto;
             }
 
             // Unsubscribing first keeps repeated UpdateProtocols calls from stacking handlers.
@@ -189,13 +189,13 @@ namespace BraveRo.Forms.HSS
         internal void InitData(CODUReflectionObj masterSite)
         {
             // Init VLAN ID
-            _vlanId = ((CDeviceReflection)masterSite).HSSState.HssVlanId == 0 
+            _vlanId = masterSite.HSSState.HssVlanId == 0 
 
-                     ? 1997 : ((CDeviceReflection)masterSite).HSSState.HssVlanId;
+                     ? 1997 : masterSite.HSSState.HssVlanId;
 
             // Init VLAN ENBALED/DISABLED
-            chxVlanEnabled.Checked = ((CDeviceReflection)masterSite).HSSState.HssVlanPriority >= 0 
-                                     && ((CDeviceReflection)masterSite).HSSState.HssVlanId > 2;
+            chxVlanEnabled.Checked = masterSite.HSSState.HssVlanPriority >= 0 
+                                     && masterSite.HSSState.HssVlanId > 2;
 
             // This reads SelectedItem, so UpdateProtocols must run before InitData, or the cast
             // fails on null.
@@ -205,9 +205,9 @@ namespace BraveRo.Forms.HSS
             UpdateVlanControlsState();
 
             // init DomainId
-            txtDomainName.Text = string.IsNullOrEmpty(((CDeviceReflection)masterSite).HSSState.HssDomainId)
+            txtDomainName.Text = string.IsNullOrEmpty(masterSite.HSSState.HssDomainId)
                                      ? GlobalResource.Default
-                                     : ((CDeviceReflection)masterSite).HSSState.HssDomainId;
+                                     : masterSite.HSSState.HssDomainId;
 
             // Init Discovery
             DiscoveryOptionsList.ForEach(a => cbxDiscoveryOptions.Items.Add(a));

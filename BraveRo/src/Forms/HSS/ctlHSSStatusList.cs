@@ -476,7 +476,7 @@ namespace BraveRo.Forms.HSS
                 {
                     if (Link.LinkManager != null)
                     {
-                        ((IDeviceReflectionManager)Link.LinkManager).BLStateMachine.TransitionCompleted +=
+                        Link.LinkManager.BLStateMachine.TransitionCompleted +=
                             TransitionCompleted;
                     }
                 }
@@ -517,7 +517,7 @@ namespace BraveRo.Forms.HSS
                 {
                     if (Link.LinkManager != null)
                     {
-                        ((IDeviceReflectionManager)Link.LinkManager).BLStateMachine.TransitionCompleted -=
+                        Link.LinkManager.BLStateMachine.TransitionCompleted -=
                             TransitionCompleted;
                     }
                 }
