@@ -156,10 +156,9 @@ namespace BrireNor.WinForm
 					array = new string[CSWUHandler.m_IPAddressesSecurityTimes.Count];
 					CSWUHandler.m_IPAddressesSecurityTimes.Keys.CopyTo(array, 0);
 				}
-				string[] strArrays = array;
-				for (int i = 0; i < (int)strArrays.Length; i++)
+				for (int i = 0; i < array.Length; i++)
 				{
-					string str = strArrays[i];
+					string str = array[i];
 					// The stored time is read under the lock. An entry removed meanwhile just
 					// fails TryGetValue and is skipped.
 					lock (CSWUHandler.m_IPAddressesSecurityTimes)
@@ -182,9 +181,7 @@ namespace BrireNor.WinForm
 					{
 						if (CSWUHandler.m_IPAddressesSecurityTimes.ContainsKey(str1))
 						{
-							Dictionary<string, DateTime> mIPAddressesSecurityTimes = CSWUHandler.m_IPAddressesSecurityTimes;
-							DateTime now = DateTime.Now;
-							mIPAddressesSecurityTimes[str1] = now;
+							CSWUHandler.m_IPAddressesSecurityTimes[str1] = DateTime.Now;
 						}
 					}
 				}
@@ -526,7 +523,7 @@ namespace BrireNor.WinForm
 			string str = p_writeCommunity;
 			if (str.EndsWith("-remote"))
 			{
-				str = str.Substring(0, str.Length - (int)"-remote".Length);
+				str = str.Substring(0, str.Length - "-remote".Length);
 			}
 			// The connection type codes "1" and "2" are mapped to the named direct and air
 			// constants. Any other value is left unchanged.
@@ -788,8 +785,7 @@ namespace BrireNor.WinForm
 				str1 = string.Empty;
 				if (File.Exists(str4))
 				{
-					string item = File.ReadAllText(str4);
-					str1 = item;
+					str1 = File.ReadAllText(str4);
 				}
 				// copyDelete.txt is reported back only as a path. The caller must read the file
 				// itself.
@@ -812,16 +808,14 @@ namespace BrireNor.WinForm
 			{
 				if (p_destDir[p_destDir.Length - 1] != Path.DirectorySeparatorChar)
 				{
-					string str = p_destDir;
-					char directorySeparatorChar = Path.DirectorySeparatorChar;
-					p_destDir = string.Concat(str, directorySeparatorChar.ToString());
+					p_destDir = string.Concat(p_destDir, Path.DirectorySeparatorChar.ToString());
 				}
 				if (!Directory.Exists(p_destDir))
 				{
 					Directory.CreateDirectory(p_destDir);
 				}
 				string[] fileSystemEntries = Directory.GetFileSystemEntries(p_srcDir);
-				for (int i = 0; i < (int)fileSystemEntries.Length; i++)
+				for (int i = 0; i < fileSystemEntries.Length; i++)
 				{
 					string str1 = fileSystemEntries[i];
 					if (Directory.Exists(str1))
@@ -1004,9 +998,7 @@ namespace BrireNor.WinForm
 			{
 				Process process = new Process();
 				process.StartInfo.FileName = string.Concat(CSWUHandler.SwuDestinationPath, p_ipAddress, "\\su.bat");
-				ProcessStartInfo startInfo = process.StartInfo;
-				string[] swuDestinationPath = new string[] { " \"", CSWUHandler.SwuDestinationPath, p_ipAddress, "\\\" ", p_ipAddress, " ", GlobalConsts.WmuxOEMName, " ", p_CPUId, " " };
-				startInfo.Arguments = string.Concat(swuDestinationPath);
+				process.StartInfo.Arguments = string.Concat(new string[] { " \"", CSWUHandler.SwuDestinationPath, p_ipAddress, "\\\" ", p_ipAddress, " ", GlobalConsts.WmuxOEMName, " ", p_CPUId, " " });
 				// UseShellExecute is true, so the process is started through the shell.
 				// Process.Start returns without waiting, and success here means only that the
 				// script was launched.
@@ -1035,9 +1027,7 @@ namespace BrireNor.WinForm
 			{
 				Process process = new Process();
 				process.StartInfo.FileName = string.Concat(CSWUHandler.SwuDestinationPath, p_ipAddress, "\\su.bat");
-				ProcessStartInfo startInfo = process.StartInfo;
-				string[] swuDestinationPath = new string[] { " \"", CSWUHandler.SwuDestinationPath, p_ipAddress, "\\\" ", p_ipAddress, " ", GlobalConsts.WmuxOEMName, " " };
-				startInfo.Arguments = string.Concat(swuDestinationPath);
+				process.StartInfo.Arguments = string.Concat(new string[] { " \"", CSWUHandler.SwuDestinationPath, p_ipAddress, "\\\" ", p_ipAddress, " ", GlobalConsts.WmuxOEMName, " " });
 				process.StartInfo.UseShellExecute = true;
 				process.StartInfo.WindowStyle = ProcessWindowStyle.Hidden;
 				process.StartInfo.CreateNoWindow = true;
@@ -1113,7 +1103,7 @@ namespace BrireNor.WinForm
 					string str = "";
 					int num = -1;
 					string[] strArrays = files;
-					for (int i = 0; i < (int)strArrays.Length; i++)
+					for (int i = 0; i < strArrays.Length; i++)
 					{
 						string str1 = strArrays[i];
 						str = str1;
@@ -1160,7 +1150,7 @@ namespace BrireNor.WinForm
 							int num1 = 0;
 							while (true)
 							{
-								num1 = fileStream.Read(numArray, 0, (int)numArray.Length);
+								num1 = fileStream.Read(numArray, 0, numArray.Length);
 								// Write runs once more with a count of 0 before the loop exits.
 								// The zero-length write adds nothing to the entry.
 								zipOutputStream.Write(numArray, 0, num1);
@@ -1234,7 +1224,7 @@ namespace BrireNor.WinForm
 								byte[] numArray = new byte[2048];
 								while (true)
 								{
-									num = zipInputStream.Read(numArray, 0, (int)numArray.Length);
+									num = zipInputStream.Read(numArray, 0, numArray.Length);
 									if (num <= 0)
 									{
 										break;

@@ -166,7 +166,7 @@ namespace BrireNor.WinForm
                     int val;
                     if(int.TryParse(Regex.Match(name, @"miblnk(\d+)").Value, out val))
                     {
-                        order = (FilesOrder)(FilesOrder.mibLNK + val);
+                        order = FilesOrder.mibLNK + val;
                     }
                     else if (name == "device.ini")
                         order = FilesOrder.deviceINI;
@@ -174,7 +174,7 @@ namespace BrireNor.WinForm
                         order = FilesOrder.defaultINI;
                     else if (int.TryParse(Regex.Match(name, @"defaults(\d+)").Value, out val))
                     {
-                        order = (FilesOrder)(FilesOrder.defaultINI + val);
+                        order = FilesOrder.defaultINI + val;
                     }
                     else if (name == "combobands.ini")
                         order = FilesOrder.comboBandsINI;

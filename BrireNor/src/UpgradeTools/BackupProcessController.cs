@@ -368,7 +368,7 @@ namespace BrireNor.UpgradeTools
             {
                 // If the server cannot start, every ULC device is marked CantStartFtpServer and
                 // the process does not go on.
-                DevicesForSwu.OfType<ISwuDeviceUlc>().ForEach(device => ((ISnmpBasedDeviceForSwu)device).UpdateUlcPackageStatus(SwuStatus.CantStartFtpServer));
+                DevicesForSwu.OfType<ISwuDeviceUlc>().ForEach(device => device.UpdateUlcPackageStatus(SwuStatus.CantStartFtpServer));
                 ErrorLogger.addToLog("ERROR - failed to start ftp server", "StartFtpsCallback", LogLevel.Error);
                 return;
             }

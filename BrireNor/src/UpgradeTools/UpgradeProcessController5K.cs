@@ -276,8 +276,7 @@ namespace BrireNor.UpgradeTools
         private bool IsStatusOkToRelease(SwuStatus statusToCheck)
         {
             SwuStatusCategories categoryToCheck = SwuProcessHelper.GetStatusCategory(statusToCheck);
-            bool isOkToRelease = categoryToCheck != SwuStatusCategories.NoErrorCategory;
-            return isOkToRelease;
+            return categoryToCheck != SwuStatusCategories.NoErrorCategory;
         }
 
         private void ReleaseBasesFromReadonly()
@@ -351,8 +350,7 @@ namespace BrireNor.UpgradeTools
             VersionNumber version453 = new VersionNumber(4, 5, 32);
             bool bulkNewReleaseVersion = BLMethods.VersionGreatOrEqual(m_packageSevice.ReleaseNumber, version494);
             bool packageBuildNumber = BLMethods.VersionThirdNumberIsGreaterOrEqual(m_packageSevice.ReleaseNumber, version453);
-            bool runVxWorks2LinuxUpgrade = device.IsDuoDevice && (packageBuildNumber || bulkNewReleaseVersion) && (isThorVxworks || isUra);
-            return runVxWorks2LinuxUpgrade;
+            return device.IsDuoDevice && (packageBuildNumber || bulkNewReleaseVersion) && (isThorVxworks || isUra);
         }
 
         private void SetSingleBaseReadonly(IDeviceForSwu device)

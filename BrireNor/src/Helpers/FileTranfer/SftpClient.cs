@@ -71,14 +71,14 @@ namespace BrireNor.Helpers.FileTranfer
 		/// <param name="folder">The folder.</param>
 		public void CreateDirectory(string folder)
 		{
-			((Renci.SshNet.SftpClient)_client).CreateDirectory(folder);
+			_client.CreateDirectory(folder);
 		}
 
 		/// <summary>Deletes the specified file.</summary>
 		/// <param name="filePath">The file path.</param>
 		public void DeleteFile(string filePath)
 		{
-			((Renci.SshNet.SftpClient)_client).DeleteFile(filePath);
+			_client.DeleteFile(filePath);
 		}
 
 		/// <summary>Determines whether the specified directory exists.</summary>
@@ -122,8 +122,8 @@ namespace BrireNor.Helpers.FileTranfer
 		/// <summary>Performs application-defined tasks associated with freeing, releasing, or resetting unmanaged resources.</summary>
 		public void Dispose()
 		{
-			((BaseClient)_client).Disconnect();
-			((BaseClient)_client).Dispose();
+			_client.Disconnect();
+			_client.Dispose();
 		}
 	}
 }
