@@ -123,8 +123,7 @@ namespace RW_ToolsDALImpl
                 device.FinishInitialization += DeviceFinishedInitForKpi;
                 device.FinishKpiProcess += DeviceFinishedKpi;
                 device.FinishDueToConnectivityProblem += DeviceUnreachableForKpi;
-                var added = device;
-                Dispatch.OnUiThread(() => _swuProvider.DevicesForSwu.Add(added));
+                Dispatch.OnUiThread(() => _swuProvider.DevicesForSwu.Add(device));
             }
         }
 

@@ -31,7 +31,7 @@ namespace RW_Tools
             where T : class, IMultiWindowItem
         {
             bool isNewOne;
-            return (IMultiWindowItem)CreateOrShowWindow<T>(deviceList, out isNewOne,   identifier);
+            return CreateOrShowWindow<T>(deviceList, out isNewOne,   identifier);
         }
 
         /// <summary>

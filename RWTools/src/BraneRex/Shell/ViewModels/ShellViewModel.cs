@@ -503,7 +503,7 @@ namespace BraneRex.Shell.ViewModels
                   }
                   GlobalMethods.Log("ShowRestoreDialog : After shutdown", false );
 
-                  RestoreViewModelBase dlg = RestoreViewModelHelper.GetRestoreViewModel( (IRestorable)_restoreProvider.DevicesForSwu[0], false, true );
+                  RestoreViewModelBase dlg = RestoreViewModelHelper.GetRestoreViewModel( _restoreProvider.DevicesForSwu[0], false, true );
                   if (dlg != null)
                   {
                         bool? result = IoC.Get<IWindowManager>().ShowDialog( dlg );
