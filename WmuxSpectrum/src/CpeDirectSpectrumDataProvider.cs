@@ -112,7 +112,7 @@ namespace WmuxSpectrum
         {
             base.AddEvents();
             _mainDevice.StateMachine.TransitionCompleted += CpeStateMachineTransitionCompletedHandler;
-            ((INotifyPropertyChanged)_mainDevice).PropertyChanged += CpeDirectPropertyChanged;
+            _mainDevice.PropertyChanged += CpeDirectPropertyChanged;
         }
 
         protected override void RemoveEvents()
@@ -126,7 +126,7 @@ namespace WmuxSpectrum
 
             if (_mainDevice != null && _mainDevice is ICpeDirect)
             {
-                ((INotifyPropertyChanged)_mainDevice).PropertyChanged -= CpeDirectPropertyChanged;
+                _mainDevice.PropertyChanged -= CpeDirectPropertyChanged;
             }
         }
 
