@@ -19,7 +19,7 @@ namespace WmuxSpectrum
         /// <summary>
         /// Value in milliseconds, as its name suggests.
         /// </summary>
-        private const double DEVICE_INIT_TIME_OUT = 2000;	//BT-2619
+        private const double DEVICE_INIT_TIME_OUT = 2000;
 
         private readonly ISector _sector;
 
@@ -41,16 +41,16 @@ namespace WmuxSpectrum
             {
                 _mainDevice = devicesList.First(a => a is IBts);
 
-                _deviceElementsList.Add(new DeviceElementViewModel(_mainDevice, this) { IsMainDevice = true });        //BT-2619
+                _deviceElementsList.Add(new DeviceElementViewModel(_mainDevice, this) { IsMainDevice = true });
                 // Only remote terminals that are reachable and report spectrum support when the
                 // provider is built get an element. Terminals that join later are handled by
                 // CpeDeviceAdded.
-                _deviceElementsList.AddRange(devicesList.Where(a => a is ICpe && a.Support.SpectrumSupported && a.IsAccessible)       //BT-2619
+                _deviceElementsList.AddRange(devicesList.Where(a => a is ICpe && a.Support.SpectrumSupported && a.IsAccessible)
                                                    .Select(a => new DeviceElementViewModel(a, this)));
             }
 
-            MainDeviceElement = _deviceElementsList.FirstOrDefault(a => a.Model is IBts);          //BT-2619
-            RemoteDeviceList.AddRange(_deviceElementsList.Where(a => a.Model is ICpeRemote));      //BT-2619
+            MainDeviceElement = _deviceElementsList.FirstOrDefault(a => a.Model is IBts);
+            RemoteDeviceList.AddRange(_deviceElementsList.Where(a => a.Model is ICpeRemote));
         }
       
         protected override void AddMainDeviceElement()
@@ -267,7 +267,7 @@ namespace WmuxSpectrum
             if(deviceList.Count == 0)
                 return;
 
-            deviceList.ForEach(deviceElement =>     //BT-2619
+            deviceList.ForEach(deviceElement =>
             {
                 if (deviceElement.IsChecked && !deviceElement.IsDeviceBusy)
                 {
@@ -292,10 +292,9 @@ namespace WmuxSpectrum
                         ErrorLogger.addToLog(ex.StackTrace, ex.Message);
                     }
                 }
-            });      //BT-2619
+            });
         }
 
-        //BT-1056
         private void CollectAllSpectrumData(List<IDevice> list, int index, List<ISpectrumElement> collectedDataList)
         {
             // Recursion counts down from the list size so that each reply starts the next request
@@ -326,7 +325,7 @@ namespace WmuxSpectrum
             }, 0);
         }
 
-        private void BtsStateMachineTransitionCompletedHandler(object sender, TransitionCompletedEventArgs e)   //BT-2665
+        private void BtsStateMachineTransitionCompletedHandler(object sender, TransitionCompletedEventArgs e)
         {
             var eventID = (BtsEventID)e.EventID;
             // Any base station state change closes the spectrum view. The close runs on the UI
@@ -353,16 +352,16 @@ namespace WmuxSpectrum
                         // The collection event can come from outside the UI thread, so list
                         // changes are marshalled to it. Only ICpeRemote items are handled, and
                         // other item types are ignored.
-                        Dispatch.BeginOnUiThread(() => e.NewItems.OfType<ICpeRemote>().ForEach(CpeDeviceAdded));      //BT-2619
+                        Dispatch.BeginOnUiThread(() => e.NewItems.OfType<ICpeRemote>().ForEach(CpeDeviceAdded));
                         break;
                     case NotifyCollectionChangedAction.Remove:
-                        Dispatch.BeginOnUiThread(() => e.OldItems.OfType<ICpeRemote>().ForEach(CpeDeviceRemoved));     //BT-2619
+                        Dispatch.BeginOnUiThread(() => e.OldItems.OfType<ICpeRemote>().ForEach(CpeDeviceRemoved));
                         break;
                 }
 
                 // This is queued after the Add or Remove work, so on the UI thread it runs after
                 // that work.
-                Dispatch.BeginOnUiThread(UpdateButtonsState);        //BT-2619
+                Dispatch.BeginOnUiThread(UpdateButtonsState);
             }
             catch (Exception ex)
             {
@@ -370,19 +369,19 @@ namespace WmuxSpectrum
             }
         }
 
-        private void CpeDeviceRemoved(ICpeRemote oldCpe)         //BT-2619
+        private void CpeDeviceRemoved(ICpeRemote oldCpe)
         {
             // Terminals are matched by serial number. A null serial on either side never matches,
             // so such a terminal is left unchanged.
             Predicate<ICpeRemote> chosenOne = cpe => oldCpe.Product.SerialNumber != null && cpe.Product.SerialNumber != null && cpe.Product.SerialNumber.Equals(oldCpe.Product.SerialNumber);
 
-            if (RemoteDeviceList.Any(a => chosenOne(a.Model as ICpeRemote)))          //BT-2619
+            if (RemoteDeviceList.Any(a => chosenOne(a.Model as ICpeRemote)))
             {
-                var removedDevice = RemoteDeviceList.First(a => chosenOne(a.Model as ICpeRemote));        //BT-2619
+                var removedDevice = RemoteDeviceList.First(a => chosenOne(a.Model as ICpeRemote));
                 if (!removedDevice.IsDeviceBusy)
                     removedDevice.IsDeviceBusy = true;
             }
-            UpdateButtonsState();       //BT-2619
+            UpdateButtonsState();
         }
 
         private void CpeDeviceAdded(ICpeRemote newCpe)
@@ -391,9 +390,9 @@ namespace WmuxSpectrum
 
             // Only terminals that already have an element and are reachable now are restored. A
             // terminal unknown when the provider was built gets no new element here.
-            if (RemoteDeviceList.Any(a => chosenOne(a.Model as ICpeRemote)) && newCpe.IsAccessible)   //BT-2619
+            if (RemoteDeviceList.Any(a => chosenOne(a.Model as ICpeRemote)) && newCpe.IsAccessible)
             {
-                var deviceViewModel = RemoteDeviceList.First(a => chosenOne(a.Model as ICpeRemote));  //BT-2619
+                var deviceViewModel = RemoteDeviceList.First(a => chosenOne(a.Model as ICpeRemote));
                 if (deviceViewModel.IsDeviceBusy)
                 {
                     // The new model object replaces the old one so that later requests reach the
@@ -404,12 +403,12 @@ namespace WmuxSpectrum
                     {
                         if (element != null)
                             element.Update(deviceViewModel.ModelWitAntenna.SpectrumData);
-                        deviceViewModel.Model.GetDataRequest(BLConsts.eMPBLInterrupts.HSU_CMD, null, 0);       //BT-1665
+                        deviceViewModel.Model.GetDataRequest(BLConsts.eMPBLInterrupts.HSU_CMD, null, 0);
                     }
                     deviceViewModel.IsDeviceBusy = false;
                 }
             }
-            UpdateButtonsState();       //BT-2619
+            UpdateButtonsState();
         }
     }
 }

@@ -267,7 +267,7 @@ namespace BraveRo.Forms.HSS
         {
             // SelectedItem is null while the DataSource is being rebound. Skipping that case
             // avoids casting null in UpdateInternalStates.
-            if (cbxHssProtocols.SelectedItem == null) // FB 15048 - First time you go to edit tab
+            if (cbxHssProtocols.SelectedItem == null) // First time you go to edit tab
             {
                 return;
             }
