@@ -461,7 +461,7 @@ namespace BraveRo
             _supportedInterfacesList = new List<bool>(){_LanOneSupported, _LanTwoSupported, _SfpPortSupported};
 
             // Column indices follow the designer order: 0 ID, 1 LAN1, 2 LAN2, 3 SFP.
-            dataView.Columns[3].Visible = _SfpPortSupported;
+            dataView.Columns[SFP_PORT_CELL_IND].Visible = _SfpPortSupported;
             dataView.Columns[2].Visible = _LanTwoSupported;
 
             // Each missing port removes its row of four panels from the tag table and shrinks the

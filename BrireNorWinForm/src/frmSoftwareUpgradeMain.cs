@@ -1838,7 +1838,7 @@ namespace BrireNor.WinForm
                     {
                         // A link is marked complete only when every site under it shows the
                         // completed-upload status in column 5, the Status column.
-                        if (!site.Cells[5].Value.ToString().Equals(WmuxCommonCS.GlobalResource.i3019CompletedUpload))
+                        if (!site.Cells[(int)eColumnNames.Status].Value.ToString().Equals(WmuxCommonCS.GlobalResource.i3019CompletedUpload))
                         {
                             allSitedUpgraded = false;
                             break;
@@ -2241,7 +2241,7 @@ namespace BrireNor.WinForm
                     // This reads the status of the other site on the link. (index + 1) % 2 assumes
                     // the link has exactly two sites at indexes 0 and 1. The reset waits until
                     // both sides have uploaded, except for WMUX5000, which resets without waiting.
-                    string siteAndRemoteStatus = treeGVJobs.Nodes[l_LinkIndex].Nodes[(l_SiteIndex + 1) % 2].Cells[5].Value.ToString();
+                    string siteAndRemoteStatus = treeGVJobs.Nodes[l_LinkIndex].Nodes[(l_SiteIndex + 1) % 2].Cells[(int)eColumnNames.Status].Value.ToString();
 
                     //site And Remote SWU operation arc finished=> time to reset devices
                     if (siteAndRemoteStatus.Equals(WmuxCommonCS.GlobalResource.i3019CompletedUpload) || m_projectType == GlobalConsts.eProjectType.WMUX5000)
@@ -2770,7 +2770,7 @@ namespace BrireNor.WinForm
                 {
                     for (int siteIndex = 0; siteIndex < treeGVJobs.Nodes[linkIndex].Nodes.Count; siteIndex++)
                     {
-                        cellContents = (string)treeGVJobs.Nodes[linkIndex].Nodes[siteIndex].Cells[6].Value;
+                        cellContents = (string)treeGVJobs.Nodes[linkIndex].Nodes[siteIndex].Cells[(int)eColumnNames.Error].Value;
                         if (cellContents != null && !cellContents.Equals(string.Empty))
                         {
                             Trace.WriteLine(@"DSWU::ERROR Occurred - " + cellContents);

@@ -122,7 +122,7 @@ namespace RW_Tools
 		private bool TryToPassParamsToAnotherInstance(StarterParams starterParams)
 		{
 			// A running instance is taken to be whatever accepts a connection on local port 9014.
-			TTransport transport = new TSocket("localhost", 9014);
+			TTransport transport = new TSocket("localhost", BraneRex.Shell.ViewModels.ShellViewModel.SERVER_PORT);
 			var client = new ToolsActService.Client(new TBinaryProtocol(transport));
 			var createWindow = true;
 			try
