@@ -146,42 +146,42 @@ namespace BrireNor.WinForm
 
 		private static void TimerSecurity_Elapsed(object sender, ElapsedEventArgs e)
 		{
-			DateTime dateTime;
+			DateTime registeredTime;
 			try
 			{
-				List<string> strs = new List<string>();
-				string[] array = null;
+				List<string> dueIpAddresses = new List<string>();
+				string[] ipAddresses = null;
 				lock (CSWUHandler.m_IPAddressesSecurityTimes)
 				{
-					array = new string[CSWUHandler.m_IPAddressesSecurityTimes.Count];
-					CSWUHandler.m_IPAddressesSecurityTimes.Keys.CopyTo(array, 0);
+					ipAddresses = new string[CSWUHandler.m_IPAddressesSecurityTimes.Count];
+					CSWUHandler.m_IPAddressesSecurityTimes.Keys.CopyTo(ipAddresses, 0);
 				}
-				for (int i = 0; i < array.Length; i++)
+				for (int i = 0; i < ipAddresses.Length; i++)
 				{
-					string str = array[i];
+					string ipAddress = ipAddresses[i];
 					// The stored time is read under the lock. An entry removed meanwhile just
 					// fails TryGetValue and is skipped.
 					lock (CSWUHandler.m_IPAddressesSecurityTimes)
 					{
-						if (!string.IsNullOrEmpty(str) && CSWUHandler.m_IPAddressesSecurityTimes.TryGetValue(str, out dateTime) && (DateTime.Now - dateTime).TotalMinutes > 9)
+						if (!string.IsNullOrEmpty(ipAddress) && CSWUHandler.m_IPAddressesSecurityTimes.TryGetValue(ipAddress, out registeredTime) && (DateTime.Now - registeredTime).TotalMinutes > 9)
 						{
-							strs.Add(str);
+							dueIpAddresses.Add(ipAddress);
 						}
 					}
 				}
-				foreach (string str1 in strs)
+				foreach (string ipAddress in dueIpAddresses)
 				{
 					// The time is refreshed only when the ping call returns without throwing and
 					// the IP is still registered. An IP removed during the ping is not re-added.
-					if (string.IsNullOrEmpty(str1) || !CSWUHandler.RunOpenSecurity(str1))
+					if (string.IsNullOrEmpty(ipAddress) || !CSWUHandler.RunOpenSecurity(ipAddress))
 					{
 						continue;
 					}
 					lock (CSWUHandler.m_IPAddressesSecurityTimes)
 					{
-						if (CSWUHandler.m_IPAddressesSecurityTimes.ContainsKey(str1))
+						if (CSWUHandler.m_IPAddressesSecurityTimes.ContainsKey(ipAddress))
 						{
-							CSWUHandler.m_IPAddressesSecurityTimes[str1] = DateTime.Now;
+							CSWUHandler.m_IPAddressesSecurityTimes[ipAddress] = DateTime.Now;
 						}
 					}
 				}
@@ -249,20 +249,20 @@ namespace BrireNor.WinForm
 
 		private static bool DownloadFilesFromTarget(IBackUpParameters backUpParameters)
 		{
-			string d = "/flashDisk/HighLink/Bin/vxComp";
-			string str = CSWUHandler.GetSourceType(backUpParameters.ProjectType);
-			bool flag = true;
-			string str1 = string.Concat(CSWUHandler.SwuDestinationPath, backUpParameters.IpAddress, str);
-			if (!Directory.Exists(str1))
+			string remoteFile = "/flashDisk/HighLink/Bin/vxComp";
+			string sourceType = CSWUHandler.GetSourceType(backUpParameters.ProjectType);
+			bool allRequiredFilesFound = true;
+			string localPath = string.Concat(CSWUHandler.SwuDestinationPath, backUpParameters.IpAddress, sourceType);
+			if (!Directory.Exists(localPath))
 			{
-				Directory.CreateDirectory(str1);
+				Directory.CreateDirectory(localPath);
 			}
 			// The relative device root is appended to the per-IP, per-project folder, giving
 			// "<dest><ip>\SWU_2k\flashDisk\HighLink" for a 2000 project.
-			str1 = string.Concat(str1, "/flashDisk/HighLink".Replace("/", "\\\\"));
+			localPath = string.Concat(localPath, "/flashDisk/HighLink".Replace("/", "\\\\"));
 			try
 			{
-				CSWUHandler.CreateBackupDirectories(backUpParameters.IpAddress, str1);
+				CSWUHandler.CreateBackupDirectories(backUpParameters.IpAddress, localPath);
 				CSWUHandler.AddIPForSecurityRelease(backUpParameters.IpAddress);
 				using (FtpClientExt ftpClientExt = new FtpClientExt())
 				{
@@ -271,38 +271,38 @@ namespace BrireNor.WinForm
 					// The main binary is probed in a fixed order: vxComp, oduComp, oduCompPQ2,
 					// oduCompPQ2L, uOduCompPQ2L, oduCompP10. The first name found on the device is
 					// the one downloaded. Each later check repeats harmlessly once a file was
-					// found, because d no longer changes.
-					d = "/flashDisk/HighLink/Bin/vxComp";
-					string str2 = string.Concat(str1, "/Bin/vxComp".Replace("/", "\\\\"));
-					if (!ftpClientExt.FileExists(d))
+					// found, because remoteFile no longer changes.
+					remoteFile = "/flashDisk/HighLink/Bin/vxComp";
+					string localRequiredFile = string.Concat(localPath, "/Bin/vxComp".Replace("/", "\\\\"));
+					if (!ftpClientExt.FileExists(remoteFile))
 					{
-						d = "/flashDisk/HighLink/Bin/oduComp";
-						str2 = string.Concat(str1, "/Bin/oduComp".Replace("/", "\\\\"));
+						remoteFile = "/flashDisk/HighLink/Bin/oduComp";
+						localRequiredFile = string.Concat(localPath, "/Bin/oduComp".Replace("/", "\\\\"));
 					}
-					if (!ftpClientExt.FileExists(d))
+					if (!ftpClientExt.FileExists(remoteFile))
 					{
-						d = "/flashDisk/HighLink/Bin/oduCompPQ2";
-						str2 = string.Concat(str1, "/Bin/oduCompPQ2".Replace("/", "\\\\"));
+						remoteFile = "/flashDisk/HighLink/Bin/oduCompPQ2";
+						localRequiredFile = string.Concat(localPath, "/Bin/oduCompPQ2".Replace("/", "\\\\"));
 					}
-					if (!ftpClientExt.FileExists(d))
+					if (!ftpClientExt.FileExists(remoteFile))
 					{
-						d = "/flashDisk/HighLink/Bin/oduCompPQ2L";
-						str2 = string.Concat(str1, "/Bin/oduCompPQ2L".Replace("/", "\\\\"));
+						remoteFile = "/flashDisk/HighLink/Bin/oduCompPQ2L";
+						localRequiredFile = string.Concat(localPath, "/Bin/oduCompPQ2L".Replace("/", "\\\\"));
 					}
-					if (!ftpClientExt.FileExists(d))
+					if (!ftpClientExt.FileExists(remoteFile))
 					{
-						d = "/flashDisk/HighLink/Bin/uOduCompPQ2L";
-						str2 = string.Concat(str1, "/Bin/uOduCompPQ2L".Replace("/", "\\\\"));
+						remoteFile = "/flashDisk/HighLink/Bin/uOduCompPQ2L";
+						localRequiredFile = string.Concat(localPath, "/Bin/uOduCompPQ2L".Replace("/", "\\\\"));
 					}
-					if (!ftpClientExt.FileExists(d))
+					if (!ftpClientExt.FileExists(remoteFile))
 					{
-						d = "/flashDisk/HighLink/Bin/oduCompP10";
-						str2 = string.Concat(str1, "/Bin/oduCompP10".Replace("/", "\\\\"));
+						remoteFile = "/flashDisk/HighLink/Bin/oduCompP10";
+						localRequiredFile = string.Concat(localPath, "/Bin/oduCompP10".Replace("/", "\\\\"));
 					}
-					if (ftpClientExt.FileExists(d))
+					if (ftpClientExt.FileExists(remoteFile))
 					{
-						ftpClientExt.Download(d, str2);
-						IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<IFtpLoggerService>().AddToLog("{0} downloading file. {1}", ftpClientExt.Host, d);
+						ftpClientExt.Download(remoteFile, localRequiredFile);
+						IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<IFtpLoggerService>().AddToLog("{0} downloading file. {1}", ftpClientExt.Host, remoteFile);
 					}
 					else
 					{
@@ -310,120 +310,120 @@ namespace BrireNor.WinForm
 						// required. If one is absent the result is false, but the other files are
 						// still fetched. The IduComp, idu.arj, IduComp880, WIComp, WICompOEM and
 						// ComboBands files are optional.
-						flag = false;
+						allRequiredFilesFound = false;
 					}
-					d = "/flashDisk/HighLink/Bin/IduComp";
-					string str3 = string.Concat(str1, "/Bin/IduComp".Replace("/", "\\\\"));
-					if (ftpClientExt.FileExists(d))
+					remoteFile = "/flashDisk/HighLink/Bin/IduComp";
+					string localFile = string.Concat(localPath, "/Bin/IduComp".Replace("/", "\\\\"));
+					if (ftpClientExt.FileExists(remoteFile))
 					{
-						ftpClientExt.Download(d, str3);
-						IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<IFtpLoggerService>().AddToLog("{0} downloading file. {1}", ftpClientExt.Host, d);
+						ftpClientExt.Download(remoteFile, localFile);
+						IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<IFtpLoggerService>().AddToLog("{0} downloading file. {1}", ftpClientExt.Host, remoteFile);
 					}
-					d = "/flashDisk/HighLink/Bin/idu.arj";
-					str3 = string.Concat(str1, "/Bin/idu.arj".Replace("/", "\\\\"));
-					if (ftpClientExt.FileExists(d))
+					remoteFile = "/flashDisk/HighLink/Bin/idu.arj";
+					localFile = string.Concat(localPath, "/Bin/idu.arj".Replace("/", "\\\\"));
+					if (ftpClientExt.FileExists(remoteFile))
 					{
-						ftpClientExt.Download(d, str3);
-						IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<IFtpLoggerService>().AddToLog("{0} downloading file. {1}", ftpClientExt.Host, d);
+						ftpClientExt.Download(remoteFile, localFile);
+						IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<IFtpLoggerService>().AddToLog("{0} downloading file. {1}", ftpClientExt.Host, remoteFile);
 					}
-					d = "/flashDisk/HighLink/Bin/IduComp880";
-					str3 = string.Concat(str1, "/Bin/IduComp880".Replace("/", "\\\\"));
-					if (ftpClientExt.FileExists(d))
+					remoteFile = "/flashDisk/HighLink/Bin/IduComp880";
+					localFile = string.Concat(localPath, "/Bin/IduComp880".Replace("/", "\\\\"));
+					if (ftpClientExt.FileExists(remoteFile))
 					{
-						ftpClientExt.Download(d, str3);
-						IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<IFtpLoggerService>().AddToLog("{0} downloading file. {1}", ftpClientExt.Host, d);
+						ftpClientExt.Download(remoteFile, localFile);
+						IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<IFtpLoggerService>().AddToLog("{0} downloading file. {1}", ftpClientExt.Host, remoteFile);
 					}
-					d = "/flashDisk/HighLink/CFG/cfg.ini";
-					str2 = string.Concat(str1, "/CFG/cfg.ini".Replace("/", "\\\\"));
-					if (ftpClientExt.FileExists(d))
+					remoteFile = "/flashDisk/HighLink/CFG/cfg.ini";
+					localRequiredFile = string.Concat(localPath, "/CFG/cfg.ini".Replace("/", "\\\\"));
+					if (ftpClientExt.FileExists(remoteFile))
 					{
-						ftpClientExt.Download(d, str2);
-						IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<IFtpLoggerService>().AddToLog("{0} downloading file. {1}", ftpClientExt.Host, d);
-					}
-					else
-					{
-						flag = false;
-					}
-					d = "/flashDisk/HighLink/MNG/MibLnk.txt";
-					str2 = string.Concat(str1, "/MNG/MibLnk.txt".Replace("/", "\\\\"));
-					if (ftpClientExt.FileExists(d))
-					{
-						ftpClientExt.Download(d, str2);
-						IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<IFtpLoggerService>().AddToLog("{0} downloading file. {1}", ftpClientExt.Host, d);
+						ftpClientExt.Download(remoteFile, localRequiredFile);
+						IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<IFtpLoggerService>().AddToLog("{0} downloading file. {1}", ftpClientExt.Host, remoteFile);
 					}
 					else
 					{
-						flag = false;
+						allRequiredFilesFound = false;
 					}
-					d = "/flashDisk/HighLink/MNG/WIComp";
-					str3 = string.Concat(str1, "/MNG/WIComp".Replace("/", "\\\\"));
-					if (ftpClientExt.FileExists(d))
+					remoteFile = "/flashDisk/HighLink/MNG/MibLnk.txt";
+					localRequiredFile = string.Concat(localPath, "/MNG/MibLnk.txt".Replace("/", "\\\\"));
+					if (ftpClientExt.FileExists(remoteFile))
 					{
-						ftpClientExt.Download(d, str3);
-						IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<IFtpLoggerService>().AddToLog("{0} downloading file. {1}", ftpClientExt.Host, d);
-					}
-					d = "/flashDisk/HighLink/MNG/WICompOEM";
-					str3 = string.Concat(str1, "/MNG/WICompOEM".Replace("/", "\\\\"));
-					if (ftpClientExt.FileExists(d))
-					{
-						ftpClientExt.Download(d, str3);
-						IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<IFtpLoggerService>().AddToLog("{0} downloading file. {1}", ftpClientExt.Host, d);
-					}
-					d = "/flashDisk/HighLink/Config/Odu/device.ini";
-					str3 = string.Concat(str1, "/Config/Odu/device.ini".Replace("/", "\\\\"));
-					if (ftpClientExt.FileExists(d))
-					{
-						ftpClientExt.Download(d, str3);
-						IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<IFtpLoggerService>().AddToLog("{0} downloading file. {1}", ftpClientExt.Host, d);
+						ftpClientExt.Download(remoteFile, localRequiredFile);
+						IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<IFtpLoggerService>().AddToLog("{0} downloading file. {1}", ftpClientExt.Host, remoteFile);
 					}
 					else
 					{
-						flag = false;
+						allRequiredFilesFound = false;
+					}
+					remoteFile = "/flashDisk/HighLink/MNG/WIComp";
+					localFile = string.Concat(localPath, "/MNG/WIComp".Replace("/", "\\\\"));
+					if (ftpClientExt.FileExists(remoteFile))
+					{
+						ftpClientExt.Download(remoteFile, localFile);
+						IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<IFtpLoggerService>().AddToLog("{0} downloading file. {1}", ftpClientExt.Host, remoteFile);
+					}
+					remoteFile = "/flashDisk/HighLink/MNG/WICompOEM";
+					localFile = string.Concat(localPath, "/MNG/WICompOEM".Replace("/", "\\\\"));
+					if (ftpClientExt.FileExists(remoteFile))
+					{
+						ftpClientExt.Download(remoteFile, localFile);
+						IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<IFtpLoggerService>().AddToLog("{0} downloading file. {1}", ftpClientExt.Host, remoteFile);
+					}
+					remoteFile = "/flashDisk/HighLink/Config/Odu/device.ini";
+					localFile = string.Concat(localPath, "/Config/Odu/device.ini".Replace("/", "\\\\"));
+					if (ftpClientExt.FileExists(remoteFile))
+					{
+						ftpClientExt.Download(remoteFile, localFile);
+						IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<IFtpLoggerService>().AddToLog("{0} downloading file. {1}", ftpClientExt.Host, remoteFile);
+					}
+					else
+					{
+						allRequiredFilesFound = false;
 					}
 					// When an SWUpgrade folder already exists for this IP, the downloaded ini is
 					// also copied there. An existing copy is overwritten, and nothing is copied
 					// when the ini was not obtained.
-					if (Directory.Exists(string.Concat(CSWUHandler.SwuDestinationPath, backUpParameters.IpAddress, "\\SWUpgrade")) && File.Exists(str3))
+					if (Directory.Exists(string.Concat(CSWUHandler.SwuDestinationPath, backUpParameters.IpAddress, "\\SWUpgrade")) && File.Exists(localFile))
 					{
-						File.Copy(str3, string.Concat(CSWUHandler.SwuDestinationPath, backUpParameters.IpAddress, "\\SWUpgrade\\device.ini"), true);
+						File.Copy(localFile, string.Concat(CSWUHandler.SwuDestinationPath, backUpParameters.IpAddress, "\\SWUpgrade\\device.ini"), true);
 					}
-					d = "/flashDisk/HighLink/Config/Defaults/defaults.ini";
-					str3 = string.Concat(str1, CSWUHandler.SWU_ODU_DEFAULTS_INI_PATH.Replace("/", "\\\\"));
-					if (ftpClientExt.FileExists(d))
+					remoteFile = "/flashDisk/HighLink/Config/Defaults/defaults.ini";
+					localFile = string.Concat(localPath, CSWUHandler.SWU_ODU_DEFAULTS_INI_PATH.Replace("/", "\\\\"));
+					if (ftpClientExt.FileExists(remoteFile))
 					{
-						ftpClientExt.Download(d, str3);
-						IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<IFtpLoggerService>().AddToLog("{0} downloading file. {1}", ftpClientExt.Host, d);
+						ftpClientExt.Download(remoteFile, localFile);
+						IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<IFtpLoggerService>().AddToLog("{0} downloading file. {1}", ftpClientExt.Host, remoteFile);
 					}
 					else
 					{
-						flag = false;
+						allRequiredFilesFound = false;
 					}
-					if (Directory.Exists(string.Concat(CSWUHandler.SwuDestinationPath, backUpParameters.IpAddress, "\\SWUpgrade")) && File.Exists(str3))
+					if (Directory.Exists(string.Concat(CSWUHandler.SwuDestinationPath, backUpParameters.IpAddress, "\\SWUpgrade")) && File.Exists(localFile))
 					{
-						File.Copy(str3, string.Concat(CSWUHandler.SwuDestinationPath, backUpParameters.IpAddress, "\\SWUpgrade\\defaults.ini"), true);
+						File.Copy(localFile, string.Concat(CSWUHandler.SwuDestinationPath, backUpParameters.IpAddress, "\\SWUpgrade\\defaults.ini"), true);
 					}
-					d = "/flashDisk/HighLink/Config/Defaults/ComboBands.ini";
-					str3 = string.Concat(str1, CSWUHandler.SWU_ODU_COMBOBANDS_INI_PATH.Replace("/", "\\\\"));
-					if (ftpClientExt.FileExists(d))
+					remoteFile = "/flashDisk/HighLink/Config/Defaults/ComboBands.ini";
+					localFile = string.Concat(localPath, CSWUHandler.SWU_ODU_COMBOBANDS_INI_PATH.Replace("/", "\\\\"));
+					if (ftpClientExt.FileExists(remoteFile))
 					{
-						ftpClientExt.Download(d, str3);
-						IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<IFtpLoggerService>().AddToLog("{0} downloading file. {1}", ftpClientExt.Host, d);
+						ftpClientExt.Download(remoteFile, localFile);
+						IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<IFtpLoggerService>().AddToLog("{0} downloading file. {1}", ftpClientExt.Host, remoteFile);
 						if (Directory.Exists(string.Concat(CSWUHandler.SwuDestinationPath, backUpParameters.IpAddress, "\\SWUpgrade")))
 						{
-							File.Copy(str3, string.Concat(CSWUHandler.SwuDestinationPath, backUpParameters.IpAddress, "\\SWUpgrade\\ComboBands.ini"), true);
+							File.Copy(localFile, string.Concat(CSWUHandler.SwuDestinationPath, backUpParameters.IpAddress, "\\SWUpgrade\\ComboBands.ini"), true);
 						}
 					}
 					// The IP is released before the xml is written. The catch block releases it
 					// too, so every exit unregisters the device.
 					CSWUHandler.RemoveIPFromSecurityRelease(backUpParameters.IpAddress);
-					str1 = string.Concat(string.Concat(CSWUHandler.SwuDestinationPath, backUpParameters.IpAddress, str), "\\swu.xml");
+					localPath = string.Concat(string.Concat(CSWUHandler.SwuDestinationPath, backUpParameters.IpAddress, sourceType), "\\swu.xml");
 					// The swu.xml is written beside the package folder and records whether all
 					// required files were obtained.
-					RestoreValidationService.ConstructXml(backUpParameters, str1, flag);
+					RestoreValidationService.ConstructXml(backUpParameters, localPath, allRequiredFilesFound);
 					// The unit's configuration features, when read, go beside it (the package's ConfigurationData.bckp).
 					if (!string.IsNullOrEmpty(backUpParameters.BackupConfigurationXml))
 					{
-						File.WriteAllText(string.Concat(CSWUHandler.SwuDestinationPath, backUpParameters.IpAddress, str, CSWUHandler.SWU_PACKAGE_BACKUP_NAME), backUpParameters.BackupConfigurationXml);
+						File.WriteAllText(string.Concat(CSWUHandler.SwuDestinationPath, backUpParameters.IpAddress, sourceType, CSWUHandler.SWU_PACKAGE_BACKUP_NAME), backUpParameters.BackupConfigurationXml);
 					}
 				}
 			}
@@ -432,9 +432,9 @@ namespace BrireNor.WinForm
 				ErrorLogger.addToLog(exception.StackTrace, exception.Message);
 				CSWUHandler.RemoveIPFromSecurityRelease(backUpParameters.IpAddress);
 				IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<IFtpLoggerService>().AddToLog("{0} download failed. \n msg {1}, \n trace: {2}", backUpParameters.IpAddress, exception.Message, exception.StackTrace);
-				flag = false;
+				allRequiredFilesFound = false;
 			}
-			return flag;
+			return allRequiredFilesFound;
 		}
 
 		private static void CreateBackupDirectories(string l_ipAddress, string l_fileSystemRootFolder)
@@ -453,32 +453,32 @@ namespace BrireNor.WinForm
 
 		public static bool RunOpenSecurity(string ipAddress)
 		{
-			bool flag;
+			bool pinged;
 			try
 			{
 				(new Ping()).Send(ipAddress, 50, Encoding.ASCII.GetBytes("abcdefghijklmnopqrstuwvabcdefghi"));
-				flag = true;
+				pinged = true;
 			}
 			catch (Exception exception)
 			{
 				ErrorLogger.addToLog(exception.StackTrace, exception.Message);
-				flag = false;
+				pinged = false;
 			}
-			return flag;
+			return pinged;
 		}
 
 		public static bool DownloadConfigurationFiles(string p_ipAddress)
 		{
-			string str;
-			string str1 = string.Concat(CSWUHandler.SwuDestinationPath, p_ipAddress, "\\SWUpgrade\\device.ini");
-			string str2 = string.Concat(CSWUHandler.SwuDestinationPath, p_ipAddress, "\\SWUpgrade\\defaults.ini");
-			string str3 = string.Concat(CSWUHandler.SwuDestinationPath, p_ipAddress, "\\SWUpgrade\\ComboBands.ini");
-			bool flag;
+			string remoteFile;
+			string localDeviceIni = string.Concat(CSWUHandler.SwuDestinationPath, p_ipAddress, "\\SWUpgrade\\device.ini");
+			string localDefaultsIni = string.Concat(CSWUHandler.SwuDestinationPath, p_ipAddress, "\\SWUpgrade\\defaults.ini");
+			string localComboBandsIni = string.Concat(CSWUHandler.SwuDestinationPath, p_ipAddress, "\\SWUpgrade\\ComboBands.ini");
+			bool downloaded;
 			try
 			{
 				if (!CSWUHandler.RunOpenSecurity(p_ipAddress))
 				{
-					flag = false;
+					downloaded = false;
 				}
 				else
 				{
@@ -486,33 +486,33 @@ namespace BrireNor.WinForm
 					{
 						ftpClientExt.Host = p_ipAddress;
 						ftpClientExt.Credentials = new NetworkCredential(CSWUHandler.FTP_USER_NAME, CSWUHandler.FTP_PASSWORD);
-						str = "/flashDisk/HighLink/Config/Odu/device.ini";
-						if (ftpClientExt.FileExists(str))
+						remoteFile = "/flashDisk/HighLink/Config/Odu/device.ini";
+						if (ftpClientExt.FileExists(remoteFile))
 						{
-							ftpClientExt.Download(str, str1);
-							IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<IFtpLoggerService>().AddToLog("{0} downloading file. {1}", ftpClientExt.Host, str);
+							ftpClientExt.Download(remoteFile, localDeviceIni);
+							IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<IFtpLoggerService>().AddToLog("{0} downloading file. {1}", ftpClientExt.Host, remoteFile);
 						}
 						// defaults.ini is required (as in a backup): a unit without it fails here.
-						str = "/flashDisk/HighLink/Config/Defaults/defaults.ini";
-						ftpClientExt.Download(str, str2);
-						IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<IFtpLoggerService>().AddToLog("{0} downloading file. {1}", ftpClientExt.Host, str);
-						str = "/flashDisk/HighLink/Config/Defaults/ComboBands.ini";
-						if (ftpClientExt.FileExists(str))
+						remoteFile = "/flashDisk/HighLink/Config/Defaults/defaults.ini";
+						ftpClientExt.Download(remoteFile, localDefaultsIni);
+						IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<IFtpLoggerService>().AddToLog("{0} downloading file. {1}", ftpClientExt.Host, remoteFile);
+						remoteFile = "/flashDisk/HighLink/Config/Defaults/ComboBands.ini";
+						if (ftpClientExt.FileExists(remoteFile))
 						{
-							ftpClientExt.Download(str, str3);
-							IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<IFtpLoggerService>().AddToLog("{0} downloading file. {1}", ftpClientExt.Host, str);
+							ftpClientExt.Download(remoteFile, localComboBandsIni);
+							IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<IFtpLoggerService>().AddToLog("{0} downloading file. {1}", ftpClientExt.Host, remoteFile);
 						}
 					}
-					flag = true;
+					downloaded = true;
 				}
 			}
 			catch (Exception exception)
 			{
 				ErrorLogger.addToLog(exception.StackTrace, exception.Message);
 				IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<IFtpLoggerService>().AddToLog("{0} download failed. \n msg {1}, \n trace: {2}", p_ipAddress, exception.Message, exception.StackTrace);
-				flag = false;
+				downloaded = false;
 			}
-			return flag;
+			return downloaded;
 		}
 
 		internal static SiteForSWU CreateNewSiteObject(SiteDataSwu siteData, IPEndPoint p_ipEndPoint, string p_writeCommunity, string p_fileSystemRootFolder)
@@ -520,10 +520,10 @@ namespace BrireNor.WinForm
 			// A write community ending in "-remote" is stripped of that suffix. Example:
 			// "private-remote" becomes "private". The stripped value is not used further in this
 			// method.
-			string str = p_writeCommunity;
-			if (str.EndsWith("-remote"))
+			string writeCommunity = p_writeCommunity;
+			if (writeCommunity.EndsWith("-remote"))
 			{
-				str = str.Substring(0, str.Length - "-remote".Length);
+				writeCommunity = writeCommunity.Substring(0, writeCommunity.Length - "-remote".Length);
 			}
 			// The connection type codes "1" and "2" are mapped to the named direct and air
 			// constants. Any other value is left unchanged.
@@ -536,10 +536,10 @@ namespace BrireNor.WinForm
 				siteData.ConnectionType = GlobalConsts.AIR_CONNECTION;
 			}
 			SiteForSWU siteForSWU = null;
-			string str1 = string.Concat(p_fileSystemRootFolder, "/Bin/IduComp880".Replace("/", "\\\\"));
+			string iduComp880Path = string.Concat(p_fileSystemRootFolder, "/Bin/IduComp880".Replace("/", "\\\\"));
 			// If IduComp880 is present in the unpacked package, the 880 variants are chosen for
 			// the CPU ids that have both forms.
-			bool flag = File.Exists(str1);
+			bool hasIduComp880 = File.Exists(iduComp880Path);
 			switch (siteData.ProjectType)
 			{
 				case GlobalConsts.eProjectType.RENRELOR2000:
@@ -548,21 +548,21 @@ namespace BrireNor.WinForm
 					{
 						case GlobalConsts.eCPUId.IXP:
 						{
-							siteForSWU = (flag ? new SiteForSWU2000IXPIDU880(siteData) : new SiteForSWU2000IXP(siteData));
+							siteForSWU = (hasIduComp880 ? new SiteForSWU2000IXPIDU880(siteData) : new SiteForSWU2000IXP(siteData));
 							break;
 						}
 						case GlobalConsts.eCPUId.PQ2:
 						{
-							siteForSWU = (flag ? new SiteForSWU2000PQ2IDU880(siteData) : new SiteForSWU2000PQ2(siteData));
+							siteForSWU = (hasIduComp880 ? new SiteForSWU2000PQ2IDU880(siteData) : new SiteForSWU2000PQ2(siteData));
 							break;
 						}
 						case GlobalConsts.eCPUId.PQ3:
 						{
-							siteForSWU = (flag ? new SiteForSWU2000PQ3IDU880(siteData) : new SiteForSWU2000PQ3(siteData));
+							siteForSWU = (hasIduComp880 ? new SiteForSWU2000PQ3IDU880(siteData) : new SiteForSWU2000PQ3(siteData));
 							break;
 						}
 
-                        // PQ2L, PQ2UL and P1010 always get the 880 variant, whatever the flag
+                        // PQ2L, PQ2UL and P1010 always get the 880 variant, whatever hasIduComp880
                         // says.
                         case GlobalConsts.eCPUId.PQ2L:
                         {
@@ -581,7 +581,7 @@ namespace BrireNor.WinForm
 					    }
                         case GlobalConsts.eCPUId.None:
 						{
-							siteForSWU = (flag ? new SiteForSWU2000NoneIDU880(siteData) : new SiteForSWU2000None(siteData));
+							siteForSWU = (hasIduComp880 ? new SiteForSWU2000NoneIDU880(siteData) : new SiteForSWU2000None(siteData));
 							break;
 						}
 					}
@@ -593,17 +593,17 @@ namespace BrireNor.WinForm
 					{
 						case GlobalConsts.eCPUId.IXP:
 						{
-							siteForSWU = (flag ? new SiteForSWU1000IXPIDU880(siteData) : new SiteForSWU1000IXP(siteData));
+							siteForSWU = (hasIduComp880 ? new SiteForSWU1000IXPIDU880(siteData) : new SiteForSWU1000IXP(siteData));
 							break;
 						}
 						case GlobalConsts.eCPUId.PQ2:
 						{
-							siteForSWU = (flag ? new SiteForSWU1000PQ2IDU880(siteData) : new SiteForSWU1000PQ2(siteData));
+							siteForSWU = (hasIduComp880 ? new SiteForSWU1000PQ2IDU880(siteData) : new SiteForSWU1000PQ2(siteData));
 							break;
 						}
 						case GlobalConsts.eCPUId.None:
 						{
-							siteForSWU = (flag ? new SiteForSWU1000NoneIDU880(siteData) : new SiteForSWU1000None(siteData));
+							siteForSWU = (hasIduComp880 ? new SiteForSWU1000NoneIDU880(siteData) : new SiteForSWU1000None(siteData));
 							break;
 						}
 					}
@@ -676,33 +676,33 @@ namespace BrireNor.WinForm
 			// stays None.
 			if (siteData.CPUId == GlobalConsts.eCPUId.None)
 			{
-				string str = string.Concat(p_fileSystemRootFolder, "/Bin/oduComp".Replace("/", "\\\\"));
-				string str1 = string.Concat(p_fileSystemRootFolder, "/Bin/vxComp".Replace("/", "\\\\"));
-				string str2 = string.Concat(p_fileSystemRootFolder, "/Bin/oduCompPQ2".Replace("/", "\\\\"));
-				string str3 = string.Concat(p_fileSystemRootFolder, "/Bin/oduCompPQ2L".Replace("/", "\\\\"));
-				string str4 = string.Concat(p_fileSystemRootFolder, "/Bin/uOduCompPQ2L".Replace("/", "\\\\"));
-			    string str5 = string.Concat(p_fileSystemRootFolder, "/Bin/oduCompP10".Replace("/", "\\\\"));
-				if (File.Exists(str))
+				string oduCompPath = string.Concat(p_fileSystemRootFolder, "/Bin/oduComp".Replace("/", "\\\\"));
+				string vxCompPath = string.Concat(p_fileSystemRootFolder, "/Bin/vxComp".Replace("/", "\\\\"));
+				string oduCompPQ2Path = string.Concat(p_fileSystemRootFolder, "/Bin/oduCompPQ2".Replace("/", "\\\\"));
+				string oduCompPQ2LPath = string.Concat(p_fileSystemRootFolder, "/Bin/oduCompPQ2L".Replace("/", "\\\\"));
+				string uOduCompPQ2LPath = string.Concat(p_fileSystemRootFolder, "/Bin/uOduCompPQ2L".Replace("/", "\\\\"));
+			    string oduCompP10Path = string.Concat(p_fileSystemRootFolder, "/Bin/oduCompP10".Replace("/", "\\\\"));
+				if (File.Exists(oduCompPath))
 				{
 					siteData.CPUId = GlobalConsts.eCPUId.PQ3;
 				}
-				else if (File.Exists(str1))
+				else if (File.Exists(vxCompPath))
 				{
 					siteData.CPUId = GlobalConsts.eCPUId.IXP;
 				}
-				else if (File.Exists(str2))
+				else if (File.Exists(oduCompPQ2Path))
 				{
 					siteData.CPUId = GlobalConsts.eCPUId.PQ2;
 				}
-                else if (File.Exists(str3))
+                else if (File.Exists(oduCompPQ2LPath))
                 {
                     siteData.CPUId = GlobalConsts.eCPUId.PQ2L;
                 }
-                else if (File.Exists(str4))
+                else if (File.Exists(uOduCompPQ2LPath))
                 {
                     siteData.CPUId = GlobalConsts.eCPUId.PQ2UL;
                 }
-			    else if (File.Exists(str5))
+			    else if (File.Exists(oduCompP10Path))
 			    {
 			        siteData.CPUId = GlobalConsts.eCPUId.P1010;
 			    }
@@ -716,82 +716,82 @@ namespace BrireNor.WinForm
 			p_copyDelete = string.Empty;
 			try
 			{
-				string str1 = string.Empty;
-				string str2 = string.Concat(CSWUHandler.SwuDestinationPath, p_ipAddress, "\\error.txt");
-				string str3 = string.Concat(CSWUHandler.SwuDestinationPath, p_ipAddress, "\\finish.txt");
-				string str4 = string.Concat(CSWUHandler.SwuDestinationPath, p_ipAddress, "\\warning.txt");
-				string str5 = string.Concat(CSWUHandler.SwuDestinationPath, p_ipAddress, "\\copyDelete.txt");
+				string resultText = string.Empty;
+				string errorFile = string.Concat(CSWUHandler.SwuDestinationPath, p_ipAddress, "\\error.txt");
+				string finishFile = string.Concat(CSWUHandler.SwuDestinationPath, p_ipAddress, "\\finish.txt");
+				string warningFile = string.Concat(CSWUHandler.SwuDestinationPath, p_ipAddress, "\\warning.txt");
+				string copyDeleteFile = string.Concat(CSWUHandler.SwuDestinationPath, p_ipAddress, "\\copyDelete.txt");
 				
 				// Result files from a previous run are removed first. Otherwise the wait loop
 				// below would accept a stale finish.txt or error.txt straight away.
-				if (File.Exists(str2))
+				if (File.Exists(errorFile))
 				{
-					File.Delete(str2);
+					File.Delete(errorFile);
 				}
-				if (File.Exists(str3))
+				if (File.Exists(finishFile))
 				{
-					File.Delete(str3);
+					File.Delete(finishFile);
 				}
-				if (File.Exists(str4))
+				if (File.Exists(warningFile))
 				{
-					File.Delete(str4);
+					File.Delete(warningFile);
 				}
 				if (File.Exists(string.Concat(CSWUHandler.SwuDestinationPath, p_ipAddress, "\\internalLog.log")))
 				{
 					File.Delete(string.Concat(CSWUHandler.SwuDestinationPath, p_ipAddress, "\\internalLog.log"));
 				}
-				if (File.Exists(str5))
+				if (File.Exists(copyDeleteFile))
 				{
-					File.Delete(str5);
+					File.Delete(copyDeleteFile);
 				}
 				// The CPU id is passed to the script only when the caller says it is supported.
 				// The other overload omits that argument entirely.
-				bool flag = (p_CPUIdSupported ? CSWUHandler.RunPerlScript(p_ipAddress, p_CPUId) : CSWUHandler.RunPerlScript(p_ipAddress));
-				if (!flag)
+				bool scriptStarted = (p_CPUIdSupported ? CSWUHandler.RunPerlScript(p_ipAddress, p_CPUId) : CSWUHandler.RunPerlScript(p_ipAddress));
+				if (!scriptStarted)
 				{
 					return GlobalResource.ERROR_3007_GenerationFilesFailed;
 				}
 				// This polls once a second until the script writes finish.txt or error.txt. There
 				// is no timeout, so a script that writes neither file blocks this thread forever.
-				while (!File.Exists(str3))
+				while (!File.Exists(finishFile))
 				{
-					if (!File.Exists(str2))
+					if (!File.Exists(errorFile))
 					{
 						Thread.Sleep(1000);
 					}
 					else
 					{
-						str1 = File.ReadAllText(str2);
+						resultText = File.ReadAllText(errorFile);
 						break;
 					}
 				}
-				if (File.Exists(str3))
+				if (File.Exists(finishFile))
 				{
-					str1 = File.ReadAllText(str3);
+					resultText = File.ReadAllText(finishFile);
 				}
 				// If both files exist, error.txt is read last and wins over finish.txt.
-				if (File.Exists(str2))
+				if (File.Exists(errorFile))
 				{
-					str1 = File.ReadAllText(str2);
+					resultText = File.ReadAllText(errorFile);
 				}
 				// Only text starting with "OK" counts as success. Any other content, including an
 				// empty file, is returned to the caller as the error message.
-				if (!str1.StartsWith("OK"))
+				if (!resultText.StartsWith("OK"))
 				{
-					return str1;
+					return resultText;
 				}
 				// The warning text is read into a local that is then discarded, so the method
 				// still returns empty on success.
-				str1 = string.Empty;
-				if (File.Exists(str4))
+				resultText = string.Empty;
+				if (File.Exists(warningFile))
 				{
-					str1 = File.ReadAllText(str4);
+					resultText = File.ReadAllText(warningFile);
 				}
 				// copyDelete.txt is reported back only as a path. The caller must read the file
 				// itself.
-				if (File.Exists(str5))
+				if (File.Exists(copyDeleteFile))
 				{
-					p_copyDelete = str5;
+					p_copyDelete = copyDeleteFile;
 				}
 				return string.Empty;
 			}
@@ -817,14 +817,14 @@ namespace BrireNor.WinForm
 				string[] fileSystemEntries = Directory.GetFileSystemEntries(p_srcDir);
 				for (int i = 0; i < fileSystemEntries.Length; i++)
 				{
-					string str1 = fileSystemEntries[i];
-					if (Directory.Exists(str1))
+					string entry = fileSystemEntries[i];
+					if (Directory.Exists(entry))
 					{
-						CSWUHandler.CopyDirectory(str1, string.Concat(p_destDir, Path.GetFileName(str1)));
+						CSWUHandler.CopyDirectory(entry, string.Concat(p_destDir, Path.GetFileName(entry)));
 					}
 					else
 					{
-						File.Copy(str1, string.Concat(p_destDir, Path.GetFileName(str1)), true);
+						File.Copy(entry, string.Concat(p_destDir, Path.GetFileName(entry)), true);
 					}
 				}
 			}
@@ -836,8 +836,8 @@ namespace BrireNor.WinForm
 
 		internal static void RenameHighLinkDirectory(GlobalConsts.eProjectType p_projectType, SiteForSWU siteToUpgrade)
 		{
-			string str = string.Concat(CSWUHandler.SwuDestinationPath, siteToUpgrade.SiteData.IPAddress);
-			string str1 = string.Concat(str, "\\SWUpgrade\\FlashDisk\\");
+			string siteFolder = string.Concat(CSWUHandler.SwuDestinationPath, siteToUpgrade.SiteData.IPAddress);
+			string flashDiskFolder = string.Concat(siteFolder, "\\SWUpgrade\\FlashDisk\\");
 			switch (p_projectType)
 			{
 				case GlobalConsts.eProjectType.RENRELOR2000:
@@ -847,43 +847,43 @@ namespace BrireNor.WinForm
 					// before the BTS tree is dropped.
 					if (CSWUHandler.Is2kTo5k && siteToUpgrade.SiteData.ServiceMode != WorkingModes.RemoteMode)
 					{
-						string str3 = string.Concat(str1, CSWUHandler.HIGHLINK_CPE);
-						string str4 = string.Concat(str1, CSWUHandler.HIGHLINK_BTS);
+						string cpeFolder = string.Concat(flashDiskFolder, CSWUHandler.HIGHLINK_CPE);
+						string btsFolder = string.Concat(flashDiskFolder, CSWUHandler.HIGHLINK_BTS);
 
 						//Config file - always only with preffix
-						File.Move(str4 + CSWUHandler.SWU_ODU_MIB_LNK_PATH, str3 + CSWUHandler.SWU_ODU_MIB_LNK_PATH_TEMP);
-						File.Move(str4 + CSWUHandler.SWU_ODU_DEFAULTS_INI_PATH, str3 + CSWUHandler.SWU_ODU_DEFAULTS_INI_PATH_TEMP);
+						File.Move(btsFolder + CSWUHandler.SWU_ODU_MIB_LNK_PATH, cpeFolder + CSWUHandler.SWU_ODU_MIB_LNK_PATH_TEMP);
+						File.Move(btsFolder + CSWUHandler.SWU_ODU_DEFAULTS_INI_PATH, cpeFolder + CSWUHandler.SWU_ODU_DEFAULTS_INI_PATH_TEMP);
 
 						//MustKeep
 						if (siteToUpgrade.SiteData.ServiceMode == WorkingModes.NormalMode)
 						{
-						    if (File.Exists(string.Concat(str3, CSWUHandler.SWU_ODU_DEVICE_INI_PATH)))
+						    if (File.Exists(string.Concat(cpeFolder, CSWUHandler.SWU_ODU_DEVICE_INI_PATH)))
 						    {
-						        File.Delete(str3 + CSWUHandler.SWU_ODU_DEVICE_INI_PATH);
+						        File.Delete(cpeFolder + CSWUHandler.SWU_ODU_DEVICE_INI_PATH);
 						    }
-                            File.Move(str4 + CSWUHandler.SWU_ODU_DEVICE_INI_PATH, str3 + CSWUHandler.SWU_ODU_DEVICE_INI_PATH);
+                            File.Move(btsFolder + CSWUHandler.SWU_ODU_DEVICE_INI_PATH, cpeFolder + CSWUHandler.SWU_ODU_DEVICE_INI_PATH);
 						}
 
-						var cb4File = str4 + CSWUHandler.SWU_ODU_CARRIER_DEFAULTS_INI_PATH;
+						var cb4File = btsFolder + CSWUHandler.SWU_ODU_CARRIER_DEFAULTS_INI_PATH;
 						if (File.Exists(cb4File))
 						{
-						    File.Move(cb4File, str3 + CSWUHandler.SWU_ODU_CARRIER_DEAFULTS_INI_PATH_TEMP);
+						    File.Move(cb4File, cpeFolder + CSWUHandler.SWU_ODU_CARRIER_DEAFULTS_INI_PATH_TEMP);
 						}
 
 					    // The CPE tree becomes the "HighLink" folder and the BTS tree is deleted,
 					    // so the moves above must come first.
-					    CSWUHandler.RemoveHbsHighLink(str1);
+					    CSWUHandler.RemoveHbsHighLink(flashDiskFolder);
 					}
 					break;
 				}
 				case GlobalConsts.eProjectType.RENRELOR5000BS:
 				{
-					CSWUHandler.RemoveCpeHighLink(str1);
+					CSWUHandler.RemoveCpeHighLink(flashDiskFolder);
 					break;
 				}
 				case GlobalConsts.eProjectType.RENRELOR5000SS:
 				{
-					CSWUHandler.RemoveHbsHighLink(str1);
+					CSWUHandler.RemoveHbsHighLink(flashDiskFolder);
 					break;
 				}
 			}
@@ -897,18 +897,18 @@ namespace BrireNor.WinForm
 		{
 			try
 			{
-				string str = string.Concat(destinationPath, "\\SWUpgrade\\FlashDisk\\");
-				if (!Directory.Exists(string.Concat(str, isCpe ? CSWUHandler.HIGHLINK_CPE : CSWUHandler.HIGHLINK_BTS)))
+				string flashDiskFolder = string.Concat(destinationPath, "\\SWUpgrade\\FlashDisk\\");
+				if (!Directory.Exists(string.Concat(flashDiskFolder, isCpe ? CSWUHandler.HIGHLINK_CPE : CSWUHandler.HIGHLINK_BTS)))
 				{
-					return Directory.Exists(string.Concat(str, CSWUHandler.HIGHLINK_DEF));
+					return Directory.Exists(string.Concat(flashDiskFolder, CSWUHandler.HIGHLINK_DEF));
 				}
 				if (isCpe)
 				{
-					CSWUHandler.RemoveHbsHighLink(str);
+					CSWUHandler.RemoveHbsHighLink(flashDiskFolder);
 				}
 				else
 				{
-					CSWUHandler.RemoveCpeHighLink(str);
+					CSWUHandler.RemoveCpeHighLink(flashDiskFolder);
 				}
 				return true;
 			}
@@ -955,7 +955,7 @@ namespace BrireNor.WinForm
 
 		public static Dictionary<string, string> GetDictOfAllSettings(string p_filePath)
 		{
-			Dictionary<string, string> strs;
+			Dictionary<string, string> settings;
 			try
 			{
 				XmlReaderSettings xmlReaderSettings = new XmlReaderSettings
@@ -967,27 +967,27 @@ namespace BrireNor.WinForm
 				{
 					XPathNavigator navigator = (new XPathDocument(xmlReader)).CreateNavigator();
 					XPathNodeIterator xPathNodeIterator = navigator.Select("properties/property");
-					Dictionary<string, string> strs1 = new Dictionary<string, string>(7);
+					Dictionary<string, string> properties = new Dictionary<string, string>(7);
 					foreach (XPathNavigator xPathNavigator in xPathNodeIterator)
 					{
 						// A duplicate property name makes Add throw, and the whole read then
 						// returns null.
-						strs1.Add(xPathNavigator.GetAttribute("name", string.Empty), xPathNavigator.Value);
+						properties.Add(xPathNavigator.GetAttribute("name", string.Empty), xPathNavigator.Value);
 					}
-					strs = strs1;
+					settings = properties;
 				}
 			}
 			catch(Exception ex)
 			{
 				ErrorLogger.addToLog(ex.StackTrace, ex.Message);
-				strs = null;
+				settings = null;
 			}
-			return strs;
+			return settings;
 		}
 
 		public static bool RunPerlScript(string p_ipAddress, string p_CPUId)
 		{
-			bool flag;
+			bool started;
 			// The IP text ends up on a batch file command line. Any cmd metacharacter refuses the
 			// run before a process starts.
 			if (!string.IsNullOrEmpty(p_ipAddress) && p_ipAddress.IndexOfAny(CSWUHandler.m_shellSpecialChars) >= 0)
@@ -1006,19 +1006,19 @@ namespace BrireNor.WinForm
 				process.StartInfo.WindowStyle = ProcessWindowStyle.Hidden;
 				process.StartInfo.CreateNoWindow = true;
 				process.Start();
-				flag = true;
+				started = true;
 			}
 			catch(Exception ex)
 			{
 				ErrorLogger.addToLog(ex.StackTrace, ex.Message);
-				flag = false;
+				started = false;
 			}
-			return flag;
+			return started;
 		}
 
 		public static bool RunPerlScript(string p_ipAddress)
 		{
-			bool flag;
+			bool started;
 			if (!string.IsNullOrEmpty(p_ipAddress) && p_ipAddress.IndexOfAny(CSWUHandler.m_shellSpecialChars) >= 0)
 			{
 				return false;
@@ -1032,14 +1032,14 @@ namespace BrireNor.WinForm
 				process.StartInfo.WindowStyle = ProcessWindowStyle.Hidden;
 				process.StartInfo.CreateNoWindow = true;
 				process.Start();
-				flag = true;
+				started = true;
 			}
 			catch(Exception ex)
 			{
 				ErrorLogger.addToLog(ex.StackTrace, ex.Message);
-				flag = false;
+				started = false;
 			}
-			return flag;
+			return started;
 		}
 
 		public static bool OpenSWUPacket(string p_filePath)
@@ -1052,16 +1052,16 @@ namespace BrireNor.WinForm
 			{
 				Directory.CreateDirectory(GlobalConsts.NmsTempFolderPath + "\\SWU\\");
 			}
-			string str = GlobalConsts.NmsTempFolderPath + "\\SWU\\" + Path.GetFileName(p_filePath);
-			File.Copy(p_filePath, str, true);
+			string packageCopy = GlobalConsts.NmsTempFolderPath + "\\SWU\\" + Path.GetFileName(p_filePath);
+			File.Copy(p_filePath, packageCopy, true);
 			// The copied package is deleted only on a successful extraction. The method returns
 			// whether extraction succeeded.
-			bool flag = CSWUHandler.ExtractSWUDir(str, CSWUHandler.SwuSourcePath);
-			if (flag && File.Exists(str))
+			bool extracted = CSWUHandler.ExtractSWUDir(packageCopy, CSWUHandler.SwuSourcePath);
+			if (extracted && File.Exists(packageCopy))
 			{
-				File.Delete(str);
+				File.Delete(packageCopy);
 			}
-			return flag;
+			return extracted;
 		}
 
 		private static bool ExtractSWUDir(string p_encryptedFileSWU, string p_destinationDir)
@@ -1072,13 +1072,13 @@ namespace BrireNor.WinForm
 			}
 			// The decrypted zip sits beside the package with ".swu" or ".backup" replaced by
 			// ".zip". On a failed unpack that zip is left behind.
-			string str = p_encryptedFileSWU.Replace(".swu", ".zip").Replace(".backup", ".zip");
-			CAESCryptoNEW.DecryptFile(p_encryptedFileSWU, str, SwuPackageKey);
-			if (!CSWUHandler.UnPackageSWU(str, p_destinationDir))
+			string zipFile = p_encryptedFileSWU.Replace(".swu", ".zip").Replace(".backup", ".zip");
+			CAESCryptoNEW.DecryptFile(p_encryptedFileSWU, zipFile, SwuPackageKey);
+			if (!CSWUHandler.UnPackageSWU(zipFile, p_destinationDir))
 			{
 				return false;
 			}
-			File.Delete(str);
+			File.Delete(zipFile);
 			return true;
 		}
 
@@ -1099,62 +1099,61 @@ namespace BrireNor.WinForm
 				using (ZipOutputStream zipOutputStream = new ZipOutputStream(File.Create(p_zipFileName)))
 				{
 					zipOutputStream.SetLevel(9);
-					byte[] numArray = new byte[4096];
-					string str = "";
-					int num = -1;
-					string[] strArrays = files;
-					for (int i = 0; i < strArrays.Length; i++)
+					byte[] buffer = new byte[4096];
+					string entryName = "";
+					int prefixIndex = -1;
+					for (int i = 0; i < files.Length; i++)
 					{
-						string str1 = strArrays[i];
-						str = str1;
+						string file = files[i];
+						entryName = file;
 						// The entry name keeps only the part from the package folder name onward,
 						// prefixed with ".", so the archive holds no machine-specific temp path.
 						// UnPackageSWU relies on this exact prefix. A match at index 0 is ignored
 						// because of the "> 0" test.
-						num = str1.IndexOf("\\SWU_2k", StringComparison.Ordinal);
-						if (num > 0)
+						prefixIndex = file.IndexOf("\\SWU_2k", StringComparison.Ordinal);
+						if (prefixIndex > 0)
 						{
-							str = string.Concat(".", str1.Substring(num, str1.Length - num));
+							entryName = string.Concat(".", file.Substring(prefixIndex, file.Length - prefixIndex));
 						}
 						else
 						{
-							num = str1.IndexOf("\\SWU_1k", StringComparison.Ordinal);
-							if (num > 0)
+							prefixIndex = file.IndexOf("\\SWU_1k", StringComparison.Ordinal);
+							if (prefixIndex > 0)
 							{
-								str = string.Concat(".", str1.Substring(num, str1.Length - num));
+								entryName = string.Concat(".", file.Substring(prefixIndex, file.Length - prefixIndex));
 							}
 							else
 							{
-								num = str1.IndexOf("\\SWU_gs", StringComparison.Ordinal);
-								if (num > 0)
+								prefixIndex = file.IndexOf("\\SWU_gs", StringComparison.Ordinal);
+								if (prefixIndex > 0)
 								{
-									str = string.Concat(".", str1.Substring(num, str1.Length - num));
+									entryName = string.Concat(".", file.Substring(prefixIndex, file.Length - prefixIndex));
 								}
 								else
 								{
-									num = str1.IndexOf("\\SWU_5k", StringComparison.Ordinal);
-									if (num > 0)
+									prefixIndex = file.IndexOf("\\SWU_5k", StringComparison.Ordinal);
+									if (prefixIndex > 0)
 									{
-										str = string.Concat(".", str1.Substring(num, str1.Length - num));
+										entryName = string.Concat(".", file.Substring(prefixIndex, file.Length - prefixIndex));
 									}
 								}
 							}
 						}
-						ZipEntry zipEntry = new ZipEntry(str)
+						ZipEntry zipEntry = new ZipEntry(entryName)
 						{
 							DateTime = DateTime.Now
 						};
 						zipOutputStream.PutNextEntry(zipEntry);
-						using (FileStream fileStream = File.OpenRead(str1))
+						using (FileStream fileStream = File.OpenRead(file))
 						{
-							int num1 = 0;
+							int bytesRead = 0;
 							while (true)
 							{
-								num1 = fileStream.Read(numArray, 0, numArray.Length);
+								bytesRead = fileStream.Read(buffer, 0, buffer.Length);
 								// Write runs once more with a count of 0 before the loop exits.
 								// The zero-length write adds nothing to the entry.
-								zipOutputStream.Write(numArray, 0, num1);
-								if (num1 <= 0)
+								zipOutputStream.Write(buffer, 0, bytesRead);
+								if (bytesRead <= 0)
 								{
 									break;
 								}
@@ -1199,16 +1198,16 @@ namespace BrireNor.WinForm
 						// PackageSWU adds. Example: ".\SWU_2k\flashDisk\HighLink\CFG\cfg.ini"
 						// becomes "<dest>\flashDisk\HighLink\CFG\cfg.ini".
 						// SharpZipLib (1.x) stores the names with "/": they are read back with "\\" as written.
-						string str = nextEntry.Name.Replace("/", "\\").Replace(".\\", string.Empty).Replace("SWU_2k", p_destinationFolder).Replace("SWU_5k", p_destinationFolder).Replace("SWU_1k", p_destinationFolder).Replace("SWU_gs", p_destinationFolder);
+						string targetPath = nextEntry.Name.Replace("/", "\\").Replace(".\\", string.Empty).Replace("SWU_2k", p_destinationFolder).Replace("SWU_5k", p_destinationFolder).Replace("SWU_1k", p_destinationFolder).Replace("SWU_gs", p_destinationFolder);
 						// Any entry whose resolved full path falls outside the destination folder
 						// is logged and skipped rather than written. This keeps a crafted name
 						// such as "..\..\x" from writing elsewhere on disk.
-						if (!CSWUHandler.IsInsideFolder(str, p_destinationFolder))
+						if (!CSWUHandler.IsInsideFolder(targetPath, p_destinationFolder))
 						{
 							ErrorLogger.addToLog("UnPackageSWU()", string.Concat("Entry outside destination folder skipped: ", nextEntry.Name));
 							continue;
 						}
-						string directoryName = Path.GetDirectoryName(str);
+						string directoryName = Path.GetDirectoryName(targetPath);
 						string fileName = Path.GetFileName(nextEntry.Name);
 						if (directoryName.Length > 0)
 						{
@@ -1218,18 +1217,18 @@ namespace BrireNor.WinForm
 						// folder.
 						if (fileName != string.Empty)
 						{
-							using (FileStream fileStream = File.Create(str))
+							using (FileStream fileStream = File.Create(targetPath))
 							{
-								int num = 2048;
-								byte[] numArray = new byte[2048];
+								int bytesRead = 2048;
+								byte[] buffer = new byte[2048];
 								while (true)
 								{
-									num = zipInputStream.Read(numArray, 0, numArray.Length);
-									if (num <= 0)
+									bytesRead = zipInputStream.Read(buffer, 0, buffer.Length);
+									if (bytesRead <= 0)
 									{
 										break;
 									}
-									fileStream.Write(numArray, 0, num);
+									fileStream.Write(buffer, 0, bytesRead);
 								}
 							}
 						}
@@ -1256,17 +1255,17 @@ namespace BrireNor.WinForm
 
 		public static string GetSourceType(GlobalConsts.eProjectType p_projectType)
 		{
-			string str;
+			string sourceType;
 			switch (p_projectType)
 			{
 				case GlobalConsts.eProjectType.RENRELOR2000:
 				{
-					str = "\\SWU_2k";
+					sourceType = "\\SWU_2k";
 					break;
 				}
 				case GlobalConsts.eProjectType.RENRELOR1000:
 				{
-					str = "\\SWU_1k";
+					sourceType = "\\SWU_1k";
 					break;
 				}
 				case GlobalConsts.eProjectType.RENRELOR5000BS:
@@ -1274,73 +1273,73 @@ namespace BrireNor.WinForm
 				case GlobalConsts.eProjectType.Hsu:
 				case GlobalConsts.eProjectType.BANDIT:
 				{
-					str = "\\SWU_5k";
+					sourceType = "\\SWU_5k";
 					break;
 				}
 				case GlobalConsts.eProjectType.RADWINGSS:
 				{
-					str = "\\SWU_gs";
+					sourceType = "\\SWU_gs";
 					break;
 				}
 				default:
 				{
 					ErrorLogger.addToLog("ERROR", string.Concat("Not supported Project Type was passed ", p_projectType));
-					str = string.Empty;
+					sourceType = string.Empty;
 					break;
 				}
 			}
-			return str;
+			return sourceType;
 		}
 
 		public static bool BackUpSoftware(IBackUpParameters backUpParameters)
 		{
-			bool flag;
+			bool result;
 			try
 			{
-				bool flag1 = CSWUHandler.DownloadFilesFromTarget(backUpParameters);
-				string str = CSWUHandler.GetSourceType(backUpParameters.ProjectType);
-				string str1 = string.Concat(CSWUHandler.SwuDestinationPath, backUpParameters.IpAddress, str);
-				string str2 = string.Concat(str1, ".zip");
+				bool allFilesDownloaded = CSWUHandler.DownloadFilesFromTarget(backUpParameters);
+				string sourceType = CSWUHandler.GetSourceType(backUpParameters.ProjectType);
+				string backupFolder = string.Concat(CSWUHandler.SwuDestinationPath, backUpParameters.IpAddress, sourceType);
+				string zipFile = string.Concat(backupFolder, ".zip");
 				// The encrypted output uses the same name with ".zip" replaced by ".backup". It is
 				// then moved over the caller's FilePath, which is deleted first because File.Move
 				// does not overwrite.
-				string str3 = str2.Replace(".zip", ".backup");
-				if (!CSWUHandler.PackageSWU(str1, str2))
+				string backupFile = zipFile.Replace(".zip", ".backup");
+				if (!CSWUHandler.PackageSWU(backupFolder, zipFile))
 				{
-					flag = false;
+					result = false;
 				}
 				else
 				{
-					CAESCryptoNEW.EncryptFile(str2, str3, SwuPackageKey);
-					File.Delete(str2);
-					if (Directory.Exists(str1))
+					CAESCryptoNEW.EncryptFile(zipFile, backupFile, SwuPackageKey);
+					File.Delete(zipFile);
+					if (Directory.Exists(backupFolder))
 					{
-						Directory.Delete(str1, true);
+						Directory.Delete(backupFolder, true);
 					}
 					if (File.Exists(backUpParameters.FilePath))
 					{
 						File.Delete(backUpParameters.FilePath);
 					}
-					File.Move(str3, backUpParameters.FilePath);
+					File.Move(backupFile, backUpParameters.FilePath);
 					// A package is produced even when required files were missing, but the result
 					// then reports the download outcome.
-					flag = flag1;
+					result = allFilesDownloaded;
 				}
 			}
 			catch(Exception ex)
 			{
 				ErrorLogger.addToLog(ex.StackTrace, ex.Message);
-				flag = false;
+				result = false;
 			}
-			return flag;
+			return result;
 		}
 
 		public static bool RestoreFilesToTarget(SiteForSWU p_site, bool p_isFullUpgrade)
 		{
-			string str = string.Concat(CSWUHandler.SwuSourcePath, "\\flashDisk\\HighLink");
-			string swuRootFolder;
-			string item;
-			bool flag;
+			string localRoot = string.Concat(CSWUHandler.SwuSourcePath, "\\flashDisk\\HighLink");
+			string remoteFile;
+			string localFile;
+			bool restored;
 			SiteForSWU siteForSWU = null;
 			try
 			{
@@ -1352,12 +1351,12 @@ namespace BrireNor.WinForm
 				}
 				else
 				{
-					siteForSWU = CSWUHandler.InitSiteObject(p_site, str);
+					siteForSWU = CSWUHandler.InitSiteObject(p_site, localRoot);
 				}
 				if (siteForSWU == null)
 				{
 					ErrorLogger.addToLog("Invalid device data.", "RestoreFilesToTarget()", LogLevel.CRITICAL);
-					flag = false;
+					restored = false;
 				}
 				else
 				{
@@ -1398,84 +1397,84 @@ namespace BrireNor.WinForm
 						{
 							if (!string.IsNullOrEmpty(siteForSWU.BackupFileName))
 							{
-								swuRootFolder = string.Concat(CSWUHandler.SWU_ODU_ROOT_FOLDER, siteForSWU.BackupFileName);
+								remoteFile = string.Concat(CSWUHandler.SWU_ODU_ROOT_FOLDER, siteForSWU.BackupFileName);
 								// Before the upgrade, the current backup file on the device is
 								// renamed with the "Rc" suffix. If the rename cannot be confirmed,
 								// the restore stops before anything is deleted or uploaded. The
 								// early return also skips releasing the IP.
-								if (!ftpClientExt.FileExists(string.Concat(swuRootFolder, CSWUHandler.SWU_ODU_RC_EXT)) && ftpClientExt.FileExists(swuRootFolder))
+								if (!ftpClientExt.FileExists(string.Concat(remoteFile, CSWUHandler.SWU_ODU_RC_EXT)) && ftpClientExt.FileExists(remoteFile))
 								{
-									ftpClientExt.Rename(swuRootFolder, string.Concat(swuRootFolder, CSWUHandler.SWU_ODU_RC_EXT));
-									if (!ftpClientExt.FileExists(string.Concat(swuRootFolder, CSWUHandler.SWU_ODU_RC_EXT)))
+									ftpClientExt.Rename(remoteFile, string.Concat(remoteFile, CSWUHandler.SWU_ODU_RC_EXT));
+									if (!ftpClientExt.FileExists(string.Concat(remoteFile, CSWUHandler.SWU_ODU_RC_EXT)))
 									{
-										flag = false;
-										return flag;
+										restored = false;
+										return restored;
 									}
 								}
 							}
-							foreach (string value in siteForSWU.FilesToDelete.Values)
+							foreach (string fileToDelete in siteForSWU.FilesToDelete.Values)
 							{
-								swuRootFolder = string.Concat(CSWUHandler.SWU_ODU_ROOT_FOLDER, value);
-								if (!ftpClientExt.FileExists(swuRootFolder))
+								remoteFile = string.Concat(CSWUHandler.SWU_ODU_ROOT_FOLDER, fileToDelete);
+								if (!ftpClientExt.FileExists(remoteFile))
 								{
 									continue;
 								}
-								ftpClientExt.DeleteFile(swuRootFolder);
-								IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<IFtpLoggerService>().AddToLog("{0} deleting file. {1}", ftpClientExt.Host, swuRootFolder);
+								ftpClientExt.DeleteFile(remoteFile);
+								IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<IFtpLoggerService>().AddToLog("{0} deleting file. {1}", ftpClientExt.Host, remoteFile);
 							}
-							foreach (string str1 in siteForSWU.OduBinFiles.Values)
+							foreach (string oduBinFile in siteForSWU.OduBinFiles.Values)
 							{
-								swuRootFolder = string.Concat(CSWUHandler.SWU_ODU_ROOT_FOLDER, str1);
-								item = string.Concat(str, str1.Replace("/", "\\\\"));
+								remoteFile = string.Concat(CSWUHandler.SWU_ODU_ROOT_FOLDER, oduBinFile);
+								localFile = string.Concat(localRoot, oduBinFile.Replace("/", "\\\\"));
 								// ODU binaries are uploaded without a local existence check, so a
 								// missing one throws and aborts the restore. IDU and text files
 								// are skipped when absent.
-								ftpClientExt.Upload(item, swuRootFolder);
-								IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<IFtpLoggerService>().AddToLog("{0} uploading file. {1}", ftpClientExt.Host, item);
+								ftpClientExt.Upload(localFile, remoteFile);
+								IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<IFtpLoggerService>().AddToLog("{0} uploading file. {1}", ftpClientExt.Host, localFile);
 							}
 							if (!string.IsNullOrEmpty(siteForSWU.BackupFileName))
 							{
-								swuRootFolder = string.Concat(CSWUHandler.SWU_ODU_ROOT_FOLDER, siteForSWU.BackupFileName);
+								remoteFile = string.Concat(CSWUHandler.SWU_ODU_ROOT_FOLDER, siteForSWU.BackupFileName);
 								// The "Rc" copy is removed only after the ODU binaries have
 								// uploaded.
-								if (ftpClientExt.FileExists(string.Concat(swuRootFolder, CSWUHandler.SWU_ODU_RC_EXT)))
+								if (ftpClientExt.FileExists(string.Concat(remoteFile, CSWUHandler.SWU_ODU_RC_EXT)))
 								{
-									ftpClientExt.DeleteFile(string.Concat(swuRootFolder, CSWUHandler.SWU_ODU_RC_EXT));
-									IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<IFtpLoggerService>().AddToLog("{0} deleting file. {1}", ftpClientExt.Host, string.Concat(swuRootFolder, CSWUHandler.SWU_ODU_RC_EXT));
+									ftpClientExt.DeleteFile(string.Concat(remoteFile, CSWUHandler.SWU_ODU_RC_EXT));
+									IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<IFtpLoggerService>().AddToLog("{0} deleting file. {1}", ftpClientExt.Host, string.Concat(remoteFile, CSWUHandler.SWU_ODU_RC_EXT));
 								}
 							}
-							foreach (string str2 in siteForSWU.IduBinFiles.Values)
+							foreach (string iduBinFile in siteForSWU.IduBinFiles.Values)
 							{
-								swuRootFolder = string.Concat(CSWUHandler.SWU_ODU_ROOT_FOLDER, str2);
-								item = string.Concat(str, str2.Replace("/", "\\\\"));
-								if (!File.Exists(item))
+								remoteFile = string.Concat(CSWUHandler.SWU_ODU_ROOT_FOLDER, iduBinFile);
+								localFile = string.Concat(localRoot, iduBinFile.Replace("/", "\\\\"));
+								if (!File.Exists(localFile))
 								{
 									continue;
 								}
-								ftpClientExt.Upload(item, swuRootFolder);
-								IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<IFtpLoggerService>().AddToLog("{0} uploading file. {1}", ftpClientExt.Host, item);
+								ftpClientExt.Upload(localFile, remoteFile);
+								IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<IFtpLoggerService>().AddToLog("{0} uploading file. {1}", ftpClientExt.Host, localFile);
 							}
 							siteForSWU.IsWebIntSupported = true;
-							foreach (string str3 in siteForSWU.TextFiles.Values)
+							foreach (string textFile in siteForSWU.TextFiles.Values)
 							{
-								swuRootFolder = string.Concat(CSWUHandler.SWU_ODU_ROOT_FOLDER, str3);
-								item = string.Concat(str, str3.Replace("/", "\\\\"));
-								if (!File.Exists(item))
+								remoteFile = string.Concat(CSWUHandler.SWU_ODU_ROOT_FOLDER, textFile);
+								localFile = string.Concat(localRoot, textFile.Replace("/", "\\\\"));
+								if (!File.Exists(localFile))
 								{
 									continue;
 								}
-								ftpClientExt.Upload(item, swuRootFolder);
-								IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<IFtpLoggerService>().AddToLog("{0} uploading file. {1}", ftpClientExt.Host, item);
+								ftpClientExt.Upload(localFile, remoteFile);
+								IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<IFtpLoggerService>().AddToLog("{0} uploading file. {1}", ftpClientExt.Host, localFile);
 							}
 						}
 						// Config files are uploaded in both full and config-only restores, and
 						// always last.
-						foreach (string value1 in siteForSWU.ConfigFiles.Values)
+						foreach (string configFile in siteForSWU.ConfigFiles.Values)
 						{
-							swuRootFolder = string.Concat(CSWUHandler.SWU_ODU_ROOT_FOLDER, value1);
-							string str4 = string.Concat(str, value1.Replace("/", "\\\\"));
-							ftpClientExt.Upload(str4, swuRootFolder);
-							IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<IFtpLoggerService>().AddToLog("{0} uploading file. {1}", ftpClientExt.Host, str4);
+							remoteFile = string.Concat(CSWUHandler.SWU_ODU_ROOT_FOLDER, configFile);
+							string localConfigFile = string.Concat(localRoot, configFile.Replace("/", "\\\\"));
+							ftpClientExt.Upload(localConfigFile, remoteFile);
+							IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<IFtpLoggerService>().AddToLog("{0} uploading file. {1}", ftpClientExt.Host, localConfigFile);
 						}
 					}
 					CSWUHandler.RemoveIPFromSecurityRelease(siteForSWU.SiteData.IPAddress);
@@ -1489,9 +1488,9 @@ namespace BrireNor.WinForm
 				// This uses siteForSWU, which is still null if InitSiteObject threw, so the
 				// logging line would then throw from inside the catch block.
 				IoC.Get<IServiceLocator>().ServiceFactory<ISingletoneServiceFactory>().Service<IFtpLoggerService>().AddToLog("{0} upload files failed. \n msg {1}, \n trace: {2}", siteForSWU.SiteData.IPAddress, ex.Message, ex.StackTrace);
-				flag = false;
+				restored = false;
 			}
-			return flag;
+			return restored;
 		}
 	}
 }
