@@ -896,11 +896,11 @@ namespace BraveRo.Components.TrapViewer
                             catch (Exception exc)
                             {
                                 LogToFile = false;
-                                string str2 = Convert.ToString(GlobalMethods.HResult(exc));
+                                string hResultText = Convert.ToString(GlobalMethods.HResult(exc));
                                 // Compared as the decimal text of the HRESULT returned by
                                 // GlobalMethods.HResult. The code treats this value as the
                                 // out-of-disk-space case.
-                                if (str2 == "-2147024784")//No space avaiable on disk
+                                if (hResultText == "-2147024784")//No space avaiable on disk
                                 {
                                     str = GlobalResource.frmLoggerMsg_CannotWriteEventsLog + " " + GlobalResource.frmLoggerMsg_NoSpace;
                                 }
