@@ -8,7 +8,7 @@ using Xunit;
 namespace UnitTests
 {
     /// <summary>
-    /// Issue 23: 012's adapter, as 019 creates it at a link login (BusinessLogicTests.LoggedIn, three
+    /// 012's adapter, as 019 creates it at a link login (BusinessLogicTests.LoggedIn, three
     /// rows a table), hands the table walks and multi-requests of 019's models back to their callers.
     /// </summary>
     [Collection("Caliburn IoC")]

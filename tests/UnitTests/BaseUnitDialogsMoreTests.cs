@@ -9,7 +9,7 @@ using Xunit;
 
 namespace UnitTests
 {
-    /// <summary>More of the base unit's dialogs (issue 24), on BaseUnitDialogsTests' unit and login.</summary>
+    /// <summary>More of the base unit's dialogs, on BaseUnitDialogsTests' unit and login.</summary>
     public partial class BaseUnitDialogsTests
     {
         /// <summary>

@@ -18,7 +18,7 @@ using Xunit;
 namespace UnitTests
 {
     /// <summary>
-    /// The main program's dialogs on a sector base unit (issue 24): each dialog's own request (016's
+    /// The main program's dialogs on a sector base unit: each dialog's own request (016's
     /// view models and 009's managers) against stubs/SnmpUnit (oduHBSIntegratedAntenna), through the data
     /// layer that 019's CBLController creates at login, set up as in LoginFlowTests.
     /// </summary>

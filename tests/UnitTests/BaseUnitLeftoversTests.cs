@@ -12,7 +12,7 @@ using Xunit;
 
 namespace UnitTests
 {
-    /// <summary>The base unit's dialogs left after issue 24's joins, on BaseUnitDialogsTests' unit and login.</summary>
+    /// <summary>The rest of the base unit's dialogs, on BaseUnitDialogsTests' unit and login.</summary>
     public partial class BaseUnitDialogsTests
     {
         /// <summary>
@@ -363,7 +363,7 @@ namespace UnitTests
         }
     }
 
-    /// <summary>The point-to-point base unit's dialogs (issue 24), and a sector base unit's of an older release, logged in as HsuSyncDataTests logs in.</summary>
+    /// <summary>The point-to-point base unit's dialogs, and a sector base unit's of an older release, logged in as HsuSyncDataTests logs in.</summary>
     [Collection("Caliburn IoC")]
     public class BaseUnitPtpLeftoversTests : System.IDisposable
     {

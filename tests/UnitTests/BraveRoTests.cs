@@ -19,7 +19,7 @@ namespace UnitTests
     /// <summary>
     /// 025 BraveRo's WinForms jobs under Mono and Xvfb, against the SNMP unit stand-in (stubs/SnmpUnit,
     /// in-process on a free UDP port of 127.0.0.1): the trap viewer shows and pages the traps the unit
-    /// sends (J14), and a named message box gives a saved answer back without asking again (the box of
+    /// sends, and a named message box gives a saved answer back without asking again (the box of
     /// CRegional/CQuickInstall). The link-quality control is in BraveRoLinkTests (fed through 019).
     /// </summary>
     public class BraveRoTests : IDisposable

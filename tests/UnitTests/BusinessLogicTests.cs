@@ -22,9 +22,9 @@ namespace UnitTests
     /// <summary>
     /// 019 WmuxBusinessLogic against the SNMP unit stand-in (stubs/SnmpUnit, in-process on a free UDP port
     /// of 127.0.0.1, a 2000-series point-to-point unit): the controller starts the application, logs in
-    /// and detects the product (jobs 1, 2); the Link singleton builds the ODU link manager, which reads
-    /// the basic data and the monitor values (jobs 3, 4); a site reflection writes the site name to the
-    /// unit and reads it back (job 6). One login for the class: Link and the detector's SNMP service are
+    /// and detects the product; the Link singleton builds the ODU link manager, which reads
+    /// the basic data and the monitor values; a site reflection writes the site name to the
+    /// unit and reads it back. One login for the class: Link and the detector's SNMP service are
     /// process-wide. The runtime settings are a stand-in: RuntimeSettings holds WPF colours, which Mono
     /// cannot load.
     /// </summary>

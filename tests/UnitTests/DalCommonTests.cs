@@ -33,15 +33,15 @@ namespace UnitTests
 
     /// <summary>
     /// 008 WmuxDALCommon (shared/parts/008.md §2): the SNMP query engine through 012's adapter
-    /// against the SNMP unit stand-in (job 2: values, a table's rows, a set), the SNMP query catalogue (job 3) and the feature
+    /// against the SNMP unit stand-in (values, a table's rows, a set), the SNMP query catalogue and the feature
     /// masks by agent version behind it, the state machines of the upgrade, backup and restore
-    /// engine (job 6), restore validation and its backup description (job 7), and the console
-    /// telnet relay against the telnet unit stand-in (job 1).
+    /// engine, restore validation and its backup description, and the console
+    /// telnet relay against the telnet unit stand-in.
     /// </summary>
     [Collection("Query catalogue")]
     public class DalCommonTests
     {
-        // ---- job 3: the SNMP query catalogue ----
+        // ---- the SNMP query catalogue ----
 
         [Fact]
         public void AgentStageHoldsTheAttributesOfTheDeviceTypeOnly()
@@ -168,7 +168,7 @@ namespace UnitTests
             return queries.TryGetValue(GlobalConsts.eQueryStages.eQS_SHOW_RADIUS_AUTHENTICATION, out stage) ? stage : null;
         }
 
-        // ---- job 7: restore validation and the backup description ----
+        // ---- restore validation and the backup description ----
 
         private static BackUpParameters Backup()
         {
@@ -283,7 +283,7 @@ namespace UnitTests
             Assert.Equal(GlobalResource.genMsg_InvalidBackupVersion, msg);
         }
 
-        // ---- job 2: the SNMP query engine against the SNMP unit stand-in (through 012's adapter) ----
+        // ---- the SNMP query engine against the SNMP unit stand-in (through 012's adapter) ----
 
         [Fact]
         public void QueryEngineReadsValuesAndATableAndSetsAValueOnTheUnit()
@@ -360,7 +360,7 @@ namespace UnitTests
             }
         }
 
-        // ---- job 6: the upgrade, backup and restore state machines, driven by the services' events ----
+        // ---- the upgrade, backup and restore state machines, driven by the services' events ----
 
         /// <summary>Records the steps that a state machine asks its service for.</summary>
         private class StepRecorder : RealProxy
@@ -437,7 +437,7 @@ namespace UnitTests
                     SwuUlcEventIds.TransferingFinished, SwuUlcEventIds.Select));
         }
 
-        // ---- job 5: the software-upgrade provider ----
+        // ---- the software-upgrade provider ----
 
         /// <summary>013's upgrade controller picks the VxWorks-to-Linux run by VersionGreatOrEqual(package, 4.9.34).</summary>
         [Fact]
@@ -465,7 +465,7 @@ namespace UnitTests
             }
         }
 
-        // ---- job 1: the console telnet relay ----
+        // ---- the console telnet relay ----
 
         [Fact]
         public void TelnetConnectionLogsIntoTheUnit()

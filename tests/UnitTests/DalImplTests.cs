@@ -32,7 +32,7 @@ namespace UnitTests
     {
         private static string OutputDir { get { return AppDomain.CurrentDomain.BaseDirectory; } }
 
-        // ---- job 5: licence-key activation from a key file ----
+        // ---- licence-key activation from a key file ----
 
         [Fact]
         public void LicenceKeyFileLinesBecomeKeysAndUnknownSerialsAreReportedNotApplied()
@@ -61,7 +61,7 @@ namespace UnitTests
             finally { File.Delete(path); }
         }
 
-        // ---- job 9: performance-monitor table written to a file ----
+        // ---- performance-monitor table written to a file ----
 
         [Fact]
         public void PerformanceTableTitleHasAColumnForEveryFieldOfARow()
@@ -72,7 +72,7 @@ namespace UnitTests
             Assert.Equal(row.ToRawString(";").Split(';').Length, title.Split(';').Length);
         }
 
-        // ---- job 14: mobility settings file (AES-encrypted) ----
+        // ---- mobility settings file (AES-encrypted) ----
 
         [Fact]
         public void MobilitySettingsFileRoundTripsThroughTheEncryptedFile()
@@ -89,7 +89,7 @@ namespace UnitTests
             finally { File.Delete(path); }
         }
 
-        // ---- job 15: bulk configuration rules ----
+        // ---- bulk configuration rules ----
 
         [Fact]
         public void BulkConfigurationRulesCheckLengthRangeAndAddress()
@@ -113,7 +113,7 @@ namespace UnitTests
             Assert.Equal(Validator.VALUE_IS_EMPTY, empty.ErrorDescription);
         }
 
-        // ---- job 16: the field tool's shared data and working orders ----
+        // ---- the field tool's shared data and working orders ----
 
         [Fact]
         public void FieldToolKeepsItsFoldersStatesAndDownloadedOrders()
@@ -141,7 +141,7 @@ namespace UnitTests
             Assert.Empty(orders.WorkingOrdersList);
         }
 
-        // ---- job 20: RADIUS token file (Files\radius.dat beside the program) ----
+        // ---- RADIUS token file (Files\radius.dat beside the program) ----
 
         [Fact]
         public void RadiusTokenIsStoredWithItsChecksumAndReadBack()
@@ -167,7 +167,7 @@ namespace UnitTests
             }
         }
 
-        // ---- job 21: check for updates ----
+        // ---- check for updates ----
 
         [Fact]
         public void CheckForUpdatesPostsTheUnitValuesAndReadsTheServerAnswer()
@@ -224,7 +224,7 @@ namespace UnitTests
             finally { listener.Stop(); WebRequest.DefaultWebProxy = proxy; }
         }
 
-        // ---- job 22: the polling scheduler ----
+        // ---- the polling scheduler ----
 
         [Fact]
         public void SchedulerFiresAContinuousReservationUntilItIsUnregistered()

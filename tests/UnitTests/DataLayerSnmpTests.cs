@@ -34,7 +34,7 @@ namespace System.Runtime.CompilerServices
 namespace UnitTests
 {
     /// <summary>
-    /// 009's sector and point-to-point data layers (shared/parts/009.md §2, jobs 1 and 3) against the
+    /// 009's sector and point-to-point data layers (shared/parts/009.md §2) against the
     /// SNMP unit stand-in on 127.0.0.1, wired as 019's CBLController does at login: 012's adapter with
     /// the product prefixes of info.dat, the detection read of sysObjectID, then the data layer created
     /// and started with Init(adapter), which builds its own 008 CBLService. The runtime settings, the

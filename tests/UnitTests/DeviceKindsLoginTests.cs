@@ -19,7 +19,7 @@ using Xunit;
 namespace UnitTests
 {
     /// <summary>
-    /// Issue 23: 019's CBLController.InitApplication + Login against stubs/SnmpUnit for each product
+    /// 019's CBLController.InitApplication + Login against stubs/SnmpUnit for each product
     /// kind the SNMP manager detects, as LoginFlowTests runs it for the sector base unit.
     /// </summary>
     [Collection("Caliburn IoC")]

@@ -36,7 +36,7 @@ using Xunit;
 namespace UnitTests
 {
     /// <summary>
-    /// The field tool's workflow below WPF (issue 19): 009's working-order exchange against the
+    /// The field tool's workflow below WPF: 009's working-order exchange against the
     /// working-order server stand-in (stubs/WorkOrderServer) and 022's alignment page and 009's
     /// alignment against the SNMP unit stand-in (stubs/SnmpUnit). The exchange runs in an application
     /// domain of its own, so that the settings it reads are its own (the server's host and port:

@@ -14,7 +14,7 @@ using Xunit;
 namespace UnitTests
 {
     /// <summary>
-    /// The main program's start (004 PelveTroBootstrapper, issue 30), below WPF: its own Configure and
+    /// The main program's start (004 PelveTroBootstrapper), below WPF: its own Configure and
     /// OnConfigure fill the Caliburn container, from which IoC hands out the runtime settings and the
     /// root view model; and the settings' state as OnExit saves it and the next OnStartup loads it.
     /// Under Mono the bootstrapper's constructor (it hooks WPF's Application) and 019's RuntimeSettings

@@ -9,7 +9,7 @@ using Xunit;
 namespace UnitTests
 {
     /// <summary>
-    /// The sector screen's HSU list (016 SelectorPresenterViewModel over ISector.Cpes, issue 30): the
+    /// The sector screen's HSU list (016 SelectorPresenterViewModel over ISector.Cpes): the
     /// base unit reports two links in its monitor record, and the sector data layer polls each link's
     /// monitor row, not only row 0, so both registered HSUs come into its list.
     /// </summary>

@@ -15,7 +15,7 @@ namespace UnitTests
     /// <summary>
     /// 012 WmuxSnmpMng against the SNMP unit stand-in (stubs/SnmpUnit, in-process on a free UDP port of
     /// 127.0.0.1, answering from the compiled MIB Files/Mib.txt): the adapter reads, walks a table and
-    /// sets by MIB name (J17), the Dart trap catcher raises a trap the unit sends (J07), and an SNMP-bound
+    /// sets by MIB name, the Dart trap catcher raises a trap the unit sends, and an SNMP-bound
     /// text box shows the value read and writes its change back. One class: MIBServices and the trap
     /// catcher are singletons.
     /// </summary>
@@ -194,7 +194,7 @@ namespace UnitTests
             }
         }
 
-        /// <summary>Issue 23: a v2c notification is treated as the v1 trap it stands for (here, as the catcher is a singleton).</summary>
+        /// <summary>A v2c notification is treated as the v1 trap it stands for (here, as the catcher is a singleton).</summary>
         [Fact]
         public void V2cTrapReachesRecievedTrap()
         {

@@ -39,7 +39,7 @@ using ZalmeRio.Ftps;
 namespace UnitTests
 {
     /// <summary>
-    /// Issue 28: the tools program's settings, scheduled backup and upgrade device list under the
+    /// The tools program's settings, scheduled backup and upgrade device list under the
     /// tools host (no IRuntimeSettings registered), against the SNMP unit stand-in on 127.0.0.1:161
     /// and 003's FTPS server on port 21 (the unit's flash disk); the upgrade's package copy; the build
     /// output the tools and the field alignment start programs from.
@@ -73,7 +73,7 @@ namespace UnitTests
         }
 
         /// <summary>
-        /// J64/J107: syslog preferences saved by one settings object are read by the next start's; its
+        /// Syslog preferences saved by one settings object are read by the next start's; its
         /// scheduled backup over an answering and a silent unit ends, and the lines the tools' shell
         /// sends around it reach the syslog listener.
         /// </summary>
@@ -121,7 +121,7 @@ namespace UnitTests
             listener.Stop();
         }
 
-        /// <summary>J51: under the tools host a base unit added by hand is listed; the list is saved and read back.</summary>
+        /// <summary>Under the tools host a base unit added by hand is listed; the list is saved and read back.</summary>
         [Fact]
         public void DeviceAddedByHandIsSavedAndReadBack()
         {
@@ -149,7 +149,7 @@ namespace UnitTests
         }
 
         /// <summary>
-        /// J51: with the tools' default SNMP setting (V1) the list asks each unit over SNMPv3 first and then
+        /// With the tools' default SNMP setting (V1) the list asks each unit over SNMPv3 first and then
         /// over v2c: a unit from a file with a v3 user and a unit typed by hand that answers v2c only are
         /// listed; a silent unit of the file stays a placeholder. (The v3 unit comes first: the SNMP
         /// library keeps the engine id it found on 127.0.0.1:161.)
@@ -178,7 +178,7 @@ namespace UnitTests
         }
 
         /// <summary>
-        /// J54: the bulk-backup window backs the listed HSU up into the folder chosen in it; the backup's
+        /// The bulk-backup window backs the listed HSU up into the folder chosen in it; the backup's
         /// entries are relative to its package folder, and opening it (as a restore does) puts the unit's
         /// cfg.ini where the restore reads it.
         /// </summary>
@@ -210,7 +210,7 @@ namespace UnitTests
         }
 
         /// <summary>
-        /// J56: the tools' restore lists the unit (015 ShellViewModel, SHOW_RESTORE_ALL_TAB); the VxWorks
+        /// The tools' restore lists the unit (015 ShellViewModel, SHOW_RESTORE_ALL_TAB); the VxWorks
         /// restore window's helper (SwuStandAloneProvider, RestoreFull) backs it up over FTP; it asks with the
         /// backup's release; No leaves the unit as it is; the window's Yes with "Keep Licenses" puts the backup's
         /// cfg.ini back, keeps the unit's device.ini and, as the unit reports two-step reset, resets it.
@@ -273,7 +273,7 @@ namespace UnitTests
         }
 
         /// <summary>
-        /// J58: the configuration dialog's Backup of a base unit (after a 019 login) keeps its configuration features
+        /// The configuration dialog's Backup of a base unit (after a 019 login) keeps its configuration features
         /// (005 IConfigurationUploadProvider); its Restore configuration (006 VxWorksRestoreViewModel, as 016 RestoreData
         /// opens it) opens the per-feature window (004 WindowFactory) on them, and restoring the system feature writes
         /// the backup's contact to the unit. When the unit refuses the feature, the rollback that the dialog then offers
@@ -336,7 +336,7 @@ namespace UnitTests
             }
         }
 
-        /// <summary>J53: an upgrade run copies the package to the unit's folder and keeps its HighLink tree (case-sensitive file system).</summary>
+        /// <summary>An upgrade run copies the package to the unit's folder and keeps its HighLink tree (case-sensitive file system).</summary>
         [Fact]
         public void UpgradeCopyKeepsTheHighLinkFolder()
         {
@@ -351,7 +351,7 @@ namespace UnitTests
             Assert.True(File.Exists(Path.Combine(work, "SWUpgrade", "FlashDisk", "HighLink", "Bin", "oduComp")));
         }
 
-        /// <summary>J62/J02: the manager sits beside RW_Tools.exe, and AlignmentDebugInfo.exe beside the main program's data layer.</summary>
+        /// <summary>The manager sits beside RW_Tools.exe, and AlignmentDebugInfo.exe beside the main program's data layer.</summary>
         [Fact]
         public void BuildPutsTheManagerAndTheDebugCollectorWhereTheyAreStarted()
         {
@@ -367,7 +367,7 @@ namespace UnitTests
         }
 
         /// <summary>
-        /// J56: the VxWorks restore window's view has the name that the Caliburn stand-in's lookup
+        /// The VxWorks restore window's view has the name that the Caliburn stand-in's lookup
         /// (WindowManager.LocateView) forms from its model's: ".ViewModels." to ".Views.", less "Model".
         /// The lookup creates the WPF view, which Mono cannot: the name is read from BraveRo's metadata.
         /// </summary>

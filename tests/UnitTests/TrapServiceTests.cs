@@ -67,7 +67,7 @@ namespace UnitTests
         }
     }
 
-    /// <summary>J04 and J05: 020 NMSTrapService forwarding traps and serving 007's client.</summary>
+    /// <summary>020 NMSTrapService forwarding traps and serving 007's client.</summary>
     public class TrapServiceTests : IClassFixture<TrapServiceFixture>
     {
         private readonly TrapServiceFixture _service;

@@ -81,7 +81,7 @@ namespace UnitTests
             get { return Path.Combine(DefaultSettings.Settings.SwuFolderPath, "flashDisk", "HighLink"); }
         }
 
-        /// <summary>J60: the screen opens its package, lists the unit that the SNMP discovery reads and, started
+        /// <summary>The screen opens its package, lists the unit that the SNMP discovery reads and, started
         /// with backup, backs the unit up over FTP (the first step of its upgrade); the next step runs the
         /// package's Windows generator (su.bat), which cannot run here and is shown in the row.</summary>
         [Fact]
@@ -162,7 +162,7 @@ namespace UnitTests
             }
         }
 
-        /// <summary>J53/J54: the package reader gives the package's type, which the factory turns into the upgrade
+        /// <summary>The package reader gives the package's type, which the factory turns into the upgrade
         /// controller; with no package it gives the backup controller.</summary>
         [Fact]
         public void PackageTypeChoosesTheUpgradeControllerAndNoPackageTheBackupController()
@@ -183,7 +183,7 @@ namespace UnitTests
             package.CleanUp();
         }
 
-        /// <summary>J55: recovery writes the unit's recovery data into its copy of the package and puts it and the
+        /// <summary>Recovery writes the unit's recovery data into its copy of the package and puts it and the
         /// CPU's ODU image on the unit by FTP; a restart whose telnet login the unit refuses is reported as failed.</summary>
         [Fact]
         public void RecoveryFilesGoToTheUnitByFtp()
@@ -207,7 +207,7 @@ namespace UnitTests
             }
         }
 
-        /// <summary>J53: an upgrade without backup takes both the unit's device.ini and its defaults.ini into its copy of the
+        /// <summary>An upgrade without backup takes both the unit's device.ini and its defaults.ini into its copy of the
         /// package, where the package's generator reads them (as a backup puts them there).</summary>
         [Fact]
         public void UpgradeWithoutBackupTakesTheUnitsIniFiles()
@@ -235,7 +235,7 @@ namespace UnitTests
             Assert.Equal("/Bin/vxComp", site.OduBinFiles[BrireNor.WinForm.SiteForSWU.FilesOrder.vxComp]);
         }
 
-        /// <summary>J83 (package side): a package opens to its settings and files.</summary>
+        /// <summary>A package opens to its settings and files.</summary>
         [Fact]
         public void PackageOpensToItsSettings()
         {

@@ -57,8 +57,8 @@ namespace UnitTests
             IoC.GetInstance = _previousGetInstance;
         }
 
-        // ---- job 1: main window (its PIN and mode pages, the link check, the screen manager) ----
-        // HostingWindowViewModel itself, the preferences (job 3) and the device address (job 5) read
+        // ---- main window (its PIN and mode pages, the link check, the screen manager) ----
+        // HostingWindowViewModel itself, the preferences and the device address read
         // IRuntimeSettings, which names WPF colours: Mono cannot load any object of it.
 
         [Fact]
@@ -89,7 +89,7 @@ namespace UnitTests
             Assert.Equal(new[] { "OnActivateAntennaAlignmentView", "OnCloseConnectionToDeviceWindow" }, Fake.Get(_owner).Calls.Select(c => c.Item1));
         }
 
-        // ---- job 2: navigation bar ----
+        // ---- navigation bar ----
 
         [Fact]
         public void NavigationRefusesASectorAndARegisteredUnitWithANoticeOnTheMap()
@@ -115,7 +115,7 @@ namespace UnitTests
             Assert.Empty(Fake.Get(_owner).Calls);
         }
 
-        // ---- job 4: server project ----
+        // ---- server project ----
 
         [Fact]
         public void ProjectCodeOfFiveDigitsOpensTheProject()
@@ -132,7 +132,7 @@ namespace UnitTests
             Assert.Contains(Fake.Get(_owner).Calls, c => c.Item1 == "OnCloseConnectionToServerWindow");
         }
 
-        // ---- job 6: working orders ----
+        // ---- working orders ----
 
         [Fact]
         public void OrderTableGroupsOnePlaceAndContinueStartsTheTest()
@@ -176,7 +176,7 @@ namespace UnitTests
             Assert.Equal(0, order.Distance);
         }
 
-        // ---- job 7: map tiles ----
+        // ---- map tiles ----
 
         [Fact]
         public void MapTilesComeFromTheOfflineFolderElseFromTheConfiguredServer()
@@ -200,7 +200,7 @@ namespace UnitTests
             }
         }
 
-        // ---- job 8: antenna alignment ----
+        // ---- antenna alignment ----
 
         [Fact]
         public void AlignmentSetupWritesChangedAirValuesInOneRequestThenResyncs()
@@ -236,7 +236,7 @@ namespace UnitTests
             Assert.True(done);
         }
 
-        // ---- jobs 9 and 10: site-survey settings and the throughput test on the best channels ----
+        // ---- site-survey settings and the throughput test on the best channels ----
 
         [Fact]
         public void SurveyScansKeepsTheBestSyncedChannelAndStoresTheScan()
@@ -288,7 +288,7 @@ namespace UnitTests
             Assert.Contains(Fake.Get(_controller).Calls, c => c.Item1 == "FinishTest");
         }
 
-        // ---- job 12: commissioning ----
+        // ---- commissioning ----
 
         [Fact]
         public void CommissioningMeasuresTheChannelAndStoresTheResult()

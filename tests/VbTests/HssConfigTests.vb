@@ -7,7 +7,7 @@ Imports Xunit
 Imports Xunit.Abstractions
 
 ''' <summary>
-''' The configuration dialog's HSS page (011 frmCnfgMilRT2000, 025 HssSiteTabItemControl, issue 27) under Mono
+''' The configuration dialog's HSS page (011 frmCnfgMilRT2000, 025 HssSiteTabItemControl) under Mono
 ''' and Xvfb, with the 2000 unit of LinkFixture reporting HSS in its Active state.
 ''' </summary>
 <Collection("Link")>

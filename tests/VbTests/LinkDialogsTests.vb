@@ -6,7 +6,7 @@ Imports Xunit
 Imports Xunit.Abstractions
 
 ''' <summary>
-''' The 2000 link's band, QoS, ring and HSS dialogs (025, issue 27) under Mono and Xvfb, against the
+''' The 2000 link's band, QoS, ring and HSS dialogs (025) under Mono and Xvfb, against the
 ''' SNMP unit stand-in through 019's Link (LinkFixture). Each dialog is opened as frmMDI opens it,
 ''' and UiScript plays the user.
 ''' </summary>

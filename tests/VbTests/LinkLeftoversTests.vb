@@ -6,7 +6,7 @@ Imports WmuxCommonCS
 Imports Xunit
 
 ''' <summary>
-''' The rest of the link screen on the 1000-series link (issue 26): the configuration dialog's
+''' The rest of the link screen on the 1000-series link: the configuration dialog's
 ''' backup and the live monitor's Ethernet rates, against the unit stand-in with frmMDI hosted.
 ''' </summary>
 <Collection("SeltaVel link")>

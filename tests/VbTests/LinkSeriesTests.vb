@@ -9,7 +9,7 @@ Imports WmuxDALIntefaces
 Imports Xunit
 
 ''' <summary>
-''' The link screen on both link series (issue 26): a 1000-series link (release 7.95, the
+''' The link screen on both link series: a 1000-series link (release 7.95, the
 ''' SeltaVelLink of SeltaVelTests) and a 2000-series link (release 20.97, SeltaVelLink2000), each
 ''' against the SNMP unit stand-in with frmMDI hosted as 016 hosts it.
 ''' </summary>

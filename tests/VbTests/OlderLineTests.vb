@@ -4,7 +4,7 @@ Imports WmuxCommonCS
 Imports Xunit
 
 ''' <summary>
-''' The older (1000-series) link on frmMDI (issue 27): its installation states and quick install, against
+''' The older (1000-series) link on frmMDI: its installation states and quick install, against
 ''' the unit stand-in (SeltaVelLink).
 ''' </summary>
 <Collection("SeltaVel link")>
@@ -50,7 +50,7 @@ End Class
 
 ''' <summary>
 ''' The older line's wizard on a link with one master and one slave whose unit is in TrunkConfigured from the
-''' login on (issue 49).
+''' login on.
 ''' </summary>
 <Collection("SeltaVel link in TrunkConfigured")>
 Public Class OlderLineInstallationTests
@@ -62,7 +62,7 @@ Public Class OlderLineInstallationTests
     End Sub
 
     ''' <summary>
-    ''' Job 100: Install on the link screen opens the older line's wizard (LinkWiz), whose DFS page lists the
+    ''' Install on the link screen opens the older line's wizard (LinkWiz), whose DFS page lists the
     ''' unit's channels, and which Next walks page by page (system, DFS, ...) to Done.
     ''' </summary>
     <Fact>

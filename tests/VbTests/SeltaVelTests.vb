@@ -34,7 +34,7 @@ Public Class SeltaVelTests
         link.UseServices()
     End Sub
 
-    ''' <summary>Job 1: the provider 004 finds by reflection gives a new controller and a new main screen on each read.</summary>
+    ''' <summary>The provider 004 finds by reflection gives a new controller and a new main screen on each read.</summary>
     <Fact>
     Public Sub ProviderGivesANewControllerAndMainScreenOnEachRead()
         Dim provider As New Ptp2KStandAloneProvider()
@@ -49,7 +49,7 @@ Public Class SeltaVelTests
                   End Sub)
     End Sub
 
-    ''' <summary>Job 7: CDialogsHandle lets a dialog open only when none is open.</summary>
+    ''' <summary>CDialogsHandle lets a dialog open only when none is open.</summary>
     <Fact>
     Public Sub DialogsHandleLetsOneDialogOpenAtATime()
         Using dialogs As New CDialogsHandle()
@@ -63,7 +63,7 @@ Public Class SeltaVelTests
         End Using
     End Sub
 
-    ''' <summary>Job 2: RunMainForm starts the link; the main screen shows the unit's site name, address and the link's address.</summary>
+    ''' <summary>RunMainForm starts the link; the main screen shows the unit's site name, address and the link's address.</summary>
     <Fact>
     Public Sub MainScreenShowsTheUnitsSiteAndAddress()
         Assert.True(m_link.WaitFor(Function() m_link.Screen.xpRTLocal.Text = "Site A" AndAlso m_link.Screen.lblLLocalIpVal.Text = "192.0.2.10"),
@@ -72,14 +72,14 @@ Public Class SeltaVelTests
         Assert.True(m_link.Ui(Function() m_link.Screen.mnuCfgRtLocal.Enabled))
     End Sub
 
-    ''' <summary>Job 4: the live monitor builds its radio panel for the link.</summary>
+    ''' <summary>The live monitor builds its radio panel for the link.</summary>
     <Fact>
     Public Sub MonitorBuildsTheRadioPanel()
         Assert.True(m_link.WaitFor(Function() m_link.Screen.Controls.Find("m_ctlRadioInterface", True).Length = 1))
     End Sub
 
     ''' <summary>
-    ''' Job 5 (J82): the local site configuration (1000 series) shows the unit's values; a location
+    ''' The local site configuration (1000 series) shows the unit's values; a location
     ''' typed and applied is set on the unit (Apply passes the channel check of a 7.95 unit against the
     ''' channel list that 019 reads), and the dialog opened again reads it back.
     ''' </summary>
@@ -108,7 +108,7 @@ Public Class SeltaVelTests
         m_link.Unit.Set("sysLocation", "Site A")
     End Sub
 
-    ''' <summary>Job 3: each menu item opens the dialog its name says.</summary>
+    ''' <summary>Each menu item opens the dialog its name says.</summary>
     <Theory>
     <InlineData("mnuAbout", "frmAbout")>
     <InlineData("mnuPreferences", "frmOptions")>
@@ -125,7 +125,7 @@ Public Class SeltaVelTests
         m_link.CloseDialogs()
     End Sub
 
-    ''' <summary>Job 3: the toolbar's buttons do what their menu items do.</summary>
+    ''' <summary>The toolbar's buttons do what their menu items do.</summary>
     <Theory>
     <InlineData("SiteLocalConfigureBtn", "frmCnfgMilRT")>
     <InlineData("GetLinkInfoBtn", "frmGetDiagnostics")>
@@ -139,7 +139,7 @@ Public Class SeltaVelTests
         m_link.CloseDialogs()
     End Sub
 
-    ''' <summary>Job 3: Clear Events asks first, then empties the event log.</summary>
+    ''' <summary>Clear Events asks first, then empties the event log.</summary>
     <Fact>
     Public Sub ClearEventsAsksThenEmptiesTheEventLog()
         m_link.Messages.Clear()
@@ -149,7 +149,7 @@ Public Class SeltaVelTests
         Assert.True(m_link.WaitFor(Function() EventCount(m_link.Screen) = 0), "log emptied")
     End Sub
 
-    ''' <summary>Job 6: frmClock raises UpdateTime when the site's time is read again.</summary>
+    ''' <summary>frmClock raises UpdateTime when the site's time is read again.</summary>
     <Fact>
     Public Sub ClockRaisesUpdateTime()
         Dim raised As Boolean = m_link.Ui(Function()
@@ -164,7 +164,7 @@ Public Class SeltaVelTests
         Assert.True(raised)
     End Sub
 
-    ''' <summary>Job 4: Clear Counters has the monitor clear both sites' counters, and says so in the event log.</summary>
+    ''' <summary>Clear Counters has the monitor clear both sites' counters, and says so in the event log.</summary>
     <Fact>
     Public Sub ClearCountersIsNotedInTheEventLog()
         m_link.Post(Sub() m_link.Screen.mnuClearCounters.PerformClick())
@@ -172,7 +172,7 @@ Public Class SeltaVelTests
     End Sub
 
     ''' <summary>
-    ''' Job 3: Software Upgrade opens the host's upgrade window (OnSwuButtonPressed, 004) for the
+    ''' Software Upgrade opens the host's upgrade window (OnSwuButtonPressed, 004) for the
     ''' unit's address; the upgrade's traps reach the event log while it is open.
     ''' </summary>
     <Fact>
@@ -193,7 +193,7 @@ Public Class SeltaVelTests
         Assert.False(m_link.Ui(Function() m_link.Screen.IsSwuActive))
     End Sub
 
-    ''' <summary>Job 5: the Actions menu's buzzer items set the unit's buzzer and check the mode chosen.</summary>
+    ''' <summary>The Actions menu's buzzer items set the unit's buzzer and check the mode chosen.</summary>
     <Fact>
     Public Sub SiteConfigurationBuzzerItemSetsTheUnitsBuzzer()
         Dim dialog As frmCnfgMilRT = OpenSiteConfiguration()
@@ -206,7 +206,7 @@ Public Class SeltaVelTests
         m_link.CloseDialogs()
     End Sub
 
-    ''' <summary>Job 5: Installation Mode (Actions menu) asks first, then puts the unit into installation mode.</summary>
+    ''' <summary>Installation Mode (Actions menu) asks first, then puts the unit into installation mode.</summary>
     <Fact>
     Public Sub SiteConfigurationInstallationModePutsTheUnitIntoInstallation()
         Dim dialog As frmCnfgMilRT = OpenSiteConfiguration()
@@ -219,7 +219,7 @@ Public Class SeltaVelTests
     End Sub
 
     ''' <summary>
-    ''' Job 6: Preferences sends the trap user and password to the local trap service through 007's
+    ''' Preferences sends the trap user and password to the local trap service through 007's
     ''' client (its Thrift service, 020, is played by a recorder on a free port).
     ''' </summary>
     <Fact>
@@ -256,7 +256,7 @@ Public Class SeltaVelTests
     End Sub
 
     ''' <summary>
-    ''' Job 6: a change to the SNMP timeout stays pending when the GSU location format is switched
+    ''' A change to the SNMP timeout stays pending when the GSU location format is switched
     ''' and switched back, so OK applies it.
     ''' </summary>
     <Fact>
@@ -281,7 +281,7 @@ Public Class SeltaVelTests
     End Sub
 
     ''' <summary>
-    ''' Job 6: Preferences opened before the manager's registry key exists (a first run's login creates only
+    ''' Preferences opened before the manager's registry key exists (a first run's login creates only
     ''' SOFTWARE) still load: they show the link's monitor interval and SNMP timeout.
     ''' </summary>
     <Fact>
@@ -298,7 +298,7 @@ Public Class SeltaVelTests
     End Sub
 
     ''' <summary>
-    ''' Job 6: Change Password before the manager's registry key exists (a first run's login creates only
+    ''' Change Password before the manager's registry key exists (a first run's login creates only
     ''' SOFTWARE) cannot store the new password, and the dialog does not end with OK as if it had. (Under
     ''' Mono a modal dialog closes as soon as its button's result is set, so its result is what tells.)
     ''' </summary>

@@ -3,7 +3,7 @@ Imports WmuxBusinessLogic
 Imports Xunit
 Imports ZedGraph
 
-''' <summary>The spectrum view on the 2000-series link (issue 26), opened from frmMDI's Tools menu.</summary>
+''' <summary>The spectrum view on the 2000-series link, opened from frmMDI's Tools menu.</summary>
 <Collection("SeltaVel link 2000")>
 Public Class SpectrumViewTests
     Private ReadOnly m_link As SeltaVelLink2000

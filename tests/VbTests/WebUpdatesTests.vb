@@ -7,7 +7,7 @@ Imports WmuxCommonCS
 Imports Xunit
 
 ''' <summary>
-''' Web updates (J96, issue 27) on the 2000 link's main screen (SeltaVelLink2000): the update URL is the
+''' Web updates on the 2000 link's main screen (SeltaVelLink2000): the update URL is the
 ''' product information file's (Files/info.dat, brand section), a page of this machine on port 8096.
 ''' </summary>
 <Collection("SeltaVel link 2000")>

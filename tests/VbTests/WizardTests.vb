@@ -8,7 +8,7 @@ Imports Xunit
 Imports Xunit.Abstractions
 
 ''' <summary>
-''' 026's link wizards (shared/parts/026.md, jobs 1-11) under Mono and Xvfb, against the SNMP unit
+''' 026's link wizards (shared/parts/026.md) under Mono and Xvfb, against the SNMP unit
 ''' stand-in through 012's adapter and 019's Link (LinkFixture). The wizards are created as 011's
 ''' frmMDI holds them: a CWizardMgr (older line) or CWizardMgr2000 (2000 line) field built on the
 ''' link's adapter, then Init(owner), which shows the wizard modally. UiScript plays the user.
@@ -24,7 +24,7 @@ Public Class WizardTests
         link.UseServices()
     End Sub
 
-    ''' <summary>Job 1: the older line's wizard (CWizardMgr/LinkWiz); its Cancel handler asks and closes.</summary>
+    ''' <summary>The older line's wizard (CWizardMgr/LinkWiz); its Cancel handler asks and closes.</summary>
     <Fact>
     Public Sub OlderLineWizardCancelAsksBeforeItCloses()
         Dim messages As New List(Of String)
@@ -54,7 +54,7 @@ Public Class WizardTests
     End Sub
 
     ''' <summary>
-    ''' Job 2: the 2000 line's installation wizard walks its pages (its DFS page lists the unit's
+    ''' The 2000 line's installation wizard walks its pages (its DFS page lists the unit's
     ''' channels), writes the link name chosen on the system page to the unit, keeps open when the
     ''' cancel question is answered No, and closes on Done.
     ''' </summary>
@@ -119,7 +119,7 @@ Public Class WizardTests
     End Sub
 
     ''' <summary>
-    ''' Job 101: on the 2000 wizard's DFS page, Preferred Channels lists the unit's channels; OK writes
+    ''' On the 2000 wizard's DFS page, Preferred Channels lists the unit's channels; OK writes
     ''' the list with the first channel unchecked to both sites.
     ''' </summary>
     <Fact>
@@ -156,7 +156,7 @@ Public Class WizardTests
     End Sub
 
     ''' <summary>
-    ''' Job 2: on the 2000 wizard's DFS page with automatic selection off, a channel picked and Next
+    ''' On the 2000 wizard's DFS page with automatic selection off, a channel picked and Next
     ''' ask to resynchronise; No keeps the channel list checked as it was.
     ''' </summary>
     <Fact>
@@ -183,7 +183,7 @@ Public Class WizardTests
     End Sub
 
     ''' <summary>
-    ''' Job 102: with an IDU on the unit (Ethernet available), the 2000 wizard's walk reaches the services
+    ''' With an IDU on the unit (Ethernet available), the 2000 wizard's walk reaches the services
     ''' page, whose buttons open the QoS and ring dialogs.
     ''' </summary>
     <Fact>
@@ -232,7 +232,7 @@ Public Class WizardTests
     End Sub
 
     ''' <summary>
-    ''' Job 2: with Ethernet available but the IDU reported absent (product type unknown), the 2000
+    ''' With Ethernet available but the IDU reported absent (product type unknown), the 2000
     ''' wizard's walk skips the services page and goes on to the summary.
     ''' </summary>
     <Fact>
@@ -272,7 +272,7 @@ Public Class WizardTests
     End Sub
 
     ''' <summary>
-    ''' Job 3: the sub-wizard base (CSubWizardMgr, as ISubWizardMgr) reports the operation and the
+    ''' The sub-wizard base (CSubWizardMgr, as ISubWizardMgr) reports the operation and the
     ''' master site, and writes the jitter buffers chosen on the services page to both sites, ten
     ''' times the value shown.
     ''' </summary>
@@ -296,7 +296,7 @@ Public Class WizardTests
     End Sub
 
     ''' <summary>
-    ''' Job 4: the wizard pages (subclasses of 025's CPagePanel) are built for the link's products and
+    ''' The wizard pages (subclasses of 025's CPagePanel) are built for the link's products and
     ''' hosted on the wizard's pages: HSS, services and TDM parameters on the 2000 line.
     ''' </summary>
     <Fact>
@@ -334,7 +334,7 @@ Public Class WizardTests
         Assert.Contains(GlobalConsts.eWizardPages.eWPHSS.ToString(), pages)
     End Sub
 
-    ''' <summary>Job 4: on a link with an IDU and its services, the services page's initialisation reports success.</summary>
+    ''' <summary>On a link with an IDU and its services, the services page's initialisation reports success.</summary>
     <Fact>
     Public Sub ServicesPageInitialisationReportsSuccess()
         Assert.True(m_link.LinkUp, LinkFixture.LinkDownMessage)
@@ -344,7 +344,7 @@ Public Class WizardTests
     End Sub
 
     ''' <summary>
-    ''' Job 4: on a link with an IDU and its services, the TDM parameters page's initialisation (from the
+    ''' On a link with an IDU and its services, the TDM parameters page's initialisation (from the
     ''' services page's choices, as the wizard makes it) reports success.
     ''' </summary>
     <Fact>
@@ -360,7 +360,7 @@ Public Class WizardTests
         Assert.True(initialised)
     End Sub
 
-    ''' <summary>Job 4: the 2000 wizard's antenna page initialises from both sites and reports success.</summary>
+    ''' <summary>The 2000 wizard's antenna page initialises from both sites and reports success.</summary>
     <Fact>
     Public Sub AntennaPageInitialisationReportsSuccess()
         Assert.True(m_link.LinkUp, LinkFixture.LinkDownMessage)
@@ -369,7 +369,7 @@ Public Class WizardTests
         Assert.True(initialised)
     End Sub
 
-    ''' <summary>Job 5: the link password is changed on the unit, encrypted as 018 does it.</summary>
+    ''' <summary>The link password is changed on the unit, encrypted as 018 does it.</summary>
     <Fact>
     Public Sub LinkPasswordDialogWritesTheEncryptedPasswordsToTheUnit()
         Dim changed As Boolean
@@ -394,7 +394,7 @@ Public Class WizardTests
         Assert.Equal(CAESCrypto.EncryptString("oldpass123") & "." & CAESCrypto.DoubleEncryption("newpass456"), m_link.Unit.Get("winlink1000OduAdmLinkPassword"))
     End Sub
 
-    ''' <summary>Job 6: the services dialog offers the trunks the IDU is licensed for, no more.</summary>
+    ''' <summary>The services dialog offers the trunks the IDU is licensed for, no more.</summary>
     <Fact>
     Public Sub ServicesDialogDisablesPortsAboveTheLicensedTrunks()
         Assert.True(m_link.LinkUp, LinkFixture.LinkDownMessage)
@@ -427,7 +427,7 @@ Public Class WizardTests
     End Sub
 
     ''' <summary>
-    ''' Job 102: with two of four trunks active and the jitter buffer changed on the 2000 wizard's services page,
+    ''' With two of four trunks active and the jitter buffer changed on the 2000 wizard's services page,
     ''' the services dialog refuses a single port kept, also when it is the last one.
     ''' </summary>
     <Fact>
@@ -485,7 +485,7 @@ Public Class WizardTests
         End Try
     End Sub
 
-    ''' <summary>Job 7: the antenna dialog loads both sites' antenna data.</summary>
+    ''' <summary>The antenna dialog loads both sites' antenna data.</summary>
     <Fact>
     Public Sub AntennaDialogLoadsBothSites()
         Assert.True(m_link.LinkUp, LinkFixture.LinkDownMessage)
@@ -512,7 +512,7 @@ Public Class WizardTests
         Assert.True(shown)
     End Sub
 
-    ''' <summary>Job 8: the channel-bandwidth alert reports the option chosen with OK.</summary>
+    ''' <summary>The channel-bandwidth alert reports the option chosen with OK.</summary>
     <Fact>
     Public Sub ChannelBandwidthAlertReportsTheChosenOption()
         Dim result As DialogResult
@@ -536,7 +536,7 @@ Public Class WizardTests
         Assert.Equal(frmCBWAlert.eOptionNumber.eONSecond, chosen)
     End Sub
 
-    ''' <summary>Job 9: the radio view shows the RSS the link manager's monitor read from the unit.</summary>
+    ''' <summary>The radio view shows the RSS the link manager's monitor read from the unit.</summary>
     <Fact>
     Public Sub RadioViewShowsTheMonitoredSignalLevel()
         Assert.True(m_link.LinkUp, LinkFixture.LinkDownMessage)
@@ -566,7 +566,7 @@ Public Class WizardTests
         Assert.Equal("-55", localRss)
     End Sub
 
-    ''' <summary>Job 10: the BRS control loads the sites' frequency data and raises Changed on an edit.</summary>
+    ''' <summary>The BRS control loads the sites' frequency data and raises Changed on an edit.</summary>
     <Fact>
     Public Sub BrsControlLoadsTheSitesAndRaisesChanged()
         Assert.True(m_link.LinkUp, LinkFixture.LinkDownMessage)
@@ -583,7 +583,7 @@ Public Class WizardTests
     End Sub
 
     ''' <summary>
-    ''' Job 11: the old copies still build, and the old HSS page keeps the Tx rule that 025's HSS
+    ''' The old copies still build, and the old HSS page keeps the Tx rule that 025's HSS
     ''' helper took from it: both say the same for every pair of desired states on this link.
     ''' </summary>
     <Fact>
@@ -613,7 +613,7 @@ Public Class WizardTests
         Assert.Equal(GlobalConsts.eHSSOperatingStates.SLAVE, args.DesiredOperStateRemote)
     End Sub
 
-    ''' <summary>Job 11: the old HSS page, on the 2000 wizard's manager, initialises from this link and reports success.</summary>
+    ''' <summary>The old HSS page, on the 2000 wizard's manager, initialises from this link and reports success.</summary>
     <Fact>
     Public Sub OldHssPageInitialisationReportsSuccess()
         Assert.True(m_link.LinkUp, LinkFixture.LinkDownMessage)
@@ -627,7 +627,7 @@ Public Class WizardTests
     End Sub
 
     ''' <summary>
-    ''' Job 11: the old HSS status list, shown for the remote site only and then again for both sites, shows
+    ''' The old HSS status list, shown for the remote site only and then again for both sites, shows
     ''' each site's synchronisation status in that site's column.
     ''' </summary>
     <Fact>
