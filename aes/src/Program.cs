@@ -49,11 +49,9 @@ namespace aes
         }
         public static string GetAppSettingsKey(string key)
         {
-            System.Collections.Specialized.NameValueCollection appSetting = ConfigurationManager.AppSettings;
             // A missing key yields the text "Not Found" rather than null, so callers cannot tell
             // it from a stored value of "Not Found".
-            string val = appSetting[key] ?? "Not Found";
-            return val;
+            return ConfigurationManager.AppSettings[key] ?? "Not Found";
         }
     }
 }
