@@ -115,9 +115,8 @@ namespace OutdoorTest
 
             if (!RxTelnet.IsConnected())
             {
-                string resStr = "";
                 BuildPathName("");
-                System.IO.File.WriteAllText(m_sTestPath + "\\NoTelnetConnection.csv", resStr);
+                System.IO.File.WriteAllText(m_sTestPath + "\\NoTelnetConnection.csv", "");
                 return "0";
             }
             return login_res;
@@ -134,8 +133,7 @@ namespace OutdoorTest
             do
             {
                 currentBssState = RxTelnet.Cmd("getattr 46336, 1627", -1);
-                var match2 = reg.Match(currentBssState);
-                currentBssState = match2.Groups[1].Captures[0].Value;
+                currentBssState = reg.Match(currentBssState).Groups[1].Captures[0].Value;
             } while (currentBssState == "7");
         }
 
@@ -236,8 +234,7 @@ namespace OutdoorTest
 
             // Both sides scan the same number of angles, so the total is the square. For example,
             // 21 * 21 = 441 beams.
-            string szNumOfScannedBeams = (NUM_OF_ANGLES * NUM_OF_ANGLES).ToString();
-            szOut = szOut + szNumOfScannedBeams + ",";
+            szOut = szOut + (NUM_OF_ANGLES * NUM_OF_ANGLES).ToString() + ",";
 
             // Adds 10*log10(8), about 9.03 dB, to the per-chain TX power read above, and
             // 10*log10(4), about 6.02 dB, for the half case. For example, 20 gives 29.03 and
