@@ -115,16 +115,14 @@ namespace WmuxMVCControllers
 
         public bool ChangeUserName(string p_name)
         {
-            bool l_result = true;
             m_userName = p_name;
-            return l_result;
+            return true;
         }
 
         public bool SendNewMessage(string p_message)
         {
-            bool l_result = true;
             m_model.SendNewMessage(m_userName,p_message);
-            return l_result;
+            return true;
         }
 
         public void SetTyping(bool p_isTyping)

@@ -103,7 +103,7 @@ namespace WmuxMVCControllers
 
         public void Dispose()
         {
-            ((IDisposable)m_model).Dispose();
+            m_model.Dispose();
         }
         #endregion
     }
