@@ -88,10 +88,10 @@ namespace MultiServiceStarter
         /// </summary>
         internal bool IsServiceRunning(string serviceName)
         {
-            var toolsFtpsSrvService = new ServiceController(serviceName);
+            var service = new ServiceController(serviceName);
             try
             {
-                return toolsFtpsSrvService.Status == ServiceControllerStatus.Running;
+                return service.Status == ServiceControllerStatus.Running;
             }
             catch (Exception)
             {

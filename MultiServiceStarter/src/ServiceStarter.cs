@@ -159,8 +159,7 @@ namespace MultiServiceStarter
                     return true;
                 }
 
-                var serviceStarted = trapService.Status;
-                switch (serviceStarted)
+                switch (trapService.Status)
                 {
                     case ServiceControllerStatus.Running:
                         Trace.WriteLine(serviceName + " Service is currently running");
@@ -250,8 +249,7 @@ namespace MultiServiceStarter
                         // and aborts the whole rewrite.
                         lineData[1] = lineData[1].Replace(lineData[1].Substring(0, lineData[1].IndexOf("/", StringComparison.Ordinal)), udpPort.ToString());
                         // Fields are rejoined with five spaces, so the original spacing is lost.
-                        string newLine = String.Join("     ", lineData); ;
-                        sb.Append(newLine + "\r\n");
+                        sb.Append(String.Join("     ", lineData) + "\r\n");
                         continue;
                     }
                     sb.Append(line + "\r\n");
