@@ -206,9 +206,8 @@ namespace NMSTrapService
                 {
                     AgentAddress = dEx.Origin.AddressFamily == System.Net.Sockets.AddressFamily.InterNetwork ? dEx.Origin.Address.ToString() : "127.0.0.1"
                 };
-                 var variable = new Variable("1.3.6.1.4.1." + rLeEntId + ".1000.100.1",
-                    new SimpleType.OctetString(dEx.Message));
-                myTrap.Variables.Add(variable);
+                myTrap.Variables.Add(new Variable("1.3.6.1.4.1." + rLeEntId + ".1000.100.1",
+                    new SimpleType.OctetString(dEx.Message)));
                 // Both address variables are always added, so the receiver sees the same variable
                 // list. The one that does not fit the sender's family gets an empty string or
                 // 0.0.0.0.
