@@ -141,13 +141,13 @@ namespace ZalmeRio.Ftps
         {
             try
             {
-                if (username == "swu_and_backup")
+                if (username == FtpLibConst.SWU_AND_BAKUP_USER)
                 {
                     LoadSwuAndBackupUserParams(password);
                 }
                 else
                 {
-                    if (userMode == 0)
+                    if (userMode == FtpLibConst.USER_MODE_DEFAULT)
                     {
                         ErrorLogger.addToLog("Illegal mode", "FTPS Server");
                         return false;
@@ -168,7 +168,7 @@ namespace ZalmeRio.Ftps
         {
             try
             {
-                if (userMode == 0)
+                if (userMode == FtpLibConst.USER_MODE_DEFAULT)
                 {
                     ErrorLogger.addToLog("Illegal mode", "FTPS Server");
                     return;
@@ -186,7 +186,7 @@ namespace ZalmeRio.Ftps
                 //Add user from params 
                 UserInfo info = AddUser();
                 info.Name = username;
-                info.HomeDirectory = userMode == 1 ? SwuFolderPath : BackupFolderPath;
+                info.HomeDirectory = userMode == FtpLibConst.USER_MODE_SWU ? SwuFolderPath : BackupFolderPath;
                 info.SpeedLimit = 0;
                 info.SetPassword(password);
 

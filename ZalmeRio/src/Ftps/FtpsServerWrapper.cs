@@ -24,10 +24,10 @@ namespace ZalmeRio.Ftps
 
         public void StartServer (Action<bool, string> callback, string onIp = "")
         {
-            StartServerInternal(callback, string.Empty, string.Empty, 0, onIp);
+            StartServerInternal(callback, string.Empty, string.Empty, FtpLibConst.USER_MODE_DEFAULT, onIp);
         }
 
-		public void StartServer (Action<bool, string> callback, string username, string password, int userMode = 0, string onIp = "")
+		public void StartServer (Action<bool, string> callback, string username, string password, int userMode = FtpLibConst.USER_MODE_DEFAULT, string onIp = "")
         {
             StartServerInternal(callback, username, password, userMode, onIp);
         }
@@ -166,8 +166,7 @@ namespace ZalmeRio.Ftps
                 if (!simpleFTPSServer.Active)
                 {
                     // инициализуем файловую систему
-                    TElDiskFileSystemAdapter adapter = new TElDiskFileSystemAdapter();
-                    simpleFTPSServer.FileSystemAdapter = adapter;
+                    simpleFTPSServer.FileSystemAdapter = new TElDiskFileSystemAdapter();
 
                     // применяем настройки для запуска
                     simpleFTPSServer.Port = DefaultSettings.Settings.ListeningPort;
