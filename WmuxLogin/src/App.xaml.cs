@@ -39,12 +39,12 @@ namespace WmuxLogin
         {
             var curAsembName = Assembly.GetExecutingAssembly().GetName().Name;
 
-            var b = curAsembName.Replace("Manager", "");
+            var brand = curAsembName.Replace("Manager", "");
 
-            var ss = new SplashScreen(Assembly.Load("BraveRo"), "Resources/Images/" + b + "_splash.png");
-            ss.Show(true);
+            var splashScreen = new SplashScreen(Assembly.Load("BraveRo"), "Resources/Images/" + brand + "_splash.png");
+            splashScreen.Show(true);
 
-            if (!GlobalMethods.SetManagerNames(b))
+            if (!GlobalMethods.SetManagerNames(brand))
             {
                 BraveRo.Dialogs.ViewModels.MessageBoxViewModel.Show(GlobalResource.modApplicationMsg_StandAloneApp, curAsembName, MessageBoxButton.OK, MessageBoxImage.Warning);
                 Current.Shutdown();

@@ -39,17 +39,16 @@ namespace WmuxLogin
 
         public T ServiceFactory<T>() where T : class, IServiceFactory
         {
-            var commandsServiceFactory = "";
-            commandsServiceFactory = typeof(T).Name;
+            var factoryName = typeof(T).Name;
 
-            if (_factoriesDictionary.ContainsKey(commandsServiceFactory))
+            if (_factoriesDictionary.ContainsKey(factoryName))
             {
-                return _factoriesDictionary[commandsServiceFactory] as T;
+                return _factoriesDictionary[factoryName] as T;
             }
             // Only the three names registered in the constructor can be created; any other T
             // throws KeyNotFoundException on this lookup.
-            _factoriesDictionary[commandsServiceFactory] = _creator[commandsServiceFactory]();
-            return _factoriesDictionary[commandsServiceFactory] as T;
+            _factoriesDictionary[factoryName] = _creator[factoryName]();
+            return _factoriesDictionary[factoryName] as T;
         }
 
         public ServiceLocator()
@@ -291,8 +290,8 @@ namespace WmuxLogin
             if (typeToCreateFrom.Equals(typeof(IKmzFileCreator).Name))
             {
                 assemblyToCreate = Assembly.Load(new AssemblyName("wmuxkmz"));
-                var swuType = assemblyToCreate.GetTypes().First(b => typeof(T).IsAssignableFrom(b));
-                _assemblyCreator[typeToCreateFrom] = (T)Activator.CreateInstance(swuType);
+                var kmzType = assemblyToCreate.GetTypes().First(b => typeof(T).IsAssignableFrom(b));
+                _assemblyCreator[typeToCreateFrom] = (T)Activator.CreateInstance(kmzType);
             }
             else if (typeToCreateFrom.Equals(typeof(ISpectrumStandAloneProvider).Name))
             {

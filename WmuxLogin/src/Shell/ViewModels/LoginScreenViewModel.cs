@@ -220,13 +220,13 @@ namespace WmuxLogin.Shell.ViewModels
         private void CheckCommunityFile()
         {
             string tempCommunityFile = GlobalConsts.NmsTempFolderPath + "\\Files\\community.txt";
-            string tmp = System.AppDomain.CurrentDomain.BaseDirectory + "\\Files\\community.dat";
-            if (File.Exists(tmp))
+            string communityFile = System.AppDomain.CurrentDomain.BaseDirectory + "\\Files\\community.dat";
+            if (File.Exists(communityFile))
             {
                 try
                 {
                     // The key is the app setting "communityfilekey", the one 016 EncryptCommunityViewModel writes with.
-                    CAESCryptoNEW.DecryptFile(tmp, tempCommunityFile, GlobalMethods.GetAppSettingsKey("communityfilekey"));
+                    CAESCryptoNEW.DecryptFile(communityFile, tempCommunityFile, GlobalMethods.GetAppSettingsKey("communityfilekey"));
 
                     string wcom;
                     string rcom;

@@ -141,7 +141,7 @@ namespace WmuxLogin.Shell.ViewModels
 
             // The read-only caption is added only for the broadcast address and only when the
             // title lacks it; otherwise this starts empty.
-            if (_settings.IsReadOnlyMode && _settings.IpAddress.Equals("255.255.255.255"))
+            if (_settings.IsReadOnlyMode && _settings.IpAddress.Equals(GlobalConsts.BROADCAST_IP_ADDRESS))
             {
                 title = name.Contains(GlobalConsts.ReadOnlyCaption) ? string.Empty : " " + GlobalConsts.ReadOnlyCaption;
             }
@@ -780,7 +780,7 @@ namespace WmuxLogin.Shell.ViewModels
             bool isReadWrite = true;
             // Only broadcast addresses count as a local connection; any other address skips the
             // prompt and returns true.
-            if (_settings.IpAddress.Equals(GlobalConsts.WmuxBroadcast) || _settings.IpAddress.Equals("255.255.255.255"))
+            if (_settings.IpAddress.Equals(GlobalConsts.WmuxBroadcast) || _settings.IpAddress.Equals(GlobalConsts.BROADCAST_IP_ADDRESS))
             {
                 string readOnlyMessage;
                 if (connectionMode == GlobalConsts.LocalConnectionModes.ReadOnly)
@@ -958,8 +958,7 @@ namespace WmuxLogin.Shell.ViewModels
             {
                 return "Invalid address";
             }
-            AddressFamily family = ipAddress.AddressFamily;
-            switch(family)
+            switch(ipAddress.AddressFamily)
             {
                 case AddressFamily.InterNetwork:
                     return string.Format("http://{0}", addressString);
