@@ -358,7 +358,7 @@ namespace WmuxLogin
                 .Where(type => !string.IsNullOrWhiteSpace(type.Namespace) && type.Namespace != null && type.Namespace.EndsWith("Views"))
                 .Apply(a => _container.RegisterPerRequest(a, null, a));
 
-            ((ICollection<Assembly>)AssemblySource.Instance).Add(assembly);
+            AssemblySource.Instance.Add(assembly);
         }
 
         protected override IEnumerable<Assembly> SelectAssemblies()
