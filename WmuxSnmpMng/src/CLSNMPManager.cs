@@ -84,22 +84,22 @@ namespace WmuxSnmpMng
         /// <summary>
         /// The short timeout.
         /// </summary>
-        protected int m_TimeOutShort = 3000;
+        protected int m_TimeOutShort = TIMEOUT_SHORT;
 
         /// <summary>
         /// The background timeout interval.
         /// </summary>
-        private int m_TimeOutBackgroundInterval = 1000;
+        private int m_TimeOutBackgroundInterval = TIMEOUT_BACKGROUND;
 
         /// <summary>
         /// The max number of retries.
         /// </summary>
-        private int m_maxNumberOfRetries = 3;
+        private int m_maxNumberOfRetries = MAX_NUMBER_OF_SNMP_RETRIES;
 
         /// <summary>
         /// The number of simultaneous packets.
         /// </summary>
-        private int m_numberOfSimultaneousPackets = 4;
+        private int m_numberOfSimultaneousPackets = NUMBER_OF_SIMULTANEOUS_PACKETS;
 
         /// <summary>
         /// The m_monitor failor counter local.
@@ -1569,8 +1569,7 @@ namespace WmuxSnmpMng
                 this.m_dartManager.Start(this.GetResponses, this._localEndPoint, requestEntry);
 
                 
-                var result = requestEntry.SNMPRequestMessage.Id;
-                return result;
+                return requestEntry.SNMPRequestMessage.Id;
             }
             catch (Exception exp)
             {
@@ -2367,7 +2366,7 @@ namespace WmuxSnmpMng
             {
                 // Local mode means the remote endpoint is the IPv4 limited broadcast address.
                 return this.m_remoteIPEndPoint != null &&
-                       m_remoteIPEndPoint.Address.ToString().Equals("255.255.255.255");
+                       m_remoteIPEndPoint.Address.ToString().Equals(GlobalConsts.BROADCAST_IP_ADDRESS);
             }
         }
         #region Client For UE Request

@@ -201,8 +201,7 @@ namespace WmuxSnmpMng
             {
                
                 int ret;
-                IPEndPoint TmpEndPoint = new IPEndPoint(IPAddress.Any, 0);
-                EndPoint Tmp = (EndPoint)TmpEndPoint;
+                EndPoint Tmp = new IPEndPoint(IPAddress.Any, 0);
                 // A fresh endpoint is used for each receive, so m_RemoteEndPoint keeps the
                 // configured destination and is not replaced by the reply's source.
                 ret = sock.EndReceiveFrom(ar, ref Tmp);
@@ -219,8 +218,7 @@ namespace WmuxSnmpMng
             }
             finally
             {
-                IPEndPoint TmpEndPoint = new IPEndPoint(IPAddress.Any, 0);
-                EndPoint Tmp = (EndPoint)TmpEndPoint;
+                EndPoint Tmp = new IPEndPoint(IPAddress.Any, 0);
                 if (sock == m_targetSocket)
                 {
                     try

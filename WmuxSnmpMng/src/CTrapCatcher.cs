@@ -356,7 +356,7 @@ namespace WmuxSnmpMng
                 {
                     // Here the sender address comes from the trap content, not the agentAddress
                     // argument, so it overwrites the argument.
-                    agentAddress =  ReverseSenderIp(getValueFromTrapRow(p_trapRows[p_trapRows.Count-2])); //act 1337 - 2017-05-31 (add v11.0.68.9323), fix[v11.0.75.9630]
+                    agentAddress =  ReverseSenderIp(getValueFromTrapRow(p_trapRows[p_trapRows.Count-2]));
                     location = Location(agentAddress, p_community);
                     message = getValueFromTrapRow(p_trapRows[2]);
                     message = message.Replace("(Local)", "").Replace("(Remote)", "");

@@ -83,7 +83,7 @@ namespace WmuxSnmpMng
         /// An installed NMSTrapService with a major version below this is stopped and its files
         /// replaced.
         /// </summary>
-        private const int NMS_TRAP_VERSION = 5; // ACT 1383 - 2017-06-20
+        private const int NMS_TRAP_VERSION = 5;
         private static bool RunTrapServices(int trapPort)
         {
             try

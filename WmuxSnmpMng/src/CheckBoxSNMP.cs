@@ -61,10 +61,7 @@ namespace WmuxSnmpMng
         [Category("SNMP")]
         public GlobalConsts.eCommunityType get_VarCommunity(int Index)
         {
-            GlobalConsts.eCommunityType p;
-
-            p = m_VariableCommunity;
-            return p;
+            return m_VariableCommunity;
         }
 
         [Description("Community")]
@@ -86,8 +83,7 @@ namespace WmuxSnmpMng
 
         public GlobalConsts.eCommunityType get_VarCommunity()
         {
-            GlobalConsts.eCommunityType result = this.get_VarCommunity(-1);
-            return result;
+            return this.get_VarCommunity(-1);
         }
 
         GlobalConsts.eCommunityType ISNMPControl.get_VarCommunity()
@@ -140,10 +136,7 @@ namespace WmuxSnmpMng
         [Category("SNMP")]
         public string get_VarName(int Index)
         {
-            string p;
-
-            p = m_VariableName;
-            return p;
+            return m_VariableName;
         }
 
         [Description("Variable.Name")]
@@ -165,8 +158,7 @@ namespace WmuxSnmpMng
 
         public string get_VarName()
         {
-            string result = this.get_VarName(-1);
-            return result;
+            return this.get_VarName(-1);
         }
 
         string ISNMPControl.get_VarName()
@@ -191,10 +183,7 @@ namespace WmuxSnmpMng
         [Category("SNMP")]
         public string get_VarValue(int Index)
         {
-            string p;
-
-            p = m_VariableValue;
-            return p;
+            return m_VariableValue;
         }
 
         [Description("Variable.Value")]
@@ -233,8 +222,7 @@ namespace WmuxSnmpMng
 
         public string get_VarValue()
         {
-            string result = this.get_VarValue(-1);
-            return result;
+            return this.get_VarValue(-1);
         }
 
         string ISNMPControl.get_VarValue()
@@ -259,10 +247,7 @@ namespace WmuxSnmpMng
         [Category("SNMP")]
         public string get_VarOID(int Index)
         {
-            string p;
-
-            p = m_VariableOID;
-            return p;
+            return m_VariableOID;
         }
 
         [Description("Variable.OID")]
@@ -284,8 +269,7 @@ namespace WmuxSnmpMng
 
         public string get_VarOID()
         {
-            string result = this.get_VarOID(-1);
-            return result;
+            return this.get_VarOID(-1);
         }
 
         string ISNMPControl.get_VarOID()
@@ -310,10 +294,7 @@ namespace WmuxSnmpMng
         [Category("SNMP")]
         public GlobalConsts.VariableTypeConstants get_VarType(int Index)
         {
-            GlobalConsts.VariableTypeConstants p;
-
-            p = m_VariableType;
-            return p;
+            return m_VariableType;
         }
 
         [Description("Variable.Type")]
@@ -335,8 +316,7 @@ namespace WmuxSnmpMng
 
         public GlobalConsts.VariableTypeConstants get_VarType()
         {
-            GlobalConsts.VariableTypeConstants result = this.get_VarType(-1);
-            return result;
+            return this.get_VarType(-1);
         }
 
         GlobalConsts.VariableTypeConstants ISNMPControl.get_VarType()
@@ -362,8 +342,7 @@ namespace WmuxSnmpMng
         public string get_VarIndex(int Index)
         {
             // For example, an index of 7 returns "7".
-            string p = Convert.ToString(m_VariableIndex);            
-            return p;
+            return Convert.ToString(m_VariableIndex);
         }
 
         [Description("Index")]
@@ -386,8 +365,7 @@ namespace WmuxSnmpMng
 
         public string get_VarIndex()
         {
-            string result = this.get_VarIndex(-1);
-            return result;
+            return this.get_VarIndex(-1);
         }
 
         string ISNMPControl.get_VarIndex()
@@ -444,8 +422,7 @@ namespace WmuxSnmpMng
         {
             // Returns the runtime type's full name: "WmuxSnmpMng.CheckBoxSNMP" here, or the
             // subclass's name when derived.
-            string result = this.GetType().ToString();
-            return result;
+            return this.GetType().ToString();
         }
 
         string ISNMPControl.get_Type(int Index)
@@ -455,8 +432,7 @@ namespace WmuxSnmpMng
 
         public string get_Type()
         {
-            string result = this.get_Type(-1);
-            return result;
+            return this.get_Type(-1);
         }
 
         string ISNMPControl.get_Type()

@@ -21,10 +21,7 @@ namespace WmuxSnmpMng
         private string m_VariableName = "";
         private string m_VariableOID = "";
         private GlobalConsts.VariableTypeConstants m_VariableType;
-        /// <summary>
-        /// The cast has no effect; the field starts at CommunityNone.
-        /// </summary>
-        private GlobalConsts.eCommunityType m_Location = (GlobalConsts.eCommunityType)GlobalConsts.eCommunityType.CommunityNone;
+        private GlobalConsts.eCommunityType m_Location = GlobalConsts.eCommunityType.CommunityNone;
         private GlobalConsts.eCommunityType m_VariableCommunity = GlobalConsts.eCommunityType.CommunityNone;
         private int m_VariableIndex;
         

@@ -232,8 +232,8 @@ namespace WmuxSnmpMng
                     return;
                 }
 
-                slave.Socket.ReceiveTimeout = (int)m_TimeOutShort;
-                slave.Socket.SendTimeout = (int)m_TimeOutShort;
+                slave.Socket.ReceiveTimeout = m_TimeOutShort;
+                slave.Socket.SendTimeout = m_TimeOutShort;
 
 				RequestEntry re = state as RequestEntry;
 				// The stamp is taken when the slave thread starts, not when SetData or GetData was

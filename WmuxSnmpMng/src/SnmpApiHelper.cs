@@ -294,7 +294,7 @@ namespace WmuxSnmpMng
             // SnmpCountVbl returns the count in the status value. FAILURE is 0, so a failed call
             // leaves count at 0 and the loop does not run.
             SNMPAPI_STATUS status = SnmpApi.SnmpCountVbl(vbl);
-            if ((uint)status != (uint)SNMPAPI_STATUS.SNMPAPI_FAILURE)
+            if (status != SNMPAPI_STATUS.SNMPAPI_FAILURE)
             {
                 count = (int)status;
             }
@@ -328,7 +328,7 @@ namespace WmuxSnmpMng
             try
             {
                 SNMPAPI_STATUS status = SnmpApi.SnmpOidToStr(ref oid, 1408, OTSBuffer);
-                if ((uint)status != (uint)SNMPAPI_STATUS.SNMPAPI_FAILURE)
+                if (status != SNMPAPI_STATUS.SNMPAPI_FAILURE)
                 {
                     str = Marshal.PtrToStringAnsi(OTSBuffer);
                 }
