@@ -1,8 +1,0 @@
-Partial Public Class frmCnfgMilRT
-    Inherits System.Windows.Forms.Form
-
-#Region " Windows Form Designer generated code "
-
-#End Region
-
-End Class
