@@ -1,6 +1,5 @@
 ' Written for the build: the BraveRo controls that 011's designers and forms create and that no
-' part declares (shared/parts/011.md, "Controls missing from 018/025"; 025.md, "Other parts also
-' name BraveRo classes found nowhere"). They keep the BraveRo namespace the designers name, and
+' part declares. They keep the BraveRo namespace the designers name, and
 ' hold only the members that 011 calls. ListViewFixedHeaders is 026's (WmuxWizard/src/
 ' BraveRoControls.vb); ctlTxRatioConfig is 025's (BraveRo/src/ctlTxRatioConfig.cs).
 Imports WmuxCommonCS

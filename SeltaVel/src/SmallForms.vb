@@ -1,5 +1,5 @@
-' Written for the build: the forms that 011 opens and that no file of the project held
-' (shared/parts/011.md, "Other missing types"): frmDummy (CUIManager), frmHistoryEvents (frmMDI),
+' Written for the build: the forms that 011 opens and that no file of the project held:
+' frmDummy (CUIManager), frmHistoryEvents (frmMDI),
 ' frmAlternativeCommunity (frmCommunity), frmSyncLossThreshold and restoreOptions
 ' (frmCnfgMilRT2000). Built in code; only what their callers use.
 Imports WmuxCommonCS

@@ -1,5 +1,5 @@
 ' Written for the build: the Win32 structure that frmMDI.WndProc reads from a WM_COPYDATA message,
-' under the namespace frmMDI names (no part declares it; shared/parts/011.md, "Other missing types").
+' under the namespace frmMDI names (no part declares it).
 Namespace Global.WmuxSnmpMng.Win32
 
     ''' <summary>The COPYDATASTRUCT of a WM_COPYDATA message (quick-launch requests, frmMDI.WndProc).</summary>

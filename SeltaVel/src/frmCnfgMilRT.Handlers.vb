@@ -1,8 +1,8 @@
 ' Written for the build: frmCnfgMilRT's event layer and the members its files call, which no file
-' of the form held (shared/parts/011.md §4 "frmCnfgMilRT is missing 21 called members" and §6).
+' of the form held.
 ' Each member is modelled on the same-named member of frmCnfgMilRT2000 (the fullest of the three
-' near-copies), adapted to this form's controls; the handlers join the events that the issue
-' lists, and Init calls addHandlers() so the link's events reach the form.
+' near-copies), adapted to this form's controls; the handlers join the events that no handler
+' joined, and Init calls addHandlers() so the link's events reach the form.
 Option Compare Text
 
 Imports System.ComponentModel

@@ -1,6 +1,5 @@
 ' Written for the build: the frmMDI members that CUIManager and frmMDI's own files call, or that
-' IfrmMDI requires, and that no file of the part held (shared/parts/011.md, "frmMDI is missing 26 of
-' its own members"), and the handlers of the events nothing joined (MainToolb.ButtonClick,
+' IfrmMDI requires, and that no file of the part held, and the handlers of the events nothing joined (MainToolb.ButtonClick,
 ' Splitter3.SplitterMoved, mnuAbout, mnuClearCounters, mnuSoftwareUpgrade, m_TmrBroadcast.Tick and
 ' the wizard's FormClosed). Written from their callers.
 Imports WmuxCommonCS
