@@ -25,7 +25,7 @@ Imports UICommonAlerts = BraveRo.AlertsManager
 Partial Public Class frmCnfgMilRT
 
     ''' <summary>The tree node the mouse was last over (tvwNavigation_MouseMove's tooltip).</summary>
-    Private bp As TreeNode
+    Private m_lastHoveredNode As TreeNode
 
     ''' <summary>
     ''' frmCnfgMilRT_Load
@@ -599,13 +599,13 @@ Partial Public Class frmCnfgMilRT
 
         Dim node As TreeNode = tvwNavigation.GetNodeAt(e.X, e.Y)
 
-        ' bp holds the node last hovered. The tooltip is changed only when the mouse moves to a
+        ' m_lastHoveredNode holds the node last hovered. The tooltip is changed only when the mouse moves to a
         ' different node, not on every move.
-        If (node IsNot bp) Then
+        If (node IsNot m_lastHoveredNode) Then
 
-            bp = node
+            m_lastHoveredNode = node
 
-            If (bp Is Nothing) Then
+            If (m_lastHoveredNode Is Nothing) Then
                 Information.SetToolTip(tvwNavigation, "")
             Else
                 Information.SetToolTip(tvwNavigation, node.Text)

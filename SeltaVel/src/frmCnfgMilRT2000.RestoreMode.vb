@@ -7,7 +7,7 @@ Imports BraveRo
 Partial Public Class frmCnfgMilRT2000
 
     ''' <summary>The tree node the mouse was last over (tvwNavigation_MouseMove's tooltip).</summary>
-    Private bp As TreeNode
+    Private m_lastHoveredNode As TreeNode
 
     ''' <summary>
     ''' Runs the restore that restoreOptions chose on the packet already opened and validated

@@ -501,11 +501,11 @@ Partial Public Class frmCnfgMilRTGSS
 
     Private Sub tvwNavigation_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles tvwNavigation.MouseMove
         Dim Node As TreeNode = tvwNavigation.GetNodeAt(e.X, e.Y)
-        ' bl holds the last hovered node, so the tooltip is reset only when the hovered node
+        ' m_lastHoveredNode holds the last hovered node, so the tooltip is reset only when the hovered node
         ' changes, not on every mouse move.
-        If Node IsNot bl Then
-            bl = Node
-            If bl Is Nothing Then
+        If Node IsNot m_lastHoveredNode Then
+            m_lastHoveredNode = Node
+            If m_lastHoveredNode Is Nothing Then
                 Information.SetToolTip(tvwNavigation, "")
             Else
                 Information.SetToolTip(tvwNavigation, Node.Text)

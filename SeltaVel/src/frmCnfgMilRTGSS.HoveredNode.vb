@@ -2,6 +2,6 @@
 Partial Public Class frmCnfgMilRTGSS
 
     ''' <summary>The tree node the mouse was last over (tvwNavigation_MouseMove's tooltip).</summary>
-    Private bl As TreeNode
+    Private m_lastHoveredNode As TreeNode
 
 End Class
