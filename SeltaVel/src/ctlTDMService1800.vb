@@ -635,9 +635,7 @@ Public Class ctlTDMService1800
     ' Gives the focus to the clicked control
     Private Sub Control_MouseClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles lblErrors.MouseClick, lblPorts.MouseClick
         ' Handles only lblErrors and lblPorts, so the sender is always a Control.
-        Dim Dummy As System.Windows.Forms.Control = CType(sender, System.Windows.Forms.Control)
-
-        Dummy.Focus()
+        CType(sender, System.Windows.Forms.Control).Focus()
         Return
     End Sub
 #End Region
