@@ -184,7 +184,7 @@ Partial Public Class frmCnfgMilRT
     End Property
 
     Private Function GetCBWIndex(ByVal p_CBWvalue As String) As Integer
-        Dim v_CBW As Integer = CInt(0)
+        Dim v_CBW As Integer = 0
         Try
             ' Returns the parsed number itself. The result is 0 for text that is not numeric, has
             ' a fraction or overflows Int32.

@@ -1078,21 +1078,21 @@ Public Class frmPerformanceMonitor1000
                             myCriteria.EthPort = CPMModelBase.eEthPorts.thpSfp
 
                         Case TDM_ONE
-                            CType(myCriteria, PMCriteria1000).Trunks = CPerformanceMonitorModel1000.eTrunks.tdmFirst
+                            myCriteria.Trunks = CPerformanceMonitorModel1000.eTrunks.tdmFirst
                         Case TDM_TWO
-                            CType(myCriteria, PMCriteria1000).Trunks = CPerformanceMonitorModel1000.eTrunks.tdmSecond
+                            myCriteria.Trunks = CPerformanceMonitorModel1000.eTrunks.tdmSecond
                         Case TDM_THREE
-                            CType(myCriteria, PMCriteria1000).Trunks = CPerformanceMonitorModel1000.eTrunks.tdmThird
+                            myCriteria.Trunks = CPerformanceMonitorModel1000.eTrunks.tdmThird
                         Case TDM_FOUR
-                            CType(myCriteria, PMCriteria1000).Trunks = CPerformanceMonitorModel1000.eTrunks.tdmFourth
+                            myCriteria.Trunks = CPerformanceMonitorModel1000.eTrunks.tdmFourth
                         Case TDM_FIVE
-                            CType(myCriteria, PMCriteria1000).Trunks = CPerformanceMonitorModel1000.eTrunks.tdmFifth
+                            myCriteria.Trunks = CPerformanceMonitorModel1000.eTrunks.tdmFifth
                         Case TDM_SIX
-                            CType(myCriteria, PMCriteria1000).Trunks = CPerformanceMonitorModel1000.eTrunks.tdmSixth
+                            myCriteria.Trunks = CPerformanceMonitorModel1000.eTrunks.tdmSixth
                         Case TDM_SEVEN
-                            CType(myCriteria, PMCriteria1000).Trunks = CPerformanceMonitorModel1000.eTrunks.tdmSeventh
+                            myCriteria.Trunks = CPerformanceMonitorModel1000.eTrunks.tdmSeventh
                         Case TDM_EIGHT
-                            CType(myCriteria, PMCriteria1000).Trunks = CPerformanceMonitorModel1000.eTrunks.tdmEighth
+                            myCriteria.Trunks = CPerformanceMonitorModel1000.eTrunks.tdmEighth
                     End Select
                 Else
                     e.Node.Checked = True
@@ -1112,12 +1112,12 @@ Public Class frmPerformanceMonitor1000
                             End If
                         Case TDM
                             myCriteria.Services = CPMModelBase.eService.SrvTDM
-                            CType(myCriteria, PMCriteria1000).Trunks = CPerformanceMonitorModel1000.eTrunks.tdmFirst
+                            myCriteria.Trunks = CPerformanceMonitorModel1000.eTrunks.tdmFirst
                     End Select
                 End If
             End If
             ' Any change to service, port, trunk, interval or site marks the criteria dirty.
-            If OldCriteria.Services <> myCriteria.Services Or OldCriteria.Interval <> myCriteria.Interval Or OldCriteria.Community <> myCriteria.Community Or CType(OldCriteria, PMCriteria1000).Trunks <> CType(myCriteria, PMCriteria1000).Trunks Or OldCriteria.EthPort <> myCriteria.EthPort Then
+            If OldCriteria.Services <> myCriteria.Services Or OldCriteria.Interval <> myCriteria.Interval Or OldCriteria.Community <> myCriteria.Community Or CType(OldCriteria, PMCriteria1000).Trunks <> myCriteria.Trunks Or OldCriteria.EthPort <> myCriteria.EthPort Then
                 myCriteria.IsDirty = True
             End If
         Catch ex As Exception

@@ -102,7 +102,7 @@ Public Class frmThresholds1000
 
             ' Empty text fails. A Tag that does not split into two numbers throws, and the Catch
             ' treats that as invalid.
-            Validation = CType(ThresholdCtrl.Text, String) <> "" AndAlso (ThresholdCtrl.Value >= Convert.ToDouble(ValidationSpecifics(0)) And _
+            Validation = ThresholdCtrl.Text <> "" AndAlso (ThresholdCtrl.Value >= Convert.ToDouble(ValidationSpecifics(0)) And _
             ThresholdCtrl.Value <= Convert.ToDouble(ValidationSpecifics(1)))
 
             If Not Validation Then
