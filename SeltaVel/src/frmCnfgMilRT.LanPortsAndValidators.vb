@@ -409,20 +409,20 @@ Partial Public Class frmCnfgMilRT
                     End If
                     If Me.txtAging.Enabled = True Then
                         numValAging = Me.txtAging.Value
-                        If (numValAging < AgingMin) OrElse (numValAging > 1048575) Then
+                        If (numValAging < AgingMin) OrElse (numValAging > AgingMax) Then
                             Message = GlobalConsts.WmuxAgingProblemsBridge
                             Return False
                         End If
                     End If
                 Else
                     'Validate user's selection
-                    AgingMin = 1
+                    AgingMin = AgingHubMin
                     If Me.txtAging.Text = "" Then
                         Return True
                     End If
                     If Me.txtAging.Enabled = True Then
                         numValAging = Me.txtAging.Value
-                        If (numValAging < AgingMin) OrElse (numValAging > 1048575) Then
+                        If (numValAging < AgingMin) OrElse (numValAging > AgingMax) Then
                             Message = GlobalConsts.WmuxAgingProblemsHub
                             Return False
                         End If

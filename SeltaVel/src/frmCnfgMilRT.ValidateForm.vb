@@ -562,7 +562,7 @@ Partial Public Class frmCnfgMilRT
                 End If
 
 
-                Dim moveToInstallModeProgressFrm As New ProgressFrm(message, 5)
+                Dim moveToInstallModeProgressFrm As New ProgressFrm(message, MOVE_TO_INSTALL_TIMEOUT)
                 moveToInstallModeProgressFrm.ShowDialog(Me)
                 moveToInstallModeProgressFrm.Dispose()
 

@@ -83,17 +83,17 @@ Partial Public Class frmCnfgMilRT2000
                     If txtAging.Text = "" OrElse Not (txtAging.Enabled) Then
                         Return True
                     End If
-                    If ((txtAging.Value < AgingMin) OrElse (txtAging.Value > 1048575)) Then
+                    If ((txtAging.Value < AgingMin) OrElse (txtAging.Value > AgingMax)) Then
                         Message = GlobalConsts.WmuxAgingProblemsBridge
                         Return False
 
                     End If
                 Else
-                    AgingMin = 1
+                    AgingMin = AgingHubMin
                     If txtAging.Text = "" OrElse Not (txtAging.Enabled) Then
                         Return True
                     End If
-                    If ((txtAging.Value < AgingMin) OrElse (txtAging.Value > 1048575)) Then
+                    If ((txtAging.Value < AgingMin) OrElse (txtAging.Value > AgingMax)) Then
                         Message = GlobalConsts.WmuxAgingProblemsHub
                         Return False
                     End If
@@ -741,7 +741,7 @@ Partial Public Class frmCnfgMilRT2000
                     v_titleMessage = GlobalResource.frmCnfgMilRTMsg_ActivatingProduct
                 End If
 
-                Dim progressFrm As New BraveRo.ProgressFrm(v_titleMessage, 5)
+                Dim progressFrm As New BraveRo.ProgressFrm(v_titleMessage, MOVE_TO_INSTALL_TIMEOUT)
                 progressFrm.ShowDialog(Me)
                 progressFrm.Dispose()
             Else
