@@ -26,7 +26,7 @@ namespace WmuxDALImpl
             _localDevice = IoC.Get<IDataAccess>().PtpDataLayer.LocalDevice;
             _remoteDevice = IoC.Get<IDataAccess>().PtpDataLayer.RemoteDevice;
 
-            // bz 12516: diagnostic shows 'null' 
+            // diagnostic shows 'null' 
             var diagnosticData = new DiagnosticData();
 
             BuildItemsByState();

@@ -1814,7 +1814,7 @@ namespace WmuxDALImpl
 			IChannelManagerCommon common = selectedBand.ChannelManager as IChannelManagerCommon;
 			if (common != null)
 			{
-				//Need to update DAA before switch in order to avoid CR 121876
+				//Need to update DAA before switch
 				common.UpdateAcsState();
 				// With ACS enabled, realignment on startup is disabled on capable units before the
 				// band change, and the thread waits briefly so those requests can be delivered.

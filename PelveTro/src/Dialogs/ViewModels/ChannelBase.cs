@@ -240,7 +240,7 @@ namespace PelveTro.Dialogs.ViewModels
 			}
 		}
 
-		// Bug#2869: adding this function to set the operation channel parameter in the cpe.
+		// adding this function to set the operation channel parameter in the cpe.
 		protected virtual void SetFreqForCpeWhenInAlignment(string operationChannel)
 		{
 			// The operation channel is pushed to the CPE only when the CPE is reachable and is

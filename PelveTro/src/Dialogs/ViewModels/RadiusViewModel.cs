@@ -81,7 +81,7 @@ namespace PelveTro.Dialogs.ViewModels
 				// _isInitialized false.
 				_password = value;
 
-				// [CR] 26281 #6: remove '*' char from password
+				// remove '*' char from password
 				if (_isInitialized)
 				{
 					_password = _password.Replace("*", "");
@@ -318,7 +318,7 @@ namespace PelveTro.Dialogs.ViewModels
 			Name = GlobalResource.RadiusTitle;
 			_nasIdentifierList = new List<string> { GlobalResource.NasIdentifierDeviceName, GlobalResource.NasIdentifierDeviceLocation };            
 
-			// [CR] <26281 Issue #12>: init page name objects
+			// init page name objects
             List<IRadiusServer> authenticationServers = null;
             List<IRadiusServer> accountingServers = null;
 
@@ -376,7 +376,7 @@ namespace PelveTro.Dialogs.ViewModels
 			_isInitialized = true;
 		}
 
-		// [CR] 26281 #4: in case of error while using the device Resync,
+		// in case of error while using the device Resync,
 		//    insert back last radius servers configured
 		private void UpdateRadiusServersIfNeed()
 		{

@@ -177,7 +177,7 @@ namespace PelveTro.Dialogs.ViewModels
                 });
         }
 
-        //@CR33550 : this functionality check for link when it has to disconnect
+        // this functionality check for link when it has to disconnect
         private void SetEvalCallback(AsyncResponceEventArgs<IUIResponse> e)
         {
             //if not callback, or callback with an error, it means we are 
@@ -217,7 +217,7 @@ namespace PelveTro.Dialogs.ViewModels
                 _evalTimer.Stop();
                 // Detaching the handler and dropping the timer keeps a stray tick from reaching a
                 // closed dialog.
-                _evalTimer.Elapsed -= EvalTimerElapsedHandler; // CR#33310 - unsubscribe handler
+                _evalTimer.Elapsed -= EvalTimerElapsedHandler; // unsubscribe handler
                 _evalTimer = null;
             }
         }
@@ -231,7 +231,6 @@ namespace PelveTro.Dialogs.ViewModels
 
         #region Events
 
-        //CR#33155
         private void AddEvents()
         {
             m_device.StateMachine.TransitionCompleted += CpeStateMachineTransitionCompleted;
@@ -302,7 +301,7 @@ namespace PelveTro.Dialogs.ViewModels
             WindowTitle = string.Format("{0} - {1}", WINDOW_NAME, m_device.Name);
             m_deviceMacAddress = m_device.Product.MacAddress ?? string.Empty;
 
-            //[CR] 33419 - display multiplied number by 10
+            // display multiplied number by 10
             double value = cpe != null ? cpe.Throughput.CapacityLimit/10000.0 : 0;
             if (value > 1)
             {
@@ -320,7 +319,7 @@ namespace PelveTro.Dialogs.ViewModels
             AddEvents();			
 		}
 
-		//CR#37782: Stop evaluation when user is closing window
+		// Stop evaluation when user is closing window
 		protected override void OnDeactivate(bool close)
 		{
             try
