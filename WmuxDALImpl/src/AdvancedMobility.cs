@@ -94,7 +94,7 @@ namespace WmuxDALImpl
                 // A band is valid only if every accessible extended unit reports the same current
                 // channel bandwidth for it as the base station; First throws if a unit lacks the
                 // band.
-                band.IsValid = extendedCpes.All(cpe => cpe.Bands.First(b => b.Equals(band)).ChannelManager.ChannelBW == (int)band.ChannelManager.ChannelBW);
+                band.IsValid = extendedCpes.All(cpe => cpe.Bands.First(b => b.Equals(band)).ChannelManager.ChannelBW == band.ChannelManager.ChannelBW);
                 foreach (var cpe in extendedCpes)
                 {
                     // Narrows the bandwidth list to those every accessible unit supports; with no

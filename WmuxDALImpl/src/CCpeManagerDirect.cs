@@ -913,7 +913,7 @@ namespace WmuxDALImpl
                     // CPECPE-534
                     if (Results[MibAttributes.CpeRemoteMonitorComp + "0"].ValueBytes != null && Results[MibAttributes.CpeRemoteMonitorComp + "0"].ValueBytes.Length >= 30)
                     {
-                        byte[] res = (byte[])Results[MibAttributes.CpeRemoteMonitorComp + "0"].ValueBytes;
+                        byte[] res = Results[MibAttributes.CpeRemoteMonitorComp + "0"].ValueBytes;
 
                         // Same one-byte sign extension as the local chains. A byte of 0xB5 (181)
                         // becomes -75. The remote RSS is taken as always negative, so the top bit

@@ -1518,7 +1518,7 @@ namespace WmuxDALImpl
 			{
 				int myVal;
 				m_globalData.DfsType = int.TryParse(Results[MibAttributes.DfsType + "0"].Value, out myVal)
-					                       ? (GlobalConsts.eDFSType)(m_globalData.DfsType = (GlobalConsts.eDFSType)myVal)
+					                       ? (m_globalData.DfsType = (GlobalConsts.eDFSType)myVal)
 					                       : (m_globalData.DfsType = GlobalConsts.eDFSType.Off);
 			}
 			if (TryExtractIntVal(Results, MibAttributes.SecurityModel + "0", out iVal))

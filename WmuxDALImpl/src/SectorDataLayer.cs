@@ -1427,7 +1427,7 @@ namespace WmuxDALImpl
 
         public IMobilitySettings GetMobilitySettingsFromEncryptedFile(string filename)
         {
-            return (IMobilitySettings)MobilitySettings.ReadObjectFromEncryptedFile(filename);
+            return MobilitySettings.ReadObjectFromEncryptedFile(filename);
         }
 
         /// <summary>

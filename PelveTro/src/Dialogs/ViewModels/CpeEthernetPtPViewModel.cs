@@ -127,7 +127,7 @@ namespace PelveTro.Dialogs.ViewModels
             {
                 if (m_initialValues.Ports.First(a => a.PortIndex == port.PortIndex).DesiredState != port.DesiredState)
                 {
-                    m_device.SetAttributeData(MibAttributes.PortAdminStatus, (int)(port.DesiredState), (int)port.PortIndex);
+                    m_device.SetAttributeData(MibAttributes.PortAdminStatus, (int)(port.DesiredState), port.PortIndex);
                 }
                 
                 _isCpeDataDirty = true;

@@ -51,7 +51,7 @@ namespace PelveTro.Dialogs.ViewModels
 
         public int DetectionThreshold
         {
-            get { return (int) _threshold; }
+            get { return _threshold; }
             set
             {
                 _threshold = value;
@@ -61,7 +61,7 @@ namespace PelveTro.Dialogs.ViewModels
 
         public int DetectionTime
         {
-            get { return (int) _time; }
+            get { return _time; }
             set
             {
                 _time = value;

@@ -52,7 +52,7 @@ namespace PelveTro.Dialogs.ViewModels
 
         public double BaseDl
         {
-            get { return (double) _baseDl; }
+            get { return _baseDl; }
             set
             {
                 _baseDl = value;
@@ -67,7 +67,7 @@ namespace PelveTro.Dialogs.ViewModels
 
         public double BaseUl
         {
-            get { return (double) _baseUl; }
+            get { return _baseUl; }
             set
             {
                 _baseUl = value;
@@ -82,7 +82,7 @@ namespace PelveTro.Dialogs.ViewModels
 
         public double CurrentDl
         {
-            get { return (double) _currentDl; }
+            get { return _currentDl; }
             internal set
             {
                 _currentDl = value;
@@ -97,7 +97,7 @@ namespace PelveTro.Dialogs.ViewModels
 
         public double CurrentUl
         {
-            get { return (double)_currentUl; }
+            get { return _currentUl; }
             internal set
             {
                 _currentUl = value;

@@ -30,11 +30,11 @@ namespace PelveTro.Dialogs.ViewModels
             if (((ISupportMp)m_bts.Support).ConsecutiveTimeSlots && m_cpe.Support.ConsecutiveTimeSlots)
             {
                 TimeSlotMonitorData.MinTimeSlotsValue  = 2;
-                TimeSlotMonitorData.MaxTimeSlotsValue = (int) m_bts.MaxNumOfTimeSlots - 1;
+                TimeSlotMonitorData.MaxTimeSlotsValue = m_bts.MaxNumOfTimeSlots - 1;
             } else if (((ISupportMp)m_bts.Support).Link32Supported)
             {
                 TimeSlotMonitorData.MinTimeSlotsValue = 2;
-                TimeSlotMonitorData.MaxTimeSlotsValue = (int) m_bts.MaxNumOfTimeSlots / 2;
+                TimeSlotMonitorData.MaxTimeSlotsValue = m_bts.MaxNumOfTimeSlots / 2;
             }
             else
             {

@@ -56,7 +56,7 @@ namespace PelveTro.Shell.ViewModels
         /// </summary>
         protected override void OnActivate()
         {
-            IPtpDataLayer ptp2KDataLayer = ((IPtpDataLayer)IoC.Get<IDataAccess>().PtpDataLayer);
+            IPtpDataLayer ptp2KDataLayer = IoC.Get<IDataAccess>().PtpDataLayer;
             LinkInfo = new LinkInfoPtPViewModel(ptp2KDataLayer.LocalDevice);
             Updates = new UpdatesViewModel(ptp2KDataLayer);
             StatusBarData = new MainScreenStatusBarViewModel(ptp2KDataLayer.LocalDevice);

@@ -454,7 +454,7 @@ namespace WmuxDALCommon.SoftwareUpgrade
                     Status = SwuStatus.NotSupportIPv6ForIndirect; // Indirect mode don't support IPv6
             }
 
-            for (int i = 1; i <= (int) NumOfPortsInDuo; ++i)
+            for (int i = 1; i <= NumOfPortsInDuo; ++i)
             {
                 if(TryExtractIntVal(Results,MibAttributes.PortOperationStatus + i, out res))
                     LanStatus.Add(res);
