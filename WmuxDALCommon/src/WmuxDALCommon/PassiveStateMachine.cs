@@ -100,21 +100,21 @@ namespace WmuxDALCommon
         /// </summary>
         public enum Event
         {
-            CheckFile = (int)SwuUlcEventIds.Start,
-            ComparePackage = (int)SwuUlcEventIds.Validate,
-            UploadedPackageExists = (int)SwuUlcEventIds.TransferDoneFinish,
-            UploadedPackageSame = (int)SwuUlcEventIds.SamePackage,
-            UploadedPackageNotSame = (int)SwuUlcEventIds.NotSamePackage,
-            DownloadingFinished = (int)SwuUlcEventIds.DownloadingBackupFinished,
-            UpgradeFinished = (int)SwuUlcEventIds.PendingReset,
-            UpgradingNotWaitForReset = (int)SwuUlcEventIds.ResetCancelled,
-            Backup = (int)SwuUlcEventIds.StartWithBackup,
-            BackupFinished = (int)SwuUlcEventIds.BackupDone,
-            DeleteFinished = (int)SwuUlcEventIds.DeleteDone,
-            Success = (int)SwuUlcEventIds.TransferDone,
-            Fail = (int)SwuUlcEventIds.ErrorOccured,
-            Timeout = (int)SwuUlcEventIds.Timeout,
-            ReInit = (int)SwuUlcEventIds.Restrat
+            CheckFile = SwuUlcEventIds.Start,
+            ComparePackage = SwuUlcEventIds.Validate,
+            UploadedPackageExists = SwuUlcEventIds.TransferDoneFinish,
+            UploadedPackageSame = SwuUlcEventIds.SamePackage,
+            UploadedPackageNotSame = SwuUlcEventIds.NotSamePackage,
+            DownloadingFinished = SwuUlcEventIds.DownloadingBackupFinished,
+            UpgradeFinished = SwuUlcEventIds.PendingReset,
+            UpgradingNotWaitForReset = SwuUlcEventIds.ResetCancelled,
+            Backup = SwuUlcEventIds.StartWithBackup,
+            BackupFinished = SwuUlcEventIds.BackupDone,
+            DeleteFinished = SwuUlcEventIds.DeleteDone,
+            Success = SwuUlcEventIds.TransferDone,
+            Fail = SwuUlcEventIds.ErrorOccured,
+            Timeout = SwuUlcEventIds.Timeout,
+            ReInit = SwuUlcEventIds.Restrat
         }
 
         private readonly Queue<KeyValuePair<int, object[]>> _queue = new Queue<KeyValuePair<int, object[]>>();

@@ -9,22 +9,22 @@ namespace WmuxDALCommon.SoftwareUpgrade
     public enum TriggerId
     {
         /// <summary>ValidateRestoreData (DownloadMetadataFile): the unit checks its restore file.</summary>
-        StartCheckingFileFirst = (int)SwuUlcEventIds.DownloadMetadataFile,
+        StartCheckingFileFirst = SwuUlcEventIds.DownloadMetadataFile,
         /// <summary>The unit's file passed its check (FileValidated).</summary>
-        CheckingFileFinishedOk = (int)SwuUlcEventIds.FileValidated,
+        CheckingFileFinishedOk = SwuUlcEventIds.FileValidated,
         /// <summary>RestoreData with a file (Restore): delete the unit's file, then send the new one.</summary>
-        DeletingFileNeeded = (int)SwuUlcEventIds.Restore,
+        DeletingFileNeeded = SwuUlcEventIds.Restore,
         /// <summary>RestoreData without a file (Select): restore from the unit's file.</summary>
-        StartRestoring = (int)SwuUlcEventIds.Select,
+        StartRestoring = SwuUlcEventIds.Select,
         /// <summary>The delete poll ended well (UPGRADING_SUCCEEDED).</summary>
-        DeletingFileFinishedOk = (int)SwuUlcEventIds.UPGRADING_SUCCEEDED,
+        DeletingFileFinishedOk = SwuUlcEventIds.UPGRADING_SUCCEEDED,
         /// <summary>The file reached the unit (TransferingFinished, FILE_TRANSFER_SUCCEEDED).</summary>
-        ValidatingFileNeeded = (int)SwuUlcEventIds.TransferingFinished,
+        ValidatingFileNeeded = SwuUlcEventIds.TransferingFinished,
         /// <summary>The unit waits for its reset after the restore (COMMAND_SENT).</summary>
-        RestoreFinishedOk = (int)SwuUlcEventIds.COMMAND_SENT,
-        ErrorOccured = (int)SwuUlcEventIds.Error,
-        TimeoutOccurred = (int)SwuUlcEventIds.Timeout,
-        Reset = (int)SwuUlcEventIds.Restrat
+        RestoreFinishedOk = SwuUlcEventIds.COMMAND_SENT,
+        ErrorOccured = SwuUlcEventIds.Error,
+        TimeoutOccurred = SwuUlcEventIds.Timeout,
+        Reset = SwuUlcEventIds.Restrat
     }
 
     public static class Signals
@@ -32,18 +32,18 @@ namespace WmuxDALCommon.SoftwareUpgrade
         public enum SignalId
         {
             /// <summary>GetRestoreMetadata (GetMetadata), or a cancel's delete done (FileValidated).</summary>
-            Success = (int)SwuUlcEventIds.GetMetadata,
+            Success = SwuUlcEventIds.GetMetadata,
             /// <summary>RestoreData without a file (Select).</summary>
-            NoNewFile = (int)SwuUlcEventIds.Select,
+            NoNewFile = SwuUlcEventIds.Select,
             /// <summary>RestoreData with a file, or its cancel (Restore).</summary>
-            NewFile = (int)SwuUlcEventIds.Restore,
+            NewFile = SwuUlcEventIds.Restore,
             /// <summary>The delete poll ended well (UPGRADING_SUCCEEDED).</summary>
-            FileDeleted = (int)SwuUlcEventIds.UPGRADING_SUCCEEDED,
+            FileDeleted = SwuUlcEventIds.UPGRADING_SUCCEEDED,
             /// <summary>The unit took and checked the file (TransferingFinished): read its metadata again.</summary>
-            DbError = (int)SwuUlcEventIds.TransferingFinished,
-            FileAccessError = (int)SwuUlcEventIds.Error,
-            TimeoutDetected = (int)SwuUlcEventIds.Timeout,
-            ResetSignal = (int)SwuUlcEventIds.Restrat
+            DbError = SwuUlcEventIds.TransferingFinished,
+            FileAccessError = SwuUlcEventIds.Error,
+            TimeoutDetected = SwuUlcEventIds.Timeout,
+            ResetSignal = SwuUlcEventIds.Restrat
         }
     }
 }
