@@ -87,137 +87,137 @@ namespace WmuxDALImpl.StateMachines
         {
             var currentTransition = new Transition(_userAppLogIn);
             currentTransition.Actions.Add(a => _element.OnUserAppLogInActive());
-            _initialState.Transitions.Add(0, currentTransition);
+            _initialState.Transitions.Add((int)FtaEventIds.UserLogedIn, currentTransition);
 
             currentTransition = new Transition(_applicationStop);
             currentTransition.Actions.Add(a => _element.OnApplicationStopped());
-            _initialState.Transitions.Add(2, currentTransition);
+            _initialState.Transitions.Add((int)FtaEventIds.ApplicationStopped, currentTransition);
 
             currentTransition = new Transition(_projectCodeInput);
             currentTransition.Actions.Add(a => _element.OnProjectCodeInputActive());
-            _userAppLogIn.Transitions.Add(1, currentTransition);
+            _userAppLogIn.Transitions.Add((int)FtaEventIds.PasswordAccepted, currentTransition);
 
             currentTransition = new Transition(_applicationStop);
             currentTransition.Actions.Add(a => _element.OnApplicationStopped());
-            _userAppLogIn.Transitions.Add(2, currentTransition);
+            _userAppLogIn.Transitions.Add((int)FtaEventIds.ApplicationStopped, currentTransition);
 
 
             currentTransition = new Transition(_ordersViewer);
             currentTransition.Actions.Add(a => _element.OnViewerModeActive());
-            _projectCodeInput.Transitions.Add(3, currentTransition);
+            _projectCodeInput.Transitions.Add((int)FtaEventIds.ProjectExistsNoDeviceConnected, currentTransition);
 
             // Event 7 is accepted only in project input, so manual mode can be entered only from
             // there.
             currentTransition = new Transition(_workInManualMode);
             currentTransition.Actions.Add(a => _element.OnManualModeActive());
-            _projectCodeInput.Transitions.Add(7, currentTransition);
+            _projectCodeInput.Transitions.Add((int)FtaEventIds.ManualModeSelected, currentTransition);
 
             currentTransition = new Transition(_ordersSelection);
             currentTransition.Actions.Add(a => _element.OnOrdersSelectionActive());
-            _projectCodeInput.Transitions.Add(4, currentTransition);
+            _projectCodeInput.Transitions.Add((int)FtaEventIds.ProjectExistsDeviceConnected, currentTransition);
 
             currentTransition = new Transition(_applicationStop);
             currentTransition.Actions.Add(a => _element.OnApplicationStopped());
-            _projectCodeInput.Transitions.Add(2, currentTransition);
+            _projectCodeInput.Transitions.Add((int)FtaEventIds.ApplicationStopped, currentTransition);
 
 
             currentTransition = new Transition(_ordersSelection);
             currentTransition.Actions.Add(a => _element.OnOrdersSelectionActive());
-            _ordersViewer.Transitions.Add(4, currentTransition);
+            _ordersViewer.Transitions.Add((int)FtaEventIds.ProjectExistsDeviceConnected, currentTransition);
 
             // Event 12 stays in order selection whether it starts there or in the viewer. The
             // selection screen is rebuilt instead of just activated.
             currentTransition = new Transition(_ordersSelection);
             currentTransition.Actions.Add(a => _element.OnOrdersSelectionRecreation());
-            _ordersViewer.Transitions.Add(12, currentTransition);
+            _ordersViewer.Transitions.Add((int)FtaEventIds.NewProjectEntered, currentTransition);
 
             currentTransition = new Transition(_projectCodeInput);
             currentTransition.Actions.Add(a => _element.OnProjectCodeInputActive());
-            _ordersViewer.Transitions.Add(5, currentTransition);
+            _ordersViewer.Transitions.Add((int)FtaEventIds.ProjectNotExistsNoDeviceConnected, currentTransition);
 
             currentTransition = new Transition(_applicationStop);
             currentTransition.Actions.Add(a => _element.OnApplicationStopped());
-            _ordersViewer.Transitions.Add(2, currentTransition);
+            _ordersViewer.Transitions.Add((int)FtaEventIds.ApplicationStopped, currentTransition);
 
 
             currentTransition = new Transition(_orderProcessing);
             currentTransition.Actions.Add(a => _element.OnOrderProcessingStarted());
-            _ordersSelection.Transitions.Add(8, currentTransition);
+            _ordersSelection.Transitions.Add((int)FtaEventIds.OrderSelected, currentTransition);
 
-            // Event 10 is a self-transition here. Only the callback runs to return to the task
+            // BackToTaskTable is a self-transition here. Only the callback runs to return to the task
             // table; the state stays the same.
             currentTransition = new Transition(_ordersSelection);
             currentTransition.Actions.Add(a => _element.OnBackToTaskTableActive());
-            _ordersSelection.Transitions.Add(10, currentTransition);
+            _ordersSelection.Transitions.Add((int)FtaEventIds.BackToTaskTable, currentTransition);
 
             currentTransition = new Transition(_ordersSelection);
             currentTransition.Actions.Add(a => _element.OnOrdersSelectionRecreation());
-            _ordersSelection.Transitions.Add(12, currentTransition);
+            _ordersSelection.Transitions.Add((int)FtaEventIds.NewProjectEntered, currentTransition);
 
             currentTransition = new Transition(_ordersViewer);
             currentTransition.Actions.Add(a => _element.OnViewerModeActive());
-            _ordersSelection.Transitions.Add(3, currentTransition);
+            _ordersSelection.Transitions.Add((int)FtaEventIds.ProjectExistsNoDeviceConnected, currentTransition);
 
             currentTransition = new Transition(_projectCodeInput);
             currentTransition.Actions.Add(a => _element.OnProjectCodeInputActive());
-            _ordersSelection.Transitions.Add(6, currentTransition);
+            _ordersSelection.Transitions.Add((int)FtaEventIds.ProjectNotExistsDeviceConnected, currentTransition);
 
             currentTransition = new Transition(_projectCodeInput);
             currentTransition.Actions.Add(a => _element.OnProjectCodeInputActive());
-            _ordersSelection.Transitions.Add(5, currentTransition);
+            _ordersSelection.Transitions.Add((int)FtaEventIds.ProjectNotExistsNoDeviceConnected, currentTransition);
 
             currentTransition = new Transition(_applicationStop);
             currentTransition.Actions.Add(a => _element.OnApplicationStopped());
-            _ordersSelection.Transitions.Add(2, currentTransition);
+            _ordersSelection.Transitions.Add((int)FtaEventIds.ApplicationStopped, currentTransition);
 
 
             currentTransition = new Transition(_projectCodeInput);
             currentTransition.Actions.Add(a => _element.OnProjectCodeInputActive());
-            _orderProcessing.Transitions.Add(6, currentTransition);
+            _orderProcessing.Transitions.Add((int)FtaEventIds.ProjectNotExistsDeviceConnected, currentTransition);
 
             currentTransition = new Transition(_projectCodeInput);
             currentTransition.Actions.Add(a => _element.OnProjectCodeInputActive());
-            _orderProcessing.Transitions.Add(11, currentTransition);
+            _orderProcessing.Transitions.Add((int)FtaEventIds.BackToProjectInput, currentTransition);
 
             currentTransition = new Transition(_ordersSelection);
             currentTransition.Actions.Add(a => _element.OnBackToTaskTableActive());
-            _orderProcessing.Transitions.Add(10, currentTransition);
+            _orderProcessing.Transitions.Add((int)FtaEventIds.BackToTaskTable, currentTransition);
 
             currentTransition = new Transition(_ordersViewer);
             currentTransition.Actions.Add(a => _element.OnViewerModeActive());
-            _orderProcessing.Transitions.Add(3, currentTransition);
+            _orderProcessing.Transitions.Add((int)FtaEventIds.ProjectExistsNoDeviceConnected, currentTransition);
 
             currentTransition = new Transition(_applicationStop);
             currentTransition.Actions.Add(a => _element.OnApplicationStopped());
-            _orderProcessing.Transitions.Add(2, currentTransition);
+            _orderProcessing.Transitions.Add((int)FtaEventIds.ApplicationStopped, currentTransition);
 
 
             // Events 5, 6 and 11 all return to project input from manual mode. Leaving the state
             // runs DeactivateManualMode.
             currentTransition = new Transition(_projectCodeInput);
             currentTransition.Actions.Add(a => _element.OnProjectCodeInputActive());
-            _workInManualMode.Transitions.Add(6, currentTransition);
+            _workInManualMode.Transitions.Add((int)FtaEventIds.ProjectNotExistsDeviceConnected, currentTransition);
 
             currentTransition = new Transition(_projectCodeInput);
             currentTransition.Actions.Add(a => _element.OnProjectCodeInputActive());
-            _workInManualMode.Transitions.Add(5, currentTransition);
+            _workInManualMode.Transitions.Add((int)FtaEventIds.ProjectNotExistsNoDeviceConnected, currentTransition);
 
             currentTransition = new Transition(_projectCodeInput);
             currentTransition.Actions.Add(a => _element.OnProjectCodeInputActive());
-            _workInManualMode.Transitions.Add(11, currentTransition);
+            _workInManualMode.Transitions.Add((int)FtaEventIds.BackToProjectInput, currentTransition);
 
             currentTransition = new Transition(_ordersSelection);
             currentTransition.Actions.Add(a => _element.OnOrdersSelectionActive());
-            _workInManualMode.Transitions.Add(4, currentTransition);
+            _workInManualMode.Transitions.Add((int)FtaEventIds.ProjectExistsDeviceConnected, currentTransition);
 
             currentTransition = new Transition(_applicationStop);
             currentTransition.Actions.Add(a => _element.OnApplicationStopped());
-            _workInManualMode.Transitions.Add(2, currentTransition);
+            _workInManualMode.Transitions.Add((int)FtaEventIds.ApplicationStopped, currentTransition);
 
 
             currentTransition = new Transition(_userAppLogIn);
             currentTransition.Actions.Add(a => _element.OnUserAppLogInActive());
-            _applicationStop.Transitions.Add(0, currentTransition);
+            _applicationStop.Transitions.Add((int)FtaEventIds.UserLogedIn, currentTransition);
 
             // Must stay last so the machine starts in the initial state with all transitions in
             // place.
