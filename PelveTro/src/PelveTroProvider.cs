@@ -50,8 +50,7 @@ namespace PelveTro
         /// <returns></returns>
         public IMultiWindowItem GetPerfMonWindow(IDevice device, WindowKey key)
         {
-            var window = new PerformanceViewModel(device, key);
-            return window;
+            return new PerformanceViewModel(device, key);
         }
 
         /// <summary>
@@ -62,8 +61,7 @@ namespace PelveTro
         /// <returns></returns>
         public IMultiWindowItem GetActiveAlarmsWindow(IDevice device, WindowKey key)
         {
-            var window = new ActiveAlarmsViewModel(device, key);
-            return window;
+            return new ActiveAlarmsViewModel(device, key);
         }
 
         /// <summary>
@@ -74,8 +72,7 @@ namespace PelveTro
         /// <returns></returns>
         public IMultiWindowItem GetRecentEventsWindow(IDevice device, WindowKey key)
         {
-            var window = new RecentEventsViewModel(device, key);
-            return window;
+            return new RecentEventsViewModel(device, key);
         }
 
         /// <summary>
@@ -86,8 +83,7 @@ namespace PelveTro
         /// <returns></returns>
         public IMultiWindowItem GetBridgeTableWindow(IDevice device, WindowKey key)
         {
-            var window = new BridgeTableViewModel(device, key);
-            return window;
+            return new BridgeTableViewModel(device, key);
         }
 
        
@@ -135,8 +131,7 @@ namespace PelveTro
         {
             // This overload wraps a manager supplied by the caller and passes no close callback.
             // Removing the window from any open-window list is left to the caller.
-            var form = new WFHostScreenViewModel(swuMgr);
-            return form;
+            return new WFHostScreenViewModel(swuMgr);
         }
 
         /// <summary>
@@ -233,8 +228,7 @@ namespace PelveTro
         /// <returns></returns>
         public IEditSnmpUserViewModel GetEditSnmpUserWindow(IDevice device, string snmpPassword)
         {
-           var window = new EditSnmpUserViewModel(device, snmpPassword);
-           return window;
+           return new EditSnmpUserViewModel(device, snmpPassword);
         }
         
         /// <summary>

@@ -24,9 +24,7 @@ namespace WmuxDALImpl
                 // Resource key is "multiMsg" followed by the numeric alert id, e.g. id 12 gives
                 // "multiMsg12".
                 string m_sTrapName = @"multiMsg" + (int)p_eAlertId;
-                string sTrapMsg = GlobalResource.ResourceManager.GetString(m_sTrapName, GlobalResource.Culture);
-
-                return sTrapMsg;
+                return GlobalResource.ResourceManager.GetString(m_sTrapName, GlobalResource.Culture);
             }
             catch (Exception ex)
             {

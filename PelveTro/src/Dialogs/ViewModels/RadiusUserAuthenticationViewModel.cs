@@ -103,9 +103,7 @@ namespace PelveTro.Dialogs.ViewModels
             {
                 // Non-short-circuit & is used, but both operands are plain bools, so the result is
                 // the same as &&.
-                bool res = IsConfigurationEnabled & (IoC.Get<IRuntimeSettings>().LoginSnmpVersion == GlobalConsts.SnmpMode.V3 || !_device.Support.RadiusSnmpAuthenticationSupported);
-
-                return res;
+                return IsConfigurationEnabled & (IoC.Get<IRuntimeSettings>().LoginSnmpVersion == GlobalConsts.SnmpMode.V3 || !_device.Support.RadiusSnmpAuthenticationSupported);
             }
         }
 

@@ -312,8 +312,7 @@ namespace PelveTro.MainScreen.ViewModels
             if (!Model.IsAccessible)
                 return false;
 
-            bool brandEqual = (Model.ReadOnlyModeState & st) == 0;
-            return brandEqual;
+            return (Model.ReadOnlyModeState & st) == 0;
         }
 
         /// <summary>

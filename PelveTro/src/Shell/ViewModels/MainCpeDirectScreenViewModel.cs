@@ -229,8 +229,7 @@ namespace PelveTro.Shell.ViewModels
         protected override List<IpCommunityPair> CollectDeviceBaseDataForIndirectSwu()
         {
             // A direct connection has no indirectly reached devices, so this list is always empty.
-            var pairList = new List<IpCommunityPair>();
-            return pairList;
+            return new List<IpCommunityPair>();
         }
 
         private void OpenPerformanceMonitoeWindow()

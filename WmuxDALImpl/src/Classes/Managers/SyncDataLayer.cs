@@ -167,8 +167,7 @@ namespace WmuxDALImpl.Classes.Managers
         public override List<string> GetDevicesForSWU()
         {
             // The address is listed once, as the other data layers list their local unit.
-            var ips = new List<String> { SyncDevice.IpParams.IPAddress };
-            return ips;
+            return new List<String> { SyncDevice.IpParams.IPAddress };
         }
 
         protected override void GetUpdatesData(ResultCallback<IUIResponse> callback)

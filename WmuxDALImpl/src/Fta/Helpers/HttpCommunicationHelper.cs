@@ -265,8 +265,7 @@ namespace WmuxDALImpl.Fta.Helpers
         private string ReadMessageFromServer(MemoryStream memoryStream)
         {
             StreamReader reader = new StreamReader(memoryStream);
-            string message = reader.ReadToEnd();
-            return message;
+            return reader.ReadToEnd();
         }
 
         /// <summary>

@@ -14,8 +14,7 @@ namespace PelveTro.Dialogs.ViewModels.AutomaticRealignment.Converters
             object parameter, System.Globalization.CultureInfo culture)
         {
             // The value must be a bool; any other type makes the cast throw.
-            var retVal = !(bool)value ? FEATURE_DISABLED : FEATURE_ENABLED;
-            return retVal;
+            return !(bool)value ? FEATURE_DISABLED : FEATURE_ENABLED;
         }
 
         public object ConvertBack(object value, Type targetType,
