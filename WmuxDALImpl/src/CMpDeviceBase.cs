@@ -230,7 +230,7 @@ namespace WmuxDALImpl
 		{
 			// Combines major and minor versions as major * 100 + minor. For example, major 81 and
 			// minor 31 give 8131, the value tested when SecurityMode is absent.
-			get { return m_productObj.MajorVersion*100 + m_productObj.MinorVersion; }
+			get { return m_productObj.MajorVersion*MAJOR_AGENT_VERSION_MULT + m_productObj.MinorVersion; }
 		}
 
 		public IRestorable DeviceDataForRestore { get { return _deviceDataForRestore; } }
@@ -684,7 +684,7 @@ namespace WmuxDALImpl
 			{
 				// Index 0 reads the thresholds at suffix "0". Index n reads them at 100 + n, for
 				// example "102".
-				agentVersion = 100 + index;
+				agentVersion = MAJOR_AGENT_VERSION_MULT + index;
 			}
 
 			int myVal;
@@ -1217,11 +1217,11 @@ namespace WmuxDALImpl
 					// Rounds the current minute down to a quarter hour, removes the seconds, then
 					// steps back 15 minutes per counter. For example, at 10:47:30 with counter 2,
 					// quarterHour is 45, quarter is 10:45:30, and the result is 10:15:00.
-					var quarterHour = minutesInQuarterHour*(DateTime.Now.Minute/15);
+					var quarterHour = minutesInQuarterHour*(DateTime.Now.Minute/minutesInQuarterHour);
 					time = DateTime.Now;
 					var quarter = DateTime.Now - TimeSpan.FromMinutes((double) (time.Minute - quarterHour));
 					time = DateTime.Now;
-					time = quarter - TimeSpan.FromSeconds(time.Second) - TimeSpan.FromMinutes(counter*15);
+					time = quarter - TimeSpan.FromSeconds(time.Second) - TimeSpan.FromMinutes(counter*minutesInQuarterHour);
 					return time.ToString();
 				default:
 					return String.Empty;

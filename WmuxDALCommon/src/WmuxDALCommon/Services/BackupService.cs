@@ -339,7 +339,7 @@ namespace WmuxDALCommon.Services
             {
                 // Only the device view keeps a retry count. The configuration view reports through
                 // ILinuxBackupRestore instead.
-                SwuDevice.NumOfRetries = 3;
+                SwuDevice.NumOfRetries = SNMP_RETIES_3;
             }
 
             BLMethods.SendReportSwOperationToDevice(_device, "Backup");

@@ -594,7 +594,7 @@ namespace WmuxDALCommon.SoftwareUpgrade
             // 31.55 * 100 is 3155, so the threshold is agent version 31.55 or later. Only devices
             // at or above it are sent the hardware-attributes query that reads the software
             // capability string.
-            if (majorAgentVer >= 31.55 * 100) {
+            if (majorAgentVer >= 31.55 * MAJOR_AGENT_VERSION_MULT) {
                 isSupported = true;
             }
 

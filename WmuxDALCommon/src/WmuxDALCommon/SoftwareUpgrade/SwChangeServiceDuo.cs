@@ -30,7 +30,7 @@ namespace WmuxDALCommon.SoftwareUpgrade
             Thread.Sleep(200);
             GlobalMethods.Log("SWU for Duo OnDownloadingFile ", false);
             
-            _device.NumOfRetries = 3;
+            _device.NumOfRetries = SNMP_RETIES_3;
             AddActionToScheduler(new WmuxCommonCS.SchedulerData(BLConsts.eMpScheduleActions.ulcSwuTransferring), STATE_SAMPLING_INTERVAL, SchedulerFired);
 
             object[] errorArgs = new object[] { "snmp" };

@@ -800,7 +800,7 @@ namespace WmuxDALCommon.SoftwareUpgrade
                 // The raw integer is cast to UlcSmStatuses without any range check.
                 _changeService.UlcDeviceSwuStatus = (UlcSmStatuses) buffer;
                 // Each good status read resets the retry budget to 3.
-                NumOfRetries = 3;
+                NumOfRetries = MAX_NUM_OF_RETRIES;
             }
         }
 

@@ -532,7 +532,7 @@ namespace WmuxDALCommon.SoftwareUpgrade
             IsAccessible = true;
             // This value is overwritten two lines below by the constructor argument.
             this.m_communityType = GlobalConsts.eCommunityType.DEFAULT_DYNAMIC; // invalid community type
-            this._numOfRetries = 3;
+            this._numOfRetries = MAX_NUM_OF_RETRIES;
             this.m_communityType = communityType;
             this.SessionId = sessionId;
             this.ServiceSetId = string.Empty;

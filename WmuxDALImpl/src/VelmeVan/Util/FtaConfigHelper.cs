@@ -566,7 +566,7 @@ namespace VelmeVan.Util
 
             // Same cap as NUM_OF_BEST_CHANNELS: at most 3 channels get the second, longer sampling
             // pass.
-            var numOfBestChannelsToCheck = ChoosenFrequencysList.Count > 3 ? 3 : ChoosenFrequencysList.Count;
+            var numOfBestChannelsToCheck = ChoosenFrequencysList.Count > NUM_OF_BEST_CHANNELS ? NUM_OF_BEST_CHANNELS : ChoosenFrequencysList.Count;
             double totalTime = 0;
             var waitTime = FtaRegistryReaderHelper.SiteSurveyOutOfSynchTimeViaRegistry();          
 
