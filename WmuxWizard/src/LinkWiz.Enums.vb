@@ -37,7 +37,7 @@ Partial Public Class LinkWiz
         eIncompatibleInstallCBW = 9
         'RAS-4242 (v6.4.4)
         eETSIWarning = 10
-        ' The names reSelectChannel handles the same results by (LinkWiz.7.vb).
+        ' The names reSelectChannel handles the same results by (LinkWiz.ChannelSelection.vb).
         DFSCHANNELS_INCOMPATIBLE_CBW = eIncompatibleInstallCBW
         VALID_DFSCHANNELS = eCBWDirty
         VALID_DFSCHANNELS_AUTOMODE = eValidNoChange
