@@ -55,7 +55,7 @@ Partial Public Class LinkWizd2000
         eCBWDirty
         eIncompatibleInstallCBW
         eETSIWarning
-        ' The names reSelectChannel handles the same results by (LinkWizd2000.4.vb).
+        ' The names reSelectChannel handles the same results by (LinkWizd2000.ChannelSelection.vb).
         InstallationcbwNotExistOnBothSides = eIncompatibleInstallCBW
         InvalidCbw = eCBWDirty
         ChannelChanged = eValidNoChange
