@@ -1,5 +1,4 @@
 Imports WmuxWizard
-Imports GarroRel
 Imports WmuxBusinessLogic
 Imports XPanderControl
 Imports BraveRo
