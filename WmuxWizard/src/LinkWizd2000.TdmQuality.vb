@@ -15,8 +15,8 @@ Partial Public Class LinkWizd2000
    'Ver 9.4.3
 
    'Last TDM quality values of the local and remote sites
-   Private r As String
-   Private t As String
+   Private m_localTDMQuality As String
+   Private m_remoteTDMQuality As String
 
    ''' <summary>
    ''' Picks the radio view type and the TDM quality view state from the link mode and the current
@@ -159,17 +159,17 @@ Partial Public Class LinkWizd2000
                Case eCommunityType.eLocalSiteCommunityType
                   If Not LocalMonitor Is Nothing Then
                      If LocalMonitor.IsTDMEvaluated Then
-                        ' r is passed ByRef, so CompareTDMValues keeps it in step with the last
+                        ' m_localTDMQuality is passed ByRef, so CompareTDMValues keeps it in step with the last
                         ' local quality. Column 1 of row 0 holds the local site and column 2 the
                         ' remote site.
-                        bValueHasChanged = CompareTDMValues(r, TDMViewAMA.Items.Item(0).SubItems(1).Text, LocalMonitor.TDMQualityDisplayEval)
+                        bValueHasChanged = CompareTDMValues(m_localTDMQuality, TDMViewAMA.Items.Item(0).SubItems(1).Text, LocalMonitor.TDMQualityDisplayEval)
                         TDMQualityText = LocalMonitor.TDMQualityDisplayEval
                      End If
                   End If
                Case eCommunityType.eRemoteSiteCommunityType
                   If Not RemoteMonitor Is Nothing Then
                      If LocalMonitor.IsTDMEvaluated Then
-                        bValueHasChanged = CompareTDMValues(t, TDMViewAMA.Items.Item(0).SubItems(2).Text, RemoteMonitor.TDMQualityDisplayEval)
+                        bValueHasChanged = CompareTDMValues(m_remoteTDMQuality, TDMViewAMA.Items.Item(0).SubItems(2).Text, RemoteMonitor.TDMQualityDisplayEval)
                         TDMQualityText = RemoteMonitor.TDMQualityDisplayEval
                      End If
                   End If
