@@ -42,13 +42,11 @@ Partial Public Class CPagePanelAntennaGain2000
     End Sub
     Friend Sub ResyncTimerTick(ByVal p_message As String)
         Try
-            'PAR 64.
             'Antenna type status.
             If Not Me.lblAntennaTypeStatus.Text.Equals(p_message) Then
                 Me.lblAntennaTypeStatus.Text = p_message
             End If
 
-            'PAR 64.
             'Antenna type status.
             If Me.pbAntennaTypeStatus.Value >= Me.pbAntennaTypeStatus.Maximum Then
                 Me.pbAntennaTypeStatus.Value = 0
@@ -81,7 +79,6 @@ Partial Public Class CPagePanelAntennaGain2000
         'Initializes common values.
         Try
 
-            'PAR 64.
             MyBase.InitPageData()
             Dim ifInitPPV As Boolean = False
 
@@ -171,7 +168,7 @@ Partial Public Class CPagePanelAntennaGain2000
 
     Private Function InitTxPowerAntennaList(ByVal p_community As GlobalConsts.eCommunityType) As Boolean
         Try
-            'PAR 64. Link capacity.
+            'Link capacity.
             'Initializes the antenna type list view.
             Dim odAntennaParams As CAntennaParamsObj = Nothing
             Dim columnIdx As Integer
@@ -316,7 +313,6 @@ Partial Public Class CPagePanelAntennaGain2000
                     Case GlobalConsts.eAntennaTxMode.Mimo
                         Me.rbtnMimo.Checked = True
                 End Select
-                'PAR 73: End.
 
                 Me.rbtnDiversity.UpdateInitialValue(Me.rbtnDiversity.Checked)
                 Me.rbtnMimo.UpdateInitialValue(Me.rbtnMimo.Checked)
@@ -366,7 +362,7 @@ Partial Public Class CPagePanelAntennaGain2000
         ' statuses, and when an error occurs.
         Dim antannaIcon As eAntannaIcon = eAntannaIcon.eDiversity
         Try
-            'PAR 73: Displays on front panel.
+            'Displays on front panel.
             'It's an icon for header on the front panel indicating one of the following statuses:
             'SINGLE TO SINGLE. SINGLE TO DUAL. DUAL TO SINGLE. DIVERSITY. TWO SM.
 
@@ -414,7 +410,7 @@ Partial Public Class CPagePanelAntennaGain2000
     End Function
     Friend Sub UpdateAntennaConfigStatusIcon(ByVal p_userChanged As Boolean)
         Try
-            'PAR 73: Displays on front panel.
+            'Displays on front panel.
             'It's an icon for header on the front panel indicating one of the following statuses:
             'SINGLE TO SINGLE. SINGLE TO DUAL. DUAL TO SINGLE. DIVERSITY. TWO SM.
 
@@ -456,7 +452,7 @@ Partial Public Class CPagePanelAntennaGain2000
     Private Function GetCurrentAntennaTxMode() As GlobalConsts.eAntennaTxMode
         Dim antennaTxMode As GlobalConsts.eAntennaTxMode = GlobalConsts.eAntennaTxMode.Unknown
         Try
-            'PAR 73: Read userconfig value to decide diversity or mimo.
+            'Read userconfig value to decide diversity or mimo.
             If Link.LocalSiteReflector.AntennaParamsObj.AntennaTxMode = Link.RemoteSiteReflector.AntennaParamsObj.AntennaTxMode AndAlso _
                 Link.LocalSiteReflector.AntennaParamsObj.AntennaTxMode <> GlobalConsts.eAntennaTxMode.Unknown Then
                 antennaTxMode = Link.LocalSiteReflector.AntennaParamsObj.AntennaTxMode
@@ -502,7 +498,6 @@ Partial Public Class CPagePanelAntennaGain2000
 
     Friend Event ChangeConfiguration(ByVal p_resync As Boolean)
     Private Sub btnConfig_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnConfigRemote.Click, btnConfigLocal.Click
-        'PAR 64.
         Try
             Dim changed As Boolean = False
             Dim antennaTypeDirty As Boolean = False
@@ -537,7 +532,7 @@ Partial Public Class CPagePanelAntennaGain2000
             m_frmAntenna = Nothing
             m_frmAntennaIsOpened = False
             If changed Then
-                'PAR 64. Link capacity.
+                'Link capacity.
                 'Resynchronizes values.
                 InitPageData()
                 If antennaTypeDirty OrElse txpowerDirty Then

@@ -50,7 +50,7 @@ Public Class CPagePanelBRS
 
             Dim gotData As Boolean = False
 
-            'HRIRU-3370: HR BRS GUI should not allowed to configure BRS feature
+            'HR BRS GUI should not allowed to configure BRS feature
             If Link.LocalProductId.BRSSupported Then
                 gotData = m_ctlBRSConfigWizard.InitBRSData(Link.LocalSiteReflector, Link.RemoteSiteReflector, eSites.eBothSites)
             ElseIf Link.LocalProductId.IsHighResolution Then

@@ -78,7 +78,6 @@ Public Class CPagePanelServicesACC
 
             isSuccess = InitCapacityDirection()
 
-            'RF-1043
             If Me.m_pSubWizardMgr.ReadOnlyMode Then Me.lstCapacity.Enabled = False
 
             m_initialized = True

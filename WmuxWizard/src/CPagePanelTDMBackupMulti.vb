@@ -32,7 +32,6 @@ Public Class CPagePanelTDMBackupMulti
         ' text. This runs after ApplyCultureToForm, so the padding applies to the final caption.
         Me.grpEnabled.Text = Me.grpEnabled.Text.PadLeft(9 + Me.grpEnabled.Text.Length)
 
-        'TDM-58283
         Me.lblNotification.AddTooltipEvent()
         Me.lblNotification.TooltipText = WmuxCommonCS.GlobalResource.CPagePanelTDMBackupMultiMsg_AvailableTooltip
         ' Marks the control live so Dispose runs its cleanup once.

@@ -161,7 +161,7 @@ Public Class CPagePanelTDMParameters
 
                '''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
                ' If it is IDU-4E, replace the values of 4 and 8, and 16 and 32
-               ' a fix for TxClock table (1.13.0, Bug TFS 8752, 8196)
+               ' a fix for TxClock table (1.13.0)
                '
                If (Link.LocalSiteReflector.MasterCommunityType = WmuxCommonCS.GlobalConsts.eCommunityType.IDU_4E) Then
                   Dim keyCPE As GlobalConsts.eTrunkIndices

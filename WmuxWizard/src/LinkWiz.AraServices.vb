@@ -27,7 +27,7 @@ Partial Public Class LinkWiz
 
 #Region "ARA - Primitives"
 
-    '05/09/10 Bug #40615 - Merging from release k8.3
+    '05/09/10 Merging from release k8.3
     'Function name: loadARAServicesList
     'Description:   Build ARA - services elements and load them to cbxARAServices.
     '               In addition disable cbxARARates for Access products and initiates 
@@ -75,7 +75,7 @@ Partial Public Class LinkWiz
                           AndAlso Link.RemoteProductId.HSSP2Supported Then
                             'remove info icon 
                             removeServicesInformationIcon()
-                            ' Bug ID 31670: added call to checkForBannedServices() method
+                            ' added call to checkForBannedServices() method
                             checkForBannedServices()
                         End If
                     Catch _ex As System.Exception
@@ -145,10 +145,10 @@ Partial Public Class LinkWiz
                 End If
 
                 If Me.TDMJBSupported Then
-                    lblJBWarning.Visible = False 'Bug: 43947
+                    lblJBWarning.Visible = False
                     ' Index 0 leaves the jitter buffer controls disabled. Any later index enables
                     ' them and shows the warning.
-                    If cbxARAServices.SelectedIndex > 0 Then 'Bug: 43947
+                    If cbxARAServices.SelectedIndex > 0 Then
                         'first select the default service index (1) and then disable the places that has to be disabled
                         Me.enableConfiguration(True, tpTDMJitterBuffer.Controls)
                         lblJBWarning.Visible = True
@@ -164,7 +164,7 @@ Partial Public Class LinkWiz
         End Try
     End Function
 
-    '05/09/10 Bug #40615 - Merging from release k8.3
+    '05/09/10 Merging from release k8.3
     'Function name: loadLinkDistance
     '
     'Input:	   	   void
@@ -200,7 +200,7 @@ Partial Public Class LinkWiz
         End Try
     End Sub
 
-    '05/09/10 Bug #40615 - Merging from release k8.3
+    '05/09/10 Merging from release k8.3
     'Function name: loadARAServicesPage
     'Description:   Builds the services value elements and load it into the services combo
     '               Load the inventory list into cbxARARates combo
@@ -223,7 +223,7 @@ Partial Public Class LinkWiz
         End Try
     End Sub
 
-    '05/09/10 Bug #40615 - Merging from release k8.3
+    '05/09/10 Merging from release k8.3
     'Function name: getARAServicesSelectedValue
     'Description:   returns the selected ID(numeric) of the services combo
     '               Handles Do:  ddServServicesList_SelectedIndexChanged
@@ -237,7 +237,7 @@ Partial Public Class LinkWiz
         Dim vSelectedService As Integer
         Try
             vSelectedService = 0
-            'Replacement condition 02/16/12 Bug #52002 - Merging from release k9.3
+            'Replacement condition 02/16/12 - Merging from release k9.3
             If cbxARAServices.SelectedItem IsNot Nothing Then
                 ' The wrapper's ServicesValue is preferred; SelectedValue is used only when the
                 ' item is not a wrapper.
@@ -261,9 +261,9 @@ Partial Public Class LinkWiz
     'Input:			Nothing
     'Output:		boolean
 
-    'Fix to Bug#11390 25/11/2008
+    'Fix of 25/11/2008
     'When there is a reduction we must evaluate service. In all other cases there is no change
-    'Modified to Bug# 16318 25/3/09
+    'Modified 25/3/09
     'Added check for JB success percentage
     Private Function checkTDMEvaluationNeed() As Boolean
         Dim activeService As CARAServiceWrapper
@@ -329,7 +329,7 @@ Partial Public Class LinkWiz
                 rateIndex = 0
                 strValue2Set = rateIndex.ToString()
             Else
-                ' Get rate index by the rate value (Bug 18633: Apply rates by index and not by value):
+                ' Get rate index by the rate value (Apply rates by index and not by value):
                 rateIndex = Link.MasterSiteReflector.GetRateIndexByValue(Convert.ToDouble(strInitialValue))
                 ' Fix to 37302 9/12/09
                 strValue2Set = rateIndex.ToString()
@@ -341,7 +341,7 @@ Partial Public Class LinkWiz
             bMasterSite = True
             resultSetDesiredRateIntoTarget = setDesiredRateIntoTarget(0, strValue2Set, bMasterSite)
             If resultSetDesiredRateIntoTarget Then
-                '05/09/10 Bug #40615 - Merging from release k8.3
+                '05/09/10 Merging from release k8.3
                 Me.cbxARARates.updateInitialValue(strInitialValue)
             End If
 
@@ -352,7 +352,7 @@ Partial Public Class LinkWiz
             Else
                 strProgressIndecatorText = RATE_EVALUATION_PREFIX_STR & strRateDesciptor & ")"
             End If
-            '05/09/10 Bug #40615 - Merging from release k8.3
+            '05/09/10 Merging from release k8.3
             m_mainProgressBar = New ProgressFrm(strProgressIndecatorText, 10)
             ' ShowDialog blocks here until the progress form closes, so nothing below runs while
             ' it is shown.
@@ -373,7 +373,7 @@ Partial Public Class LinkWiz
         Return methodResult
     End Function
 
-    '05/09/10 Bug #40615 - Merging from release k8.3 - C&L
+    '05/09/10 Merging from release k8.3 - C&L
     '18985
     '18985-k6.1 - Updated function remarks
     'Function name: getCurrentRateValue
@@ -398,7 +398,7 @@ Partial Public Class LinkWiz
                 If (Link.MasterSiteReflector.CurrentRate.RateValue > 0) Then
 
                     currentRateXMLValue = Link.MasterSiteReflector.CurrentRate.RateValue.ToString()
-                    'fix bug 18985: use advarate value for non-adaptive (only case of alternate rate > current rate)
+                    'use advarate value for non-adaptive (only case of alternate rate > current rate)
                 ElseIf (Link.MasterSiteReflector.CurrentRate.RateValue = -1) Then
                     alternativeRateXMLValue = Link.MasterSiteReflector.CurrentRate.AlternativeRateValue
                 End If
@@ -469,7 +469,7 @@ Partial Public Class LinkWiz
 
 #End Region
 
-    ' 05/09/10 Bug #40615 - Merging from release k8.3
+    ' 05/09/10 Merging from release k8.3
     'Function name: InterruptServices
     '
     'Input:			Nothing
@@ -529,12 +529,12 @@ Partial Public Class LinkWiz
 
             Me.btnARATDMEvaluate.Enabled = False
             Me.lblARATDMEvaluation.Enabled = True
-            Me.lblARATDMEvaluation.Visible = True ' Bug 15448: Handling TDM evaluation text display
+            Me.lblARATDMEvaluation.Visible = True ' Handling TDM evaluation text display
 
-            ' Added value in TDMJB success: Bug #16318, 10/03/09
+            ' Added value in TDMJB success, 10/03/09
             If Me.TDMJBSupported Then isJitterBufferOk = setTDMJitterBufferEval()
 
-            ' Added TDMJB success check to bug # 16318, 10/03/09
+            ' Added TDMJB success check, 10/03/09
             If Not isJitterBufferOk Then
 
                 MessageBox.Show(GlobalResource.LinkWzdMsg_FailedEvaluate, Me.m_msgTitle, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
@@ -545,7 +545,7 @@ Partial Public Class LinkWiz
 
             End If
 
-            'Fix to bug # 11316: Handling TDM evaluation text display. 04/06/09
+            'Handling TDM evaluation text display. 04/06/09
             Me.lblARATDMEvaluation.Text = ARA_TDM_EVALUATING_START_TXT
 
             Me.icoTDMEvaluation.Visible = True
@@ -598,7 +598,7 @@ Partial Public Class LinkWiz
 
             If Not Me.lblARATDMEvaluation Is Nothing Then
                 Me.lblARATDMEvaluation.Enabled = False
-                Me.lblARATDMEvaluation.Visible = False 'Fix to Bug 15448: Handling TDM evaluation text display
+                Me.lblARATDMEvaluation.Visible = False 'Handling TDM evaluation text display
                 Me.lblARATDMEvaluation.Text = ""
             End If
 
@@ -708,7 +708,7 @@ Partial Public Class LinkWiz
 
     Private Sub SetUdDFSpecificVarName()
 
-        ' set the UdDFSpecific according to Operation: Bug 18296, 4/2/09
+        ' set the UdDFSpecific according to Operation, 4/2/09
         If m_Operation = GlobalConsts.eOperation.Install Then
             udDFSSpecific.set_VarName(ATTR_INSTALL_CHANNEL)
         Else

@@ -364,7 +364,7 @@ Partial Public Class LinkWiz
                         Me.lblOperatingChannel.Text = OPERATING_TEXT
                         m_progressBarUnit = 10
                     Else
-                        Me.lblOperatingChannel.Text = INSTALLATION_TEXT '5.7-TDOD-3747
+                        Me.lblOperatingChannel.Text = INSTALLATION_TEXT
                         Me.btnReselectChannel.Visible = False
                         m_progressBarUnit = 1
                     End If

@@ -35,7 +35,7 @@ Partial Public Class LinkWiz
         eGeneralError = 7
         eCBWDirty = 8
         eIncompatibleInstallCBW = 9
-        'RAS-4242 (v6.4.4)
+        '(v6.4.4)
         eETSIWarning = 10
         ' The names reSelectChannel handles the same results by (LinkWiz.ChannelSelection.vb).
         DFSCHANNELS_INCOMPATIBLE_CBW = eIncompatibleInstallCBW

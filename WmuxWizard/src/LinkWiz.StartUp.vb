@@ -116,7 +116,6 @@ Partial Public Class LinkWiz
 
     End Sub
 
-    ' PCV-182
     Private Sub CheckInstallFreqOnBothSites()
         Try
             ' When the two sites report different air frequencies, the combo falls back to the
@@ -253,7 +252,7 @@ Partial Public Class LinkWiz
                     End If
                 End If
 
-                ' ODU300-383 (Validate value against the new Minfreq & Maxfreq (ODU300-383 -> frmOLMValues))
+                ' Validate value against the new Minfreq & Maxfreq (frmOLMValues)
                 udDFSSpecific.Maximum = New Decimal(High, 0, 0, False, 3)
                 udDFSSpecific.Minimum = New Decimal(Low, 0, 0, False, 3)
 
@@ -381,7 +380,7 @@ Partial Public Class LinkWiz
     End Sub
 
     ''' <summary>
-    ''' PriSec before 5.70 - SEC-785 - PCV-107
+    ''' PriSec before 5.70
     ''' </summary>
     ''' <param name="sender"></param>
     ''' <param name="e"></param>
@@ -400,7 +399,7 @@ Partial Public Class LinkWiz
     End Sub
 
     ''' <summary>
-    ''' PriSec before 5.70 - SEC-785 - PCV-107
+    ''' PriSec before 5.70
     ''' </summary>
     ''' <param name="sender"></param>
     ''' <param name="e"></param>
@@ -425,14 +424,12 @@ Partial Public Class LinkWiz
 
 #End Region   ' Methods
 
-    'PCV-35
     Friend ReadOnly Property MasterODUReflectionObj() As CODUReflectionObj
         Get
             Return Link.MasterSiteReflector
         End Get
     End Property
 
-    'PCV-35
     Friend ReadOnly Property MasterODUMonitorReflectionObj() As CMonitorReflectionObj
         Get
             Return m_pMasterEthTDM

@@ -149,7 +149,6 @@ Partial Public Class LinkWiz
     'We must prevent our NodeOptional grids to be updated in order to avoid modifying the SOM, 
     'and mainly while we change service params mapping
     'originated from ObjectSelector onto ServiceMgr onto ObjectSelector onto Host Project onto GridHostReferenceData onto Wizard
-    'DETAILS IN PDTS_SINGLE 17013
     '</summary>
     Public Loaded As Boolean = False
 
@@ -249,9 +248,7 @@ Partial Public Class LinkWiz
 
     Private m_ignoreTTCEvent As Boolean = False
 
-    'begin DECMCI-106
     Private m_TTCItemManuallyChecked As Boolean = False
-    'end DECMCI-106
 
 
 #Region "k1054 Services Default Indexes"
@@ -342,10 +339,8 @@ Partial Public Class LinkWiz
 
 
 
-    'begin api 161 Changes
 
     Private m_TTCTooltipMessage As String = ""
-    'end api 161 Changes
 
 #End Region
 

@@ -16,7 +16,6 @@ Partial Public Class LinkWiz
     ''' <summary>
     ''' Load TDM Jitter Buffer values
     ''' </summary>
-    ''' <remarks>UAII 7229</remarks>
     ''' 
     Private Sub loadTDMJitterBufferValues()
         Try

@@ -285,7 +285,6 @@ Namespace Global.WmuxWizard
 
 #End Region
 
-        ' HS58582 2.1 start
         Private Sub loadODUReflectionData()
             ' The bandwidth label and combo are shown only when the product ID is present and
             ' supports CBW. The auto-selection checkbox moves to the matching top position.
@@ -328,9 +327,7 @@ Namespace Global.WmuxWizard
                 ' Stays False for the whole load, so cmbCBWValues_SelectedIndexChanged ignores the
                 ' selection made below. Setting it True is left to the caller.
                 m_isCBWLoaded = False
-                ' HS70407 start
                 l_masterCBWValue = 0
-                ' HS70407 end
 
                 If (Not Link.MasterSiteReflector Is Nothing AndAlso _
                    Not Link.LocalSiteReflector Is Nothing AndAlso _
@@ -340,9 +337,7 @@ Namespace Global.WmuxWizard
                     l_CBWItems = Link.MasterSiteReflector.intersectCBWArrays(Link.LocalSiteReflector.AvailableChannelBandwidths, _
                                                                              Link.RemoteSiteReflector.AvailableChannelBandwidths)
 
-                    ' HS70407 start
                     l_masterCBWValue = Link.MasterSiteReflector.CurrentChannelBandwidthValue
-                    ' HS70407 end
 
                     ' 2.6 start
                     l_masterCBWValue = l_masterCBWValue / 1000
@@ -403,7 +398,6 @@ Namespace Global.WmuxWizard
                 Return False
             End Try
         End Function
-        ' HS58582 2.1 end
 
         Private Sub cmbCBWValues_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs)
             Try
@@ -418,12 +412,10 @@ Namespace Global.WmuxWizard
 
                 p_currentStatus = getCurrentStatus()
                 prepareCurrentView(p_currentStatus)
-                ' HS53210 2.6 start
                 If (m_readOnlyMode OrElse Link.LocalProductId.IsFCCRestrictedUser) Then
 
                     lstAvailableChannels.Enabled = True
                     lstAvailableChannels.IsReadOnly = True
-                    ' HS53210 2.6 end
                 End If
 
                 ' In install-frequency mode on non-FCC-DFS products, a changed bandwidth disables
@@ -534,7 +526,7 @@ Namespace Global.WmuxWizard
                     If (l_promptCBWModification) Then
 
 
-                        If (Not chkAutoChannelSelection.Checked) Then ' BUG002630 HS52484
+                        If (Not chkAutoChannelSelection.Checked) Then
 
                             If Not GlobalMethods.IsNumeric(cbxDFSChannels.Text) Then
                                 ' Three decimals, for example 12.5 becomes "12.500".
@@ -543,11 +535,9 @@ Namespace Global.WmuxWizard
                                 l_cbwValue = String.Format("{0:0.000}", Convert.ToDouble(cbxDFSChannels.Text))
                             End If
 
-                            ' HS53203 start
                             checkSpecificChannel(l_cbwValue)
 
                         End If
-                        ' HS53203 end
 
 
                         l_cbwToSet = Convert.ToInt32(cmbCBWValues.Text) * 1000
@@ -575,7 +565,6 @@ Namespace Global.WmuxWizard
                                 End If
                             End If
 
-                            ' HS70201 start
                             If (IsFccDfsProduct AndAlso m_Operation <> GlobalConsts.eOperation.eFrequencyPlanning) Then
 
                                 ' If the install frequency does not fit the chosen bandwidth, the
@@ -586,7 +575,6 @@ Namespace Global.WmuxWizard
                                 End If
 
                             End If
-                            ' HS70201 end
 
                             Link.RemoteSiteReflector.SetInstallAndCBWValue(l_cbwToSet, l_dfsToSet)
                             ' Both ends receive the same bandwidth and frequency, the remote end
@@ -660,7 +648,6 @@ Namespace Global.WmuxWizard
 
 
                         m_reSynchOccurred = True
-                        ' HS53203 start
 
                         If IsFccDfsProduct Then
                             'not to show summary page again, and only single trunk product
@@ -672,7 +659,7 @@ Namespace Global.WmuxWizard
                                     ' and parameters are sent before channel reselection starts.
                                     ' Otherwise the channel list is sent only when it changed.
                                     setDFSChannels()
-                                    PerformInstallFreqAdjustment() ' BUG002065
+                                    PerformInstallFreqAdjustment()
                                     SetParams()
 
                                 ElseIf isChannelListChanged() Then
@@ -696,8 +683,8 @@ Namespace Global.WmuxWizard
                                 ' Blocks the UI thread for one second between sending the channel
                                 ' list and the install-frequency adjustment.
                                 Sleep(1000)
-                                PerformInstallFreqAdjustment() ' BUG002065
-                                SetParams() 'BUG002781
+                                PerformInstallFreqAdjustment()
+                                SetParams()
                                 startReselectChannel()
                                 runReselectTimer()
 
@@ -716,7 +703,6 @@ Namespace Global.WmuxWizard
 
                         End If
 
-                        ' HS53203 end
 
                         l_ret = True
                     Else

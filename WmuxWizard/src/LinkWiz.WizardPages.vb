@@ -265,7 +265,7 @@ Partial Public Class LinkWiz
 
             Else
                 'Installation Flow
-                'Added for CONF-014 M&C T1# option in TDM tab chosen in wizard not working
+                'Added for M&C T1# option in TDM tab chosen in wizard not working
                 'Only T1# commands will be activated on CORE-ODU while MC only connected (No installation).
 
                 If (Me.InstallationAvailable() = True) Then
@@ -483,7 +483,6 @@ Partial Public Class LinkWiz
             Me.txtRemoteLocation.Height = lblSSID.Height
             Me.txtLinkPassword.Height = lblSSID.Height
             Me.btnChangeLinkPassword.Width = Me.WizardControl.NextButton.Width
-            'CQ000186804
             InitSystemData()
             setMasterReflectionObjRef()
             Me.cbxDFSChannels.set_VarCommunity(Community)
@@ -534,7 +533,7 @@ Partial Public Class LinkWiz
             ' In read-only mode, or when nothing was edited, no writes are made and the result is
             ' success.
             If IsSystemDataDirty AndAlso Not m_readOnlyMode Then
-                'update link ID CONF_063 : version info link ID will be the same as the SSID mib
+                'update link ID: version info link ID will be the same as the SSID mib
                 If Me.txtSSID.IsDirty Then
                     ' Both sites get the same link ID: the fixed prefix followed by the SSID text.
                     Link.LocalSiteReflector.LinkId = "SELUCREH" & Me.txtSSID.Text
@@ -614,7 +613,7 @@ Partial Public Class LinkWiz
             Dim l_ErrorCtrl As Control = Nothing
             Dim l_currErrMsg As String = String.Empty
 
-            'Link ID CONF_063 : version info link ID will be the same as the SSID mib
+            'Link ID: version info link ID will be the same as the SSID mib
             m_ssidIconInfo.Visible = False
 
             ' Text that reduces to the fixed prefix once underscores are removed is rejected as no
@@ -755,7 +754,6 @@ Partial Public Class LinkWiz
                     Me.nudInstallFreq.Left = 187
 
                 End If
-                'CQWMXP00040421 fix
                 m_userSelectedChannel = 0
                 loadCBWValues()
                 InitFrequencyValues()

@@ -46,7 +46,6 @@ Partial Public Class LinkWizd2000
 
             udDFSSpecific.Visible = isNotIntChannel
 
-            ' done to resolve PROB00043308
             If (isNotIntChannel) Then
                 ' The up-down now carries the value, so only it may be marked dirty.
                 cbxDFSChannels.IsDirty = False
@@ -182,7 +181,6 @@ Partial Public Class LinkWizd2000
     Private Sub udDFSSpecific_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs)
         'checking this variable to avoid reseting of init values of udDFSSpecific
         'when setting the same value again to the udDFSSpecific;
-        'PROB00038048
 
         Try
             ' The flag is also written by manualValidate, not only during loading.
@@ -219,7 +217,7 @@ Partial Public Class LinkWizd2000
             ' For FCC-restricted users, every control in grpAutoMode is disabled each time the
             ' checkbox toggles.
             If WmuxBusinessLogic.Link.LocalProductId.IsFCCRestrictedUser = True Then
-                ' Disable the grpAutoMode NET-3952
+                ' Disable the grpAutoMode
                 Dim ctrlObj As Control
                 For Each ctrlObj In grpAutoMode.Controls
                     ctrlObj.Enabled = False

@@ -92,7 +92,7 @@ Partial Public Class LinkWizd2000
 
                         End If
 
-                        'TTP60721 - PLL P2MP and SS Bit Rate Synth Error doesn't seem P-t-MP Comp'
+                        'PLL P2MP and SS Bit Rate Synth Error doesn't seem P-t-MP Comp'
                         If oWmuxControl.get_VarValue().IndexOf(";") <> -1 Then
 
                             InvalidControl = CType(oWmuxControl, Control)

@@ -332,7 +332,7 @@ Partial Public Class LinkWizd2000
    ''' <remarks>Created on Aug 2010
    ''' </remarks>
    '''<RevHist> 
-   '''Updated 3/30/2011 Attempting fix of HSS not supported on one of the sides NGL_SW-3196
+   '''Updated 3/30/2011 Attempting fix of HSS not supported on one of the sides
    '''</RevHist>
    Friend ReadOnly Property HSSSupported() As Boolean
       Get

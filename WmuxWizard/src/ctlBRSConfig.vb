@@ -465,7 +465,6 @@ Public Class ctlBRSConfig
         Try
             l_isRestricted = False
 
-            'bug 62735
             If Not IsCbwAvilableInCurrentRange(p_CBWValue, WmuxBusinessLogic.Link.MasterSiteReflector.HSSState.ExternalPulseType, p_checkSite) Then
                 l_isRestricted = True
                 AddCbwRestrictionIcon()
@@ -573,7 +572,6 @@ Public Class ctlBRSConfig
             'BandWidth
             Dim cbwCurValue As Integer = 0
 
-            ' Bug 12844
             Dim freqCurValue As Integer = 0
 
             'BRS Notation
@@ -703,7 +701,6 @@ Public Class ctlBRSConfig
                 If m_cbxFrequency.SelectedValue Is Nothing Then
                     'frequency currently not supported
                     'disply additional field which contains current frequency
-                    ' Bug 12844
                     brsFrequencyList = CType(m_cbxFrequency.DataSource, CBRSFreqItem())
                     ' ReDim takes an upper bound, so passing Length grows the array by one. For
                     ' example, 12 items become 13, and the new slot is index 12.
@@ -1092,7 +1089,6 @@ Public Class ctlBRSConfig
                 ' Bandwidths are filtered by range only for this link type when both sites are
                 ' shown. Every other case uses the ODU list unchanged.
                 If Link.LinkType = GlobalConsts.eProjectType.TORLALIO AndAlso Me.m_displayedSites = GlobalConsts.eSites.DISPLAY_SITES_BOTH Then
-                    'bug 63041
                     '1. extract all cbw values to the one supported by both sides or the one supported by one side
                     '2. filter the cbs specific value
                     Dim l_restrcitedSites As GlobalConsts.eSites = CbwRestrictionSites()

@@ -36,13 +36,12 @@ Public Class frmLinkPassword : Inherits Form
     '''It changes the sas appearance			
     Private m_externalMode As Boolean = False
 
-    '''For WMUXI-169(MIB2 Implementation)
+    '''For MIB2 Implementation
     '''Changing the attribute according the mode of  using.
     '''Wizrad mode - password.
     '''Regular mode - site password
     Private m_isWizardMode As Boolean = False
 
-    'WMUX-93
     'Alternative login password
     Private m_alternativeLinkPassword As String = ""
 
@@ -52,7 +51,7 @@ Public Class frmLinkPassword : Inherits Form
     Private Const MAX_SITE_NAME_LENGTH As Integer = 15
     Private Const LEGAL_ALTERNATIVE_LP_LENGTH As Integer = 32
 
-    'For WMUXI-169(MIB2 Implementation)
+    'For MIB2 Implementation
     Private Const SITE_PASSWORD_ATTR As String = "winlink1000OduAdmSiteLinkPassword|0"
     Private Const LINK_PASSWORD_ATTR As String = "winlink1000OduAdmLinkPassword|0"
 
@@ -115,7 +114,7 @@ Public Class frmLinkPassword : Inherits Form
             m_generalCommunityType = p_communityType
             m_encryptedMACAddress = p_EncMACAddress
 
-            'WMUXI-169(MIB2 Implementation)
+            'MIB2 Implementation
             'Changing the attribute according the mode of  using.
             'Wizard mode - password.
             'Regular mode - site password
@@ -208,7 +207,7 @@ Public Class frmLinkPassword : Inherits Form
                 ' "winlink1000OduAdmLinkPassword|0|<current>.<new>".
                 l_strParameterToSet = m_encryptedCurrentLinkPassword & PERIOD_DELIMETER & l_strEncNewPswd
 
-                'WMUXI-169(MIB2 Implementation)
+                'MIB2 Implementation
                 l_strParameterToSet = m_passwordAttribute & LINE_DELIMITER & l_strParameterToSet
 
                 'Write new login and password to the Site
