@@ -1,4 +1,4 @@
-// Missing piece of the project, written from its caller (CODULinkManager2000.4/.8.cs): MIB attribute names shared by the ODU link managers, for CODULinkManager2000.
+// Missing piece of the project, written from its caller (CODULinkManager2000.InternalData/.QosVlanAndHss.cs): MIB attribute names shared by the ODU link managers, for CODULinkManager2000.
 // Values are the names of WmuxSnmpMng/Files/Mib.txt, the same as the managers' own constants.
 namespace WmuxBusinessLogic
 {

@@ -1,4 +1,4 @@
-// Missing pieces of the project, written from their caller (CODULinkManager2000.3.cs, the monitor
+// Missing pieces of the project, written from their caller (CODULinkManager2000.MonitorAttributes.cs, the monitor
 // table): the groups of monitor attributes that the unit has only with a feature, as release-mask
 // values. Each value is the feature bit of CSupportedFeatures2000 (agent release masks), so an
 // attribute is polled only from units whose release has the feature.

@@ -1,4 +1,4 @@
-// Missing piece of the project, written from its caller (CODULinkManager2000.4/.8.cs): the attribute names that CODULinkManager2000 reads from its value tables by the model name.
+// Missing piece of the project, written from its caller (CODULinkManager2000.InternalData/.QosVlanAndHss.cs): the attribute names that CODULinkManager2000 reads from its value tables by the model name.
 // Values are the names of WmuxSnmpMng/Files/Mib.txt, the same as the managers' own constants.
 namespace WmuxBusinessLogic
 {
