@@ -34,25 +34,25 @@ namespace WmuxCommonCS
             {
                 case "SelectedValue":
                     {
-                        return (Double)(number / 10.0);
+                        return number / 10.0;
                     }
                 // Formats the value as a percentage and keeps a trailing space.
                 case "Presentation":
                     {
                         // Formatting uses the current thread culture, not the culture argument.
-                        return String.Format("{0:0.0}% ", (Double)(number / 10.0));
+                        return String.Format("{0:0.0}% ", number / 10.0);
                     }
                 case "PresentationInMobility":
                     {
-                        return String.Format("{0:0.0}", (Double)(number / 10.0));
+                        return String.Format("{0:0.0}", number / 10.0);
                     }
                 case "NoUnits":
                     {
-                        return String.Format("{0:0.0} / {1:0.0}", (Double)(number / 10.0), (Double)((1000.0 - number) / 10.0));
+                        return String.Format("{0:0.0} / {1:0.0}", number / 10.0, (1000.0 - number) / 10.0);
                     }
                 case "ByWords":
                     {
-                        return String.Format("Downlink Ratio {0:0.0}% " + System.Environment.NewLine + "Uplink Ratio {1:0.0}%", (Double)(number / 10.0), (Double)((1000.0 - number) / 10.0));
+                        return String.Format("Downlink Ratio {0:0.0}% " + System.Environment.NewLine + "Uplink Ratio {1:0.0}%", number / 10.0, (1000.0 - number) / 10.0);
                     }
                 case "AllocatedValue":
                     {

@@ -202,7 +202,7 @@ namespace WmuxCommonCS
             switch (paramStr)
             {
                 case "state":
-                    if ((int)value == (int)0)
+                    if ((int)value == 0)
                     {
                         return GlobalResource.genTxtNotSupported;
                     }
@@ -220,7 +220,7 @@ namespace WmuxCommonCS
 
                     break;
                 case "sync":
-                    if ((int)value == (int)0)
+                    if ((int)value == 0)
                     {
                         return GlobalConsts.WmuxNA;
                     }
@@ -238,7 +238,7 @@ namespace WmuxCommonCS
                     break;
 
                 case "pulseStatus":
-                    if ((int)value == (int)0)
+                    if ((int)value == 0)
                     {
                         return string.Empty;
                     }
@@ -266,7 +266,7 @@ namespace WmuxCommonCS
                     break;
 
                 case "pulseType":
-                    if ((int)value == (int)0)
+                    if ((int)value == 0)
                     {
                         return GlobalConsts.WmuxNA;
                     }
@@ -286,7 +286,7 @@ namespace WmuxCommonCS
                     break;
 
                 case "state_ct_visibility":
-                    if ((int)value == (int)0)
+                    if ((int)value == 0)
                     {
                         return Visibility.Collapsed;
                     }
@@ -303,7 +303,7 @@ namespace WmuxCommonCS
                     }
 
                 case "state_hsm_visibility":
-                    if ((int)value == (int)0)
+                    if ((int)value == 0)
                     {
                         return Visibility.Collapsed;
                     }

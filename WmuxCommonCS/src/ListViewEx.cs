@@ -73,7 +73,7 @@ namespace WmuxCommonCS
             {
                 switch (m.Msg)
                 {
-                    case (int)NativeMethods.WM_REFLECT + NativeMethods.WM_DRAWITEM:	// WM_DRAWITEM is sent to the parent but is reflected back to the control
+                    case NativeMethods.WM_REFLECT + NativeMethods.WM_DRAWITEM:	// WM_DRAWITEM is sent to the parent but is reflected back to the control
                         // Exceptions thrown by a drawing handler are traced and swallowed, so they
                         // never escape the window procedure.
                         try
@@ -85,7 +85,7 @@ namespace WmuxCommonCS
                             Trace.WriteLine(ex.ToString(), "ListViewEx.cs");
                         }
                         return;
-                    case (int)NativeMethods.WM_REFLECT + NativeMethods.WM_NOTIFY:
+                    case NativeMethods.WM_REFLECT + NativeMethods.WM_NOTIFY:
                         NativeMethods.NMHDR hdr = (NativeMethods.NMHDR)m.GetLParam(typeof(NativeMethods.NMHDR));
                         // Returning without calling the base keeps the framework's custom-draw
                         // handling out while items are owner drawn.

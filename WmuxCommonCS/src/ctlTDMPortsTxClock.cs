@@ -392,7 +392,7 @@ namespace WmuxCommonCS
                 cmpTDMPortTxClock port;
                 foreach (cmpTDMPortTxClock p in m_portsArray)
                 {
-                    port = (cmpTDMPortTxClock)p;
+                    port = p;
                     // Disabled ports are ignored even if they hold changes.
                     if (port.Enabled && port.IsDirty)
                     {

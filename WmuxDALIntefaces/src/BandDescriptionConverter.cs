@@ -21,11 +21,11 @@ namespace WmuxDALIntefaces
 
                 if (value[1] is IBand)
                 {
-                    channelManager = (((IBand)value[1]) as IBand).ChannelManager;
+                    channelManager = ((IBand)value[1]).ChannelManager;
                 }
                 else if (value[1] is ILocalDevice)
                 {
-                    channelManager = (((ILocalDevice)value[1]) as ILocalDevice).ChannelManager;
+                    channelManager = ((ILocalDevice)value[1]).ChannelManager;
                 }
                 else
                 {
