@@ -814,7 +814,7 @@ namespace WmuxBusinessLogic
                         {
                             // Table index i (1 to 4) is turned into a bandwidth value through
                             // m_CBWIndexValueMappingTable, so the two must cover the same indices.
-                            m_attdMasterObj.SetMinMaxTxRatioForCbw((int)m_CBWIndexValueMappingTable[i], Min, Max);
+                            m_attdMasterObj.SetMinMaxTxRatioForCbw(m_CBWIndexValueMappingTable[i], Min, Max);
                         }
                     }
                 }

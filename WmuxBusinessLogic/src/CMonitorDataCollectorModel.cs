@@ -592,7 +592,7 @@ namespace WmuxBusinessLogic
                 // Bit i of ActiveTrunks marks trunk i as active; the loop covers every possible
                 // service so the column count stays fixed.
                 BitArray ba = GlobalMethods.convertIntToBitArray(Link.MasterSiteReflector.ActiveTrunks);
-                for (int i = 0; i < (int)Link.LinkManager.MaximalService; i++)
+                for (int i = 0; i < Link.LinkManager.MaximalService; i++)
                 {
                     if (ba[i])
                     {

@@ -99,7 +99,7 @@ namespace WmuxBusinessLogic
                                     // The key is the name of enum value j+2 followed by the
                                     // bandwidth number. This keeps the key set identical to the
                                     // older format, which uses enum values 2..5.
-                                    temp_Rate = ((GlobalConsts.eHSSExtPulseTypes)(int)(j + 2)).ToString() + secToSkip;
+                                    temp_Rate = ((GlobalConsts.eHSSExtPulseTypes)(j + 2)).ToString() + secToSkip;
 
                                     // SortedList.Add throws on a duplicate key. That would abort
                                     // the whole update.

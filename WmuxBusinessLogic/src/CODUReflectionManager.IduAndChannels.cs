@@ -353,7 +353,7 @@ namespace WmuxBusinessLogic
 
                             else
                             {
-                                m_localLoopbackTable.Add((WmuxCommonCS.GlobalConsts.eTrunkIndices)i, (WmuxCommonCS.GlobalConsts.eLoopback)WmuxCommonCS.GlobalConsts.eLoopback.NONE);
+                                m_localLoopbackTable.Add((WmuxCommonCS.GlobalConsts.eTrunkIndices)i, WmuxCommonCS.GlobalConsts.eLoopback.NONE);
                             }
                         }
                     }
@@ -374,7 +374,7 @@ namespace WmuxBusinessLogic
 
                             else
                             {
-                                m_remoteLoopbackTable.Add((WmuxCommonCS.GlobalConsts.eTrunkIndices)i, (WmuxCommonCS.GlobalConsts.eLoopback)WmuxCommonCS.GlobalConsts.eLoopback.NONE);
+                                m_remoteLoopbackTable.Add((WmuxCommonCS.GlobalConsts.eTrunkIndices)i, WmuxCommonCS.GlobalConsts.eLoopback.NONE);
                             }
                         }
                     }

@@ -337,7 +337,7 @@ namespace WmuxBusinessLogic
                                 // CRingDataObj. Reading LinkMode then throws, but only when
                                 // Supported is true, since && short-circuits.
                                 return (Link.LocalSiteReflector.RingObj.Supported &&
-                                    ((Link.LocalSiteReflector.RingObj as CRingDataObj).LinkMode == CRingDataObj.eRingLinkMode.RPL));
+                                    (Link.LocalSiteReflector.RingObj.LinkMode == CRingDataObj.eRingLinkMode.RPL));
                             }
                             break;
                         }
@@ -346,7 +346,7 @@ namespace WmuxBusinessLogic
                             if ((Link.RemoteSiteReflector != null) && (Link.RemoteSiteReflector.RingObj != null))
                             {
                                 return (Link.RemoteSiteReflector.RingObj.Supported &&
-                                    ((Link.RemoteSiteReflector.RingObj as CRingDataObj).LinkMode == CRingDataObj.eRingLinkMode.RPL));
+                                    (Link.RemoteSiteReflector.RingObj.LinkMode == CRingDataObj.eRingLinkMode.RPL));
                             }
                             break;
                         }

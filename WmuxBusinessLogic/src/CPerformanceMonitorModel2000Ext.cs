@@ -35,7 +35,7 @@ namespace WmuxBusinessLogic
                 if (EthernetActiveSecondsSupported)
                 {
                     ColumnHeader l_col = new ColumnHeader();
-                    l_col.Text = (string)ACTIVE_SECONDS;
+                    l_col.Text = ACTIVE_SECONDS;
                     l_col.TextAlign = HorizontalAlignment.Left;
                     m_LvwPM.Columns.Add(l_col);
                 }

@@ -72,10 +72,10 @@ namespace WmuxBusinessLogic
                     // previous value; nothing is reset here.
                     return;
                 }
-                // The mask is widened to long, and each enum bit is converted with Convert.ToInt32
+                // The mask is a long, and each enum bit is converted with Convert.ToInt32
                 // before the AND, so an enum value outside the Int32 range would throw and stop
                 // the rest of the assignments.
-                long reflectionValue = (long)m_pODUReflectionObj.SupportedFeaturesObj.SupportedMask;
+                long reflectionValue = m_pODUReflectionObj.SupportedFeaturesObj.SupportedMask;
 
                 // A mask of zero or below skips every assignment, so flags from an earlier read
                 // are not cleared by a zero mask; resetAllSupportedFeatures does that.

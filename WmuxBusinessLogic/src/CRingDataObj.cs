@@ -113,7 +113,7 @@ namespace WmuxBusinessLogic
             // The stored value is divided by 1000 with integer division, so the getter truncates;
             // for example, a stored 2500 reads back as 2, and the setter must be given the raw
             // value rather than what the getter returns.
-            get { return (int)(m_minTimeRequiredForRecovery / 1000); }
+            get { return m_minTimeRequiredForRecovery / 1000; }
             internal set { m_minTimeRequiredForRecovery = value; }
         }
 

@@ -434,23 +434,21 @@ namespace WmuxBusinessLogic
         {
             get
             {
-                // Casts the interface-typed field back to the concrete class to reach the dirty
-                // check.
-                return ((CInterfacePort)m_LAN1).IsUntaggedVIDsDirty;
+                return m_LAN1.IsUntaggedVIDsDirty;
             }
         }
         public bool IsLAN2VIDsDirty
         {
             get
             {
-                return ((CInterfacePort)m_LAN2).IsUntaggedVIDsDirty;
+                return m_LAN2.IsUntaggedVIDsDirty;
             }
         }
         public bool IsSFPVIDsDirty
         {
             get
             {
-                return ((CInterfacePort)m_SFP).IsUntaggedVIDsDirty;
+                return m_SFP.IsUntaggedVIDsDirty;
             }
         }
 
