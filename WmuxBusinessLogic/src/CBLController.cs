@@ -441,8 +441,7 @@ namespace WmuxBusinessLogic
                                };
 
             var snmpAdapter = new CBLCommunicationAdapter(blParams, swuMode);
-            var blService = new CBLService(snmpAdapter);
-            return blService;
+            return new CBLService(snmpAdapter);
         }
 
         /// <summary>

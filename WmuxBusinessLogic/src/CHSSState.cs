@@ -72,8 +72,7 @@ namespace WmuxBusinessLogic
                     String key = pulseType.ToString() + cbwValue.ToString();
                     if (tbl.ContainsKey(key))
                     {
-                        RFPTableValue t = tbl[key];
-                        return t;
+                        return tbl[key];
                     }
                 }
                 return empty;
@@ -257,8 +256,7 @@ namespace WmuxBusinessLogic
 
         public List<HsmDevicesInSameDomain> BuildHsmListInSameDomain()
         {
-            List<HsmDevicesInSameDomain> hsmList = new List<HsmDevicesInSameDomain>();
-            return hsmList;
+            return new List<HsmDevicesInSameDomain>();
         }
       
         public GlobalConsts.HssSyncProtocols DesiredSyncProto { get; internal set; }

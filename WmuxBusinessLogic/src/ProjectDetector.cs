@@ -290,8 +290,7 @@ namespace WmuxBusinessLogic
         {
             // The product type is matched case-insensitively as a substring, so any product type
             // containing "tvws" counts. A null or empty product type never matches.
-            var isTvws = !string.IsNullOrEmpty(_productType) && _productType.ToUpper().Contains(TVWS_PRODUCT_TYPE);
-            return isTvws;
+            return !string.IsNullOrEmpty(_productType) && _productType.ToUpper().Contains(TVWS_PRODUCT_TYPE);
         }
 
         public override void SetDataRequest(BLConsts.eMPBLInterrupts type, ResultCallback<IUIResponse> callback)

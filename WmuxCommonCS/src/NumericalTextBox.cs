@@ -170,8 +170,7 @@ namespace WmuxCommonCS
 					string msg = "The Value property is not accessible when the contents are invalid.";
 					throw new InvalidOperationException(msg);
 				}
-				double val = Convert.ToDouble(Text, CultureInfo.InvariantCulture);
-				return val;
+				return Convert.ToDouble(Text, CultureInfo.InvariantCulture);
 			}
 			set
 			{
