@@ -1258,8 +1258,8 @@ namespace WmuxBusinessLogic
                 }
                 this.SetGlobalCulture();
                 GlobalMethods.SetDefaultCommunities();
-                var iox = GlobalConsts.m_Info.GetKey("SupportProxy");
-                if (!string.IsNullOrEmpty(iox) && iox.Equals("1"))
+                var supportProxy = GlobalConsts.m_Info.GetKey("SupportProxy");
+                if (!string.IsNullOrEmpty(supportProxy) && supportProxy.Equals("1"))
                 {
                     result.IsProxySopported = true;
                     this.m_settings.IsProxySopported = true;
