@@ -527,7 +527,6 @@ Partial Public Class frmCnfgMilRT2000
     ''' Sets the Operating mode in the unit according to the Master\Slave selection
     ''' </summary>
     ''' <returns>True if succeec else False.
-    ''' Fixed bug 13227.
     ''' Resets the Desired trunks and the rate.
     ''' </returns>
     Private Function SetOperationMode() As Boolean

@@ -288,7 +288,7 @@ Partial Public Class frmCnfgMilRT2000
     '   Date      Description
     ' ----------  ------------------------------------------------------------
     ' 17/04/2014  Creation of new function
-    ' 02/03/2014  CQP 494FX-5900 - MR WMUX10.2 - Manager GUI - MIR not 
+    ' 02/03/2014  MR WMUX10.2 - Manager GUI - MIR not 
     '             configurable when LCT is operational
     '             Fixed to support reading the MIR from the device instead 
     '             of the DB when user choose not limited value(which displayed 
@@ -528,7 +528,7 @@ Partial Public Class frmCnfgMilRT2000
     '   Date      Description
     ' ----------  ------------------------------------------------------------
     ' 27/04/2014  Creation of new function
-    ' 06/05/2014  CQP 494FX-1940 - MR WMUX6.0 RT2000 - AC port mirrors 
+    ' 06/05/2014  MR WMUX6.0 RT2000 - AC port mirrors 
     '             current Global only value, adding bolean flag for data 
     '             loaded.
     '
@@ -629,7 +629,7 @@ Partial Public Class frmCnfgMilRT2000
     '
     '   Date      Description
     ' ----------  ------------------------------------------------------------
-    ' 14/06/2012  CR 495FX-3347 - Version: 01.00.03 - Limit the MIR to 50000 value
+    ' 14/06/2012  Version: 01.00.03 - Limit the MIR to 50000 value
     '             removed the check that not allows the numeric box to increase
     '             into a forbidden value. only checks if the insert value greater
     '
@@ -925,9 +925,9 @@ Partial Public Class frmCnfgMilRT2000
     'Date       Version    CR no.         Description
     '__________________________________________________________________ 
     '
-    '01/02/2015 WMUX11.0   494FX-11592    Removal VLAN validation
-    '29/10/2014 WMUX11.0   RM-NS-13530    Adapt manager VLAN set with licencing
-    '10/04/2013 WMUX09.0   CQP-494FX-4594 Tooltip information proper texts
+    '01/02/2015 WMUX11.0   Removal VLAN validation
+    '29/10/2014 WMUX11.0   Adapt manager VLAN set with licencing
+    '10/04/2013 WMUX09.0   Tooltip information proper texts
     '''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
     Private Sub InitVLANParams()
         Try
@@ -935,7 +935,6 @@ Partial Public Class frmCnfgMilRT2000
             If m_productID.VLANSupported AndAlso Not m_ODUReflectionObjRef Is Nothing Then
 
                 If Not m_VLANInitiated Then
-                    'CQP-494FX-4594
                     Information.SetToolTip(m_VLANId, GlobalResource.frmCnfgMilRTMsg_VlanIdRange & " " & 1 & "-" & 4094)
                     Information.SetToolTip(m_VLANPriority, GlobalResource.frmCnfgMilRTMsg_VlanPriorityRange & " " & 0 & "-" & 7)
                 End If
@@ -1002,7 +1001,7 @@ Partial Public Class frmCnfgMilRT2000
     'Date       Version    CR no.         Description
     '__________________________________________________________________ 
     '
-    '01/02/2015 WMUX11.0   494FX-11592    Removal VLAN validation
+    '01/02/2015 WMUX11.0   Removal VLAN validation
     '14/05/2013 WMUX09.0
     '20/03/2013 WMUX9.0    258871         VLAN usage
     ''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
@@ -1053,7 +1052,7 @@ Partial Public Class frmCnfgMilRT2000
     'Date       Version    CR no.         Description
     '__________________________________________________________________ 
     '
-    '01/02/2015 WMUX11.0   494FX-11592    Removal VLAN validation
+    '01/02/2015 WMUX11.0   Removal VLAN validation
     '28/10/2014 WMUX11.0   RM-NS-13530    Removing VLAN Checkbox
     '25/02/2013 WMUX9.0
     ''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
@@ -1142,7 +1141,7 @@ Partial Public Class frmCnfgMilRT2000
     'Date       Version    CR no.         Description
     '__________________________________________________________________ 
     '
-    '01/02/2015 WMUX11.0   494FX-11592    Removal VLAN validation
+    '01/02/2015 WMUX11.0   Removal VLAN validation
     '09/06/2013 WMUX9.0
     '26/02/2013 WMUX9.0
     '03/05/2012 WMUX8.0    494FX-1273     Error flood
@@ -1183,7 +1182,7 @@ Partial Public Class frmCnfgMilRT2000
     'Date       Version    CR no.         Description
     '__________________________________________________________________ 
     '
-    '01/02/2015 WMUX11.0   494FX-11592    Removal VLAN validation
+    '01/02/2015 WMUX11.0   Removal VLAN validation
     '30/10/2014 WMUX11.0   NS-13562       LR should support vlan
     '23/12/2013            494FX-8752     CQP-RT2000 LCT load HR params to AC
     ''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
@@ -1220,7 +1219,7 @@ Partial Public Class frmCnfgMilRT2000
     '
     '   Date        Description
     ' ----------    ----------------------------------------------------------------
-    ' 13/01/2013    CR 236735 - MR WMUX 7.1 RT2000 LinKLock
+    ' 13/01/2013    MR WMUX 7.1 RT2000 LinKLock
     '               Don't allow to dissable in case of LasersInTxRXMode
     ''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
     Private Sub InitLinkLock()
@@ -1265,7 +1264,7 @@ Partial Public Class frmCnfgMilRT2000
     '
     '   Date        Description
     ' ----------    ----------------------------------------------------------------
-    ' 13/01/2013    CR 236735 - MR WMUX 7.1 RT2000 LinKLock
+    ' 13/01/2013    MR WMUX 7.1 RT2000 LinKLock
     '               Don't allow to dissable in case of LasersInTxRXMode
     ''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
     Private Function SetLinkLockValue() As Boolean
