@@ -201,7 +201,7 @@ namespace PelveTro.Dialogs.ViewModels
 
 			IoC.Get<IDataAccess>().DataLayer.GetBands(BandsCallback);
 
-			//OPT202364: object._prevCounter should be synchronized to other objects counters
+			//object._prevCounter should be synchronized to other objects counters
 			//At stage when DEV can be changed by WMUx (e.g. change TX Freq) counters are endpoint until refresh is invoked
 			//If DEV is not refreshed just at first GetBand then counters will be misalignmented at next GetBand invocation.
 			//So, the object._prevCounter should to be initialized before GetBand procedure invocation
@@ -381,7 +381,7 @@ namespace PelveTro.Dialogs.ViewModels
 		/// </summary>
 		private void RefreshBands()
 		{
-			//OPT202364: object._prevCounter should be synchronized to other objects counters
+			//object._prevCounter should be synchronized to other objects counters
 			//At stage when DEV can be changed by WMUx (e.g. change TX Freq) counters are endpoint until refresh is invoked
 			//If DEV is not refreshed just at first GetBand then counters will be misalignmented at next GetBand invocation.
 			_prevCounter = _device.GlobalData.ChangesCounter;
@@ -527,7 +527,7 @@ namespace PelveTro.Dialogs.ViewModels
 			}
 			else
 			{
-				//CHANGE MESSAGE EXT202348
+				//CHANGE MESSAGE
 				message.Insert(0, String.Format(GlobalResource.ChangeBandDirectMsg, _settings.GetDeviceTitle(_device)) + Environment.NewLine + Environment.NewLine);
 				message.Append(Environment.NewLine).Append(Environment.NewLine).Append(GlobalResource.genMsg_IF_CONTINUE);
 

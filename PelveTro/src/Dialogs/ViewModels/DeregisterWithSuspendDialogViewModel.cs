@@ -95,7 +95,7 @@ namespace PelveTro.Dialogs.ViewModels
         {
             get
             {
-                // PS-231: If it is in HBS mode then aligned should be checked in addition to other checks
+                // If it is in HBS mode then aligned should be checked in addition to other checks
                 bool aligned;
                 // When BSA mode is supported, the unit counts as aligned only in HBS mode and only
                 // if its state is neither NotAligned nor Aligning.
@@ -156,7 +156,7 @@ namespace PelveTro.Dialogs.ViewModels
             // enabled.
             IsSuspendEnabled = bts != null && (bts.Support.RadiusSupported && bts.Radius.AuthorizationEnabled);
 
-            // Since PS-300 there is no more preserving because preserving can be done for individual HSU
+            // There is no more preserving because preserving can be done for individual HSU
             IsPreserveIdEnabled = true;
         }
         #endregion

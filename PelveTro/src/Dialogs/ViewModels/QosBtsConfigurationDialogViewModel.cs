@@ -138,7 +138,7 @@ namespace PelveTro.Dialogs.ViewModels
             //local params should be set for Sector only if there are some changes
             if ((_qosCpeConfiguration.AdminState == GlobalConsts.eAdminState.Enabled && _qosCpeConfiguration.UpQosData.IsDirty) || _qosCpeConfiguration.DownQosData.IsDirty)
             {
-                //WMU-297 Downlink/Uplink QoS - MIR & Weight configuration 
+                //Downlink/Uplink QoS - MIR & Weight configuration 
                 //ALLWAYS start to set MIR for every direction, now we can be sure that "No lockout" MIR rule was applied!
                 if (_qosCpeConfiguration.UpQosData.IsDirty)
                 {

@@ -198,7 +198,7 @@ namespace PelveTro.Dialogs.ViewModels
         {
             get
             {
-                // ST-1481: when NasId is set on sector connect page
+                // when NasId is set on sector connect page
                 if (SharedDataHelper.NasIdentifier != NasIdentifierConvention.None && _nasIdentifier != SharedDataHelper.NasIdentifier)
                 {
                     _nasIdentifier = SharedDataHelper.NasIdentifier;
@@ -213,7 +213,7 @@ namespace PelveTro.Dialogs.ViewModels
             set
             {
                 _nasIdentifier = value;
-                // ST-1481: update SharedDataHelper when NasId is changed 
+                // update SharedDataHelper when NasId is changed 
                 SharedDataHelper.NasIdentifier = _nasIdentifier;
                 NotifyOfPropertyChange(() => NasIdentifier);
 

@@ -547,7 +547,6 @@ namespace PelveTro.Dialogs.ViewModels
         {
             get
             {
-                // HBS-811 	ans. HBS-1168
                 // In Band is not supported on BTSsector and should always be disabled.
                 if (Authenticator8021X.In_Band == Athenticator8021x && m_device as IBtsSector != null)
                     return false;
@@ -667,7 +666,7 @@ namespace PelveTro.Dialogs.ViewModels
         }
 
         /// <summary>
-        /// HBS-52 Hub: Display the correct values for login and security 
+        /// Hub: Display the correct values for login and security 
         /// </summary>
         public string ErrorMessage
         {
@@ -683,7 +682,7 @@ namespace PelveTro.Dialogs.ViewModels
         }
 
         /// <summary>
-        /// HBS-52 Hub: Display the correct values for login and security 
+        /// Hub: Display the correct values for login and security 
         /// </summary>
         public bool IsErrorMessage
         {
@@ -699,7 +698,7 @@ namespace PelveTro.Dialogs.ViewModels
         }
         
         /// <summary>
-        /// HBS-52 Hub: In case the SNMP mode is not 3,  we must alert!
+        /// Hub: In case the SNMP mode is not 3,  we must alert!
         /// </summary>
         public string MoveSnmpModeMessage
         {
