@@ -149,7 +149,6 @@ Public Class ctlTDMService1800
                 m_TDMLineStatuses = Link.LocalMonitor.MonitorDataObj.TDMLineStatuses
 
                 If Not String.IsNullOrEmpty(m_TDMLineStatuses) Then
-                    ' Added in OSL-1199
                     If Link.LocalProductId.OPOSupported Then
                         ' Products with OPO support get no loopback table, only the master site's
                         ' active trunks.
@@ -165,7 +164,6 @@ Public Class ctlTDMService1800
                 m_TDMLineStatuses = Link.RemoteMonitor.MonitorDataObj.TDMLineStatuses
 
                 If Not String.IsNullOrEmpty(m_TDMLineStatuses) Then
-                    ' Added in OSL-1199
                     If Link.RemoteProductId.OPOSupported Then
                         TDMPortsRemote.updateTDMPorts(CMonitorDataObj.ConvertTrunksStatusesToArray(m_TDMLineStatuses), _
                                                       Link.MasterSiteReflector.ActiveTrunks)
@@ -177,7 +175,6 @@ Public Class ctlTDMService1800
                 End If
             End If
 
-            ' Added in OSL-681
             setTDMType()
 
             ' Hot Standby information is obtained from the master site and displayed above the TDM element Window

@@ -609,7 +609,6 @@ Partial Public Class frmCnfgMilRT
     ''' </summary>
     Private Sub TabContainer(ByRef Ctrl As Control, ByRef tabControl As Control)
         Try
-            'SPR 2333 :( 
             'the UnControl control (find) is raising control found  when
             'the form isn't closed yet so when it trying to get the parent it's
             'is setting to null , so I add a check to avoid this when the parent is null

@@ -75,7 +75,7 @@ Partial Public Class frmCnfgMilRT
 
     Private m_moveToInstallModeCausedResynch As Boolean
 
-    'EVT-966 - UI Changes in Configuration Screen in Mini Master-- 4.1.7
+    'UI Changes in Configuration Screen in Mini Master-- 4.1.7
     ' New form - TP Date Time clock 
     Private m_ClockFrm As frmClock
 
@@ -83,30 +83,27 @@ Partial Public Class frmCnfgMilRT
     Private m_ODUReflectionObjRef As CODUReflectionObj
     Private m_frequencySearchCounter As Integer
     Private m_Regional As CRegional
-    ' EVT-1027 - 4.2.7
+    ' 4.2.7
     Private m_unitOperatingState As GlobalConsts.eUnitOperationStates
 
-    'EVT-525
     Private m_isHSSEnabled As Boolean
     Private m_isHSSInit As Boolean
 
-    'EVT-451
     Private m_MIROriginalValue As Decimal
     Private m_MIRValuesLoaded As Boolean
     Private m_hssTabPage As TabPage
     Private m_ctlBRSConfig As ctlBRSConfig
     Private m_incompatibleIstallCBWmessage As String
 
-    'EVT-1129 - Support FCC products
+    'Support FCC products
     Private m_isFccProductInitialized As Boolean
 
-    'EVT-1133 backup via background worker
+    'backup via background worker
     Private m_backupWorker As BackgroundWorker
 
     'Do not allow to work with 2 SWU together
     Private m_isSWUOpen As Boolean
 
-    'EVT-1204
     Private m_needHotStandbyRefresh As Boolean
 
     'Retrieving Data timer

@@ -411,7 +411,6 @@ Partial Public Class frmCnfgMilRT2000
     End Sub
     ''' <remarks>
     ''' Disable all fcc dfs modifications in case intializing process is not over.
-    ''' Fixed bug number 13230.
     ''' </remarks>
     Private Function EnableFccDfs() As Boolean
         Try

@@ -1003,7 +1003,7 @@ Partial Public Class frmCnfgMilRT2000
     '
     '01/02/2015 WMUX11.0   Removal VLAN validation
     '14/05/2013 WMUX09.0
-    '20/03/2013 WMUX9.0    258871         VLAN usage
+    '20/03/2013 WMUX9.0    VLAN usage
     ''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
     Private Function isVLANValid(ByRef p_selectedControl As Control, ByRef p_errMessage As String) As Boolean
         Try
@@ -1053,7 +1053,7 @@ Partial Public Class frmCnfgMilRT2000
     '__________________________________________________________________ 
     '
     '01/02/2015 WMUX11.0   Removal VLAN validation
-    '28/10/2014 WMUX11.0   RM-NS-13530    Removing VLAN Checkbox
+    '28/10/2014 WMUX11.0   Removing VLAN Checkbox
     '25/02/2013 WMUX9.0
     ''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
     Private Function SetVLANValues() As Boolean
@@ -1144,7 +1144,7 @@ Partial Public Class frmCnfgMilRT2000
     '01/02/2015 WMUX11.0   Removal VLAN validation
     '09/06/2013 WMUX9.0
     '26/02/2013 WMUX9.0
-    '03/05/2012 WMUX8.0    494FX-1273     Error flood
+    '03/05/2012 WMUX8.0    Error flood
     ''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
     Private Sub m_VLANEnabled_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles m_VLANEnabled.CheckedChanged
         Try
@@ -1183,8 +1183,8 @@ Partial Public Class frmCnfgMilRT2000
     '__________________________________________________________________ 
     '
     '01/02/2015 WMUX11.0   Removal VLAN validation
-    '30/10/2014 WMUX11.0   NS-13562       LR should support vlan
-    '23/12/2013            494FX-8752     CQP-RT2000 LCT load HR params to AC
+    '30/10/2014 WMUX11.0   LR should support vlan
+    '23/12/2013            RT2000 LCT load HR params to AC
     ''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
     Private Sub UpdateVLANIdCurrentMember()
         ' An empty ID means VLAN is off and is stored as 0. Callers reach this only after a

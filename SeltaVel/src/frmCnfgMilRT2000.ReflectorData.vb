@@ -376,7 +376,7 @@ Partial Public Class frmCnfgMilRT2000
                         m_ODUReflectionObjRef.DesiredTrunks = GlobalMethods.eTrunks.eTrunks_1
                         m_ODUReflectionObjRef.DesiredRateIndex = eTXRFRateIndex.eTXRateIndex_15X
                         valid = m_ODUReflectionObjRef.SetObjData()
-                        m_showPB = True ' RAR0000026865
+                        m_showPB = True
                     End If
                 End If
             End If

@@ -55,7 +55,7 @@ Partial Public Class frmCnfgMilRTGSS
   ''' </summary>
   ''' <param name="p_CBWValue"></param>
   ''' <returns></returns>
-  ''' <remarks>By PLS-3088 Req_34 - the PPS in legacy can't support the ODU CBW that greater than 10MHz.</remarks>
+  ''' <remarks>The PPS in legacy can't support the ODU CBW that greater than 10MHz.</remarks>
   Private Function IsCBWandRFPComplies(ByVal p_CBWValue As Integer) As Boolean
     Try
       Dim eExternalPulseType As eHSSExtPulseTypes = m_GSSReflectionObjRef.HSSState.ExternalPulseType
@@ -137,7 +137,6 @@ Partial Public Class frmCnfgMilRTGSS
   ''' Restores the data that is located in the config file.
   ''' </summary>
   ''' <param name="p_full">when True - do full backup</param>
-  ''' <remarks>By ITRI 02814 </remarks>
   Private Sub RestoreData(ByVal p_full As Boolean)
     Dim swuKeepAliveTimeout As Integer = 0
 
@@ -227,7 +226,6 @@ Partial Public Class frmCnfgMilRTGSS
   ''' <summary>
   ''' Backup the current configuration file.
   ''' </summary>
-  ''' <remarks>By ITRI 02814 </remarks>
   Private Sub BackupData()
     Try
       If m_isSWUOpen Then
@@ -288,7 +286,6 @@ Partial Public Class frmCnfgMilRTGSS
   ''' runs backup worker process
   ''' </summary>
   ''' <param name="p_params"></param>
-  ''' <remarks>By ITRI 02814 </remarks>
   Private Sub RunBackUpWorker(ByVal p_params() As Object)
     Try
       ' A new worker is made for each run. KillBackupWorker unhooks and disposes it when the run
@@ -313,7 +310,6 @@ Partial Public Class frmCnfgMilRTGSS
   ''' </summary>
   ''' <param name="sender"></param>
   ''' <param name="e"></param>
-  ''' <remarks>By ITRI 02814 </remarks>
   Private Sub BackupWorker_DoWork(ByVal sender As Object, ByVal e As DoWorkEventArgs)
     Try
       ' Element 0 picks the operation. For a backup, element 1 is an IBackUpParameters. For a
@@ -358,7 +354,6 @@ Partial Public Class frmCnfgMilRTGSS
   ''' </summary>
   ''' <param name="sender"></param>
   ''' <param name="e"></param>
-  ''' <remarks>By ITRI 02814 </remarks>
   Private Sub BackupWorker_RunWorkerCompleted(ByVal sender As Object, ByVal e As RunWorkerCompletedEventArgs)
     Try
       ' This closes the modal progress form that RestoreData or BackupData is waiting on. The
@@ -374,7 +369,6 @@ Partial Public Class frmCnfgMilRTGSS
   ''' <summary>
   ''' kill background worker and handlers
   ''' </summary>
-  ''' <remarks>By ITRI 02814 </remarks>
   Private Sub KillBackupWorker()
     Try
       If Not m_backupWorker Is Nothing Then
@@ -415,7 +409,6 @@ Partial Public Class frmCnfgMilRTGSS
   ''' </summary>
   ''' <param name="sender"></param>
   ''' <param name="e"></param>
-  ''' <remarks>By ITRI 02814 </remarks>
   Private Sub cmnuRestoreConfiguration_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmnuRestoreConfig.Click, mnuRestoreConfig.Click
 
     RestoreData(False)
@@ -428,7 +421,6 @@ Partial Public Class frmCnfgMilRTGSS
   ''' </summary>
   ''' <param name="sender"></param>
   ''' <param name="e"></param>
-  ''' <remarks>By ITRI 02814 </remarks>
   Private Sub cmnuRestoreFull_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmnuRestoreFull.Click, mnuRestoreFull.Click
 
     RestoreData(True)
