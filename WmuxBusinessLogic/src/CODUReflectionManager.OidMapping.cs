@@ -199,7 +199,7 @@ namespace WmuxBusinessLogic
                         new AttributeWrapper(GlobalConsts.eQueryStages.QUERY_STAGE_ONE,
                             ATTR_AIR_LINK_WORKING_MODE, m_BasicMIBAttrIndices, null, 2));
 
-                // -> ATTR_INIT_DESIRED_SERVICE is irrelevant for the ODU (API-994).
+                // -> ATTR_INIT_DESIRED_SERVICE is irrelevant for the ODU.
                 m_OIDMappingTable.Add(BLConsts.eObjFields.INIT_MAJOR_AGENT_VERSION,
                         new AttributeWrapper(GlobalConsts.eQueryStages.QUERY_STAGE_ONE,
                             ATTR_COMMON_MAJOR_AGENT_VERSION, m_BasicMIBAttrIndices, null, 2));

@@ -131,16 +131,12 @@ namespace WmuxBusinessLogic
     public abstract int SyncLossThreshold { get; set; }
     //@} EVO_203  
 
-    //WMXA-472 
     public abstract List<int> PreferedChannelsList { get; set; }
 
-    //WMXA-514
     public abstract CrcDataHolder CrcData { get; }
 
-    //WMXA-519
     public abstract BLConsts.eCapacityDirection CapacityDirection { get; set; }
 
-    //WMXA-535
     public abstract BLConsts.STdmParameters1000 TdmParamsData { get; }
 
     #endregion // Abstract
