@@ -247,7 +247,7 @@ namespace WmuxDALCommon.Helpers
             {
                 // Here the value is the ratio itself, with no subtraction from 100, for example
                 // 1800 s gives 50.
-                deviceAvailability = inactiveSecondsSum * 100 / (60 * 60); // WMUX-9691 AVC Unavailability/Total
+                deviceAvailability = inactiveSecondsSum * 100 / (60 * 60); // AVC Unavailability/Total
             }
 
             // Integer division truncates, so 35 errored seconds gives 100 - 0 = 100.
