@@ -42,7 +42,6 @@ namespace WmuxDALImpl
             // FAILED counts as accessible.
             get
             {
-                // CPECPE-1099
                 return Status != BLConsts.eBtsStates.DISCONNECTED && Status != BLConsts.eBtsStates.FAILED;
             }
             // The assigned value is ignored. Setting this only raises change notifications, so the
@@ -269,7 +268,7 @@ namespace WmuxDALImpl
                 case eQueryStages.PRE_TILT:
                     UpdatePreCommissionData();
                     break;
-                case eQueryStages.CHANNEL_ADMIN_STATE: // CPECPE-1190
+                case eQueryStages.CHANNEL_ADMIN_STATE:
                     UpdateChannelAdminState();
                     break;
                 default:
@@ -400,7 +399,6 @@ namespace WmuxDALImpl
             // ChannelManagerCommon. The casts depend on the manager created for the product type.
             if (m_productObj.IsHighResolution)
             {
-                // CPECPE-1192
                 UpdateCbwListHR(m_channelMngr as ChannelManagerHR);
             }
             else
@@ -830,7 +828,7 @@ namespace WmuxDALImpl
                         m_range = val;
                     }
 
-                    // CPECPE-1094 : Changed internal link RX, TX frame count & data calc method upon change
+                    // Changed internal link RX, TX frame count & data calc method upon change
                     if (Support.Lan2Supported && m_supportRemote.Lan2Supported)
                     {
                         var buff = Results[MibAttributes.HsuAirCompressedMon + "0"].ValueBytes;
@@ -892,25 +890,21 @@ namespace WmuxDALImpl
                         }
                     }
 
-                    // CPECPE-1006
                     if (TryExtractIntVal(Results, MibAttributes.RateIndexCurrent + "0", out val))
                     {
                         ((TxRxRatePtP)m_txRxRate).RateIndex = (LinkState != BLConsts.eCpeStates.IDLE) ? val : 0;
                     }
 
-                    // CPECPE-1035
                     if (TryExtractIntVal(Results, MibAttributes.CurrentRateCbw + "0", out val))
                     {
                         ((TxRxRatePtP)m_txRxRate).CurrentCbwInd = val;
                     }
 
-                    // CPECPE-1035
                     if (TryExtractIntVal(Results, MibAttributes.CurrentRateGI + "0", out val))
                     {
                         ((TxRxRatePtP)m_txRxRate).IsSgi = (val == 1);
                     }
 
-                    // CPECPE-534
                     if (Results[MibAttributes.CpeRemoteMonitorComp + "0"].ValueBytes != null && Results[MibAttributes.CpeRemoteMonitorComp + "0"].ValueBytes.Length >= 30)
                     {
                         byte[] res = Results[MibAttributes.CpeRemoteMonitorComp + "0"].ValueBytes;
@@ -972,7 +966,6 @@ namespace WmuxDALImpl
                             m_tput.ULThroughput = m_tput.ULMaxThroughput;
                         UpdateRxTxValues(res);
 
-                        // CPECPE-869, CPECPE-1040
                         if (Support.DynamicBandwidthAllocation && m_supportRemote.DynamicBandwidthAllocation && res.Length > 53)
                         {
                             resInHex = string.Format("{0:x2}", Convert.ToUInt32(res[46].ToString(CultureInfo.InvariantCulture)));
@@ -988,7 +981,6 @@ namespace WmuxDALImpl
                             m_tput.LimitedPeakULThroughput = m_tput.CalculateCurrentEthThroughput(Convert.ToInt32(resInHex, 16));
                         }
 
-                        //CPECPE-961,  CPECPE-1082
                         if (res.Length > 55)
                         {
                             resInHex = string.Format("{0:x2}", Convert.ToUInt32(res[54].ToString(CultureInfo.InvariantCulture)));
@@ -997,7 +989,6 @@ namespace WmuxDALImpl
                             _asymmetricConfig.CurrentRatio = Convert.ToInt32(resInHex, 16);
                         }
 
-                        // CPECPE-1058
                         if (res.Length > 58)
                         {
                             m_rss.RssBtsCh1 = res[56] | -0x100;
@@ -1007,7 +998,6 @@ namespace WmuxDALImpl
 
                         UpdateRateValues(res);
 
-                        // CPECPE-1094
                         if (res.Length > 96)
                         {
                             _globalDataRemote.ChangesCounter = res[96];
@@ -1036,7 +1026,7 @@ namespace WmuxDALImpl
                         }
                     }
 
-                    // CPECPE-536, configuration information
+                    // configuration information
                     if (_queries[eQueryStages.CPE_STATS_UPDATE].ContainsKey(MibAttributes.CpeRemoteStaticComp))
                     {
                         string resKey = MibAttributes.CpeRemoteStaticComp + "0";
@@ -1144,7 +1134,6 @@ namespace WmuxDALImpl
                     _atpc.ClearAtpcData();
                 }
 
-                // CPECPE-1069
                 if (TryExtractIntVal(Results, MibAttributes.ActualConnectMode + "0", out val))
                 {
                     var actualMode = (ActualConnectMode)val;
@@ -1293,7 +1282,6 @@ namespace WmuxDALImpl
                 case BLConsts.eBtsStates.BEACON_ON_NORMAL:
                 case BLConsts.eBtsStates.TX_ON:
                     {
-                        // CPECPE-1099
                         this.SendEvent(CpeDirectEventID.TXCVR_ON);
                         return;
                     }
@@ -1460,7 +1448,6 @@ namespace WmuxDALImpl
         {
             if (_queries.ContainsKey(eQueryStages.CPE_STATS_UPDATE))
             {
-                // CPECPE-1094
                 List<string> attrNames = new List<string>()
                 {
                     MibAttributes.RssLocal, MibAttributes.RssBalanceLocal, MibAttributes.Throughput,  MibAttributes.TxOperationMode, MibAttributes.TotalFrames, MibAttributes.PortInBytes,

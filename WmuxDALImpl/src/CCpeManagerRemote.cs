@@ -167,7 +167,7 @@ namespace WmuxDALImpl
             }
             
 
-            // BOLT-10573 number of ethernet port settings bts-150428-1
+            // number of ethernet port settings bts-150428-1
             if (TryExtractIntVal(Results, MibAttributes.NumberOfEthernetPorts + "0", out tempVal))
             {
                 m_ethernet.NumberOfPorts = tempVal;
@@ -334,7 +334,7 @@ namespace WmuxDALImpl
             {
                 retVal.Add(BLConsts.eConfigPages.CONFIG_PAGE_MANAGEMENT, _managementData.Clone());
             }
-            // BOLT-9618 - WiFi CPE - Split ON/OFF disable
+            // WiFi CPE - Split ON/OFF disable
             if (Support.WifiSupported && Ethernet.WiFiPowerMode != WiFiPowerModes.Disable)
             {
                 retVal.Add(BLConsts.eConfigPages.CONFIG_PAGE_WIFI_CONFIG, _wiFiConfig.Clone());
@@ -527,7 +527,7 @@ namespace WmuxDALImpl
                 m_channelMngr.MaxFrequency = tempVal;
 
             base.UpdateSiteConfigValues();
-            //6082 - DFS flag
+            //DFS flag
             if (Results.ContainsKey(MibAttributes.DFSState + "0") && int.TryParse(Results[MibAttributes.DFSState + "0"].Value, out tempVal))
             {
                 m_globalData.IsDFSOn = tempVal > 0;
@@ -569,7 +569,6 @@ namespace WmuxDALImpl
         {
             base.UpdatePreSiteConfigValues();
             InitCpeChannelManager();
-            //MPBL-2343,2404
             int configuredChannelBW;
             if (TryExtractIntVal(Results, MibAttributes.ChannelBW + "0", out configuredChannelBW))
             {
@@ -579,7 +578,6 @@ namespace WmuxDALImpl
                 if(!m_productObj.IsHighResolution)
                 {
                     ActivateCommonChannelsAttributes();
-                    //MPBL-10882
                     var index = GlobalConsts.CbwIndexMapping.First(a => a.Value == m_channelMngr.ChannelBW).Key;
                     _queries[GlobalConsts.eQueryStages.CPE_MONITOR_CHANNELS_BANDS][MibAttributes.ChannelAdminState].Indices =
                         new List<string> {index.ToString()};
@@ -587,7 +585,7 @@ namespace WmuxDALImpl
                         new List<string> { index.ToString() };
                 }
             }
-            //BOLT-9618 - WiFi CPE - Split ON/OFF disable
+            //WiFi CPE - Split ON/OFF disable
             if (TryExtractIntVal(Results, MibAttributes.WiFiPowerMode + "0", out configuredChannelBW))
             {
                 m_ethernet.WiFiPowerMode = (WiFiPowerModes)configuredChannelBW;
@@ -679,7 +677,7 @@ namespace WmuxDALImpl
         protected override void ActivateCommonChannelsAttributes()
         {
             base.ActivateCommonChannelsAttributes();
-            //MPBL-6088, part 2: Channel Admin State is used to determine if channel is valid in CPE
+            //Channel Admin State is used to determine if channel is valid in CPE
             var ass = new List<string>
                       {
                           MibAttributes.ChannelAdminState
@@ -822,7 +820,7 @@ namespace WmuxDALImpl
                 m_tput.DLMaxThroughput = m_tput.CalculateCurrentEthThroughput(data.DLMaxTput);
                 m_tput.ULMaxThroughput = m_tput.CalculateCurrentEthThroughput(data.ULMaxTput);
                 m_tput.CapacityLimit = data.CapacityLimit;
-                //FGQAA00012073 - Antenna is not identified
+                //Antenna is not identified
                 if (data.CpeAntennaType > 0)
                 {
                     m_antenna.AntennaType = (GlobalConsts.eAntennaType) data.CpeAntennaType;
@@ -1313,7 +1311,7 @@ namespace WmuxDALImpl
             m_requestQueue.Clear();
             SynchlostOccuredInvocator();
             
-            _atpc.Supported = false; // FGQAA00011892
+            _atpc.Supported = false;
             CleanUpAfterFinish();
         }
 

@@ -420,7 +420,7 @@ namespace WmuxDALImpl
                 // distance.
                 uint delta = currentInFrames - m_rxFrames.Previous;
 
-                // [WN-8377]. In case of Rx/Tx rate, due to typical PMP structure, where some of these counters are ALWAYS equal to 0. If we get 3 after 50, this is not 0, imho should not display overflow 
+                // In case of Rx/Tx rate, due to typical PMP structure, where some of these counters are ALWAYS equal to 0. If we get 3 after 50, this is not 0, imho should not display overflow 
                 if (delta == 0 && m_rxFrames.PreviousCalculated != null && !m_rxFrames.IsDeltaZeroOccur)
                 {
                     // In case we have 2 consecutive delta equal to zero, we want to return previous value in order to provide some stable reflection in case of not constantly increasing RxFrames.
@@ -506,7 +506,7 @@ namespace WmuxDALImpl
                 int currentCycleLength = this.GetFrameCycleLength();
                 uint delta = currentInBytes - m_rxBytes.Previous;
 
-                // [WN-8377]. In case of Rx/Tx rate, due to typical PMP structure, where some of these counters are ALWAYS equal to 0. If we get 3 after 50, this is not 0, imho should not display overflow 
+                // In case of Rx/Tx rate, due to typical PMP structure, where some of these counters are ALWAYS equal to 0. If we get 3 after 50, this is not 0, imho should not display overflow 
                 if (delta == 0 && m_rxBytes.PreviousCalculated != null && !m_rxBytes.IsDeltaZeroOccur)
                 {
                     // In case we have 2 consecutive delta equal to zero, we want to return previous calculated value in order to provide some stable reflection in case of not constantly increasing RxBytes.
@@ -596,7 +596,7 @@ namespace WmuxDALImpl
                 int currentCycleLength = this.GetFrameCycleLength();
                 uint delta = currentOutBytes - m_txBytes.Previous;
 
-                // [WN-8377]. In case of Rx/Tx rate, due to typical PMP structure, where some of these counters are ALWAYS equal to 0. If we get 3 after 50, this is not 0, imho should not display overflow 
+                // In case of Rx/Tx rate, due to typical PMP structure, where some of these counters are ALWAYS equal to 0. If we get 3 after 50, this is not 0, imho should not display overflow 
                 if (delta == 0 && m_txBytes.PreviousCalculated != null && !m_txBytes.IsDeltaZeroOccur)
                 {
                     // In case we have 2 consecutive delta equal to zero, we want to return previous calculated value in order to provide some stable reflection in case of not constantly increasing TxBytes.
@@ -680,7 +680,7 @@ namespace WmuxDALImpl
                 int currentCycleLength = this.GetFrameCycleLength();
                 uint delta = currentOutFrames - m_txFrames.Previous;
 
-                // [WN-8377]. In case of Rx/Tx rate, due to typical PMP structure, where some of these counters are ALWAYS equal to 0. If we get 3 after 50, this is not 0, imho should not display overflow 
+                // In case of Rx/Tx rate, due to typical PMP structure, where some of these counters are ALWAYS equal to 0. If we get 3 after 50, this is not 0, imho should not display overflow 
                 if (delta == 0 && m_txFrames.PreviousCalculated != null && !m_txFrames.IsDeltaZeroOccur)
                 {
                     // In case we have 2 consecutive delta equal to zero, we want to return previous calculated value in order to provide some stable reflection in case of not constantly increasing TxFrames.
