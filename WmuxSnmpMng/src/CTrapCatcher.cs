@@ -250,7 +250,7 @@ namespace WmuxSnmpMng
                         // the lookup below throws and the catch logs it.
                         if (trap_fragment.IndexOf("1.3.6.1.6.3.18.1.3.0") != -1)
                         {
-                            // GSNMPD-871: the way of forwarding of PCB-trap by snmp 10G service has been changed
+                            // the way of forwarding of PCB-trap by snmp 10G service has been changed
                             // newer version of 10G service transmit additional parametr in oid 1.3.6.1.6.3.18.1.3.0:
                             // the ip addr of O18-ODU, which reports that PCB is incorrect
                             // older versions of 10G service transmit other parametr ("originating ip") in last parametr
@@ -260,7 +260,6 @@ namespace WmuxSnmpMng
                     }
                     string addrString = string.Empty;
                     string addrStringV6 = string.Empty;                    
-                    //GSNMPD-855
                     addrString = ReverseSenderIp(getValueFromTrapRow(p_trapRows[i]));
 
                     //exclude trap parameter with bad ip adress
