@@ -46,7 +46,6 @@ Partial Public Class LinkWiz
             'Build ARA - services elements and load them to cbxARAServices.
             'Squence is important in order to trigger indirect flows in cbxARAServices.Validating.
             If Me.ARASupported Then
-                'Fix to 39547
                 If Not Link.MasterSiteReflector Is Nothing AndAlso
                     Not Link.MasterSiteReflector.ARAAvailableServicesValues Is Nothing AndAlso
                     Not Link.MasterSiteReflector.ARAAvailableServicesValues.Values Is Nothing AndAlso
@@ -280,7 +279,7 @@ Partial Public Class LinkWiz
                 guiServiceValue = getARAServicesSelectedValue()
 
 
-                '16318 25/3/09 Added check for JB success percentage
+                '25/3/09 Added check for JB success percentage
                 If guiServiceValue > activeServiceValue OrElse (TDMJBSupported AndAlso _
                                                                 (nudJBSizeLocal.IsDirty OrElse _
                                                                 nudJBSizeRemote.IsDirty)) Then
@@ -322,7 +321,7 @@ Partial Public Class LinkWiz
             ' Set the selected rate to the tarfgeted system by a specific index.
             strInitialValue = cbxARARates.Text()
 
-            ' Fix to 37302 9/12/09
+            ' Fix of 9/12/09
             ' In case of ARA Bandwidth 00000 Send 0 - for all sites
             If strInitialValue.Equals(GlobalConsts.ARA_ADAPTIVE_RATE_STR) Then
                 ' Send to the site 0 
@@ -331,7 +330,7 @@ Partial Public Class LinkWiz
             Else
                 ' Get rate index by the rate value (Apply rates by index and not by value):
                 rateIndex = Link.MasterSiteReflector.GetRateIndexByValue(Convert.ToDouble(strInitialValue))
-                ' Fix to 37302 9/12/09
+                ' Fix of 9/12/09
                 strValue2Set = rateIndex.ToString()
                 'End Fix
             End If
@@ -374,8 +373,7 @@ Partial Public Class LinkWiz
     End Function
 
     '05/09/10 Merging from release k8.3 - C&L
-    '18985
-    '18985-k6.1 - Updated function remarks
+    'k6.1 - Updated function remarks
     'Function name: getCurrentRateValue
     'Description:   this function will return current rate or alternative rate
     '               based on setting in XML file (if current rate is set to -1 then

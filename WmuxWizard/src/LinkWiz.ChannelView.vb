@@ -359,7 +359,7 @@ Partial Public Class LinkWiz
 
                     lstAvailableChannels.Visible = False
 
-                    If m_Operation = eOperation.Configure Then '8.4.1 - ACS default radio button selection TDOD 3904
+                    If m_Operation = eOperation.Configure Then '8.4.1 - ACS default radio button selection
                         Me.btnReselectChannel.Visible = False
                         Me.lblOperatingChannel.Text = OPERATING_TEXT
                         m_progressBarUnit = 10

@@ -64,7 +64,7 @@ Partial Public Class LinkWiz
                     End If
                 End If
             Else
-                'In case of not CBW - fix conf 15650 - when changing channel from 7 to 6G PL transceivers always switch from 2 RT to 1 RT
+                'In case of not CBW - when changing channel from 7 to 6G PL transceivers always switch from 2 RT to 1 RT
                 If (InstallationAvailable()) Then
                     If (Link.BasicDataObj.Details.CurrentRate = "6") Then
                         l_resultRate = RATE_VALUE_12Mbps 'Half Duplex 12Mbps

@@ -238,15 +238,8 @@ Partial Public Class LinkWizd2000
         End Try
     End Sub
 
-    '''---------------------------------------------------------------------------------------------
-    ''' <affected-by name="271985">
-    ''' <severity>L1</severity>
-    ''' <remarks></remarks>
-    ''' </affected-by>
-    ''' ----------------------------------------------------------------------------------------------
     Private Sub nudInstallFreq_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs)
         Try
-            '100661
             If Not m_isChannelsLoaded Then
                 Return
             End If

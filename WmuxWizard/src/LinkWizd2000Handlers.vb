@@ -257,14 +257,14 @@ Partial Public Class LinkWizd2000
 
             m_frmLinkPassword = New frmLinkPassword(m_BLCLAdapter, Me.Community, currentPassword, modifyPassword, newPassword)
 
-            ' This flag is used for dirty but quick solution of 3321: password entered incorrect, but accepted. 
+            ' This flag is used for dirty but quick solution: password entered incorrect, but accepted. 
             m_linkPasswordDialogIsOpened = True
 
             m_frmLinkPassword.ShowDialog()
             IsPasswordChanged = m_frmLinkPassword.ChangedSuccessfully
             m_frmLinkPassword.Dispose()
 
-            ' This flag is used for dirty but quick solution of 3321: password entered incorrect, but accepted. 
+            ' This flag is used for dirty but quick solution: password entered incorrect, but accepted. 
             m_linkPasswordDialogIsOpened = False
 
             Return IsPasswordChanged
@@ -286,7 +286,7 @@ Partial Public Class LinkWizd2000
     Friend Sub closeLinkPasswordDialog()
         Try
 
-            ' This flag is used for dirty but quick solution of 3321: password entered incorrect, but accepted. 
+            ' This flag is used for dirty but quick solution: password entered incorrect, but accepted. 
             If m_linkPasswordDialogIsOpened = True Then
                 If m_frmLinkPassword IsNot Nothing Then
                     m_linkPasswordDialogIsOpened = False
@@ -470,7 +470,7 @@ Partial Public Class LinkWizd2000
 
     Private Function setChannelBandwidth() As Boolean
         Try
-            ' This flag is used for dirty but quick solution of 3254: making a channel disappear, results in an inconsistent displayed information.
+            ' This flag is used for dirty but quick solution: making a channel disappear, results in an inconsistent displayed information.
             Dim bResult As Boolean = False
             Dim IsCBWModified As Boolean = False
             Dim bAutoSearchModified As Boolean = False

@@ -657,7 +657,7 @@ Public Class ctlBRSConfig
                     Case GlobalConsts.eScanParameterType.PLAN_PRE_TRANSITION
                         'Frequency list
                         m_grpBRSNotation.Enabled = True
-                        ' Checked is set while the BRS handlers are detached (see 795), so no
+                        ' Checked is set while the BRS handlers are detached, so no
                         ' confirmation dialog or Changed event fires during init.
                         m_chkBRSNotation.Checked = True
                         m_rbtnPreTransition.Checked = True
