@@ -14,7 +14,7 @@ using Xunit;
 namespace UnitTests
 {
     /// <summary>
-    /// The leftovers: the HSU-direct and sync units' dialogs and a stopped
+    /// The HSU-direct and sync units' dialogs and a stopped
     /// point-to-point link's unit, after a login as HsuSyncDataTests runs it (its fixture).
     /// </summary>
     [Collection("Caliburn IoC")]
