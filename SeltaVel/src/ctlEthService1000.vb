@@ -429,7 +429,7 @@ Public Class ctlEthService1000
         Try
             Dim TheSame As Boolean = False
 
-            If (Not (Link.LocalMonitor Is Nothing)) Then
+            If (Not (p_monitorReflectionObj Is Nothing)) Then
 
                 ' An empty or "--" cell counts as changed whenever throughput is non-zero. Other
                 ' non-numeric text is not compared against the current value.
@@ -515,6 +515,7 @@ Public Class ctlEthService1000
 
         If (Link.MasterSiteReflector IsNot Nothing AndAlso _
                Link.MasterSiteReflector.RingObj IsNot Nothing AndAlso _
+               Link.SlaveSiteReflector IsNot Nothing AndAlso _
                Link.SlaveSiteReflector.RingObj IsNot Nothing) Then
 
             ' Nothing changes unless both sites support ring. Otherwise the header keeps its last
