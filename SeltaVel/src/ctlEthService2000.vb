@@ -397,8 +397,8 @@ Public Class ctlEthService2000
     ''' Acts only when the master reflector exists and both ring objects exist and report support;
     ''' otherwise the header text is left as it is. Idle ring: the suffix is added and the header
     ''' goes grey regardless of frame-fill. Active ring, or no ring/NoRPL: the default colors come
-    ''' back only when the two ends are not both in Full mode, which keeps the cyan frame-fill
-    ''' header.
+    ''' back when the two ends are not both in Full mode; otherwise the cyan frame-fill colors
+    ''' are set.
     ''' </summary>
     Private Sub HandleRingRPLState()
         If Link.MasterSiteReflector IsNot Nothing Then
@@ -423,6 +423,9 @@ Public Class ctlEthService2000
                     If Not Link.LocalSiteReflector.FrameFillMode = GlobalConsts.eFrameFillMode.Full OrElse Not Link.RemoteSiteReflector.FrameFillMode = GlobalConsts.eFrameFillMode.Full Then
                         lblgEthService.BackColorDark = SystemColors.Highlight
                         lblgEthService.BackColorLight = SystemColors.InactiveCaption
+                    Else
+                        lblgEthService.BackColorDark = Color.DarkCyan
+                        lblgEthService.BackColorLight = Color.Cyan
                     End If
                 End If
 
@@ -434,6 +437,9 @@ Public Class ctlEthService2000
                     If Not Link.LocalSiteReflector.FrameFillMode = GlobalConsts.eFrameFillMode.Full OrElse Not Link.RemoteSiteReflector.FrameFillMode = GlobalConsts.eFrameFillMode.Full Then
                         lblgEthService.BackColorDark = SystemColors.Highlight
                         lblgEthService.BackColorLight = SystemColors.InactiveCaption
+                    Else
+                        lblgEthService.BackColorDark = Color.DarkCyan
+                        lblgEthService.BackColorLight = Color.Cyan
                     End If
                 End If
             End If
