@@ -195,9 +195,11 @@ Public Class ctlRadioInterface
     Private Sub DrawRectangle(ByVal p_color As Color, ByVal p_borderPixels As Integer, ByVal e As System.Windows.Forms.PaintEventArgs)
         Try
             ' Width-1 and Height-1 keep the 1-pixel border inside the panel's client area.
-            e.Graphics.DrawRectangle( _
-            New Pen(New SolidBrush(p_color), p_borderPixels), _
-            New Rectangle(0, 0, pnlTxRatio.Width - 1, pnlTxRatio.Height - 1))
+            Using brush As New SolidBrush(p_color), pen As New Pen(brush, p_borderPixels)
+                e.Graphics.DrawRectangle( _
+                pen, _
+                New Rectangle(0, 0, pnlTxRatio.Width - 1, pnlTxRatio.Height - 1))
+            End Using
         Catch ex As Exception
             ErrorLogger.addToLog(ex.StackTrace, ex.Message)
         End Try
