@@ -110,10 +110,9 @@ Public Class ctlTDMService1000
 
                 For i As Integer = 0 To Link.BasicDataObj.CurrentTrunksNbr - 1
 
-                    ' A negative counter makes Convert.ToUInt32 throw. The exception is logged,
-                    ' later trunks are skipped and the function returns False.
-                    tdmCurrentDrops = Convert.ToUInt32(monitorDataObj.TDMCurrentDrops(i))
-                    If tdmCurrentDrops > -1 Then
+                    ' A negative counter means unavailable; it is shown as 0 with a 0 baseline.
+                    If Convert.ToInt64(monitorDataObj.get_TDMCurrentDrops(i)) > -1 Then
+                        tdmCurrentDrops = Convert.ToUInt32(monitorDataObj.get_TDMCurrentDrops(i))
                         'Case the counters were cleared, in order not to allow current drops to be a a negative value
                         If p_clearCounters Then
                             currentTDMCurrentDrops(i) = tdmCurrentDrops
@@ -125,6 +124,7 @@ Public Class ctlTDMService1000
                             End If
                         End If
                     Else
+                        tdmCurrentDrops = 0
                         currentTDMCurrentDrops(i) = 0
                     End If
 
