@@ -317,7 +317,7 @@ Public Class ctlTDMService1800
                         End If
                 End Select
 
-                If Link.LocalMonitor.IsTDMEvaluated Then
+                If Link.LocalMonitor IsNot Nothing AndAlso Link.LocalMonitor.IsTDMEvaluated Then
                     ' Under Option Compare Text this <> ignores case.
                     If TDMViewARA.CaptionSub <> TDM_QUALITY_EVAL Then
                         TDMViewARA.CaptionSub = TDM_QUALITY_EVAL
@@ -501,10 +501,10 @@ Public Class ctlTDMService1800
             Return rbtnCurrent.Checked
         End Get
         Set(ByVal value As Boolean)
-            ' The two radio buttons share lblgTDM, so True unchecks rbtnAccumulative. False checks
-            ' neither button. setTdmCurrentDrops tests only rbtnAccumulative, so with neither
-            ' checked it shows since-reset values.
+            ' The two radio buttons share lblgTDM, so True checks rbtnCurrent and False checks
+            ' rbtnAccumulative. setTdmCurrentDrops tests only rbtnAccumulative.
             rbtnCurrent.Checked = value
+            rbtnAccumulative.Checked = Not value
         End Set
     End Property
 
@@ -570,8 +570,10 @@ Public Class ctlTDMService1800
         Try
             ' Width - 1 and Height - 1 keep the right and bottom edges inside the panel. pnlTDM
             ' has Padding 1, so docked children leave this border visible.
-            e.Graphics.DrawRectangle(New Pen(New SolidBrush(p_color), p_borderPixels), _
-                                     New Rectangle(0, 0, pnlTDM.Width - 1, pnlTDM.Height - 1))
+            Using borderBrush As New SolidBrush(p_color), borderPen As New Pen(borderBrush, p_borderPixels)
+                e.Graphics.DrawRectangle(borderPen, _
+                                         New Rectangle(0, 0, pnlTDM.Width - 1, pnlTDM.Height - 1))
+            End Using
         Catch ex As Exception
             ErrorLogger.addToLog(ex.StackTrace(), ex.Message())
         End Try
