@@ -659,8 +659,10 @@ Public Class ctlTDMService2000
         Try
             ' Width - 1 and Height - 1 keep the right and bottom border lines inside the panel's
             ' client area.
-            e.Graphics.DrawRectangle(New Pen(New SolidBrush(p_color), p_borderPixels), _
-                New Rectangle(0, 0, pnlTDM.Width - 1, pnlTDM.Height - 1))
+            Using t_brush As New SolidBrush(p_color), t_pen As New Pen(t_brush, p_borderPixels)
+                e.Graphics.DrawRectangle(t_pen, _
+                    New Rectangle(0, 0, pnlTDM.Width - 1, pnlTDM.Height - 1))
+            End Using
 
         Catch ex As Exception
             ErrorLogger.addToLog(ex.StackTrace, ex.Message)
