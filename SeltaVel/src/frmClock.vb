@@ -93,6 +93,8 @@ Public Class frmClock
                     If .Checked Then
                         ' Ticks once straight away so the pickers show the computer time now
                         ' rather than 900 ms later.
+                        TimeIsDirty = False
+                        DateIsDirty = False
                         tmrClock_Tick(Nothing, Nothing)
                         tmrClock.Enabled = True
                         btnRefresh.Enabled = False
