@@ -60,6 +60,7 @@ Partial Public Class frmCnfgMilRT
                 nfMaxTXPower.NotificatinIcon = GlobalConsts.eNotifyIcon.MiniInfo
                 pnl_MaxTXPowerInfo.Visible = True
                 nfMaxTXPower.Dock = DockStyle.Fill
+                If pnl_MaxTXPowerInfo.Controls.Count > 0 Then pnl_MaxTXPowerInfo.Controls(0).Dispose()
                 pnl_MaxTXPowerInfo.Controls.Clear()
                 pnl_MaxTXPowerInfo.Controls.Add(nfMaxTXPower)
             ElseIf pnl_MaxTXPowerInfo.Controls.Count > 0 Then
