@@ -351,7 +351,7 @@ Partial Public Class frmCnfgMilRT
                     Select Case Me.m_unitOperatingState
                         Case GlobalConsts.eUnitOperatingState.NOT_INITIALIZED
                             pnlHssStates.Enabled = False
-                        Case GlobalConsts.eUnitOperatingState.NOT_INITIALIZED
+                        Case GlobalConsts.eUnitOperatingState.CONFIG
                             pnlHssStates.Enabled = False
                             If Not m_productID.IsFCCDFSProduct Then
                                 lblHSSNotify.Text = GlobalResource.frmCnfgMilRTMsg_EnableConfiguration
@@ -544,8 +544,8 @@ Partial Public Class frmCnfgMilRT
                     'hss is in a receiving mode check what is the detected pulse rfp value 
                     If hssExtPulsesDetectionStatus = GlobalConsts.eHSSExtPulsesDetectionStatus.AUTOMATED_EXCLUSION OrElse hssExtPulsesDetectionStatus = GlobalConsts.eHSSExtPulsesDetectionStatus.EXTERNAL_PULSES_DETECTED_CONFIRMATION OrElse hssExtPulsesDetectionStatus = GlobalConsts.eHSSExtPulsesDetectionStatus.MULTI_PULSES_DETECTED Then
                         'if the cbw value is a valid value , then we can check if the desired cbw is in the rfp table and it it is supported.if it is not we should not enable the operator to make this change
-                        If GlobalMethods.IsNumeric(System.Convert.ToInt32(Me.cmbCBWValues.Text)) Then
-                            Dim desiredCBWValue As Int32 = System.Convert.ToInt32(Me.cmbCBWValues.Text)
+                        Dim desiredCBWValue As Int32
+                        If Int32.TryParse(Me.cmbCBWValues.Text, desiredCBWValue) Then
                             If Not IsCBWandRFPComplies(desiredCBWValue) Then
                                 retVal = GlobalConsts.eAlertIds.RFP_CHANNEL_WIDTH_NOT_COMPILED_WITH_HSS
                             End If
