@@ -196,7 +196,7 @@ Partial Public Class frmCnfgMilRT2000
             ' reusing CommonDialog before then changes the restored path. The SWU window check is
             ' repeated inside because the state can change before the delegate runs.
             ValidateRestore = Sub()
-                                Dim dialog As New restoreOptions(RestoreValidationService, hotstandbyRestoreMode, diSettings)
+                                Using dialog As New restoreOptions(RestoreValidationService, hotstandbyRestoreMode, diSettings)
 
                                 If m_isSWUOpen Then
                                   MessageBox.Show(frmMDIMsg_CloseSWUwindow, GlobalConsts.SeltaVelName, MessageBoxButtons.OK)
@@ -204,10 +204,13 @@ Partial Public Class frmCnfgMilRT2000
                                 End If
 
                                 If dialog.ShowDialog() = Windows.Forms.DialogResult.Cancel Then
+                                  ClearSWUFiles()
                                   Exit Sub
                                 End If
 
                                 RestoreData(1, dialog.eRestoreMode, CommonDialog.FileName)
+
+                                End Using
 
                               End Sub
 
@@ -422,11 +425,13 @@ Partial Public Class frmCnfgMilRT2000
 
       End If
 
-      CSWUHandler.StopSecurityTimer()
-
     Catch ex As Exception
 
       ErrorLogger.addToLog(ex.StackTrace, ex.Message)
+
+    Finally
+
+      CSWUHandler.StopSecurityTimer()
 
     End Try
 
