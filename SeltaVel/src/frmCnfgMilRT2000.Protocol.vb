@@ -362,6 +362,7 @@ Partial Public Class frmCnfgMilRT2000
         If m_productID.PortConnectionsSupported Then
             Dim frmVlanConfig As New frmVlanMultiConfiguration(m_community, Link.BLCLAdapter.ReadOnlyMode, m_ODUReflectionObjRef.SiteConfig.IduVlanMode)
             frmVlanConfig.ShowDialog()
+            frmVlanConfig.Dispose()
         Else
             Dim ctrlr As New CVLANTaggingController(New VLANTaggingViewFactory(AddressOf VLANTaggingViewerFactory), New VLANTaggingModelFactory(AddressOf VLANTaggingModelFactory))
             ctrlr.Dispose()
@@ -381,6 +382,7 @@ Partial Public Class frmCnfgMilRT2000
         Dim frmVlanConfig As New frmOduVlanConfiguration(m_community, Link.BLCLAdapter.ReadOnlyMode)
 
         frmVlanConfig.ShowDialog()
+        frmVlanConfig.Dispose()
 
 
     End Sub
@@ -474,6 +476,7 @@ Partial Public Class frmCnfgMilRT2000
     Private Sub portConnectionsBtn_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnPortConnections.Click
         Dim frmPortConn As New frmPortConnection(m_community)
         frmPortConn.ShowDialog()
+        frmPortConn.Dispose()
     End Sub
 
 
@@ -506,6 +509,7 @@ Partial Public Class frmCnfgMilRT2000
 
         Dim frmSyncLossThreshold As New frmSyncLossThreshold(m_community)
         frmSyncLossThreshold.ShowDialog()
+        frmSyncLossThreshold.Dispose()
     End Sub
 
     Private Sub resetOduCrcErrorsBtn_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles resetOduCrcErrorsBtn.Click
