@@ -62,6 +62,7 @@ Partial Public Class frmCnfgMilRT2000
                 isDirty = False
             End If
             prevNotCheckRes = prevNotCheckRes And valid
+            Dim linkIdChanged As Boolean = txtSSId.IsDirty
             If (txtSSId.IsDirty) Then
                 ' The fixed prefix goes only to the unit. The control's initial value keeps just
                 ' the typed text, so later dirty checks compare bare text with bare text.
@@ -368,7 +369,7 @@ Partial Public Class frmCnfgMilRT2000
                 valid = SetOperationMode()
                 prevNotCheckRes = prevNotCheckRes And valid
                 'In case Instllation channel or CBW changes we re do registration 
-                If (txtSSId.IsDirty OrElse packAlarmStatusSet OrElse ctlTxPowerAntenna.IsDirtyAntennaType _
+                If (linkIdChanged OrElse packAlarmStatusSet OrElse ctlTxPowerAntenna.IsDirtyAntennaType _
                         OrElse ctlTxPowerAntenna.IsDirtyAntennaConnectionType) Then
                     ' Trunks and rate index are reset only while the unit is not in Operating2.
                     ' m_showPB is set only together with this reset.
@@ -421,11 +422,13 @@ Partial Public Class frmCnfgMilRT2000
 
             ' antenna type and tx power limit
             If ctlTxPowerAntenna.IsDirty Then
-                ' updateInitial runs whether or not setValuesToTarget succeeded, so antenna fields
-                ' stop showing as dirty after a failed write. The call then sleeps
+                ' updateInitial runs only when setValuesToTarget succeeded, so antenna fields
+                ' stay dirty after a failed write. The call then sleeps
                 ' SERVICES_1000MSEC_DELAY before continuing.
                 valid = ctlTxPowerAntenna.setValuesToTarget()
-                ctlTxPowerAntenna.updateInitial()
+                If (valid) Then
+                    ctlTxPowerAntenna.updateInitial()
+                End If
                 Sleep(SERVICES_1000MSEC_DELAY)
                 interuptApp = True
             End If
