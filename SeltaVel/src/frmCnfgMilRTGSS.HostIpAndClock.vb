@@ -86,6 +86,7 @@ Partial Public Class frmCnfgMilRTGSS
             Return Res
         Catch Ex As Exception
             ErrorLogger.addToLog(Ex.StackTrace, Ex.Message)
+            If waitingTimeOut <> 0 Then Link.BLCLAdapter.ShortInterval = waitingTimeOut
             Return False
         End Try
     End Function
@@ -264,6 +265,11 @@ Partial Public Class frmCnfgMilRTGSS
 
         Catch Ex As Exception
             ErrorLogger.addToLog(Ex.StackTrace, Ex.Message)
+            If m_ClockFrm IsNot Nothing Then
+                RemoveHandler m_ClockFrm.UpdateTime, AddressOf m_ClockFrmUpdateTime
+                m_ClockFrm.Dispose()
+                m_ClockFrm = Nothing
+            End If
         End Try
 
     End Sub
@@ -566,6 +572,7 @@ Partial Public Class frmCnfgMilRTGSS
             If Not aNode Is Nothing Then
                 tvwNavigation.Nodes.Remove(aNode)
                 aNode = Nothing
+                Return True
             End If
         Catch ex As Exception
             ErrorLogger.addToLog(ex.StackTrace, ex.Message)
