@@ -515,6 +515,9 @@ J:
                 RemoveHandler m_GSSReflectionObjRef.FailedGetData, AddressOf ODUReflector_FailedGetData
             End If
 
+            If Not BLCL.Link.BLCLAdapter Is Nothing Then
+                RemoveHandler BLCL.Link.BLCLAdapter.AsynchResponseUI, AddressOf AsynchResponseUIArrived
+            End If
 
         Catch ex As Exception
             ErrorLogger.addToLog(ex.StackTrace, ex.Message)
