@@ -90,7 +90,12 @@ Partial Public Class frmCnfgMilRTGSS
       ' The panel is replaced only when the new list is built, so a failed init keeps the previous
       ' inventory.
       If inventoryCtrl.InitSiteInventoryList(eCommunityType.[Private]) Then
+        Dim oldCtrls(pnlInventory.Controls.Count - 1) As Control
+        pnlInventory.Controls.CopyTo(oldCtrls, 0)
         pnlInventory.Controls.Clear()
+        For Each oldCtrl As Control In oldCtrls
+          oldCtrl.Dispose()
+        Next
         pnlInventory.Size = New System.Drawing.Size(pnlInventory.Width, inventoryCtrl.Height)
         inventoryCtrl.AutoScaleMode = AutoScaleMode.Font
         inventoryCtrl.Dock = DockStyle.Top
@@ -98,6 +103,8 @@ Partial Public Class frmCnfgMilRTGSS
         ' The Serial ID
         Dim mac As String = m_GSSReflectionObjRef.ODUObj.ODUMacAddress
         setEncryptedMACAddress(mac)
+      Else
+        inventoryCtrl.Dispose()
       End If
     Catch ex As Exception
       ErrorLogger.addToLog(ex.StackTrace, ex.Message)
@@ -346,6 +353,7 @@ Partial Public Class frmCnfgMilRTGSS
       CSWUHandler.StopSecurityTimer()
     Catch ex As Exception
       ErrorLogger.addToLog(ex.StackTrace, ex.Message)
+      CSWUHandler.StopSecurityTimer()
     End Try
   End Sub
 
