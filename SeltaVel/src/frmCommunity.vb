@@ -801,9 +801,10 @@ Public Class frmCommunity
     Private Sub setCurrentRWCommunity()
 
         Try
-            ' The early return also skips the login-mode branch. When the adapter holds no RW
-            ' community, m_encryptedRWCommunity keeps whatever value it had before.
-            If BLCLAdapter.ReadWriteCommunity Is Nothing OrElse BLCLAdapter.ReadWriteCommunity.Equals("") Then
+            ' Outside the login modes, when the adapter holds no RW community,
+            ' m_encryptedRWCommunity keeps whatever value it had before.
+            If Not m_RWLoginMode AndAlso Not m_ROLoginMode AndAlso _
+                (BLCLAdapter.ReadWriteCommunity Is Nothing OrElse BLCLAdapter.ReadWriteCommunity.Equals("")) Then
                 Return
             End If
 
@@ -1076,6 +1077,8 @@ Public Class frmCommunity
                 End If
 
             End If
+
+            ftmForgotCom.Dispose()
 
         Catch ex As Exception
             ErrorLogger.addToLog(ex.StackTrace, ex.Message)
