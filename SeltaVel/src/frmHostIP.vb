@@ -174,10 +174,10 @@ Partial Public Class frmHostIP
                 Return False
             End If
 
-            ' The duplicate check runs only when the address differs from the one loaded. .Equals
+            ' The duplicate check runs only when the address or port differs from the ones loaded. .Equals
             ' compares ordinally, while the = inside IsUnique follows Option Compare Text and
             ' ignores case.
-            If Not txtTrapDest.Text.Equals(_trapDestination) AndAlso Not IsUnique(txtTrapDest.Text, txtPort.Text) Then
+            If (Not txtTrapDest.Text.Equals(_trapDestination) OrElse Not txtPort.Text.Equals(_port)) AndAlso Not IsUnique(txtTrapDest.Text, txtPort.Text) Then
                 Ctrl = txtTrapDest
                 MessageBox.Show(frmCnfgMilRTMsg_TrapDestExists, genTrapDestination, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                 Return False
