@@ -925,7 +925,7 @@ Partial Class frmOptions
 		'
 		'frmOptions
 		'
-		Me.AcceptButton = Me.btnApply
+		Me.AcceptButton = Me.btnSubmit
 		Me.AutoScaleBaseSize = New System.Drawing.Size(5, 14)
 		Me.BackColor = System.Drawing.SystemColors.Control
 		Me.CancelButton = Me.btnCancel
