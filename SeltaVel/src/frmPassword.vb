@@ -63,18 +63,16 @@ Friend Class frmPassword
             Dim oldPswStr As String
 
             If m_userType = GlobalConsts.eUserType.InstallerLevel Then
-                regkey = Registry.CurrentUser.OpenSubKey("SOFTWARE", False)
-                regkey = regkey.OpenSubKey(GlobalConsts.WmuxCompany, False)
-                regkey = regkey.OpenSubKey(GlobalConsts.SeltaVelName.Replace(" ", ""), False)
+                regkey = OpenProductKey(False)
                 oldPswStr = regkey.GetValue("InstPsw", "")
+                regkey.Close()
                 If oldPswStr IsNot Nothing Then
                     oldPswStr = CAESCryptoNEW.DecryptString(oldPswStr, "PLACEHOLDER_ENCRYPTION_KEY")
                 End If
             Else
-                regkey = Registry.CurrentUser.OpenSubKey("SOFTWARE", False)
-                regkey = regkey.OpenSubKey(GlobalConsts.WmuxCompany, False)
-                regkey = regkey.OpenSubKey(GlobalConsts.SeltaVelName.Replace(" ", ""), False)
+                regkey = OpenProductKey(False)
                 oldPswStr = regkey.GetValue("password", "admin")
+                regkey.Close()
             End If
 
             'does the old password match?
@@ -124,15 +122,13 @@ Friend Class frmPassword
 
             'write password into the registry..
             If m_userType = GlobalConsts.eUserType.InstallerLevel Then
-                Registry.CurrentUser.OpenSubKey("SOFTWARE", True). _
-                    OpenSubKey(GlobalConsts.WmuxCompany, True). _
-                    OpenSubKey(GlobalConsts.SeltaVelName.Replace(" ", ""), True). _
-                    SetValue("InstPsw", CAESCryptoNEW.EncryptString(txtNewPassword.Text, "PLACEHOLDER_ENCRYPTION_KEY"))
+                Using prodKey As RegistryKey = OpenProductKey(True)
+                    prodKey.SetValue("InstPsw", CAESCryptoNEW.EncryptString(txtNewPassword.Text, "PLACEHOLDER_ENCRYPTION_KEY"))
+                End Using
             Else
-                Registry.CurrentUser.OpenSubKey("SOFTWARE", True). _
-                    OpenSubKey(GlobalConsts.WmuxCompany, True). _
-                    OpenSubKey(GlobalConsts.SeltaVelName.Replace(" ", ""), True). _
-                    SetValue("password", txtNewPassword.Text)
+                Using prodKey As RegistryKey = OpenProductKey(True)
+                    prodKey.SetValue("password", txtNewPassword.Text)
+                End Using
             End If
 
             Close()
@@ -143,6 +139,18 @@ Friend Class frmPassword
         End Try
 
     End Sub
+
+
+    ''' <summary>
+    ''' Opens the product registry key, closing the parent keys.
+    ''' </summary>
+    Private Function OpenProductKey(ByVal writable As Boolean) As RegistryKey
+        Using swKey As RegistryKey = Registry.CurrentUser.OpenSubKey("SOFTWARE", writable)
+            Using compKey As RegistryKey = swKey.OpenSubKey(GlobalConsts.WmuxCompany, writable)
+                Return compKey.OpenSubKey(GlobalConsts.SeltaVelName.Replace(" ", ""), writable)
+            End Using
+        End Using
+    End Function
 
 
     ''' <summary>
