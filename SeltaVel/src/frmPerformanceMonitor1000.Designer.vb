@@ -5,6 +5,7 @@ Partial Class frmPerformanceMonitor1000
 
     Protected Overrides Sub Dispose(ByVal disposing As Boolean)
         Try
+            If disposing Then
             If PMTrheshold IsNot Nothing Then PMTrheshold = Nothing
             If m_PMManager IsNot Nothing Then
                 m_PMManager.Dispose()
@@ -103,6 +104,7 @@ Partial Class frmPerformanceMonitor1000
             Me.mnuGeneral = Nothing
             If components IsNot Nothing Then
                 components.Dispose()
+            End If
             End If
             MyBase.Dispose(disposing)
         Catch ex As Exception
