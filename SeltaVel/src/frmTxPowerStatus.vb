@@ -65,6 +65,7 @@ Public Class frmTxPowerStatus
             If m_ODUReflectorObjRef IsNot Nothing Then
                 If Not m_ODUReflectorObjRef.MaxTxPowerValues Is Nothing AndAlso m_ODUReflectorObjRef.MaxTxPowerValues.Count > 0 Then
                     lstMaxTxPowerValues.BeginUpdate()
+                    Try
                     lstMaxTxPowerValues.Items.Clear()
 
                     'for each rate in the list up to MaximumRateIndex
@@ -115,7 +116,9 @@ Public Class frmTxPowerStatus
 
                     'update the listview
                     lstMaxTxPowerValues.Sort()
-                    lstMaxTxPowerValues.EndUpdate()
+                    Finally
+                        lstMaxTxPowerValues.EndUpdate()
+                    End Try
 
                     ' True even when no rate was available and the list ended up empty.
                     result = True
