@@ -14,7 +14,6 @@ Partial Class CPagePanelAntennaGain2000
                 End If
                 m_disposed = True
             End If
-            MyBase.Dispose(disposing)
         Catch ex As Exception
             WmuxCommonCS.ErrorLogger.addToLog(ex.StackTrace, ex.Message)
         Finally
