@@ -69,7 +69,7 @@ Public Class CPagePanelTDMBackupMulti
             Me.rbtnUseAir.Checked = False : Me.rbtnUseAir.Enabled = True
             Me.rbtnUseExternal.Checked = False
             Me.chkEnabled.Checked = False : Me.pnlNotification.Visible = False
-            Me.chkCascaded.Checked = False
+            Me.chkCascaded.Checked = False : Me.chkCascaded.Enabled = True : Me.lstCascaded.Enabled = True
             Select Case localMode
                 Case WmuxBusinessLogic.CTDMBackupState.eTDMBackupModes.Unknown
                     ' Unknown mode cannot be shown, so the page fails to init.
