@@ -89,6 +89,7 @@ Public Class CPagePanelTDMParameters
             Dim numOfPorts As Integer = _
                   Math.Min(Link.LocalSiteReflector.IDUObj.MountedTrunksNbr, _
                            Link.RemoteSiteReflector.IDUObj.MountedTrunksNbr)
+            If ctlTDMPorts IsNot Nothing Then ctlTDMPorts.Dispose()
             ctlTDMPorts = New ctlTDMPortsTxClock(numOfPorts)
             ' Clearing the panel removes a ports control from any earlier initialization before
             ' the new one is added.
