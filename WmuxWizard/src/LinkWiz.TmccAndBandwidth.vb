@@ -199,16 +199,27 @@ Namespace Global.WmuxWizard
             End Try
         End Function
 
+        Private m_lstTTCFont As Font = Nothing
+
+        Private Sub setTTCFont(ByVal p_size As Single)
+            Dim l_oldFont As Font = m_lstTTCFont
+            m_lstTTCFont = New Font(TTC_FONT_NAME, p_size)
+            lstTTC.Font = m_lstTTCFont
+            If Not l_oldFont Is Nothing Then
+                l_oldFont.Dispose()
+            End If
+        End Sub
+
         ''' <summary>
         ''' Sizes the clock list to show all its items plus spare rows, then grows the enclosing
         ''' group and panel to fit.
         ''' </summary>
         Private Sub handleTDMWizardPageUI()
             Try
-                Dim p_graphObj As Graphics = CreateGraphics()
+                Using p_graphObj As Graphics = CreateGraphics()
                 If GlobalMethods.IsScreenFontSmall() Then
 
-                    lstTTC.Font = New Font(TTC_FONT_NAME, TTC_FONT_NORMAL_SIZE)
+                    setTTCFont(TTC_FONT_NORMAL_SIZE)
 
                     ' The measured string only supplies the line height of the list font.
                     Dim l_fontDimensions As SizeF = p_graphObj.MeasureString(Me.Font.Name, lstTTC.Font)
@@ -221,7 +232,7 @@ Namespace Global.WmuxWizard
                     ' When the screen font is not small, the list uses a 7-point font and one
                     ' spare row fewer.
                     Const TTC_FONT_SMALL_SIZE As Single = 7.0
-                    lstTTC.Font = New Font(TTC_FONT_NAME, TTC_FONT_SMALL_SIZE)
+                    setTTCFont(TTC_FONT_SMALL_SIZE)
 
                     Dim l_fontDimensions As SizeF = p_graphObj.MeasureString(Me.Font.Name, lstTTC.Font)
                     lstTTC.Height = l_fontDimensions.Height * (lstTTC.Items.Count + 2)
@@ -232,6 +243,7 @@ Namespace Global.WmuxWizard
                     grpMasterClock.Height = grpMasterClock.Height + 3
                     pnlTMCC.Height = grpMasterClock.Height + 2
                 End If
+                End Using
 
 
                 lblTMCCActualState.Height = cbxTMCCDesiredState.Height
