@@ -815,7 +815,7 @@ Partial Public Class LinkWiz
     ''' <summary>
     ''' getTMCCAvailableStates gets TMCC available states from the TDM object
     ''' </summary>
-    ''' <returns>TMCC available states as sent from the CO, if fail then 1 is returned which
+    ''' <returns>TMCC available states as sent from the CO, if fail then 2 is returned which
     ''' represents automatic available only.</returns>
     ''' <remarks></remarks>
     Private Function getTMCCAvailableStates() As Integer
@@ -824,19 +824,18 @@ Partial Public Class LinkWiz
             Dim tempValue As Integer
             tempValue = MasterSiteReflector.TdmParamsData.MasterClockAvailable
 
-            ' A reported 0 (also the value Nothing has for an Integer) becomes 1. Bit 0 alone maps
-            ' to actualMaxNumber 1, which no case in buildTMCCComboItemsList handles, so that
-            ' combo gets no items and its build returns False.
+            ' A reported 0 (also the value Nothing has for an Integer) becomes 2. Bit 1 alone maps
+            ' to actualMaxNumber 2, which buildTMCCComboItemsList shows as automatic.
             If tempValue = Nothing OrElse _
                 tempValue = 0 Then
-                tempValue = 1
+                tempValue = 2
             End If
 
             Return tempValue
 
         Catch ex As Exception
             ErrorLogger.addToLog(ex.StackTrace, ex.Message)
-            Return 1
+            Return 2
         End Try
     End Function
 
