@@ -98,7 +98,7 @@ Partial Public Class LinkWiz
         Try
             Dim ctrl As Control = Me.ActiveControl
             If Not ctrl Is Nothing Then
-                Dim par As ContainerControl = ctrl.Parent
+                Dim par As Control = ctrl.Parent
                 If Not par Is Nothing Then
                     ' The control is detached from its parent and the form is notified before the
                     ' control is disposed.
