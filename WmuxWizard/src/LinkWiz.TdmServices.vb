@@ -547,8 +547,8 @@ Partial Public Class LinkWiz
                         l_lastInstallChannel = nudInstallFreq.Value.ToString
 
                         ' When the previous value's text sorts after the current one, the search
-                        ' continues downward. An equal value means no movement, so the search
-                        ' stops and the counter resets.
+                        ' continues downward. An equal value means no movement yet, so the counter
+                        ' resets and the search, if needed, starts upward.
                         l_itemComparer = String.Compare(l_previousInstallChannel, l_lastInstallChannel)
                         l_previousInstallChannel = l_lastInstallChannel
                         If l_itemComparer > 0 Then
@@ -557,7 +557,7 @@ Partial Public Class LinkWiz
                             'values are the same
                             'reset counter
                             m_frequencySearchCounter = 0
-                            Return
+                            l_goesUpwards = True
                         Else
                             l_goesUpwards = True
                         End If
