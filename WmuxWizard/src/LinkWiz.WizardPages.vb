@@ -268,6 +268,7 @@ Partial Public Class LinkWiz
                 'Added for M&C T1# option in TDM tab chosen in wizard not working
                 'Only T1# commands will be activated on CORE-ODU while MC only connected (No installation).
 
+                l_success = True
                 If (Me.InstallationAvailable() = True) Then
                     ' Without pending TDM parameters, only the installation flow does anything. It
                     ' switches mode, waits 500 ms, and reports a failure if configuration is still
@@ -283,7 +284,6 @@ Partial Public Class LinkWiz
                     End If
                 End If
 
-                l_success = True
                 l_isValid = l_isValid And l_success
 
             End If
@@ -892,7 +892,9 @@ Partial Public Class LinkWiz
             ' A missing resource leaves the current banner unchanged.
             If Not l_resStream Is Nothing Then
 
-                l_bitmap = CType(Image.FromStream(l_resStream), System.Drawing.Bitmap)
+                Using l_image As Image = Image.FromStream(l_resStream)
+                    l_bitmap = New Bitmap(l_image)
+                End Using
 
                 If Not l_bitmap Is Nothing Then
                     Me.WizardControl.BannerBitmap = l_bitmap
