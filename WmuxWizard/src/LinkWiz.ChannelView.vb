@@ -28,8 +28,8 @@ Partial Public Class LinkWiz
 
             If TDMViewARA.Visible Then
                 XPander1.Height += TDMViewARA.Height                                                   ' Show whole pane if section is visible
-                ' The link-quality view sits directly below RadioView inside the panel padding.
-                TDMViewARA.Top = XPander1.DockPadding.Top + RadioView.Height + 0
+                ' The link-quality view sits directly below RadioView inside the panel padding, or at the padding top when RadioView is hidden.
+                TDMViewARA.Top = XPander1.DockPadding.Top + If(RadioView.Visible, RadioView.Height, 0)
             End If
 
             ' Me.Height - ClientSize.Height is the border and title height. For example, wizard
