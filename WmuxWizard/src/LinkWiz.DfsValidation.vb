@@ -90,6 +90,8 @@ Partial Public Class LinkWiz
                                     ' when the bandwidth is being changed.
                                     If Link.LocalProductId.UserType = eUserType.SUII AndAlso Not channelIsAvailable AndAlso Not cmbCBWValues.IsDirty Then
                                         result = eValidityErrors.eOperatingChannelUnChecked
+                                    ElseIf m_ChangesOccured Then
+                                        result = eValidityErrors.eValid
                                     Else
                                         result = eValidityErrors.eValidNoChange
                                     End If
