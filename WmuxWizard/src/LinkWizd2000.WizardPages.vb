@@ -258,9 +258,8 @@ Partial Public Class LinkWizd2000
             Return valueChanged
         Catch ex As Exception
             ErrorLogger.addToLog(ex.StackTrace, ex.Message)
-            ' On an exception the current valueChanged is returned, which is True if the exception
-            ' came before any write.
-            Return valueChanged
+            ' On an exception False is returned, so the page stays and the fields stay dirty.
+            Return False
         End Try
     End Function
 
