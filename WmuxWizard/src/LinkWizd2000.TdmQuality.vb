@@ -168,7 +168,7 @@ Partial Public Class LinkWizd2000
                   End If
                Case eCommunityType.eRemoteSiteCommunityType
                   If Not RemoteMonitor Is Nothing Then
-                     If LocalMonitor.IsTDMEvaluated Then
+                     If RemoteMonitor.IsTDMEvaluated Then
                         bValueHasChanged = CompareTDMValues(m_remoteTDMQuality, TDMViewAMA.Items.Item(0).SubItems(2).Text, RemoteMonitor.TDMQualityDisplayEval)
                         TDMQualityText = RemoteMonitor.TDMQualityDisplayEval
                      End If
