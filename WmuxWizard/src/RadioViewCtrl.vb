@@ -856,6 +856,7 @@ Public Class RadioViewCtrl
                     ' An empty cell ends drawing for the whole row. If the local cell is empty,
                     ' the remote cell of that row is not drawn either.
                     Case ""
+                        Me.ResumeLayout()
                         Exit Sub
 
                     ' The link-down marker written by TransitionCompleted is drawn in red,
@@ -930,6 +931,7 @@ Public Class RadioViewCtrl
                                     m_fillToBounds.Width += 1
                                     ' A new gradient brush is created on every draw because the
                                     ' RSS fill rectangle changes with the value.
+                                    If m_fillBrushRSS IsNot Nothing Then m_fillBrushRSS.Dispose()
                                     m_fillBrushRSS = New LinearGradientBrush(m_fillToBounds, m_StartBarColor, m_BarColor, 0.0F)
                                 End If
                             Else 'e.Index = 1
@@ -1018,7 +1020,10 @@ Public Class RadioViewCtrl
 
         Try
             graph = Me.CreateGraphics
-            tmpSize = graph.MeasureString("Hello World123", New Font("Arial", 9.75, FontStyle.Regular, GraphicsUnit.Point, CType(0, Byte)))
+            Using measureFont As New Font("Arial", 9.75, FontStyle.Regular, GraphicsUnit.Point, CType(0, Byte))
+                tmpSize = graph.MeasureString("Hello World123", measureFont)
+            End Using
+            graph.Dispose()
             If GlobalMethods.IsScreenFontSmall Then
                 tmpSliderButtonHeight = 3
             Else
