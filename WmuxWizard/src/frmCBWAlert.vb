@@ -46,7 +46,9 @@ Public Class frmCBWAlert
                 Me.rbtnSecondChoice.Text = GlobalConsts.HSS_CBW_MODIFICATION_FOR_HSC_DETECTED_WIZARD_SECOND_OPTION
 
             End If
-            Me.pbxIcon.Image = New Icon(SystemIcons.Exclamation, New Size(32, 32)).ToBitmap
+            Using exclamationIcon As New Icon(SystemIcons.Exclamation, New Size(32, 32))
+                Me.pbxIcon.Image = exclamationIcon.ToBitmap
+            End Using
         Catch ex As Exception
             ' Failures are only logged, so the dialog can still show with the designer's default
             ' texts.
