@@ -105,7 +105,7 @@ Public Class frmHSSConfigurationOld
             If displayRFPControls Then
                 Load_HSS2()
             End If
-            If displayRFPControls Then
+            If displayRFPControls AndAlso CInt(cbxHSSOperStates.SelectedValue) = eHSSOperatingStates.CURRENT_OPER_STATE_ENABLED Then
                 HandleRFPCurrentEnabled()
             End If
 
