@@ -580,6 +580,8 @@ Public Class frmLinkPassword : Inherits Form
                 End If
             End If
 
+            l_objAlternativeLP.Dispose()
+
             ' Keeps external mode when the dialog gave nothing new but an earlier alternative
             ' password is still shown in the disabled box.
             If Not m_externalMode Then
