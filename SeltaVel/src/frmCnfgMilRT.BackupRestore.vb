@@ -422,10 +422,11 @@ Partial Public Class frmCnfgMilRT
                 End If
 
             End If
-            CSWUHandler.StopSecurityTimer()
 
         Catch ex As Exception
             ErrorLogger.addToLog(ex.StackTrace, ex.Message)
+        Finally
+            CSWUHandler.StopSecurityTimer()
         End Try
 
     End Sub
