@@ -214,9 +214,9 @@ Partial Public Class frmCnfgMilRT
             cbxChannel.updateInitialValue(cbxChannel.Text)
 
             With udSpecific
-                ' Visibility depends on whether a last item was read, not on the final combo text.
-                ' So the up-down can be visible while its value is left untouched.
-                .Visible = (txtValue <> "")
+                ' Visibility follows the final combo text, so the up-down is shown only when its
+                ' value is set below.
+                .Visible = (cbxChannel.Text <> String.Empty)
                 If cbxChannel.Text <> String.Empty Then
                     ' A non-numeric value throws here. The catch then skips the reselection and
                     ' back-colour steps below.
