@@ -2410,7 +2410,7 @@ Partial Public Class frmCnfgMilRT
             removeHandlers()
 
             If Not m_frmLinkPassword Is Nothing Then
-                Dim oCommand As ICommandInThreadSafeFasion = New CCloseFormAfterMessageCommand(m_frmLinkPassword, GlobalConsts.WmuxLinkReconnection, Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                Dim oCommand As ICommandInThreadSafeFasion = New CCloseFormAfterMessageCommand(m_frmLinkPassword, GlobalConsts.WmuxLinkUnreachable, Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Warning)
                 oCommand.ExecuteCommandInThreadSafeFasion()
             Else
                 MessageBox.Show(GlobalConsts.WmuxLinkUnreachable, Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Warning)
