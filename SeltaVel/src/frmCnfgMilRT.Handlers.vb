@@ -2850,7 +2850,7 @@ Partial Public Class frmCnfgMilRT
 
                             Case Windows.Forms.DialogResult.No
                                 InitHRData()
-                                If Not m_ctlBRSConfig.IsBRSValid Then Return False
+                                If Not (LocalProductId.BRSSupported AndAlso m_ctlBRSConfig.IsBRSValid OrElse Not LocalProductId.BRSSupported AndAlso m_ctlBRSConfig.IsValid) Then Return False
                             Case Windows.Forms.DialogResult.Cancel
                                 Return False
                         End Select
@@ -2859,8 +2859,12 @@ Partial Public Class frmCnfgMilRT
                 End If
                 ' AirFrequency is divided by 1000 and padded to four integer digits with two
                 ' decimals, so 5800000 shows as "5800.00" and 900500 as "0900.50".
-                Dim minFrequency As String = String.Format("{0:0000.00}", Convert.ToDouble(m_ctlBRSConfig.AirFrequency / 1000))
-                msg = String.Format(GlobalResource.frmCnfgMilRTMsg_EnterInstallAt, minFrequency)
+                If m_ctlBRSConfig IsNot Nothing Then
+                    Dim minFrequency As String = String.Format("{0:0000.00}", Convert.ToDouble(m_ctlBRSConfig.AirFrequency / 1000))
+                    msg = String.Format(GlobalResource.frmCnfgMilRTMsg_EnterInstallAt, minFrequency)
+                Else
+                    msg = GlobalResource.frmCnfgMilRTMsg_EnterInstall
+                End If
 
             Else
                 msg = GlobalResource.frmCnfgMilRTMsg_EnterInstall
