@@ -1599,6 +1599,7 @@ Partial Public Class frmCnfgMilRT
                 isDirty = False
             End If
             prevNotCheckRes = prevNotCheckRes And valid
+            Dim linkIdChanged As Boolean = txtSSId.IsDirty
             If (txtSSId.IsDirty) Then
                 ' The fixed prefix goes only to the unit. The control's initial value keeps just
                 ' the typed text, so later dirty checks compare bare text with bare text.
@@ -1905,7 +1906,7 @@ Partial Public Class frmCnfgMilRT
                 valid = SetOperationMode()
                 prevNotCheckRes = prevNotCheckRes And valid
                 'In case Instllation channel or CBW changes we re do registration 
-                If (txtSSId.IsDirty OrElse packAlarmStatusSet) Then
+                If (linkIdChanged OrElse packAlarmStatusSet) Then
                     ' Trunks and rate index are reset only while the unit is not in Operating2.
                     ' m_showPB is set only together with this reset.
                     If (m_unitOperatingState <> eUnitOperationStates.Operating2) Then
