@@ -552,6 +552,9 @@ Public Class ctlBRSConfig
     End Sub
 
     Private Sub RemoveCbwRestrictionIcon()
+        For ctrlIndex As Int32 = pnlCbwRestIcon.Controls.Count - 1 To 0 Step -1
+            pnlCbwRestIcon.Controls(ctrlIndex).Dispose()
+        Next
         If pnlCbwRestIcon.Controls.Count > 0 Then
             pnlCbwRestIcon.Controls.Clear()
         End If
