@@ -119,11 +119,11 @@ Partial Public Class LinkWizd2000 : Inherits System.Windows.Forms.Form
 
     Private Function RemoveActiveControl() As Boolean
         Dim activeCtrl As Control
-        Dim parentCtrl As ContainerControl
+        Dim parentCtrl As Control
         Try
             activeCtrl = Me.ActiveControl
             If Not activeCtrl Is Nothing Then
-                parentCtrl = CType(activeCtrl.Parent, ContainerControl)
+                parentCtrl = activeCtrl.Parent
                 If Not parentCtrl Is Nothing Then
                     parentCtrl.Controls.Remove(activeCtrl)
                     Me.OnControlRemoved(New ControlEventArgs(activeCtrl))
