@@ -331,8 +331,8 @@ Partial Public Class LinkWizd2000
                         l_tempMaxDefValue = nudInstallFreq.Maximum.ToString
 
                         ' The Static local is set once per form instance from the first value
-                        ' seen, so the first call compares equal, resets the counter and returns
-                        ' without searching.
+                        ' seen, so the first call compares equal, resets the counter and searches
+                        ' upward.
                         Static l_previousChannelValue As String = nudInstallFreq.Value.ToString
 
                         l_tempchannelValue = nudInstallFreq.Value.ToString
@@ -340,13 +340,12 @@ Partial Public Class LinkWizd2000
                         l_previousChannelValue = l_tempchannelValue
 
                         ' The search direction follows the last change: a value that moved down
-                        ' keeps stepping down, one that moved up keeps stepping up, and an
-                        ' unchanged value ends the search.
+                        ' keeps stepping down, one that moved up or did not move steps up.
                         If l_comparision > 0 Then
                             l_increment = False
                         ElseIf l_comparision = 0 Then
                             m_frequencySearchCounter = 0
-                            Return
+                            l_increment = True
                         Else
                             l_increment = True
                         End If
