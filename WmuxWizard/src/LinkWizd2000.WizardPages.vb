@@ -458,7 +458,9 @@ Partial Public Class LinkWizd2000
             lstrmImgBanner = Me.GetType().Assembly.GetManifestResourceStream(lstrImageBannerResource)
 
             If (Not lstrmImgBanner Is Nothing) Then
-                lbmpImgBanner = CType(Image.FromStream(lstrmImgBanner), Bitmap)
+                Using limgBanner As Image = Image.FromStream(lstrmImgBanner)
+                    lbmpImgBanner = New Bitmap(limgBanner)
+                End Using
 
                 If (Not lbmpImgBanner Is Nothing) Then
                     Me.WizardControl.BannerBitmap = lbmpImgBanner
