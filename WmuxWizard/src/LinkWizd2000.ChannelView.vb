@@ -191,8 +191,8 @@ Partial Public Class LinkWizd2000
 
             If TDMViewAMA.Visible Then
                 XPander1.Height = XPander1.Height + TDMViewAMA.Height
-                ' TDMViewAMA is placed below RadioView inside the panel's top padding.
-                TDMViewAMA.Top = XPander1.DockPadding.Top + RadioView.Height
+                ' TDMViewAMA is placed below RadioView inside the panel's top padding, or at the padding top when RadioView is hidden.
+                TDMViewAMA.Top = XPander1.DockPadding.Top + If(RadioView.Visible, RadioView.Height, 0)
             End If
 
             ' Height - ClientSize.Height adds the title bar and border height, so the whole client
