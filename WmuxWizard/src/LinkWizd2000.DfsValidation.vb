@@ -122,10 +122,11 @@ Partial Public Class LinkWizd2000
                                     End If
                                 Else 'eConfiguration
                                     ' In FCC configuration, only a factory user can get
-                                    ' eOperatingChannelUnChecked. A manual channel change is not
-                                    ' reported as eValid here.
+                                    ' eOperatingChannelUnChecked.
                                     If Link.LocalProductId.UserType = eUserType.eFactory AndAlso Not checkAvail AndAlso Not cmbCBWValues.IsDirty Then 'for configuration
                                         pageError = eValidityErrors.eOperatingChannelUnChecked
+                                    ElseIf manIntChanged Then
+                                        pageError = eValidityErrors.eValid
                                     Else
                                         pageError = eValidityErrors.eValidNoChange
                                     End If
