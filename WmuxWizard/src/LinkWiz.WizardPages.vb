@@ -598,7 +598,7 @@ Partial Public Class LinkWiz
 
         Catch ex As Exception
             ErrorLogger.addToLog(ex.StackTrace, ex.Message)
-            Return l_successful
+            Return False
         End Try
     End Function
 
