@@ -281,9 +281,9 @@ Public Class ctlEthService2000
                                       ByVal strValue As String) As Boolean
         Try
             Dim bResult As Boolean = False
-            ' While Link.LocalMonitor is Nothing, nothing is compared or cached for either end,
+            ' While the monitor passed in is Nothing, nothing is compared or cached for that end,
             ' and the result is False.
-            If Link.LocalMonitor IsNot Nothing Then
+            If p_monitorReflectionObj IsNot Nothing Then
                 'Current Throughput in ARA is compared to the value on EthView Control that is calculated a bit faster than the ARA clicker
                 If Not strValue = "" AndAlso Not strValue = "--" Then
                     If WmuxCommonCS.GlobalMethods.IsNumeric(strValue) AndAlso _
@@ -403,6 +403,7 @@ Public Class ctlEthService2000
     Private Sub HandleRingRPLState()
         If Link.MasterSiteReflector IsNot Nothing Then
             If Link.MasterSiteReflector.RingObj IsNot Nothing AndAlso _
+               Link.SlaveSiteReflector IsNot Nothing AndAlso _
                Link.SlaveSiteReflector.RingObj IsNot Nothing AndAlso _
                Link.MasterSiteReflector.RingObj.Supported AndAlso Link.SlaveSiteReflector.RingObj.Supported Then
 
