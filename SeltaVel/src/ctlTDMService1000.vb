@@ -382,7 +382,7 @@ Public Class ctlTDMService1000
 
                 ' The caption follows the local monitor's evaluation flag for both sides. A
                 ' caption change alone forces a redraw.
-                If Link.LocalMonitor.IsTDMEvaluated Then
+                If Link.LocalMonitor IsNot Nothing AndAlso Link.LocalMonitor.IsTDMEvaluated Then
                     If Not TDMViewARA.CaptionSub = TDM_QUALITY_EVAL Then
                         TDMViewARA.CaptionSub = TDM_QUALITY_EVAL
                         br = True
