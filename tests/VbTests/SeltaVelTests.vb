@@ -164,6 +164,20 @@ Public Class SeltaVelTests
         Assert.True(raised)
     End Sub
 
+    ''' <summary>Ticking Use Managing Computer Time after editing the date shows the computer's date at once.</summary>
+    <Fact>
+    Public Sub ClockShowsTheComputersDateAtOnceAfterAnEdit()
+        Dim shown As Date = m_link.Ui(Function()
+                                          Using clock As New frmClock("Site A", New Date(2020, 5, 1, 12, 0, 0))
+                                              clock.Show()
+                                              clock.dtpDate.Value = New Date(2021, 1, 1)
+                                              clock.chkUsePCTime.Checked = True
+                                              Return clock.dtpDate.Value.Date
+                                          End Using
+                                      End Function)
+        Assert.Equal(Date.Today, shown)
+    End Sub
+
     ''' <summary>Clear Counters has the monitor clear both sites' counters, and says so in the event log.</summary>
     <Fact>
     Public Sub ClearCountersIsNotedInTheEventLog()
