@@ -92,6 +92,11 @@ Partial Public Class frmCnfgMilRT
 
         Catch ex As Exception
             ErrorLogger.addToLog(ex.StackTrace, ex.Message)
+            If m_ClockFrm IsNot Nothing Then
+                RemoveHandler m_ClockFrm.UpdateTime, AddressOf m_ClockFrmUpdateTime
+                m_ClockFrm.Dispose()
+                m_ClockFrm = Nothing
+            End If
         End Try
     End Sub
 
@@ -2003,6 +2008,7 @@ Partial Public Class frmCnfgMilRT
 
     Private Function SetIPParams() As Boolean
         Dim blRes As Boolean
+        Dim nPrevInterval As Int32
         Try
             If (txtFirstIp.IsDirty OrElse txtFirstSubnetMask.IsDirty OrElse txtFirstGateway.IsDirty) Then
                 m_variables = New List(Of String)
@@ -2028,7 +2034,7 @@ Partial Public Class frmCnfgMilRT
 
                 End If
 
-                Dim nPrevInterval As Int32 = Link.BLCLAdapter.ShortInterval
+                nPrevInterval = Link.BLCLAdapter.ShortInterval
                 Link.BLCLAdapter.ShortInterval = 20000
                 Dim snmp As New SSNMPCommunication
                 snmp.BLType = GlobalConsts.eBusinessLogicTypes.none
@@ -2052,6 +2058,7 @@ Partial Public Class frmCnfgMilRT
 
         Catch ex As Exception
             ErrorLogger.addToLog(ex.StackTrace, ex.Message)
+            If nPrevInterval <> 0 Then Link.BLCLAdapter.ShortInterval = nPrevInterval
             blRes = False
         End Try
         Return blRes
