@@ -84,13 +84,20 @@ Partial Public Class frmCnfgMilRT
             ' The panel keeps its previous content when the inventory list fails to initialise.
             ' The MAC address is read only after success.
             If ctlInventory.InitSiteInventoryList(Community) Then
+                Dim oldCtrls(pnlInventory.Controls.Count - 1) As Control
+                pnlInventory.Controls.CopyTo(oldCtrls, 0)
                 pnlInventory.Controls.Clear()
+                For Each oldCtrl As Control In oldCtrls
+                    oldCtrl.Dispose()
+                Next
                 pnlInventory.Size = New System.Drawing.Size(pnlInventory.Width, ctlInventory.Height)
                 ctlInventory.AutoScaleMode = Windows.Forms.AutoScaleMode.Font
                 ctlInventory.Dock = System.Windows.Forms.DockStyle.Top
                 pnlInventory.Controls.Add(ctlInventory)
                 Dim strMacAddress As String = m_ODUReflectionObjRef.ODUObj.ODUMacAddress
                 setEncryptedMACAddress(strMacAddress)
+            Else
+                ctlInventory.Dispose()
             End If
         Catch ex As Exception
             ErrorLogger.addToLog(ex.StackTrace, ex.Message)
