@@ -6,6 +6,7 @@ Partial Class frmPerformanceMonitor2000
     <System.Diagnostics.DebuggerNonUserCode()> _
     Protected Overrides Sub Dispose(ByVal disposing As Boolean)
         Try
+            If disposing Then
             RemoveHandler statusbar.DrawItem, StatusBarEvent
             If Not (PMTrheshold Is Nothing) Then
                 PMTrheshold.Dispose()
@@ -18,6 +19,7 @@ Partial Class frmPerformanceMonitor2000
             End If
             If disposing AndAlso components IsNot Nothing Then
                 components.Dispose()
+            End If
             End If
         Finally
             MyBase.Dispose(disposing)
