@@ -133,11 +133,14 @@ namespace BraveRo
                     }                    
                 }
                 p_list.Sort();
-                p_list.EndUpdate();
             }
             catch (Exception Err)
             {
                 ErrorLogger.addToLog(Err.StackTrace, Err.Message);
+            }
+            finally
+            {
+                p_list.EndUpdate();
             }
         }
         #endregion
