@@ -294,6 +294,23 @@ Public Class SeltaVelTests
         End Try
     End Sub
 
+    ''' <summary>Enter in Preferences, before any change has enabled Apply, ends the dialog with OK.</summary>
+    <Fact>
+    Public Sub PreferencesEnterBeforeAnyChangeEndsWithOk()
+        Registry.CurrentUser.CreateSubKey(GlobalMethods.GetRegistryPath("")).Close()
+        Try
+            Dim options As frmOptions = m_link.OpenFromMenu(Of frmOptions)(Function() m_link.Screen.mnuPreferences)
+            m_link.Post(Sub()
+                            options.txtMonitorPath.Focus()
+                            options.txtMonitorPath.PreProcessMessage(Message.Create(options.txtMonitorPath.Handle, &H100, New IntPtr(Keys.Enter), IntPtr.Zero))
+                        End Sub)
+            Assert.True(m_link.WaitFor(Function() options.IsDisposed), "the dialog closed")
+            Assert.Equal(DialogResult.OK, options.DialogResult)
+        Finally
+            m_link.CloseDialogs()
+        End Try
+    End Sub
+
     ''' <summary>
     ''' Preferences opened before the manager's registry key exists (a first run's login creates only
     ''' SOFTWARE) still load: they show the link's monitor interval and SNMP timeout.
