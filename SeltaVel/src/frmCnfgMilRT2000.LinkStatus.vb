@@ -257,6 +257,7 @@ Partial Public Class frmCnfgMilRT2000
 
     Private Function SetIPParams() As Boolean
         Dim blRes As Boolean
+        Dim nPrevInterval As Int32
         Try
             If (txtFirstIp.IsDirty OrElse txtFirstSubnetMask.IsDirty OrElse txtFirstGateway.IsDirty) Then
                 m_variables = New List(Of String)
@@ -282,7 +283,7 @@ Partial Public Class frmCnfgMilRT2000
 
                 End If
 
-                Dim nPrevInterval As Int32 = Link.BLCLAdapter.ShortInterval
+                nPrevInterval = Link.BLCLAdapter.ShortInterval
                 Link.BLCLAdapter.ShortInterval = 20000
                 Dim snmp As New SSNMPCommunication
                 snmp.BLType = GlobalConsts.eBusinessLogicTypes.none
@@ -306,6 +307,7 @@ Partial Public Class frmCnfgMilRT2000
 
         Catch ex As Exception
             ErrorLogger.addToLog(ex.StackTrace, ex.Message)
+            If nPrevInterval <> 0 Then Link.BLCLAdapter.ShortInterval = nPrevInterval
             blRes = False
         End Try
         Return blRes
@@ -474,6 +476,11 @@ Partial Public Class frmCnfgMilRT2000
 
         Catch ex As Exception
             ErrorLogger.addToLog(ex.StackTrace, ex.Message)
+            If m_ClockFrm IsNot Nothing Then
+                RemoveHandler m_ClockFrm.UpdateTime, AddressOf m_ClockFrmUpdateTime
+                m_ClockFrm.Dispose()
+                m_ClockFrm = Nothing
+            End If
         End Try
     End Sub
 
