@@ -77,7 +77,12 @@ Partial Public Class frmCnfgMilRT2000
             ' The panel is replaced only when the list initializes. Otherwise the previous
             ' inventory stays shown.
             If inventory.InitSiteInventoryList(Community) Then
+                Dim oldCtrls(pnlInventory.Controls.Count - 1) As Control
+                pnlInventory.Controls.CopyTo(oldCtrls, 0)
                 pnlInventory.Controls.Clear()
+                For Each oldCtrl As Control In oldCtrls
+                    oldCtrl.Dispose()
+                Next
                 ' The panel height follows the inventory control so no blank area or clipping
                 ' remains.
                 pnlInventory.Size = New Size(pnlInventory.Width, inventory.Height)
@@ -86,6 +91,8 @@ Partial Public Class frmCnfgMilRT2000
                 pnlInventory.Controls.Add(inventory)
                 Dim tmp As String = m_ODUReflectionObjRef.ODUObj.ODUMacAddress
                 setEncryptedMACAddress(tmp)
+            Else
+                inventory.Dispose()
             End If
 
         Catch ex As Exception
