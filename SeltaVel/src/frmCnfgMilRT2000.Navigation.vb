@@ -301,6 +301,7 @@ Partial Public Class frmCnfgMilRT2000
             If nodeForRemove IsNot Nothing Then
                 tvwNavigation.Nodes.Remove(nodeForRemove)
                 nodeForRemove = Nothing
+                Return True
             End If
         Catch ex As Exception
             ErrorLogger.addToLog(ex.StackTrace, ex.Message)
