@@ -376,6 +376,41 @@ Public Class LinkSeries2000Tests
         End Try
     End Sub
 
+    ''' <summary>Editing a trap destination and changing only its port to the one that another row of the same address uses is refused.</summary>
+    <Fact>
+    Public Sub TrapDestinationEditRefusesThePortOfAnotherRowOfTheSameAddress()
+        For Each row As String In {"1", "2"}
+            m_link.Unit.Set("winlink1000OduAdmHostsIp." & row, "192.0.2.50")
+            m_link.Unit.Set("winlink1000OduAdmHostsPort." & row, "16" & row)
+        Next
+        Dim dialog As frmCnfgMilRT2000 = m_link.OpenFromMenu(Of frmCnfgMilRT2000)(Function() m_link.Screen.mnuCfgRtLocal)
+        Try
+            Assert.True(m_link.WaitFor(Function() dialog.Loaded AndAlso dialog.lvwListeners.Items(1).SubItems(1).Text = "162", 90), "the unit's trap destinations listed")
+            ' The Management page (its node in the navigation tree), the second row, Edit.
+            m_link.Ui(Sub()
+                          dialog.tvwNavigation.SelectedNode = dialog.tvwNavigation.Nodes.Cast(Of TreeNode)().SelectMany(Function(n) {n}.Concat(n.Nodes.Cast(Of TreeNode)())).First(Function(n) "eManagement".Equals(n.Tag))
+                          dialog.lvwListeners.Items(1).Selected = True
+                      End Sub)
+            m_link.Post(Sub() Member(Of Button)(dialog, "btnEdit").PerformClick())
+            Dim edit As frmHostIP = Nothing
+            Assert.True(m_link.WaitFor(Function()
+                                           edit = Application.OpenForms.OfType(Of frmHostIP)().FirstOrDefault(Function(f) f.Visible)
+                                           Return edit IsNot Nothing
+                                       End Function), "the trap destination dialog opened")
+            m_link.Messages.Clear()
+            m_link.Ui(Sub() edit.txtPort.Text = "161")
+            m_link.Post(Sub() edit.btnOK.PerformClick())
+            Assert.True(m_link.WaitFor(Function() m_link.Messages.Contains(GlobalResource.frmCnfgMilRTMsg_TrapDestExists), 10), "refused: " & String.Join(" | ", m_link.Messages))
+            Assert.Equal("162", m_link.Unit.Get("winlink1000OduAdmHostsPort.2"))
+        Finally
+            m_link.CloseDialogs()
+            For Each row As String In {"1", "2"}
+                m_link.Unit.Set("winlink1000OduAdmHostsIp." & row, "0.0.0.0")
+                m_link.Unit.Set("winlink1000OduAdmHostsPort." & row, "0")
+            Next
+        End Try
+    End Sub
+
     ''' <summary>A control, menu item or field that a form keeps private.</summary>
     Friend Shared Function Member(Of T)(ByVal owner As Object, ByVal name As String) As T
         Dim flags As BindingFlags = BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public
