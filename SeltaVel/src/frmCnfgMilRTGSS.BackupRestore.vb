@@ -350,9 +350,9 @@ Partial Public Class frmCnfgMilRTGSS
           m_BackupRestoreIcon = MessageBoxIcon.Information
         End If
       End If
-      CSWUHandler.StopSecurityTimer()
     Catch ex As Exception
       ErrorLogger.addToLog(ex.StackTrace, ex.Message)
+    Finally
       CSWUHandler.StopSecurityTimer()
     End Try
   End Sub
