@@ -111,8 +111,9 @@ Public Class ctlTDMService1000
                 For i As Integer = 0 To Link.BasicDataObj.CurrentTrunksNbr - 1
 
                     ' A negative counter means unavailable; it is shown as 0 with a 0 baseline.
-                    If Convert.ToInt64(monitorDataObj.get_TDMCurrentDrops(i)) > -1 Then
-                        tdmCurrentDrops = Convert.ToUInt32(monitorDataObj.get_TDMCurrentDrops(i))
+                    Dim reportedDrops As Long = Convert.ToInt64(monitorDataObj.get_TDMCurrentDrops(i))
+                    If reportedDrops > -1 Then
+                        tdmCurrentDrops = Convert.ToUInt32(reportedDrops)
                         'Case the counters were cleared, in order not to allow current drops to be a a negative value
                         If p_clearCounters Then
                             currentTDMCurrentDrops(i) = tdmCurrentDrops
